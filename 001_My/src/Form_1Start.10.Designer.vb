@@ -1,0 +1,57 @@
+Partial Class Form_1Start
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents hs As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents S10 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents S30 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents OpenFileDialog As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents 스케줄 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents 학부모상담 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents 학부모녹색 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Panel_Ttile As System.Windows.Forms.Panel
+    Friend WithEvents PictureBox_Max As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox_Close As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox_Min As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox_Icon As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox_Title As System.Windows.Forms.PictureBox
+    Friend WithEvents Panel_Lower As System.Windows.Forms.Panel
+    Friend WithEvents updatetext As System.Windows.Forms.Label
+    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents B_11 As System.Windows.Forms.Button
+    Friend WithEvents B_13 As System.Windows.Forms.Button
+    Friend WithEvents B_14 As System.Windows.Forms.Button
+    Friend WithEvents school As System.Windows.Forms.Label
+    Friend WithEvents Panel_OutLine As System.Windows.Forms.Panel
+    Friend WithEvents PictureBox3 As System.Windows.Forms.PictureBox
+    Friend WithEvents Button13 As System.Windows.Forms.Button
+    Friend WithEvents Button12 As System.Windows.Forms.Button
+    Friend WithEvents 내아이디라벨 As System.Windows.Forms.Label
+    Friend WithEvents Button16 As System.Windows.Forms.Button
+    Friend WithEvents Button18 As System.Windows.Forms.Button
+    Friend WithEvents Button17 As System.Windows.Forms.Button
+    Friend WithEvents B_12 As System.Windows.Forms.Button
+    Friend WithEvents Jin As System.Windows.Forms.ContextMenuStrip
+    Private WithEvents sel30 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents sel40 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MYINFO As System.Windows.Forms.Panel
+    Friend WithEvents B_15 As System.Windows.Forms.Button
+    Friend WithEvents 교과발달 As System.Windows.Forms.Panel
+    Friend WithEvents FpE As FarPoint.Win.Spread.FpSpread
+    Friend WithEvents FpE_Sheet1 As FarPoint.Win.Spread.SheetView
+    Friend WithEvents kPanel As System.Windows.Forms.Panel
+    Friend WithEvents k10 As System.Windows.Forms.LinkLabel
+    Friend WithEvents k9 As System.Windows.Forms.LinkLabel
+    Friend WithEvents LinkLabel10 As System.Windows.Forms.LinkLabel
+    Friend WithEvents k8 As System.Windows.Forms.LinkLabel
+    Friend WithEvents k7 As System.Windows.Forms.LinkLabel
+    Friend WithEvents k6 As System.Windows.Forms.LinkLabel
+End Class

@@ -1,0 +1,55 @@
+Partial Class Form_1Start
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents k3 As LinkLabel
+    Friend WithEvents k4 As LinkLabel
+    Friend WithEvents k5 As LinkLabel
+    Friend WithEvents k2 As LinkLabel
+    Friend WithEvents k1 As LinkLabel
+    Friend WithEvents Label7 As Label
+    Friend WithEvents Serch As TextBox
+    Friend WithEvents Panel3 As Panel
+    Friend WithEvents ComboBox1 As ComboBox
+    Friend WithEvents Panel4 As Panel
+    Friend WithEvents ComboBox2 As ComboBox
+    Friend WithEvents my_email As Label
+    Friend WithEvents B_16 As Button
+    Friend WithEvents Button1 As Button
+    Friend WithEvents Button5 As Button
+    Friend WithEvents Button3 As Button
+    Friend WithEvents Button6 As Button
+    Friend WithEvents Panel9 As Panel
+    Friend WithEvents Panel8 As Panel
+    Friend WithEvents Panel7 As Panel
+    Friend WithEvents Label18 As Label
+    Friend WithEvents Button22 As Button
+    Friend WithEvents Button21 As Button
+    Friend WithEvents Button20 As Button
+    Friend WithEvents Button14 As Button
+    Friend WithEvents Button15 As Button
+    Friend WithEvents Button19 As Button
+    Friend WithEvents Label15 As Label
+    Friend WithEvents FpMy As FarPoint.Win.Spread.FpSpread
+    Friend WithEvents FpMy_Sheet1 As FarPoint.Win.Spread.SheetView
+    Friend WithEvents Label3 As Label
+    Friend WithEvents Label2 As Label
+    Friend WithEvents JPanel As Panel
+    Friend WithEvents J14 As LinkLabel
+    Friend WithEvents J13 As LinkLabel
+    Friend WithEvents J12 As LinkLabel
+    Friend WithEvents J11 As LinkLabel
+    Friend WithEvents J10 As LinkLabel
+    Friend WithEvents J9 As LinkLabel
+    Friend WithEvents J8 As LinkLabel
+    Friend WithEvents J7 As LinkLabel
+    Friend WithEvents J5 As LinkLabel
+    Friend WithEvents J3 As LinkLabel
+    Friend WithEvents J4 As LinkLabel
+    Friend WithEvents J6 As LinkLabel
+    Friend WithEvents J2 As LinkLabel
+    Friend WithEvents J1 As LinkLabel
+    Friend WithEvents hPanel As Panel
+    Friend WithEvents h10 As LinkLabel
+    Friend WithEvents h9 As LinkLabel
+    Friend WithEvents h8 As LinkLabel
+End Class

@@ -1,0 +1,4 @@
+Partial Class Form_2start
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,2 @@
+Partial Class Form_메인화면
+End Class

@@ -1,0 +1,565 @@
+Imports FarPoint.Win.Spread
+
+Namespace Forms
+Partial Public Class JeondamYearTimetableForm
+    Inherits EduXtraForm
+
+#Region "필드 선언부 (Fields & Constants)"
+
+    ' ── 팝업 폼
+
+    ' ── 비교과/행사 셀 원본 값 및 집계 여부
+
+    ' ── 학년
+
+    ' ── 학기 비율 기본값 / 라벨 배치 여백
+
+    ' ── 유효 교과 약어 목록
+
+    ' ── 컨트롤
+
+#End Region
+
+
+#Region "기준 시수 계산"
+
+    ' 학사일정 수업일수 비율로 학기별 배분 (조회 실패 시 1학기 51%)
+    Private Function GetKijun030BySemesterRatio(jeondamKey As String, annual As Integer, sem As Integer) As Integer
+        Dim grade2 As String = ""
+        Dim jGrade As Integer = 0
+        Dim jDay As Integer = 0
+        ParseJeondamKey(jeondamKey, grade2, jGrade, jDay)
+        ' A key without a grade falls back to the grade selected on the form.
+        If jGrade = 0 Then jGrade = selectedGrade
+
+        Dim s1Days As Integer = 0, s2Days As Integer = 0
+        Try
+            Dim dt = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get학사일정(jGrade)
+            ' Fewer than four schedule rows means no days are counted, which leads to the 51%
+            ' fallback.
+            If dt IsNot Nothing AndAlso dt.Rows.Count >= 4 Then
+                Dim dates As New Dictionary(Of String, Date)
+                For Each row As DataRow In dt.Rows
+                    Dim item = row("항목명").ToString().Trim()
+                    Dim dStr = row("날짜").ToString().Trim().Replace("-", ".").Replace("/", ".")
+                    If dStr <> "" Then
+                        Dim parts = dStr.Split("."c)
+                        If parts.Length >= 3 Then
+                            Dim y = 0, m = 0, d = 0
+                            If Integer.TryParse(parts(0), y) AndAlso Integer.TryParse(parts(1), m) AndAlso Integer.TryParse(parts(2), d) Then
+                                ' Impossible dates are skipped silently. A repeated 항목명 keeps the
+                                ' last date read.
+                                Try : dates(item) = New Date(y, m, d) : Catch : End Try
+                            End If
+                        End If
+                    End If
+                Next
+
+                ' 공휴일 처리
+                Dim holidayDates As New HashSet(Of Date)()
+                Dim holidayDt = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get공휴일(jGrade)
+                If holidayDt IsNot Nothing Then
+                    For Each row As DataRow In holidayDt.Rows
+                        Dim dStr = row("날짜").ToString().Trim().Replace("-", ".").Replace("/", ".")
+                        If dStr <> "" Then
+                            Dim parts = dStr.Split("."c)
+                            If parts.Length >= 3 Then
+                                Dim y = 0, m = 0, d = 0
+                                If Integer.TryParse(parts(0), y) AndAlso Integer.TryParse(parts(1), m) AndAlso Integer.TryParse(parts(2), d) Then
+                                    Try : holidayDates.Add(New Date(y, m, d)) : Catch : End Try
+                                End If
+                            End If
+                        End If
+                    Next
+                End If
+
+                If dates.ContainsKey("시업식") AndAlso dates.ContainsKey("여름방학식") Then
+                    Dim d1 = dates("시업식")
+                    ' Semester 1 counts weekdays from 시업식 up to but not including 여름방학식. Semester
+                    ' 2 below includes 종업식 itself. Weekends and any date in the holiday set are
+                    ' skipped.
+                    While d1 < dates("여름방학식")
+                        If d1.DayOfWeek <> DayOfWeek.Saturday AndAlso d1.DayOfWeek <> DayOfWeek.Sunday AndAlso Not holidayDates.Contains(d1.Date) Then s1Days += 1
+                        d1 = d1.AddDays(1)
+                    End While
+                End If
+                If dates.ContainsKey("여름개학식") AndAlso dates.ContainsKey("종업식") Then
+                    Dim d2 = dates("여름개학식")
+                    While d2 <= dates("종업식")
+                        If d2.DayOfWeek <> DayOfWeek.Saturday AndAlso d2.DayOfWeek <> DayOfWeek.Sunday AndAlso Not holidayDates.Contains(d2.Date) Then s2Days += 1
+                        d2 = d2.AddDays(1)
+                    End While
+                End If
+            End If
+        Catch : End Try
+
+        Dim total As Integer = s1Days + s2Days
+        If total <= 0 Then
+            ' DB 조회 실패 시 fallback: 51% 고정
+            If sem = 1 Then Return CInt(annual * 51 / 100)
+            Return annual - CInt(annual * 51 / 100)
+        End If
+
+        ' The semester 2 value is annual minus s1, so the two semesters always sum to the annual
+        ' figure. For example, 204 × 100 / 190 = 107.37, giving s1 = 107 and s2 = 97.
+        Dim ratioDouble As Double = CDbl(annual) * s1Days / total
+        ' AwayFromZero rounds an exact .5 up, unlike CInt, which rounds half to even.
+        Dim s1 As Integer = CInt(Math.Round(ratioDouble, MidpointRounding.AwayFromZero))
+        Dim s2 As Integer = annual - s1
+
+        If sem = 1 Then Return s1
+        Return s2
+    End Function
+
+    ' 학년별 기본 기준 시수 Dictionary 반환
+    Private Function GetDefaultKijun(grade As Integer) As Dictionary(Of String, Integer)
+        ' Grades outside 1–6 get an empty dictionary.
+        Select Case grade
+            Case 1
+                Return New Dictionary(Of String, Integer)() From {
+                    {"국", 244}, {"수", 120}, {"바", 68}, {"슬", 106}, {"즐", 188}, {"창", 138}
+                }
+            Case 2
+                Return New Dictionary(Of String, Integer)() From {
+                    {"국", 238}, {"수", 136}, {"바", 76}, {"슬", 118}, {"즐", 212}, {"창", 100}
+                }
+            Case 3, 4  '// 3~4학년
+                Return New Dictionary(Of String, Integer)() From {
+                    {"국", 204}, {"사", 102}, {"도", 34}, {"수", 136}, {"과", 102}, {"체", 102}, {"음", 68}, {"미", 68}, {"영", 68}, {"창", 102}
+                }
+            Case 5, 6  '// 5~6학년
+                Return New Dictionary(Of String, Integer)() From {
+                    {"국", 204}, {"사", 102}, {"도", 34}, {"수", 136}, {"과", 102}, {"실", 68}, {"체", 102}, {"음", 68}, {"미", 68}, {"영", 102}, {"창", 102}
+                }
+            Case Else
+                Return New Dictionary(Of String, Integer)()
+        End Select
+    End Function
+
+#End Region
+
+
+#Region "기준 시수 패널 헤더 자동 갱신"
+
+    Private Sub fpHoursSummary_Change(sender As Object, e As ChangeEventArgs)
+    End Sub
+
+#End Region
+
+#Region "순수 수업 시수 계산 (학기별 판정)"
+
+    '// 단축명 → 시수 합계 이름 변환
+    Private Function ShortToSummaryName(shortName As String) As String
+        Select Case shortName
+            Case "국" : Return "국어"
+            Case "수" : Return "수학"
+            Case "바" : Return "바생"
+            Case "슬" : Return "슬생"
+            Case "즐" : Return "즐생"
+            Case "창" : Return "창체"
+            Case "도" : Return "도덕"
+            Case "사" : Return "사회"
+            Case "과" : Return "과학"
+            Case "체" : Return "체육"
+            Case "음" : Return "음악"
+            Case "미" : Return "미술"
+            Case "영" : Return "영어"
+            Case "실" : Return "실과"
+            Case "통" : Return "통합"
+            Case "학" : Return "학자시간"
+            ' Unknown short names are returned unchanged.
+            Case Else : Return shortName
+        End Select
+    End Function
+
+    '// 학기별 기준 시수 Dictionary 반환 (시수조정 데이터 기반)
+    Private Function GetKijunHoursBySemester(sem As Integer) As Dictionary(Of String, Integer)
+        Dim bySem As New Dictionary(Of String, Integer)
+
+        Dim sDays1 As Integer = 0, sDays2 As Integer = 0, sDaysTotal As Integer = 0
+        Try
+            Dim dtSch = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get학사일정(selectedGrade)
+            If dtSch IsNot Nothing AndAlso dtSch.Rows.Count >= 4 Then
+                Dim schDates As New Dictionary(Of String, Date)
+                For Each sr As DataRow In dtSch.Rows
+                    Dim sItem = sr("항목명").ToString().Trim()
+                    Dim sDateStr = sr("날짜").ToString().Trim().Replace("-", ".").Replace("/", ".")
+                    If sDateStr <> "" Then
+                        Dim parts = sDateStr.Split("."c)
+                        If parts.Length >= 3 Then
+                            Dim y = 0, m = 0, d = 0
+                            If Integer.TryParse(parts(0), y) AndAlso Integer.TryParse(parts(1), m) AndAlso Integer.TryParse(parts(2), d) Then
+                                Try : schDates(sItem) = New Date(y, m, d) : Catch : End Try
+                            End If
+                        End If
+                    End If
+                Next
+
+                ' 공휴일 처리
+                Dim holidayDates As New HashSet(Of Date)()
+                Dim holidayDt = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get공휴일(selectedGrade)
+                If holidayDt IsNot Nothing Then
+                    For Each hRow As DataRow In holidayDt.Rows
+                        Dim hDateStr = hRow("날짜").ToString().Trim().Replace("-", ".").Replace("/", ".")
+                        If hDateStr <> "" Then
+                            Dim parts = hDateStr.Split("."c)
+                            If parts.Length >= 3 Then
+                                Dim y = 0, m = 0, d = 0
+                                If Integer.TryParse(parts(0), y) AndAlso Integer.TryParse(parts(1), m) AndAlso Integer.TryParse(parts(2), d) Then
+                                    Try : holidayDates.Add(New Date(y, m, d)) : Catch : End Try
+                                End If
+                            End If
+                        End If
+                    Next
+                End If
+
+                If schDates.ContainsKey("시업식") AndAlso schDates.ContainsKey("여름방학식") Then
+                    Dim d1 = schDates("시업식")
+                    While d1 < schDates("여름방학식")
+                        If d1.DayOfWeek <> DayOfWeek.Saturday AndAlso d1.DayOfWeek <> DayOfWeek.Sunday AndAlso Not holidayDates.Contains(d1.Date) Then sDays1 += 1
+                        d1 = d1.AddDays(1)
+                    End While
+                End If
+                If schDates.ContainsKey("여름개학식") AndAlso schDates.ContainsKey("종업식") Then
+                    Dim d2 = schDates("여름개학식")
+                    While d2 <= schDates("종업식")
+                        If d2.DayOfWeek <> DayOfWeek.Saturday AndAlso d2.DayOfWeek <> DayOfWeek.Sunday AndAlso Not holidayDates.Contains(d2.Date) Then sDays2 += 1
+                        d2 = d2.AddDays(1)
+                    End While
+                End If
+                ' sDaysTotal stays 0 when the schedule is missing or short. CalcSemHoursByRatio
+                ' then falls back to the ":" mode or a 51% split.
+                sDaysTotal = sDays1 + sDays2
+            End If
+        Catch : End Try
+
+        Try
+            ' 시수조정 데이터를 그대로 읽어서 교과 기준값으로 사용
+            ' (달력 fixed 셀은 CalcSubjectHoursBySemester에서 이미 제외됨)
+            Dim dtAdj = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get시수조정(selectedGrade, AppSettings.gYear)
+            If dtAdj IsNot Nothing AndAlso dtAdj.Rows.Count > 0 Then
+                Dim grepYear As String = If(selectedGrade Mod 2 = 1, "홀수학년", "짝수학년")
+                ' Without a 학기구분 column no row can match, so the group's first row becomes the
+                ' target through the backup path.
+                Dim hasRepCol As Boolean = dtAdj.Columns.Contains("학기구분")
+
+                ' --- [PASS 1] 교과별로 데이터를 그룹화 ---
+                ' (교과명 정규화를 통해 "바른생활"과 "바생" 행을 하나로 묶음)
+                Dim subjectGroups As New Dictionary(Of String, List(Of DataRow))
+                For Each adjRow As DataRow In dtAdj.Rows
+                    Dim subjName As String = adjRow("교과명").ToString().Trim()
+                    If subjName = "" Then Continue For
+
+                    ' 표준 단축명으로 변환
+                    Dim displayName As String = subjName
+                    ' Keys in the result use these names; any name not listed stays exactly as
+                    ' stored in the table.
+                    If displayName = "바른생활" Then displayName = "바생"
+                    If displayName = "슬기로운생활" Then displayName = "슬생"
+                    If displayName = "즐거운생활" Then displayName = "즐생"
+                    If displayName = "창의적체험활동" OrElse displayName = "창체(종합)" Then displayName = "창체"
+                    If displayName = "학교자율시간" Then displayName = "학교"
+
+                    Dim shortName As String = displayName
+                    If Not subjectGroups.ContainsKey(shortName) Then subjectGroups(shortName) = New List(Of DataRow)
+                    subjectGroups(shortName).Add(adjRow)
+                Next
+
+                ' --- [PASS 2] 그룹화된 데이터 기반 시수 합산 ---
+                For Each kvp In subjectGroups
+                    Dim shortName = kvp.Key
+                    Dim groupRows = kvp.Value
+
+                    Dim targetRow As DataRow = Nothing
+                    Dim backupRow As DataRow = Nothing
+
+                    ' 학기구분이 학년(홀/짝)과 일치하는 행 우선, 나머지 첫 행은 백업
+                    For Each row As DataRow In groupRows
+                        Dim rowHak = If(hasRepCol, row("학기구분").ToString().Trim(), "")
+                        ' When several rows match the grade parity, the last one wins. The backup
+                        ' is the first row that does not match.
+                        If rowHak = grepYear Then
+                            targetRow = row
+                        Else
+                            If backupRow Is Nothing Then backupRow = row
+                        End If
+                    Next
+
+                    ' 최종 선택: 정식 매칭 행 우선, 없으면 백업 행 사용
+                    If targetRow Is Nothing AndAlso backupRow IsNot Nothing Then
+                        targetRow = backupRow
+                        ' The backup is cleared once promoted, so the same row is not evaluated
+                        ' twice below.
+                        backupRow = Nothing
+                    End If
+
+                    Dim val As Integer = 0
+                    ' 1) 선택된 targetRow에 지정된 학기 시수(일학기시수/이학기시수)
+                    If targetRow IsNot Nothing Then
+                        ' The If bodies are empty on purpose because TryParse writes into val. A
+                        ' failed parse leaves val at 0, which triggers the ratio fallback.
+                        If sem = 1 AndAlso Integer.TryParse(targetRow("일학기시수").ToString(), val) Then
+                        ElseIf sem = 2 AndAlso Integer.TryParse(targetRow("이학기시수").ToString(), val) Then
+                        End If
+                    End If
+                    ' 2) 시수 0이면 편성시수 × 비율 fallback
+                    If val = 0 AndAlso targetRow IsNot Nothing Then
+                        val = CalcSemHoursByRatio(targetRow, sem, sDays1, sDays2, sDaysTotal, shortName)
+                    End If
+
+                    ' The backup row is consulted only when a parity-matching row produced 0
+                    ' hours.
+                    If val = 0 AndAlso backupRow IsNot Nothing Then
+                        If sem = 1 AndAlso Integer.TryParse(backupRow("일학기시수").ToString(), val) Then
+                        ElseIf sem = 2 AndAlso Integer.TryParse(backupRow("이학기시수").ToString(), val) Then
+                        End If
+                    End If
+                    If val = 0 AndAlso backupRow IsNot Nothing Then
+                        val = CalcSemHoursByRatio(backupRow, sem, sDays1, sDays2, sDaysTotal, shortName)
+                    End If
+
+                    ' Subjects that end up with 0 hours are left out, so callers must read a
+                    ' missing key as 0.
+                    If val > 0 Then bySem(shortName) = val
+                Next
+            End If
+        Catch : End Try
+
+        Return bySem
+    End Function
+
+    '// 행 단위 학기 시수 계산 헬퍼
+    Private Function CalcSemHoursByRatio(row As DataRow, sem As Integer,
+                                         sDays1 As Integer, sDays2 As Integer, sDaysTotal As Integer,
+                                         Optional subjectShortName As String = "") As Integer
+        Dim nTotal As Integer = 0
+        Integer.TryParse(row("편성시수").ToString(), nTotal)
+        ' A missing, unparsable or non-positive 편성시수 yields 0 for both semesters.
+        If nTotal <= 0 Then Return 0
+
+        ' 1. 비례모드에서 ":" 파싱으로 학기별 시수 직접 배분
+        Dim mode As String = ""
+        Try
+            If row.Table.Columns.Contains("비례모드") Then
+                mode = row("비례모드").ToString().Trim()
+            End If
+        Catch : End Try
+
+        ' 1학년 창체 고정 시수 차감 (1학기에 다시 더함)
+        Dim fixedScroll As Integer = 0
+        ' For grade 1 창체, 80 hours are removed before the split and added back only to semester 1.
+        ' For example, 138 becomes 58 to split, so s1 = 31 + 80 = 111 and s2 = 27.
+        If selectedGrade = 1 AndAlso subjectShortName = "창체" Then
+            fixedScroll = 80
+            nTotal = nTotal - fixedScroll
+            If nTotal < 0 Then nTotal = 0
+        End If
+
+        Dim s1 As Integer = 0
+        Dim s2 As Integer = 0
+
+        ' ":" 파싱
+        If mode.Contains(":") Then
+            ' Contains(":") guarantees at least two parts, so parts(1) always exists.
+            Dim parts = mode.Split(":"c)
+            Dim a1 = 18 : Dim a2 = CW_진
+            Integer.TryParse(parts(0), a1)
+            Integer.TryParse(parts(1), a2)
+            Dim weekTotal = a1 + a2
+            ' Guards the division below against a zero or negative week total.
+            If weekTotal <= 0 Then weekTotal = 34
+
+            ' "2학기" = Round(nTotal × 2학기 주수 / 전체 주수 - 0.5)
+            s2 = CInt(Math.Round(CDbl(nTotal) * a2 / weekTotal - 0.5, MidpointRounding.AwayFromZero))
+            If s2 < 0 Then s2 = 0
+            s1 = nTotal - s2
+        ElseIf sDaysTotal > 0 Then
+            If selectedGrade = 1 Then
+                ' 1학년: 2학기 일수 비율로 2학기 시수 배분
+                Dim tWeek As Double = sDaysTotal * 30.0 / 34.0
+                Dim raw2 As Double = nTotal * (sDays2 / tWeek)
+                s2 = CInt(Math.Round(raw2 - 0.5, MidpointRounding.AwayFromZero))
+                If s2 < 0 Then s2 = 0
+                s1 = nTotal - s2
+            Else
+                ' 2~6학년: 1학기 일수 비율로 배분
+                Dim ratioDouble As Double = CDbl(nTotal) * sDays1 / sDaysTotal
+                s1 = CInt(Math.Round(ratioDouble, MidpointRounding.AwayFromZero))
+                s2 = nTotal - s1
+            End If
+        Else
+            s1 = CInt(nTotal * 51 / 100)
+            s2 = nTotal - s1
+        End If
+
+        If fixedScroll > 0 Then s1 += fixedScroll
+
+        Return If(sem = 1, s1, s2)
+    End Function
+
+    ' 학기별 교과별 실제 시수 계산 (시간표 셀 기반)
+    Private Sub CalcSubjectHoursBySemester(ByRef sem1Hours As Dictionary(Of String, Integer),
+                                            ByRef sem2Hours As Dictionary(Of String, Integer))
+        ' Both outputs are replaced with empty dictionaries even when the method exits early.
+        sem1Hours = New Dictionary(Of String, Integer)
+        sem2Hours = New Dictionary(Of String, Integer)
+        If SpreadView.Sheets.Count = 0 OrElse SpreadView.ActiveSheet Is Nothing Then Exit Sub
+
+        Dim sv = SpreadView.ActiveSheet
+        Dim rowSemFlags = BuildRowSemesterFlags(sv)
+        Dim validSet As New HashSet(Of String)(validSubjects)
+
+        ' Rows 0 and 1 and separator or summary rows are never counted.
+        For r As Integer = 2 To sv.RowCount - 1
+            Dim rTag As String = If(sv.Cells(r, 0).Tag, "").ToString()
+            If rTag = "sem2_separator" OrElse rTag = "summary" Then Continue For
+
+            ' 학기 판별
+            Dim targetDict = If(r < rowSemFlags.Length AndAlso rowSemFlags(r), sem2Hours, sem1Hours)
+
+            ' Only columns 8 through 67 are scanned, stopping early at the sheet's column count.
+            For c As Integer = 8 To 67
+                If c >= sv.ColumnCount Then Exit For
+                Dim tag As String = If(sv.Cells(r, c).Tag, "").ToString()
+                ' 달력 유래 고정 셀(holiday/vacation/fixed)과 합계 셀은 제외
+                If tag = "holiday" OrElse tag = "vacation" OrElse tag = "fixed" OrElse tag = "summary" Then Continue For
+
+                Dim cellText As String
+                ' Bigyo and event cells count only when marked countable and an original value is
+                ' stored under the "row,col" key. The stored original text is used instead of what
+                ' the cell currently shows.
+                If tag = "bigyo" Then
+                    Dim bgKey = r & "," & c
+                    If Not (bigyoCountable.ContainsKey(bgKey) AndAlso bigyoCountable(bgKey)) Then Continue For
+                    If Not bigyoOrigValue.ContainsKey(bgKey) Then Continue For
+                    cellText = bigyoOrigValue(bgKey).Trim()
+                ElseIf tag = "event" Then
+                    Dim evKey = r & "," & c
+                    If Not (eventCountable.ContainsKey(evKey) AndAlso eventCountable(evKey)) Then Continue For
+                    If Not eventOrigValue.ContainsKey(evKey) Then Continue For
+                    cellText = eventOrigValue(evKey).Trim()
+                Else
+                    cellText = SafeGetText(sv, r, c).Trim()
+                End If
+                If cellText = "" Then Continue For
+
+                ' CChar(vbCrLf) keeps only its first character (CR), so lines split on either CR
+                ' or LF. Each remaining token counts as one lesson, so a two-line cell adds two.
+                Dim shortNames = cellText.Split(New Char() {CChar(vbLf), CChar(vbCrLf)}, StringSplitOptions.RemoveEmptyEntries)
+                For Each sn In shortNames
+                    Dim snClean = sn.Trim()
+                    If snClean = "" Then Continue For
+
+                    ' 1단계: 약어 추출 및 유효성 검사
+                    Dim extractedAbbr = GetAbbrFromKey(snClean)
+
+                    ' 유효 과목 목록에 없는 약어는 제외
+                    If Not validSet.Contains(extractedAbbr) AndAlso Not validSet.Contains(snClean) Then
+                        Continue For
+                    End If
+
+                    ' 2단계: 비교과 단일 행사 제외
+                    If extractedAbbr = "휴" OrElse extractedAbbr = "대" OrElse extractedAbbr = "행" OrElse extractedAbbr = "재" Then Continue For
+
+                    ' 3단계: 빈 약어 제외
+                    If extractedAbbr = "" Then Continue For
+
+                    ' 4단계: 키 생성 및 학년 보정
+                    Dim targetKey As String = snClean
+                    ' 창 and 입 entries are regrouped by parsed grade and day, for example "창3-2",
+                    ' "창3학년" or just "창". Every other subject is keyed by its full token.
+                    If extractedAbbr.StartsWith("창") OrElse extractedAbbr = "입" Then
+                        Dim rawG As String = ""
+                        Dim rawGrade, rawDay As Integer
+                        ParseJeondamKey(snClean, rawG, rawGrade, rawDay)
+                        If rawGrade > 0 AndAlso rawDay > 0 Then
+                            targetKey = $"창{rawGrade}-{rawDay}"
+                        ElseIf rawGrade > 0 Then
+                            targetKey = $"창{rawGrade}학년"
+                        Else
+                            targetKey = "창"
+                        End If
+                    End If
+
+                    If targetDict.ContainsKey(targetKey) Then
+                        targetDict(targetKey) += 1
+                    Else
+                        targetDict(targetKey) = 1
+                    End If
+                Next
+            Next
+        Next
+    End Sub
+
+    ' 전체 시수 변경 시 순수 수업 시수 단순 집계 (비교과/행사 제외)
+    Private Sub UpdatePureHours()
+        Try
+            If SpreadView.Sheets.Count = 0 OrElse SpreadView.ActiveSheet Is Nothing Then Exit Sub
+            Dim sv = SpreadView.ActiveSheet
+
+            Dim validSet As New HashSet(Of String)(validSubjects)
+            Dim totalCount As Integer = 0
+
+            For rr As Integer = 2 To sv.RowCount - 1
+                Dim rTag As String = If(sv.Cells(rr, 0).Tag, "").ToString()
+                If rTag = "summary" OrElse rTag = "sem2_separator" Then Continue For
+                For cc As Integer = 8 To 67
+                    If cc >= sv.ColumnCount Then Exit For
+                    Dim tg As String = If(sv.Cells(rr, cc).Tag, "").ToString()
+                    ' Only untagged or "normal" cells count here, so bigyo and event cells are
+                    ' never included, even when flagged countable. CalcSubjectHoursBySemester does
+                    ' count those.
+                    If tg <> "" AndAlso tg <> "normal" Then Continue For
+
+                    Dim txt As String = SafeGetText(sv, rr, cc).Trim()
+                    If txt = "" Then Continue For
+
+                    Dim sNames = txt.Split(New Char() {CChar(vbLf), CChar(vbCrLf)}, StringSplitOptions.RemoveEmptyEntries)
+                    For Each snRaw In sNames
+                        Dim sn = snRaw.Trim()
+                        If sn = "" Then Continue For
+
+                        Dim abbr = GetAbbrFromKey(sn)
+                        ' 비교과/행사(휴, 대, 행, 재)는 순수 수업 시수에서 제외
+                        If abbr = "휴" OrElse abbr = "대" OrElse abbr = "행" OrElse abbr = "재" Then Continue For
+                        If abbr = "" Then Continue For
+
+                        ' 유효 교과로 판정되면 수업 1건으로 카운트
+                        If validSet.Contains(abbr) OrElse validSet.Contains(sn) Then
+                            totalCount += 1
+                        End If
+                    Next
+                Next
+            Next
+
+            ' 라벨 갱신
+            If totalCount > 0 Then
+                lblPureHours.Text = $"수업 총 {totalCount}시간 (비교과·행사 제외)"
+                lblPureHours.Visible = True
+                ' Right-aligned inside infoLabel with a CW_학자시간 pixel margin and centred
+                ' vertically, using the label's current width.
+                lblPureHours.Location = New Point(infoLabel.ClientSize.Width - lblPureHours.Width - CW_학자시간, (infoLabel.ClientSize.Height - lblPureHours.Height) \ 2)
+            Else
+                lblPureHours.Text = ""
+                lblPureHours.Visible = False
+            End If
+
+            ' 학칙 조정 폼(SisuPreviewForm)에 순수 수업 시수 전달
+            Try
+                ' The preview form may be closed; any error there does not affect the label update
+                ' above.
+                If Me.sisuForm IsNot Nothing AndAlso Not Me.sisuForm.IsDisposed Then
+                    Me.sisuForm.UseJeondamPureSide(If(totalCount > 0, $"순수 수업 {totalCount}시간", "순수 수업 0시간"))
+                End If
+            Catch : End Try
+
+        Catch ex As Exception
+            ' Errors only go to debug output, and the label keeps its previous text.
+            Debug.WriteLine("UpdatePureHours 오류: " & ex.Message)
+        End Try
+    End Sub
+
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,45 @@
+' Stand-in for the SQL-over-HTTP gateway (query.php, queryvb6.php, query_secure.php) that Class_Data and
+' Class_Data_Safe post to: runs the posted SQL on MariaDB and answers in the form their Execute/Read/ReadNext split.
+' type=1: "1" when the statement ran, else "0" and the error. type=2: each field followed by Chr(&H7F), each row
+' followed by Chr(3); no rows, or an error, gives an empty answer.
+Module SqlGateway
+    Public Sub Handle(ctx As HttpListenerContext)
+        ' The clients post "type=N&query=<SQL>" without form-encoding, so all after "&query=" is the SQL as written.
+        Dim body = Encoding.UTF8.GetString(ReadBody(ctx))
+        Dim q = body.IndexOf("&query=")
+        If Not body.StartsWith("type=") OrElse q < 0 Then
+            Reply(ctx, 400, "type and query expected")
+            Return
+        End If
+        Dim type = body.Substring(5, q - 5)
+        Dim sql = body.Substring(q + 7)
+
+        Using cn = OpenDb(), cmd As New MySqlCommand(sql, cn)
+            If type = "1" Then
+                Try
+                    cmd.ExecuteNonQuery()
+                    Reply(ctx, 200, "1")
+                Catch ex As MySqlException
+                    Reply(ctx, 200, "0" & ex.Message)
+                End Try
+                Return
+            End If
+
+            Dim sb As New StringBuilder()
+            Try
+                Using rd = cmd.ExecuteReader()
+                    While rd.Read()
+                        For f = 0 To rd.FieldCount - 1
+                            sb.Append(FieldText(rd, f)).Append(ChrW(&H7F))
+                        Next
+                        sb.Append(ChrW(3))
+                    End While
+                End Using
+            Catch ex As MySqlException
+                Console.Error.WriteLine("query: " & ex.Message)
+                sb.Clear()
+            End Try
+            Reply(ctx, 200, sb.ToString())
+        End Using
+    End Sub
+End Module

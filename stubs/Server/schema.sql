@@ -1,0 +1,117 @@
+-- Stand-in schema for the outside servers 001_My reaches: the tables its SQL names (as far as the SQL shows),
+-- plus sms_log where the SMS stand-in records what it receives. Applied by the server at start; every
+-- statement only creates what is missing.
+
+-- members: column 1 of "SELECT *" is read as the ID (Form_Registry, Form_FindId), so mb_no, mb_id lead.
+-- mb_email_certify2 / mb_lost_certify keep the keys of the verification and password-reset links.
+CREATE TABLE IF NOT EXISTS g5_member_Lanlenix (
+  mb_no INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  mb_id VARCHAR(255) NOT NULL DEFAULT '',
+  mb_password VARCHAR(255) NOT NULL DEFAULT '',
+  mb_name VARCHAR(255) NOT NULL DEFAULT '',
+  mb_nick VARCHAR(255) NOT NULL DEFAULT '',
+  mb_email VARCHAR(255) NOT NULL DEFAULT '',
+  mb_level TINYINT NOT NULL DEFAULT 1,
+  mb_email_certify DATETIME NOT NULL DEFAULT '0000-00-00 00:00:00',
+  mb_today_login DATETIME NOT NULL DEFAULT '0000-00-00 00:00:00',
+  area VARCHAR(255) NOT NULL DEFAULT '',
+  school_name VARCHAR(255) NOT NULL DEFAULT '',
+  together_id VARCHAR(255) NOT NULL DEFAULT '',
+  target_mb_id VARCHAR(255) NOT NULL DEFAULT '',
+  target_server VARCHAR(255) NOT NULL DEFAULT '',
+  mb_id2 VARCHAR(255) NOT NULL DEFAULT '',
+  mb_addr1 VARCHAR(255) NOT NULL DEFAULT '',
+  mb_datetime DATETIME NOT NULL DEFAULT CURRENT_TIMESTAMP,
+  mb_email_certify2 VARCHAR(255) NOT NULL DEFAULT '',
+  mb_lost_certify VARCHAR(255) NOT NULL DEFAULT '',
+  UNIQUE KEY (mb_id)
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS member_change_hist (
+  id INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  req_member VARCHAR(255) NOT NULL DEFAULT '',
+  change_info VARCHAR(255) NOT NULL DEFAULT '',
+  change_datetime DATETIME NOT NULL DEFAULT CURRENT_TIMESTAMP
+) DEFAULT CHARSET=utf8mb4;
+
+-- the textbook edition (검인정) of a school/grade/subject key
+CREATE TABLE IF NOT EXISTS gum (
+  myid VARCHAR(255) NOT NULL DEFAULT '',
+  gum VARCHAR(255) NOT NULL DEFAULT '',
+  KEY (myid)
+) DEFAULT CHARSET=utf8mb4;
+
+-- sample sentences, listed "order by num"
+CREATE TABLE IF NOT EXISTS yemun (
+  num INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  myid VARCHAR(255) NOT NULL DEFAULT '',
+  young VARCHAR(255) NOT NULL DEFAULT '',
+  dan VARCHAR(255) NOT NULL DEFAULT '',
+  sang TEXT,
+  jung TEXT,
+  ha TEXT,
+  KEY (myid)
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS TB_CDATA (
+  id INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  xName VARCHAR(255) NOT NULL DEFAULT '',
+  xApply VARCHAR(10) NOT NULL DEFAULT '',
+  xWrite VARCHAR(50) NOT NULL DEFAULT '',
+  xSido VARCHAR(255) NOT NULL DEFAULT '',
+  xSchool VARCHAR(255) NOT NULL DEFAULT '',
+  xGrade VARCHAR(255) NOT NULL DEFAULT ''
+) DEFAULT CHARSET=utf8mb4;
+
+-- my sentences (Class_YeApi's /api/ye/*); fhak2 'D'/'E'/'M', fsub2 '선별'/'완성', fshare '0'/'1'
+CREATE TABLE IF NOT EXISTS tb_ye (
+  id INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  fmail VARCHAR(255) NOT NULL DEFAULT '',
+  fyear VARCHAR(10) NOT NULL DEFAULT '',
+  fsido VARCHAR(255) NOT NULL DEFAULT '',
+  fschool VARCHAR(255) NOT NULL DEFAULT '',
+  fhak VARCHAR(50) NOT NULL DEFAULT '',
+  fhak2 VARCHAR(10) NOT NULL DEFAULT '',
+  fhaki VARCHAR(50) NOT NULL DEFAULT '',
+  fsun INT NOT NULL DEFAULT 0,
+  fsub VARCHAR(255) NOT NULL DEFAULT '',
+  fsub2 VARCHAR(50) NOT NULL DEFAULT '',
+  fsub3 VARCHAR(50) NOT NULL DEFAULT '',
+  fyoung VARCHAR(255) NOT NULL DEFAULT '',
+  fdan VARCHAR(255) NOT NULL DEFAULT '',
+  fye TEXT,
+  fye2 TEXT,
+  fshare VARCHAR(1) NOT NULL DEFAULT '0',
+  lastdate VARCHAR(20) NOT NULL DEFAULT '',
+  KEY (fmail, fyear, fhaki, fsub, fsub2)
+) DEFAULT CHARSET=utf8mb4;
+
+-- lesson guides shared between schools (reached directly through MySqlConnect, database lanlenix)
+CREATE TABLE IF NOT EXISTS tb_tc_data (
+  id INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  fsido VARCHAR(255) NOT NULL DEFAULT '',
+  fschool VARCHAR(255) NOT NULL DEFAULT '',
+  fup_name VARCHAR(255) NOT NULL DEFAULT '',
+  fup_date VARCHAR(50) NOT NULL DEFAULT '',
+  fcham1 TEXT,
+  fjun2 TEXT,
+  fhit INT NOT NULL DEFAULT 0,
+  fgrade VARCHAR(50) NOT NULL DEFAULT '',
+  fsub VARCHAR(255) NOT NULL DEFAULT '',
+  fso VARCHAR(255) NOT NULL DEFAULT '',
+  fjok VARCHAR(50) NOT NULL DEFAULT '',
+  ffirst VARCHAR(1) NOT NULL DEFAULT '',
+  fonly VARCHAR(1) NOT NULL DEFAULT ''
+) DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE IF NOT EXISTS sms_log (
+  id INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  received DATETIME NOT NULL DEFAULT CURRENT_TIMESTAMP,
+  tel VARCHAR(50) NOT NULL DEFAULT '',
+  cb VARCHAR(50) NOT NULL DEFAULT '',
+  title VARCHAR(255) NOT NULL DEFAULT '',
+  msg TEXT,
+  rdate VARCHAR(50) NOT NULL DEFAULT '',
+  result CHAR(2) NOT NULL DEFAULT '',
+  raw TEXT
+) DEFAULT CHARSET=utf8mb4;

@@ -38,7 +38,7 @@ Partial Public Class Form_1Start
             ' The start point decides which registry value supplies the group name. A start point
             ' ending in "주간학습", or equal to "학급경영" or "이지에듀스타트", reads "이지에듀그룹명". Every other
             ' value reads "LoginPart". The "주간학습" start also hides this window.
-            If Right(내예문시작점, 4) = "주간학습" Then
+            If Microsoft.VisualBasic.Right(내예문시작점, 4) = "주간학습" Then
                 일정관리그룹명 = ReadRegKey("Software\LanlenixInfo\LanlenixTogether", "이지에듀그룹명", "")
                 Me.Visible = False
             Else

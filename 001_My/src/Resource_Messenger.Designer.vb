@@ -813,3 +813,7 @@ Friend Class Resource_Messenger
         End Get
     End Property
 End Class
+
+Namespace My.Resources
+    Friend Class Resource_Messenger : Inherits Global.Resource_Messenger : End Class
+End Namespace

@@ -252,7 +252,7 @@ Public Module AppSettings
             Return DevExpress.WindowsMailClient.Win.Services.GyomuRole.담당인가()
         Catch
             Try
-                Return DevExpress.WindowsMailClient.Win.Data.LanleNixDb.GetSetting("교무연구담당", "") = "1"
+                Return DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting("교무연구담당", "") = "1"
             Catch
                 Return False
             End Try
@@ -613,7 +613,7 @@ Public Module AppSettings
 
         '  로컬 DB (순번 순)
         Try
-            Using conn = DevExpress.WindowsMailClient.Win.Data.LanleNixDb.GetConnection()
+            Using conn = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetConnection()
                 Using cmd = New System.Data.SQLite.SQLiteCommand(
                     "SELECT 부호, 영역명 FROM 관련영역 WHERE 학년=" & gHaknyun.ToString() & " ORDER BY 순번", conn)
                     Using r = cmd.ExecuteReader()
@@ -701,7 +701,7 @@ Public Module AppSettings
 
         '  2. 현재 학기 (DB) — 미설정이면 오늘 날짜로 판정
         Try
-            Dim 학기 As String = DevExpress.WindowsMailClient.Win.Data.LanleNixDb.GetSetting("학기", "")
+            Dim 학기 As String = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting("학기", "")
             ' Any stored value other than exactly "1학기" or "2학기" is replaced by the semester for
             ' today's date.
             If 학기 <> "1학기" AndAlso 학기 <> "2학기" Then
@@ -720,7 +720,7 @@ Public Module AppSettings
         Try
             ' The database must be initialised before any GetSetting call. Any exception in this
             ' function returns False.
-            DevExpress.WindowsMailClient.Win.Data.LanleNixDb.Initialize(gBasePath)
+            DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Initialize(gBasePath)
 
             '  0. 레지스트리 → DB 동기화 (RegistryKey로 직접 읽음).
             Try
@@ -736,9 +736,9 @@ Public Module AppSettings
 
                             ' The city is written only when the school name differs. A changed
                             ' city alone with the same school name is not copied to the DB.
-                            If schWithSuffix <> DevExpress.WindowsMailClient.Win.Data.LanleNixDb.GetSetting("학교명", "") Then
-                                DevExpress.WindowsMailClient.Win.Data.LanleNixDb.SetSetting("학교명", schWithSuffix)
-                                If rgCity <> "" Then DevExpress.WindowsMailClient.Win.Data.LanleNixDb.SetSetting("시도", rgCity)
+                            If schWithSuffix <> DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting("학교명", "") Then
+                                DevExpress.WindowsMailClient.Win.Data.EasyEduDb.SetSetting("학교명", schWithSuffix)
+                                If rgCity <> "" Then DevExpress.WindowsMailClient.Win.Data.EasyEduDb.SetSetting("시도", rgCity)
                             End If
                         End If
                     End If
@@ -746,22 +746,22 @@ Public Module AppSettings
             Catch : End Try
 
             '  1. DB에서 읽기
-            Dim city = DevExpress.WindowsMailClient.Win.Data.LanleNixDb.GetSetting("시도", "")
-            Dim sch = DevExpress.WindowsMailClient.Win.Data.LanleNixDb.GetSetting("학교명", "")
+            Dim city = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting("시도", "")
+            Dim sch = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting("학교명", "")
             ' Returning here leaves gCity, gSchool, gTeacher, the grade, the class and the teacher
             ' type at their earlier values. LoadFromDatFile ignores this return value.
             If city = "" AndAlso sch = "" Then Return False  '  DB 비어있으면 실패
 
             gCity = city
             gSchool = sch
-            gSchoolCode = DevExpress.WindowsMailClient.Win.Data.LanleNixDb.GetSetting("학교코드", "")
+            gSchoolCode = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting("학교코드", "")
 
             '  3. 현재 선택 학기 (Settings.학기)
-            Dim haknyunHakki = DevExpress.WindowsMailClient.Win.Data.LanleNixDb.GetSetting("학기", "1학기")
+            Dim haknyunHakki = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting("학기", "1학기")
             If haknyunHakki <> "" Then gHakki = haknyunHakki
 
             '  3.5. 교사명 (Settings.교사명)
-            gTeacher = DevExpress.WindowsMailClient.Win.Data.LanleNixDb.GetSetting("교사명", "")
+            gTeacher = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting("교사명", "")
 
             '  4. 시작 학년·반 — 커맨드라인에 값이 있으면 DB로 덮어쓰지 않음.
             Dim args = Environment.GetCommandLineArgs()
@@ -772,8 +772,8 @@ Public Module AppSettings
             Dim hak As Integer = 0, ban As Integer = 0
             ' Stored values outside 1..8 or 1..99 are ignored, and the current grade or class is
             ' kept.
-            If Not cmdHak AndAlso Integer.TryParse(DevExpress.WindowsMailClient.Win.Data.LanleNixDb.GetSetting("현재학년", ""), hak) AndAlso hak >= 1 AndAlso hak <= 8 Then gHaknyun = hak
-            If Not cmdBan AndAlso Integer.TryParse(DevExpress.WindowsMailClient.Win.Data.LanleNixDb.GetSetting("현재반", ""), ban) AndAlso ban >= 1 AndAlso ban <= 99 Then gBan = ban
+            If Not cmdHak AndAlso Integer.TryParse(DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting("현재학년", ""), hak) AndAlso hak >= 1 AndAlso hak <= 8 Then gHaknyun = hak
+            If Not cmdBan AndAlso Integer.TryParse(DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting("현재반", ""), ban) AndAlso ban >= 1 AndAlso ban <= 99 Then gBan = ban
 
             '  5. 교사유형 (담임/전담/비교과) — 학반.아이디 기준. 커맨드라인 인자가 있으면 그 값 우선.
             If Not HasCmdTeacherType Then
@@ -783,9 +783,9 @@ Public Module AppSettings
                     ' teacher type still follow the stored class, while gBanName below follows
                     ' gHaknyun/gBan.
                     Dim 학년s As Integer = 0, 반s As Integer = 0
-                    Integer.TryParse(DevExpress.WindowsMailClient.Win.Data.LanleNixDb.GetSetting("현재학년", ""), 학년s)
-                    Integer.TryParse(DevExpress.WindowsMailClient.Win.Data.LanleNixDb.GetSetting("현재반", ""), 반s)
-                    Dim r As System.Data.DataRow = DevExpress.WindowsMailClient.Win.Data.LanleNixDb.Get학반(학년s, 반s)
+                    Integer.TryParse(DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting("현재학년", ""), 학년s)
+                    Integer.TryParse(DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting("현재반", ""), 반s)
+                    Dim r As System.Data.DataRow = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get학반(학년s, 반s)
                     Dim id As String = ""
                     If r IsNot Nothing AndAlso r.Table.Columns.Contains("아이디") AndAlso Not IsDBNull(r("아이디")) Then
                         id = Convert.ToString(r("아이디")).Trim()
@@ -805,13 +805,13 @@ Public Module AppSettings
             '  6. 반이름 — 현재학년·반의 '반이름' 값을 학반에서 직접 로드
             gBanName = ""
             Try
-                Dim r As System.Data.DataRow = DevExpress.WindowsMailClient.Win.Data.LanleNixDb.Get학반(gHaknyun, gBan)
+                Dim r As System.Data.DataRow = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get학반(gHaknyun, gBan)
                 If r IsNot Nothing AndAlso r.Table.Columns.Contains("반이름") AndAlso Not IsDBNull(r("반이름")) Then
                     gBanName = Convert.ToString(r("반이름")).Trim()
                 End If
             Catch : End Try
             '  (학반 값이 없을 때) Settings.현재반이름
-            If gBanName = "" Then gBanName = DevExpress.WindowsMailClient.Win.Data.LanleNixDb.GetSetting("현재반이름", "")
+            If gBanName = "" Then gBanName = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting("현재반이름", "")
 
             Return True
         Catch

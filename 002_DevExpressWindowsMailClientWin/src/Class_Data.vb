@@ -124,7 +124,7 @@ Public Class Class_Data
 
         B = Encoding.UTF8.GetBytes("type=" & Type & "&query=" & System.Web.HttpUtility.UrlEncode(Sql))
         Try
-            HWR = WebRequest.Create(Dburl + "queryvb.php")
+            HWR = WebRequest.Create(Services.ServerSettings.Value("DbUrl", Dburl) + "queryvb.php")
             HWR.ContentType = "application/x-www-form-urlencoded;charset=UTF-8"
             HWR.Method = "POST"
             HWR.ContentLength = B.Length

@@ -58,7 +58,7 @@ Public Class Class_Database
     Public Function ServerConnect() As Boolean
         Try
             UserSocket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
-            UserSocket.Connect(MessengerServerIP, MessengerServerPortNo)
+            UserSocket.Connect(Services.ServerSettings.Value("MessengerHost", MessengerServerIP), MessengerServerPortNo)
             Return True
         Catch
         End Try

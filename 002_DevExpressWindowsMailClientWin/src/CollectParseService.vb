@@ -1023,4 +1023,29 @@ Partial Module CollectParseService
             Return Convert.ToInt32(v)
         End Using
     End Function
+
+    ''' <summary>
+    ''' 다른 프로그램이 DB를 잡고 있으면 잠시 기다렸다 다시 시작/확정한다(5번째 실패는 그대로 던짐).
+    ''' </summary>
+    Private Function BeginTxWithRetry(conn As SQLiteConnection) As SQLiteTransaction
+        For i As Integer = 1 To 5
+            Try
+                Return conn.BeginTransaction()
+            Catch ex As SQLiteException When i < 5
+                Threading.Thread.Sleep(1000 * i)
+            End Try
+        Next
+        Return Nothing
+    End Function
+
+    Private Sub CommitWithRetry(tx As SQLiteTransaction)
+        For i As Integer = 1 To 5
+            Try
+                tx.Commit()
+                Return
+            Catch ex As SQLiteException When i < 5
+                Threading.Thread.Sleep(1000 * i)
+            End Try
+        Next
+    End Sub
 End Module

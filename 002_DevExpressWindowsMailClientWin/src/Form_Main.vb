@@ -73,13 +73,16 @@ Public Class RosterSheet
         SetCell(c, r, s)
     End Sub
 
-    Public Sub set_SortKey(index As Integer, value As Integer)
+    ' Sort keeps its own fixed order (grade, class, label), so the keys set here are not used.
+    Public WriteOnly Property SortKey(index As Integer) As Integer
+        Set(value As Integer)
+        End Set
+    End Property
 
-    End Sub
-
-    Public Sub set_SortKeyOrder(index As Integer, value As Integer)
-
-    End Sub
+    Public WriteOnly Property SortKeyOrder(index As Integer) As Integer
+        Set(value As Integer)
+        End Set
+    End Property
 
     Public Function Sort(a As Integer, b As Integer, c As Integer, d As Integer, e As Integer, f As Integer, g As Integer) As Boolean
         SortRows()
@@ -439,10 +442,17 @@ Public Module Form_Main
     Public Sub Show()
     End Sub
 
-    Public Sub 사용권한확인()
-    End Sub
-
+    ' 학반(CmbNum)의 비밀번호가 서버에 있는지 보고, 있으면 저장해 둔 비밀번호를 tPass 에 채운다
+    ' (Form_Sido.비번존재확인과 같은 확인). 사용권한 확인은 Form_Sido.사용권한확인이 한다.
     Public Sub 비번존재확인()
+        학반아이디 = CmbNum.Text
+        Dim 결과 As Integer = EzAccountClient.ExistsAt(시도명, 학교명, 학반아이디)
+        If 결과 <= 0 Then
+            If 결과 = 0 Then EduMsg.Show("비밀번호가 존재하지 않음")
+            WriteData("Software\LanlenixInfo\LanlenixTogether", 적용년도 & 학반아이디, "")
+        Else
+            tPass.Text = ReadData("Software\LanlenixInfo\LanlenixTogether", 적용년도 & 학반아이디, "")
+        End If
     End Sub
 
     Public Sub 비번확인하기(data As String)

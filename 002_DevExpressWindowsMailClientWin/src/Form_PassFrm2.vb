@@ -184,7 +184,7 @@ Public Class Form_PassFrm2
     ''' </summary>
     Private Sub Label5_Click(sender As Object, e As EventArgs) Handles 관리자.Click
 
-        Using formpasse As Form_PassFrm = New Form_PassFrm
+        Using formpasse As Form_PassFrm1 = New Form_PassFrm1
             formpasse.ShowDialog(Me)
         End Using
 

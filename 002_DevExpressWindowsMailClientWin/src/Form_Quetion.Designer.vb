@@ -73,7 +73,7 @@ Partial Class Form_Quetion
         '
         'Picture_01
         '
-        Me.Picture_01.BackgroundImage = Global.DevExpress.WindowsMailClient.Win.My.Resources.Resource_UI.경고_초록
+        Me.Picture_01.BackgroundImage = Global.Resource_UI.경고_초록
         Me.Picture_01.Location = New System.Drawing.Point(6, 17)
         Me.Picture_01.Name = "Picture_01"
         Me.Picture_01.Size = New System.Drawing.Size(32, 32)

@@ -23,9 +23,9 @@ Partial Public Class Form_Sido
     Dim 결과 As Boolean = False
     Private Trys As Integer = 0
 
-    Dim 주문서웹아이피 As String = ""
-    Dim 주문서웹포트 As String = ""
-    Dim 주문서웹아이디 As String = ""
+    Private Shared 주문서웹아이피 As String = ""
+    Private Shared 주문서웹포트 As String = ""
+    Private Shared 주문서웹아이디 As String = ""
     Public Database As New Class_Database
     Dim IsConnect As Boolean = False
 
@@ -281,11 +281,13 @@ Partial Public Class Form_Sido
     End Sub
 
     ' SQL 문자열 값에 넣을 때 따옴표와 역슬래시를 이스케이프
-    Private Function SqlText(ByVal value As String) As String
+    Private Shared Function SqlText(ByVal value As String) As String
         Return Replace(Replace(value, "\", "\\"), "'", "''")
     End Function
 
-    Private Sub 사용권한확인()
+    ' 등록 창(form_user)도 이 조회를 쓴다: 시도·학교를 받아 주문 기록에서 사용권한을 읽는다.
+    Friend Shared Sub 사용권한확인(sido As String, school As String)
+        Dim xData As New Class_Data
 
         투게더사용권한 = ""
         학교웹등록번호 = ""
@@ -293,16 +295,16 @@ Partial Public Class Form_Sido
         Dburl = "http://orders.example/"
 
         Dim schoolname As String = ""
-        If InStr(tschool.Text, "초등학교") > 0 Then
-            schoolname = Mid(tschool.Text, 1, Len(tschool.Text) - 4)
+        If InStr(school, "초등학교") > 0 Then
+            schoolname = Mid(school, 1, Len(school) - 4)
         Else
-            schoolname = tschool.Text
+            schoolname = school
         End If
 
-        If tsido.Text = "재외한국" Then
-            sql = "select regi_number, item_type, sc_type, item_ip, item_serial, od_id from g4_item_order where school_name = '" & SqlText(schoolname) & "' and school_area = '" & SqlText(tsido.Text) & "' and item_version = '" & 적용년도 & "' order by od_id desc"
+        If sido = "재외한국" Then
+            sql = "select regi_number, item_type, sc_type, item_ip, item_serial, od_id from g4_item_order where school_name = '" & SqlText(schoolname) & "' and school_area = '" & SqlText(sido) & "' and item_version = '" & 적용년도 & "' order by od_id desc"
         Else
-            sql = "select regi_number, item_type, sc_type, item_ip, item_serial, od_id from g4_item_order where school_name = '" & SqlText(schoolname) & "' and school_area = '" & SqlText(tsido.Text) & "' and item_version = '" & 적용년도 & "' and sc_type = '초등학교' order by od_id desc"
+            sql = "select regi_number, item_type, sc_type, item_ip, item_serial, od_id from g4_item_order where school_name = '" & SqlText(schoolname) & "' and school_area = '" & SqlText(sido) & "' and item_version = '" & 적용년도 & "' and sc_type = '초등학교' order by od_id desc"
         End If
 
         '신청학교 확인 웹서버 1차
@@ -541,7 +543,7 @@ Partial Public Class Form_Sido
         End If
 
         '사용가능학교 구분
-        사용권한확인()
+        사용권한확인(tsido.Text, tschool.Text)
 
 
         If InStr(투게더사용권한, "E") > 0 Then
@@ -577,7 +579,7 @@ Partial Public Class Form_Sido
         End If
         tschool.Text = tschool.Text.Trim
         If tschool.Text <> "" Then
-            사용권한확인()
+            사용권한확인(tsido.Text, tschool.Text)
         End If
 
         Dim 관리자통과 As Boolean = False
@@ -666,7 +668,7 @@ Partial Public Class Form_Sido
                 Dim client As New WebClient()
                 Dim getip As String = ""
                 Try
-                    getip = client.DownloadString("http://updates.example/together/webip.txt")
+                    getip = client.DownloadString(ServerSettings.Value("MessengerIpUrl", "http://updates.example/together/webip.txt"))
                     If getip.Length = 0 Then
                         MessengerServerIPWeb = "203.0.113.10"
                         MessengerServerIP = "203.0.113.10"
@@ -699,7 +701,7 @@ Partial Public Class Form_Sido
                 queryString.Add("u1", "YOUR_UPDATE_KEY")
 
                 Dim uploadFile As New NameValueCollection '로컬 경로 설정 txt파일
-                Dim updateRequest As HttpWebRequest = CType(WebRequest.Create("https://orders.example/schoolupdate.php"), HttpWebRequest)
+                Dim updateRequest As HttpWebRequest = CType(WebRequest.Create(ServerSettings.Value("SchoolUpdateUrl", "https://orders.example/schoolupdate.php")), HttpWebRequest)
 
                 Post(updateRequest, queryString, uploadFile)
                 Application.DoEvents()

@@ -290,7 +290,7 @@ Public Module Module_App
 
             Try
                 ' 서버 접속
-                tSocket.Connect(MessengerServerIPWeb, 20000)
+                tSocket.Connect(Services.ServerSettings.Value("MessengerHost", MessengerServerIPWeb), Services.ServerSettings.Port("MessengerPort", 20000))
                 ' 요청전송
                 Dim Lg_Send_Data As Byte() = Encoding.UTF8.GetBytes("XCAA" & ServerSchoolName & Chr(127))
                 tSocket.Send(Lg_Send_Data)

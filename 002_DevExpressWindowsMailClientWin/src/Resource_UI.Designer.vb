@@ -1,3 +1,4 @@
+Namespace Global
 '''<summary>
 '''  A strongly-typed resource class, for looking up localized strings, etc.
 '''</summary>
@@ -394,6 +395,16 @@ Friend Class Resource_UI
     '''<summary>
     '''  Looks up a localized resource of type System.Drawing.Icon similar to (Icon).
     '''</summary>
+    Friend Shared ReadOnly Property alsania_아이콘() As System.Drawing.Icon
+        Get
+            Dim obj As Object = ResourceManager.GetObject("alsania_아이콘", resourceCulture)
+            Return CType(obj,System.Drawing.Icon)
+        End Get
+    End Property
+    
+    '''<summary>
+    '''  Looks up a localized resource of type System.Drawing.Icon similar to (Icon).
+    '''</summary>
     Friend Shared ReadOnly Property 투데이클라스_아이콘() As System.Drawing.Icon
         Get
             Dim obj As Object = ResourceManager.GetObject("투데이클라스_아이콘", resourceCulture)
@@ -500,3 +511,4 @@ Friend Class Resource_UI
         End Get
     End Property
 End Class
+End Namespace

@@ -196,7 +196,7 @@ Partial Public Class form_user
 
         ' 사용권한확인 sets 투게더사용권한. Any of C, T, A or E takes the branch that closes the form with the
         ' school applied.
-        Form_Main.사용권한확인()
+        Form_Sido.사용권한확인(GradeCombo.Text, tschool.Text)
 
         If InStr(투게더사용권한, "C") > 0 Or InStr(투게더사용권한, "T") > 0 Or
             InStr(투게더사용권한, "A") > 0 Or InStr(투게더사용권한, "E") > 0 Then

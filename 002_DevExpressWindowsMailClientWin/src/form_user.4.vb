@@ -214,7 +214,7 @@ Partial Public Class form_user
             현재반 = F4
             현재이름 = F5
             학반아이디 = 현재학년 & "-" & 현재반
-            With Form_Main
+            With Form_Main.CmbNum
                 ' The first character of the grade picks the ID format. "3" with class "2" gives
                 ' "3-2" in group "3학년"; "전" gives "전-name"; "비" gives "비-name"; "교" gives
                 ' "name[group]". Any other grade keeps the "grade-class" form set just above.
@@ -232,7 +232,7 @@ Partial Public Class form_user
                     학반아이디 = 현재이름 & "[" & 현재반 & "]"
                     이지에듀그룹명 = 현재반
                 End If
-                .CmbNum.Items.Add(학반아이디)
+                .Items.Add(학반아이디)
             End With
         Next i2
 

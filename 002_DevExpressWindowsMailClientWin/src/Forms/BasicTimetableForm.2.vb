@@ -19,7 +19,6 @@ Partial Public Class BasicTimetableForm
 #Region "■ 변수·필드 ■ ================================================"
 
 
-    Dim tban As Integer, hakki As String, tyear As String
 
 #End Region
 

@@ -11,10 +11,6 @@ Namespace Forms
         ' ── 불러온 필드 (Modify에서 설정) ────────────────────────────────────────
 
         ' ── 상수 ─────────────────────────────────────────────────────────────────
-        Private ReadOnly clrSlateMid As Color,
-                clrHeader As Color, clrColumnHeaderBg As Color, clrColumnHeaderFg As Color,
-                clrLabelBg As Color, clrLabelFg As Color, clrTotalBg As Color, clrTotalFg As Color,
-                clrGridLine As Color, clrCellBg As Color, clrCellFg As Color
 
         ' ── 상태 ─────────────────────────────────────────────────────────────────
 

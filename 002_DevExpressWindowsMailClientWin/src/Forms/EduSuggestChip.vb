@@ -186,7 +186,7 @@ Namespace Forms
         End Sub
 
         ''' 칩 클릭시 채팅식별 갱신(학교 정보가 있을 때만).
-        Private Sub WriteChatIdentity()
+        Friend Sub WriteChatIdentity()
             Try
                 If AppSettings.gSchool = "" OrElse AppSettings.gSchool = "이지에듀" Then Return '' 갱신 안 함(마지막 식별 유지)
                 ' The ID is grade-class, for example "3-2".

@@ -647,7 +647,7 @@ Public Class ErrorReportForm
                    "&year=" & hak & "&class=" & ban &
                    "&tel=" & Uri.EscapeDataString(tel)
                  Dim data As Byte() = Encoding.UTF8.GetBytes(body2)
-                 Dim req As HttpWebRequest = CType(WebRequest.Create("http://qna-site.example/qna_add.php"), HttpWebRequest)
+                 Dim req As HttpWebRequest = CType(WebRequest.Create(ServerSettings.Value("QnaUrl", "http://qna-site.example/qna_add.php")), HttpWebRequest)
                  ' 20000 ms = 20 seconds.
                  req.Method = "POST" : req.ContentType = "application/x-www-form-urlencoded" : req.Timeout = 20000 : req.ContentLength = data.Length
                  Using s As Stream = req.GetRequestStream() : s.Write(data, 0, data.Length) : End Using

@@ -22,7 +22,7 @@ Partial Public Class HaksaForm
         Try
             Using wc As New System.Net.WebClient()
                 wc.Encoding = System.Text.Encoding.UTF8
-                json = wc.DownloadString("http://school-portal.example/haksa_draft.php?act=load&code=" & System.Uri.EscapeDataString(code))
+                json = wc.DownloadString(Services.ServerSettings.Value("HaksaDraftUrl", "http://school-portal.example/haksa_draft.php") & "?act=load&code=" & System.Uri.EscapeDataString(code))
             End Using
         Catch ex As System.Exception
             If Not silent Then DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show("홈페이지에 닿지 못했습니다: " & ex.Message, "홈페이지에서 가져오기", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)

@@ -159,7 +159,7 @@ Partial Public Class HomeForm
                      Try : NoticeWebApi.EnsureTable() : Catch : End Try
                      Dim eduList = NoticeWebApi.LoadEduNotices()
                      Dim schoolList = NoticeWebApi.LoadSchoolNotices()
-                     Try : BeginInvoke(New MethodInvoker(Sub() RenderNotices(eduList, schoolList))) : Catch : End Try
+                     Try : BeginInvoke(New MethodInvoker(Sub() PopulateNotices(schoolList, eduList))) : Catch : End Try
                  End Sub)
     End Sub
 

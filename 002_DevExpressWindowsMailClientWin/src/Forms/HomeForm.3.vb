@@ -8,7 +8,6 @@ Namespace Forms
 
         ' ── 메뉴명 → 실행 액션 딕셔너리 ────────────────────────────────
 
-        Private Const WM_SETREDRAW As Integer = 11
 
         ''' <summary>작업이력에서 실제 메뉴 실행 기록 읽어 날짜별 그룹핑</summary>
         Private Function BuildHistoryElements() As List(Of AccordionControlElement)

@@ -14,7 +14,6 @@ Namespace Forms
         '  메뉴 + 푸터(권한 표시 + 버전 + 외부링크)
         ' =====================================================================
 
-        Private Const WM_SETREDRAW As Integer = 11
 
         Private Function BuildSidebar() As PanelControl
             ' ── 사이드바(내비게이션만) ────────────────────────────────────
@@ -24,7 +23,7 @@ Namespace Forms
             footPnl.Dock = DockStyle.Bottom
             footPnl.Height = 40
             ' 권한 표시
-            Dim lblUser = Lbl(AppSettings.MyVerDate & " · 권한 " & 사용권한문자(), MF(8, False), Color.FromArgb(210, 228, 244), ContentAlignment.MiddleLeft)
+            Dim lblUser = Lbl(AppSettings.MyVerDate & " · 권한 " & AppSettings.사용권한표시(), MF(8, False), Color.FromArgb(210, 228, 244), ContentAlignment.MiddleLeft)
             lblUser.AutoSizeMode = LabelAutoSizeMode.Horizontal          ' 내용에 맞춰 너비 자동
             lblUser.SetBounds(20, 3, 292, 16)                             ' 좌표 직접 지정
             footPnl.Controls.Add(lblUser)

@@ -392,7 +392,7 @@ Partial Public Class HomeForm
         Catch
         End Try
         ' If gTeacherType is Nothing, "담임" is shown.
-        Text = sSchool & "(" & sSido & ")  ·  " & sYearHak & If(String.IsNullOrEmpty(sGradeClass), "", "  ·  " & sGradeClass) & "  ·  " & If(AppSettings.gTeacherType, "담임") & " " & sTeacher & roleText & "  ·  권한 " & 사용권한문자()
+        Text = sSchool & "(" & sSido & ")  ·  " & sYearHak & If(String.IsNullOrEmpty(sGradeClass), "", "  ·  " & sGradeClass) & "  ·  " & If(AppSettings.gTeacherType, "담임") & " " & sTeacher & roleText & "  ·  권한 " & AppSettings.사용권한표시()
         _onlineMode = LoadOnlineMode()
 
         utilChips.Clear()
@@ -444,7 +444,7 @@ Partial Public Class HomeForm
         Dim idIcon = Lbl("👤", EF(10.0F), Color.FromArgb(47, 111, 180), ContentAlignment.MiddleCenter)
         idIcon.SetBounds(10, 2, 22, 28)
         identityChip.Controls.Add(idIcon)
-        Dim idText = Lbl(신분문구(), MF(9.5F, True), Color.FromArgb(31, 80, 120), ContentAlignment.MiddleLeft)
+        Dim idText = Lbl(AppSettings.SinbunLabel(), MF(9.5F, True), Color.FromArgb(31, 80, 120), ContentAlignment.MiddleLeft)
         idText.Name = "idTxt"
         ' The label is sized to its measured text plus 8 px. The chip adds the 32-px icon area in
         ' front and 10 px after.

@@ -34,9 +34,13 @@ Partial Public Class HomeForm
                          Try
                              ' A failure in collecting is logged with g and b and does not reach
                              ' the UI thread.
-                             items.AddRange(DevExpress.WindowsMailClient.Win.Modules.HomeAlerts.점검모으기(g, b, nn))
+                             items.AddRange(DevExpress.WindowsMailClient.Win.Modules.HomeAlerts.모으기(g, b, nn))
                          Catch ex As Exception
                              예외기록("홈점검모으기", ex, "g=" & g & " b=" & b)
+                         End Try
+                         Try
+                             BeginInvoke(New UiCallback(Sub() FillAlertPanel(items)))
+                         Catch
                          End Try
                      End Sub)
         Catch

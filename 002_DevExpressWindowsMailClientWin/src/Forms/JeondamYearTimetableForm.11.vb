@@ -16,7 +16,6 @@ Partial Public Class JeondamYearTimetableForm
 #Region "수정"
 
     ' Spread 컬럼 폭 상수
-    Private Const COL_THU As Integer = 38
 
     ' 이벤트 편집 다이얼로그 표시
     Private Sub ShowEventEditDialog(row As Integer, col As Integer)

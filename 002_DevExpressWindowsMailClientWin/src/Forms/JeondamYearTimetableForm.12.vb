@@ -13,9 +13,6 @@ Namespace Forms
         ' ===== 로딩 플래그 =====
 
         ' ===== 컬럼 상수 =====
-        Private Const COL_WED As Integer = 28   ' 수요일 첫 번째 셀
-        Private Const COL_THU As Integer = 38   ' 목요일 첫 번째 셀
-        Private Const COL_FRI As Integer = 48   ' 금요일 첫 번째 셀
 
         ' ===== 찾기(하이라이트) 관련 =====
 

@@ -7,9 +7,6 @@ Namespace Forms
 Partial Public Class JeondamYearTimetableForm
     Inherits EduXtraForm
 
-    Private Const COL_WED As Integer = 28
-    Private Const COL_THU As Integer = 38
-    Private Const COL_FRI As Integer = 48
 
     Private Sub ApplyCellStyles()
         If SpreadView.Sheets.Count = 0 OrElse SpreadView.ActiveSheet Is Nothing Then Return

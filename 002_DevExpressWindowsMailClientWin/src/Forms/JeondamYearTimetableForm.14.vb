@@ -8,7 +8,6 @@ Partial Public Class JeondamYearTimetableForm
     Inherits EduXtraForm
 
     ' ── 열 상수 ──
-    Private Const COL_THU As Integer = 38
 
     ' ── 상태 변수 ──
 

@@ -7,7 +7,6 @@ Namespace Forms
 Partial Public Class JeondamYearTimetableForm
     Inherits EduXtraForm
 
-    Private Const COL_WEEKLY_END As Integer = 90  ' 주간시수 열 끝
 
     ' ── 6-3(자료복원): 이 자리에서, 같은 화면에서 저장 시점을 보고 고른다 ──
 

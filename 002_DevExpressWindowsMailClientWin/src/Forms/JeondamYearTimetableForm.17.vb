@@ -9,12 +9,10 @@ Partial Public Class JeondamYearTimetableForm
     ' ── 최대 교시 ─────────────────────────────────
 
     ' ── 열 인덱스 상수 ──────────────────
-    Private Const COL_WEEKLY_END As Integer = 90 ' 숨길 끝 열
 
     ' ── 전담 매핑 사전 ──────────────────────────────────────────────────
 
     ' ── 간편화면 (주별시수 숨기기) ──
-    Private Const CompactRegKey As String = "Software\MibeVia\LanlenixTogether"
 
 
     ' ================================================================

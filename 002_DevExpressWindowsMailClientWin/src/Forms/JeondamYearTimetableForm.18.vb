@@ -12,9 +12,6 @@ Namespace Forms
 
 #Region "Fields"
 
-        <System.Runtime.InteropServices.DllImport("user32.dll", EntryPoint:="PrintWindow")>
-        Private Shared Function PrintWindow(ByVal hwnd As IntPtr, ByVal hdc As IntPtr, ByVal flags As UInteger) As Boolean
-        End Function
 
 #End Region ' Fields
 

@@ -6,7 +6,6 @@ Namespace Forms
 Partial Public Class JeondamYearTimetableForm
     Inherits EduXtraForm
 
-    Private Const COL_WED As Integer = 28
 
     ' 시수 미리보기 창 — 띠 위에 놓인다.
 

@@ -326,7 +326,7 @@ Partial Public Class JeondamYearTimetableForm
     Private _suppressSubjectEvent As Boolean = False
 
     ' 선택 상태 점검 타이머
-    Private selTimer As New Timer With {.Interval = 100, .Enabled = True}
+    Private WithEvents selTimer As New Timer With {.Interval = 100, .Enabled = True}
     Private _lastSelDebug As String = ""
 
     Private bigyoOrigValue As New Dictionary(Of String, String)

@@ -7,7 +7,6 @@ Namespace Forms
 Partial Public Class JeondamYearTimetableForm
     Inherits DevExpress.WindowsMailClient.Win.Forms.EduXtraForm
 
-    Private Const COL_WED As Integer = 28
 
     ' ═══════════════════════════════════════════════════════════════
     '  과목_시간 요약 (fpHoursSummary) - ★ 계산 로직 ★

@@ -7,7 +7,6 @@ Namespace Forms
 Partial Public Class JeondamYearTimetableForm
     Inherits EduXtraForm
 
-    Private Const COL_FRI As Integer = 48
 
     ''' <summary>
     ''' JSON → Grid

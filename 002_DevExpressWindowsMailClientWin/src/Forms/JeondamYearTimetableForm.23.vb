@@ -9,10 +9,10 @@ Namespace Forms
         Inherits EduXtraForm
 
         ' AI 보조 — 남은 과부족을 서버 AI에 보내고, 돌아온 이동안 중 규칙에 맞는 것만 채택한다.
-        Private Function RequestJeondamAiFitAssist(kijun As Dictionary(Of String, Integer), slots As List(Of Integer()), work As Dictionary(Of String, String), ByRef note As String) As List(Of JAiFitMove)
+        Private Function RequestJeondamAiFitAssist(kijun As Dictionary(Of String, Integer), slots As List(Of Integer()), work As Dictionary(Of String, String), ByRef note As String) As List(Of AiFitMove)
             ' Each slot is {row, column, day index, zero-based period, semester}. work maps
             ' "row,column" to the cell text and is changed in place as moves are accepted.
-            Dim moves As New List(Of JAiFitMove)
+            Dim moves As New List(Of AiFitMove)
             note = ""
             Try
                 Dim sh As SheetView = SpreadView.ActiveSheet
@@ -86,7 +86,7 @@ Namespace Forms
                             ' A clear is taken only while its semester key still has a surplus.
                             ' Lowering diff stops further clears once it reaches zero.
                             If Not diff.ContainsKey(sk) OrElse diff(sk) <= 0 Then Continue For
-                            moves.Add(New JAiFitMove With {.Row = sl(0), .Col = sl(1), .Week = JAiFitWeekLabel(sh, sl(0)), .DayName = JAiFitDayNames(sl(2)), .Period = sl(3) + 1, .Before = oldText, .After = ""})
+                            moves.Add(New AiFitMove With {.Row = sl(0), .Col = sl(1), .Week = JAiFitWeekLabel(sh, sl(0)), .DayName = JAiFitDayNames(sl(2)), .Period = sl(3) + 1, .Before = oldText, .After = ""})
                             work(cellKey) = ""
                             diff(sk) -= 1
                         Else
@@ -108,7 +108,7 @@ Namespace Forms
                             ' Slots hold zero-based periods, but the clash check takes one-based
                             ' ones.
                             If J겹침막나(sl(2), sl(3) + 1, key, sl(4)) Then Continue For
-                            moves.Add(New JAiFitMove With {.Row = sl(0), .Col = sl(1), .Week = JAiFitWeekLabel(sh, sl(0)), .DayName = JAiFitDayNames(sl(2)), .Period = sl(3) + 1, .Before = "", .After = key})
+                            moves.Add(New AiFitMove With {.Row = sl(0), .Col = sl(1), .Week = JAiFitWeekLabel(sh, sl(0)), .DayName = JAiFitDayNames(sl(2)), .Period = sl(3) + 1, .Before = "", .After = key})
                             work(cellKey) = key
                             diff(newText) += 1
                         End If
@@ -159,7 +159,7 @@ Namespace Forms
             Return cnt
         End Function
 
-        Private Sub ApplyJeondamAiFitMoves(moves As List(Of JAiFitMove))
+        Private Sub ApplyJeondamAiFitMoves(moves As List(Of AiFitMove))
             되살리기비우기()
             If SpreadView.Sheets.Count = 0 OrElse SpreadView.ActiveSheet Is Nothing Then Return
             Dim sh As SheetView = SpreadView.ActiveSheet

@@ -6,8 +6,6 @@ Namespace Forms
 Partial Public Class JeondamYearTimetableForm
     Inherits EduXtraForm
 
-    Private Const CW_자 As Integer = 14
-    Private Const CW_창 As Integer = 17
 
     ' === 전담 시간표 — 말로 고치기 · 건강진단(J 모듈) ===
 

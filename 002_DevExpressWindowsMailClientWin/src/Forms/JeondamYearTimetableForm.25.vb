@@ -59,7 +59,7 @@ Partial Public Class JeondamYearTimetableForm
             Dim notes As List(Of String) = Nothing
             Dim cellList As List(Of Integer()) = Nothing
             Dim reasonMap As Dictionary(Of String, String) = Nothing
-            Dim plan As List(Of JAiFitMove) = BuildJeondamAiFitPlan(baseTotals, totalsB, totalsC, notes, cellList, reasonMap)
+            Dim plan As List(Of AiFitMove) = BuildJeondamAiFitPlan(baseTotals, totalsB, totalsC, notes, cellList, reasonMap)
             _j말제약 = Nothing
 
             ' Only moves whose reason starts with "말씀하신" count as cleared by the spoken command.

@@ -6,10 +6,7 @@ Partial Public Class JeondamYearTimetableForm
     Inherits EduXtraForm
 
     ' 열 인덱스 상수
-    Private Const COL_WED As Integer = 28
-    Private Const COL_THU As Integer = 38
 
-    Private Const COL_WEEKLY_END As Integer = 90
 
     ''' <summary>
     ''' [인공지능 시수맞춤] 한 번에 — 계산·확인창·적용·자세히.
@@ -217,7 +214,7 @@ Partial Public Class JeondamYearTimetableForm
             ui.ItemsView.Columns.Add("변경 내용", 220)
             ui.ItemsView.Columns.Add("왜", 300)
 
-            For Each mv As JAiFitMove In ui.Actions.Context._moves
+            For Each mv As AiFitMove In ui.Actions.Context._moves
                 ' A move with an empty After, including Nothing, is shown as clearing Before;
                 ' otherwise it fills an empty cell.
                 Dim change As String = If(mv.After <> "", String.Format("(빈칸) → {0}", mv.After), String.Format("{0} → (지움)", mv.Before))

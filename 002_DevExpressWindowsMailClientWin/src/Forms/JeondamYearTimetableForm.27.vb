@@ -33,7 +33,7 @@ Partial Public Class JeondamYearTimetableForm
             sb.AppendLine("학기당 기준: " & If(J207배당확보(), "207 배당이 있는 학기만(1·2학기 다른 교사 대응)", "207 없음 — 030 연간 비례(종전)"))
             ' The overlap check below runs against this plan before it is applied. Moves with an
             ' empty After are not fills and are skipped both here and in the fill counts.
-            Dim plannedTmp As List(Of JeondamYearTimetableForm.JAiFitMove) = BuildJeondamAiFitPlan(dict_unmet, dict_have, dict_weekly, unresolved, Nothing, Nothing)
+            Dim plannedTmp As List(Of AiFitMove) = BuildJeondamAiFitPlan(dict_unmet, dict_have, dict_weekly, unresolved, Nothing, Nothing)
 
             ' [겹침 문지기 점검] 계획 안의 '채운 칸'마다, 그 시간에
             '   같은 학년·교사·날짜·교시에 남의 수업이 있어 겹치는 칸이 있는지 확인한다.
@@ -41,7 +41,7 @@ Partial Public Class JeondamYearTimetableForm
             ' Rows flagged true here are checked as semester 2 in the overlap check; all other
             ' rows are checked as semester 1.
             Dim 학기별행 As Boolean() = BuildRowSemesterFlags(SpreadView.ActiveSheet)
-            For Each fillM As JeondamYearTimetableForm.JAiFitMove In plannedTmp
+            For Each fillM As AiFitMove In plannedTmp
                 If fillM.After = "" Then Continue For
                 Dim d채움 As Integer = -1
                 For d채 = 0 To 4

@@ -27,8 +27,8 @@ Namespace Forms
                 ' busy text and stays disabled.
                 Try
                     Dim message As String = ""
-                    Dim moves As List(Of JAiFitMove) = Actions.Context._form.RequestJeondamAiFitAssist(Actions.Context._requiredHours, Actions.Context._slots, Actions.Context._cellValues, message)
-                    For Each move As JAiFitMove In moves
+                    Dim moves As List(Of AiFitMove) = Actions.Context._form.RequestJeondamAiFitAssist(Actions.Context._requiredHours, Actions.Context._slots, Actions.Context._cellValues, message)
+                    For Each move As AiFitMove In moves
                         ' Moves are appended, so _aiMoves holds the moves of every run so far.
                         ' Apply stays enabled once any run has returned a move.
                         Actions.Context._aiMoves.Add(move)

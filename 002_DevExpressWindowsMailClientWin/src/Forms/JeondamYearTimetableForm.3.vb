@@ -13,14 +13,6 @@ Partial Public Class JeondamYearTimetableForm
     ' ═══════════════════════════════════════════════════════════════
     '  컬럼 상수
     ' ═══════════════════════════════════════════════════════════════
-    Private Const COL_THU As Integer = 38
-    Private Const CW_슬 As Integer = 11
-    Private Const CW_학자 As Integer = 13
-    Private Const CW_동 As Integer = 15
-    Private Const CW_진 As Integer = 16
-    Private Const CW_통합 As Integer = 19            ' 통합 (13 + 6)
-    Private Const CW_학자시간 As Integer = 20         ' 학자시간 (14 + 6)
-    Private Const COL_WEEKLY_END As Integer = 90      ' 합 (69 + 21)
 
     Private Sub btnUnlock_Click(sender As Object, e As EventArgs) Handles btnUnlock.Click
         If EnsureEditable() Then

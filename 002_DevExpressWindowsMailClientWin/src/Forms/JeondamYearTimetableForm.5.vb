@@ -15,7 +15,6 @@ Namespace Forms
 
         ' 마지막 선택 셀 저장 (Timer로 추적, 중간 SelectionChanged 덮어쓰기 방지)
 
-        Private WithEvents selTimer As Timer
 
         ' ======================================================================
         ' =========================== [ 1-b: 확정 업로드 EduDb → API → 홈 알림 ]

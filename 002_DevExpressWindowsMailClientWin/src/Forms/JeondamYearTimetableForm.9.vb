@@ -15,11 +15,6 @@ Namespace Forms
         Inherits EduXtraForm
 
         ''' <summary>
-        ''' Weekday blocks are ten columns apart, starting at column 8.
-        ''' </summary>
-        Private Const COL_WED = 28 : Private Const COL_THU = 38 : Private Const COL_FRI = 48
-
-        ''' <summary>
         ''' 학년별 공휴일과 행사를 DB에서 읽어 그리드와 비고란에 표시합니다
         ''' </summary>
         Private Sub LoadEventsFromDb()

@@ -554,6 +554,7 @@ Partial Public Class SiganpyoAdjustForm
     End Function
 
     Private Function GetTogetherServer(sido As String) As String
+        If Services.ServerSettings.Value("FileServerHost", "") <> "" Then Return Services.ServerSettings.Value("FileServerHost", "")
         Select Case sido
             Case "경기" : Return "sync5.example"
             Case "인천", "서울" : Return "sync4.example"
@@ -586,7 +587,7 @@ Partial Public Class SiganpyoAdjustForm
                 Try
                     Dim conn As New Connector3.File()
                     conn.IP = server
-                    conn.Port = 8004
+                    conn.Port = Services.ServerSettings.Port("FileServerPort", 8004)
                     ' remotePath = 서버, localPath = 로컬
                     If conn.Down(remotePath, localPath, 0) Then
                         Dim fi As New FileInfo(localPath)

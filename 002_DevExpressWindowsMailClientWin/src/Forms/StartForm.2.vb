@@ -250,7 +250,7 @@ Partial Public Class StartForm
                     g.Items.Clear()
                 Next
 
-                For Each layout In DEFAULT_TILE_LAYOUT
+                For Each layout As String() In DEFAULT_TILE_LAYOUT
                     If Not all.ContainsKey(layout(0)) Then Continue For
                     ' The group index is clamped to the last group. An index of -1, or having no
                     ' groups at all, puts the tile in the hidden list. A non-numeric index throws,

@@ -19,7 +19,7 @@ Partial Public Class StartForm
             Try
                 ' Expected form is "x|y|w|h" for the monitor to open on. A non-numeric part makes
                 ' CInt throw, and the catch below falls through to the saved-bounds path.
-                Dim st As String = Environment.GetEnvironmentVariable("EASYEDU_RESTART_SCREEN")
+                Dim st As String = Environment.GetEnvironmentVariable("LANLENIX_RESTART_SCREEN")
                 If If(st, "") <> "" Then
                     Dim p = st.Split("|"c)
                     If p.Length = 4 Then

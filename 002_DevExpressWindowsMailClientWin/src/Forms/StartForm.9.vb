@@ -7,6 +7,10 @@ Partial Public Class StartForm
     Partial Friend NotInheritable Class HakbanItemLoader
         Public ClassIds As List(Of String)
 
+        Public Sub New(other As HakbanItemLoader)
+            If other IsNot Nothing Then ClassIds = other.ClassIds
+        End Sub
+
         ''' <summary>
         ''' 자동 동기화 후 "내 반" 콤보(=내 로컬 DB 명부)에, 서버 명부에는 없고
         ''' JSON/webview 에서 들어온 반을 검사해 tmp\roster_check.log 로 남긴다.

@@ -14,11 +14,9 @@ Namespace Forms
 
 
         ' 학년, 반, 학기
-        Dim tban As Integer
 
 
         ' 전체 정렬 월 블록의 평일 열
-        Const COL_WED = 28, COL_THU = 38, COL_FRI = 48
 
         ' 요일별 시작 열 (월,화,수,목,금)
 

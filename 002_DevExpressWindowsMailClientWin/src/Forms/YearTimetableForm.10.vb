@@ -14,7 +14,6 @@ Partial Public Class YearTimetableForm
     '=== 기본 교시 수 (4~10 범위로 제한, 벗어나면 8) ===
 
     '★ 하드코딩 열 인덱스 상수 (변경 시 여기만 수정)
-    Private Const COL_WED As Integer = 28
     Private Const COL_THU As Integer = 38
     Private Const COL_FRI As Integer = 48
 

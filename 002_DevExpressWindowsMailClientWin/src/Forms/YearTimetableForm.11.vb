@@ -13,7 +13,6 @@ Namespace Forms
 
 #Region "[4] Field"
 
-        Private Const COL_WED = 28   ' 수요일 1교시 시작열
 
         Private Const CW_즐 As Integer = 12
 

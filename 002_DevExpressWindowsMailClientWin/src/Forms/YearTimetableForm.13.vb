@@ -14,7 +14,6 @@ Namespace Forms
 
         ' 겹침 해소 → LoadData 재조회 때 묻지 않게
 
-        Private Const COL_WED As Integer = 28
 
         ' 과목고정시간을 DB에서 읽어 주 행 셀에 채운다. 적용한 칸 수를 돌려준다.
         Private Function ApplySubjectFixedTimeFromDb(s As FarPoint.Win.Spread.SheetView, lastValidRow As Integer, dayCols As Integer()) As Integer

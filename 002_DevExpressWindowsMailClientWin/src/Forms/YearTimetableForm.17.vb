@@ -18,7 +18,6 @@ Partial Public Class YearTimetableForm
     ''' Weekday blocks are 10 columns wide: Monday starts at 8, so Wednesday, Thursday and Friday
     ''' start at 28, 38 and 48.
     ''' </summary>
-    Private Const COL_WED As Integer = 28   ' 수요일
 
 
     ' ★ LoadAnnual 진행 중 플래그

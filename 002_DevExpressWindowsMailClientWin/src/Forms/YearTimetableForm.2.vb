@@ -105,6 +105,8 @@ Namespace Forms
         Private Enum DualKind
             None = 0
             LeftSisu = 1                 ' 메인 왼쪽, 시수표 오른쪽
+            Curriculum = 2               ' 메인 왼쪽, 교육과정편집 오른쪽
+            Hangsa = 3                   ' 메인 왼쪽, 학년행사 오른쪽
             LeftConnector = 10           ' 메인 왼쪽, 커넥터 오른쪽
             LeftCalendar = 11            ' 메인 왼쪽, 연간 달력 오른쪽 (달력과 같이 보기)
             LeftDup = 12                 ' 메인 왼쪽, 같은 "연간시간표" 두 번째 인스턴스
@@ -412,7 +414,7 @@ Namespace Forms
         ''' Enabled from construction, so ticks begin once the message loop runs, before the form is
         ''' shown.
         ''' </summary>
-        Private selTimer As New Timer With {.Interval = 100, .Enabled = True}
+        Private WithEvents selTimer As New Timer With {.Interval = 100, .Enabled = True}
         Private _lastSelDebug As String = ""
 
         Private _겹침알림함 As Boolean = False

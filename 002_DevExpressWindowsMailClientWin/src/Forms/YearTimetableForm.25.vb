@@ -11,7 +11,6 @@ Namespace Forms
         Inherits EduXtraForm
 
         Private Const CW_슬 As Integer = 11
-        Private Const CW_자 As Integer = 14
 
         ' 띠 접힘/펼침 — 문구 글자크기/높이/위치가 따라 바뀜
         ' 한글/HWP 둥근단추 (접힘: 원형)

@@ -4,7 +4,6 @@ Namespace Forms
 Partial Public Class YearTimetableForm
     Inherits EduXtraForm
 
-    Private Const COL_WED As Integer = 28
 
     ''' <summary>
     ''' Closes every SisuPreviewForm, whether top-level or among this form's controls, and rescues

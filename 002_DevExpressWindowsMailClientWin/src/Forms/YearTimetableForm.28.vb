@@ -21,7 +21,6 @@ Partial Public Class YearTimetableForm
     ' 열 상수
 
 
-    Private Const CW_자 As Integer = 14   ' 창체 "(자/동/진)" 병기 열 너비 여유
 
     ' 저장 상태 추적
 

@@ -8,7 +8,6 @@ Namespace Forms
     Partial Public Class YearTimetableForm
         Inherits EduXtraForm
 
-        Private Const COL_WED As Integer = 28
         Private Const CW_학자 As Integer = 13
 
         ' =========================================================================

@@ -11,9 +11,7 @@ Namespace Forms
 Partial Public Class YearTimetableForm
     Inherits EduXtraForm
 
-    Private Const COL_WED As Integer = 28
 
-    Private Const CW_자 As Integer = 14, CW_통합 As Integer = 19
 
     ''' <summary>
     ''' [테스트용] 전체정렬 전·후를 로그 파일에 남깁니다.

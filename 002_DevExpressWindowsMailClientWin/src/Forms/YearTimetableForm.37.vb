@@ -7,8 +7,6 @@ Partial Public Class YearTimetableForm
     Inherits EduXtraForm
 
 #Region "연간시간표 열 배치 상수"
-    Private Const CW_자 As Integer = 14
-    Private Const COL_WED As Integer = 28
 #End Region
 
 #Region "콜연간달력 변수"

@@ -9,7 +9,6 @@ Namespace Forms
     Partial Public Class YearTimetableForm
         Inherits EduXtraForm
 
-        Private Const CW_자 As Integer = 14
 
         Private Function BuildHolNameMap() As Dictionary(Of Date, String)
             Dim m As New Dictionary(Of Date, String)

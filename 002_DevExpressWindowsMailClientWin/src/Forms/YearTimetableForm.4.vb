@@ -304,7 +304,6 @@ Partial Public Class YearTimetableForm
     End Function
 
     ' ============ 선택 범위 추적 (멀티셀 교과 채우기용) ============
-    Private WithEvents selTimer As System.Windows.Forms.Timer
 
     Private Sub selTimer_Tick(sender As Object, e As EventArgs) Handles selTimer.Tick
         ' 현재 활성 셀과 선택 범위를 lastSelections에 저장

@@ -2,7 +2,6 @@ Namespace Forms
     Partial Public Class YearTimetableForm
         Inherits EduXtraForm
 
-        Private Const COL_WED As Integer = 28
 
         Private Sub DrawMonthView(g As System.Drawing.Graphics)
             Dim navH As Integer = DrawNavBar(g, CStr(mvDate.Year) & "년 " & CStr(mvDate.Month) & "월")

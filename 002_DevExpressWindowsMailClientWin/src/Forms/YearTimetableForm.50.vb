@@ -233,7 +233,7 @@ Partial Public Class YearTimetableForm
             Dim zaOrderedList As List(Of String) = Nothing
             Dim zaRowMovesList As List(Of Integer()) = Nothing
             Dim zaPostApplyData As Dictionary(Of String, String) = Nothing
-            Dim moves As List(Of YearTimetableForm.AiFitMove) = BuildAiFitPlan(zaLeftMap, zaPerDayMap, zaPerDayGakappaMap, zaOrderedList, zaRowMovesList, zaPostApplyData)
+            Dim moves As List(Of AiFitMove) = BuildAiFitPlan(zaLeftMap, zaPerDayMap, zaPerDayGakappaMap, zaOrderedList, zaRowMovesList, zaPostApplyData)
             ApplyAiFitMoves(moves)
             ' 창체 영역 나누기
             Try : 창체영역나누기() : Catch : End Try

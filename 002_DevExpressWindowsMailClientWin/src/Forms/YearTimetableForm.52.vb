@@ -11,7 +11,6 @@ Namespace Forms
         Inherits EduXtraForm
 
 
-        Private Const COL_WED As Integer = 28   ' 수요일 1교시 열 인덱스
 
 
         ''' <summary>

@@ -29,32 +29,6 @@ Namespace Forms
             Public Period As Integer   ' 어느 교시의 날짜인지
         End Class
 
-        Private Class 되살리기수
-            Public 이름 As String = ""
-            Public 칸들 As New List(Of Tuple(Of Integer, Integer, String, Object, Color))  ' Row, Col, Text, Tag, BackColor
-            Public 통건드림 As Boolean = False
-        End Class
-
-        Private Class SisuWheelBlocker
-            Implements IMessageFilter
-            Public Target As Control
-            Public Function PreFilterMessage(ByRef m As System.Windows.Forms.Message) As Boolean Implements IMessageFilter.PreFilterMessage
-                ' Only WM_MOUSEWHEEL is considered. Returning True swallows the wheel message
-                ' while the cursor is over Target; every other message passes through.
-                If m.Msg <> &H20A Then Return False   ' WM_MOUSEWHEEL
-                Try
-                    ' A missing, disposed or hidden target never blocks the wheel, and any
-                    ' exception also lets the message through.
-                    If Target Is Nothing OrElse Target.IsDisposed OrElse Not Target.Visible Then Return False
-                    ' Both the rectangle and Cursor.Position are in screen coordinates, so the
-                    ' test holds wherever Target sits in its parents.
-                    Return Target.RectangleToScreen(Target.ClientRectangle).Contains(System.Windows.Forms.Cursor.Position)
-                Catch
-                    Return False
-                End Try
-            End Function
-        End Class
-
         Private Class MvPanel
             Inherits Panel
             Public Sub New()
@@ -75,15 +49,6 @@ Namespace Forms
             Public T As String = ""
             Public BC As Integer = 0
             Public FC As Integer = 0
-        End Class
-
-        ' ── 이동 이력 (되돌리기/실행취소용) ──
-        Private Class AiFitMove
-            Public Row, Col As Integer
-            Public Week As String, DayName As String, Period As Integer
-            Public Before, After As String            ' 과목 문자열
-            Public Note As String = ""                ' ★이동 / ★말 / (빈문자=나빠짐)
-            Public Why As String = ""                 ' 그 이유 설명
         End Class
 
         Private Function CaptureSpreadImage() As System.Drawing.Bitmap
@@ -186,5 +151,41 @@ Namespace Forms
             ' A move counts if either its old or its new subject has the axis key.
             Return AiFitKey(m.Before) = AiFitAxisSubject OrElse AiFitKey(m.After) = AiFitAxisSubject
         End Function
+    End Class
+
+    ' 두 연간시간표 창(담임·전담)이 함께 쓰는 되살리기 기록, 시수표 휠 막기, 이동 이력
+    Friend Class 되살리기수
+        Public 이름 As String = ""
+        Public 칸들 As New List(Of Tuple(Of Integer, Integer, String, Object, Color))  ' Row, Col, Text, Tag, BackColor
+        Public 통건드림 As Boolean = False
+    End Class
+
+    Friend Class SisuWheelBlocker
+        Implements IMessageFilter
+        Public Target As Control
+        Public Function PreFilterMessage(ByRef m As System.Windows.Forms.Message) As Boolean Implements IMessageFilter.PreFilterMessage
+            ' Only WM_MOUSEWHEEL is considered. Returning True swallows the wheel message
+            ' while the cursor is over Target; every other message passes through.
+            If m.Msg <> &H20A Then Return False   ' WM_MOUSEWHEEL
+            Try
+                ' A missing, disposed or hidden target never blocks the wheel, and any
+                ' exception also lets the message through.
+                If Target Is Nothing OrElse Target.IsDisposed OrElse Not Target.Visible Then Return False
+                ' Both the rectangle and Cursor.Position are in screen coordinates, so the
+                ' test holds wherever Target sits in its parents.
+                Return Target.RectangleToScreen(Target.ClientRectangle).Contains(System.Windows.Forms.Cursor.Position)
+            Catch
+                Return False
+            End Try
+        End Function
+    End Class
+
+    ' ── 이동 이력 (되돌리기/실행취소용) ──
+    Friend Class AiFitMove
+        Public Row, Col As Integer
+        Public Week As String, DayName As String, Period As Integer
+        Public Before, After As String            ' 과목 문자열
+        Public Note As String = ""                ' ★이동 / ★말 / (빈문자=나빠짐)
+        Public Why As String = ""                 ' 그 이유 설명
     End Class
 End Namespace

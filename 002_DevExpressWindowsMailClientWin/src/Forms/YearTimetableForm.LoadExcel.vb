@@ -2,7 +2,6 @@ Namespace Forms
 Partial Public Class YearTimetableForm
     Inherits EduXtraForm
 
-    Private Const CW_자 As Integer = 14
     '  말로 고치기에서 알아들은 약속 — 맞춤이 도는 동안만 걸어 둔다
 
     Private Sub Run말로고치기()

@@ -66,8 +66,6 @@ Namespace Forms
         Private dualPartnerClosedHandler As FormClosedEventHandler
         Private palettePanel As Panel
         Private lastSelections As FarPoint.Win.Spread.Model.CellRange()
-        Private dragStartCol As Integer
-        Private dragArmedCol As Integer
         Private _겹침목록 As List(Of Modules.Hangsa.HangsaBigyoConflict.겹침)
         Private _학년과목글자캐시 As HashSet(Of String)
 
@@ -81,7 +79,6 @@ Namespace Forms
 
         Private _전담칸캐시 As Dictionary(Of String, Tuple(Of String, String, String))
 
-        Private _hdrRow1Base As Single
         Private _마지막우클릭메뉴 As ContextMenuStrip
         Private _etcHintItem As ToolStripMenuItem
 

@@ -13,7 +13,7 @@ Public Class CurriSampleService
     ''' <summary>
     ''' Every province host is reached on this same port.
     ''' </summary>
-    Public Const ServerPort As Integer = 8004
+    Public Shared ReadOnly ServerPort As Integer = ServerSettings.Port("FileServerPort", 8004)
 
     '=====================================================================
     '  다른학교교육과정 샘플
@@ -37,6 +37,7 @@ Public Class CurriSampleService
 
     ' 시도(sido) → 그 시도의 자료가 있는 서버
     Public Shared Function HostOf(ByVal sido As String) As String
+        If ServerSettings.Value("FileServerHost", "") <> "" Then Return ServerSettings.Value("FileServerHost", "")
         ' Blank, null or unknown provinces all go to the region1 host.
         Select Case (If(sido, "")).Trim()
             Case "경기" : Return "region5.curri.example"

@@ -4,12 +4,6 @@ Imports System.Text.Json
 Namespace Services
     Partial Public Module EduApiClient
 
-        ''' <summary>
-        ''' A Nothing naming policy sends property names exactly as declared, so sido, makerId and
-        ''' sCount reach the server with that casing.
-        ''' </summary>
-        Private ReadOnly _json As New JsonSerializerOptions With {.PropertyNamingPolicy = Nothing}
-
         ' ═══════════════════════════════════════════════════════════════
         '  DB 접속정보 (어느 서버로 나가는지 — 슈퍼관리자 표시용)
         ' ═══════════════════════════════════════════════════════════════

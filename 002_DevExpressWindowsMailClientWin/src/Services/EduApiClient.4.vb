@@ -46,7 +46,7 @@ Partial Public Module EduApiClient
                     결과.Add(칸들(0))
                     Continue For
                 End If
-                결과.Add(칸들.OrderByDescending(순위).First())
+                결과.Add(칸들.OrderByDescending(Function(x) 순위(x)).First())
                 걸러낸 += 칸들.Count - 1
             Next
             ' The log line is written only when rows were dropped. A logging failure is ignored,

@@ -28,8 +28,6 @@ Partial Public Module EduApiClient
     ' DB마다 다른 서버주소(DbInfo).
     Private _dbInfo As Dictionary(Of String, String) = Nothing
 
-    ''' 되쓰기 내용을 잠시 쥐어두는 저장소.
-    Private ReadOnly _되쓰기 As New System.Collections.Concurrent.ConcurrentDictionary(Of String, Tuple(Of DateTime, Object))
 
     Public ReadOnly CurriRowCols As String() = {"sun", "de", "so", "cha", "bu", "ju", "hal", "jok", "jun", "haek", "sub2", "je", "k1", "k2", "k3", "kall", "sisu", "py", "bigo", "chang", "site", "site2", "site3", "site4"}
     Public LastCurriShareError As String = ""

@@ -5,8 +5,8 @@ Imports System.Threading
 
 Namespace Services
 Public Module EduFileUploader
-    Private Const HOST As String = "upload.example"
-    Private Const PORT As Integer = 3800
+    Private ReadOnly HOST As String = ServerSettings.Value("UploadHost", "upload.example")
+    Private ReadOnly PORT As Integer = ServerSettings.Port("UploadPort", 3800)
 
     ''' <summary>
     ''' 파일 업로드 성공 시 True, 진행 콜백: (전송바이트, 전체바이트)

@@ -11,7 +11,7 @@ Namespace Services
     ''' - queryvb6.php : SQL 실행 (식1=쓰기, 식2=읽기)
     ''' </summary>
     Public Class GajeongYemunWebApi
-        Private Const URL As String = "http://yemun.example/queryvb6.php"
+        Private ReadOnly URL As String = ServerSettings.Value("YemunUrl", "http://yemun.example/queryvb6.php")
 
         ' ── 예문 카테고리 상수 ──
         Public Const CAT_최신 As String = "최신예문"

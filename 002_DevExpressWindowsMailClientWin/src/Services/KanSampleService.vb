@@ -12,8 +12,8 @@ Namespace Services
 ''' </summary>
 Public Class KanSampleService
 
-    Public Const ServerHost As String = "fileserver.example"
-    Public Const ServerPort As Integer = 8004
+    Public Shared ReadOnly ServerHost As String = ServerSettings.Value("FileServerHost", "fileserver.example")
+    Public Shared ReadOnly ServerPort As Integer = ServerSettings.Port("FileServerPort", 8004)
 
     ''' <summary>
     ''' ParseName takes the first prefix that matches, so longer names must come before the short

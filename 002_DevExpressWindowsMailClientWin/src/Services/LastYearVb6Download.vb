@@ -34,7 +34,7 @@ Namespace Services
             prevYear = CInt(Val(curYear)) - 1
             tempRoot = IO.Path.Combine(AppSettings.GetBasePath(), "프로그램자료", "Temp", "작년자료다운")
             fileClient.IP = FileServerIp(sido)
-            fileClient.Port = 8004
+            fileClient.Port = ServerSettings.Port("FileServerPort", 8004)
         End Sub
 
         Public ReadOnly Property TempRoot2 As String
@@ -51,6 +51,7 @@ Namespace Services
 
         Public Shared Function FileServerIp(sido As String) As String
             ' 시도별 파일서버 매핑.
+            If ServerSettings.Value("FileServerHost", "") <> "" Then Return ServerSettings.Value("FileServerHost", "")
             Select Case (sido & "").Trim()
                 Case "경기" : Return "203.0.113.10"
                 Case "서울", "인천" : Return "203.0.113.11"

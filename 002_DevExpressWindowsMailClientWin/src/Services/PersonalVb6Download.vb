@@ -22,7 +22,7 @@ Namespace Services
             tempRoot = System.IO.Path.Combine(AppSettings.GetBasePath(), "프로그램자료", "Temp", "개인자료다운")
             ' The file server is chosen by region.
             Me.fileClient.IP = LastYearVb6Download.FileServerIp(sido)
-            Me.fileClient.Port = 8004
+            Me.fileClient.Port = ServerSettings.Port("FileServerPort", 8004)
         End Sub
 
         Private ReadOnly sido As String ' 시도(지역).

@@ -236,7 +236,7 @@ Namespace Services
     ''' 미등록 사용자의 사용 신고를 통계 서버(ez_usage_sync.php)로 하루 1회 보낸다.
     ''' </summary>
     Public Module UnregUsageReport
-        Private Const SYNC_URL As String = "http://usage.example/ez_usage_sync.php"
+        Private ReadOnly SYNC_URL As String = ServerSettings.Value("UsageUrl", "http://usage.example/ez_usage_sync.php")
         Private Const SYNC_KEY As String = "YOUR_SYNC_KEY"
 
         Public Sub ReportIfUnregistered(Optional src As String = "종료")

@@ -13,7 +13,7 @@ Namespace Services
     ''' </summary>
     Public Module UpdateService
 
-        Private Const SERVER_BASE As String = "http://downloads.example/down"
+        Private ReadOnly SERVER_BASE As String = ServerSettings.Value("UpdateUrl", "http://downloads.example/down")
 
         Public StartupPreChecked As Boolean = False
 

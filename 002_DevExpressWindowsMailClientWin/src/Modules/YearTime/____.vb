@@ -1,5 +1,20 @@
 Namespace Modules.YearTime
 
+    ''' <summary>
+    ''' 칸의 주인 종류. 값이 순위이며 큰 값이 작은 값을 이깁니다
+    ''' (공휴일 > 방학 > 행사일 > 행사 > 비교과 > 전담 > 고정). 없음은 빈 칸입니다.
+    ''' </summary>
+    Public Enum 점유주체
+        없음 = 0
+        고정 = 1
+        전담 = 2
+        비교과 = 3
+        행사 = 4
+        행사일 = 5
+        방학 = 6
+        공휴일 = 7
+    End Enum
+
     ''' <summary>한 칸에 적힌 정보입니다. "누가/어디서/언제" = 출처+교시.</summary>
     Public NotInheritable Class 점유정보
         Public ReadOnly Property 주체 As 점유주체

@@ -1,1 +1,0 @@
-' Stand-in for FarPoint, which can't be had here: only the members the programs call.

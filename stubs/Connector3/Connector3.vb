@@ -1,11 +1,11 @@
 ' Stand-in for Connector3, an outside data-access library that can't be had here.
-' MariaDB hands on to the MySql.Data client: DBConnect is the connection string; Connect opens the connection,
-' Close ends the current reader, Exit closes the connection. File talks to the file service at IP:Port over
-' HTTP: GET /list?dir=<folder> answers the listing as text, GET /down?file=<name>&offset=<bytes> the file's bytes
-' from that offset on.
+' MariaDB hands on to the MySqlConnector client (MySql.Data fails on MariaDB 10.10+'s collation list): DBConnect is the
+' connection string; Connect opens the connection, Close ends the current reader, Exit closes the connection.
+' File talks to the file service at IP:Port over HTTP: GET /list?dir=<folder> answers the listing as text,
+' GET /down?file=<name>&offset=<bytes> the file's bytes from that offset on.
 Imports System.IO
 Imports System.Net
-Imports MySql.Data.MySqlClient
+Imports MySqlConnector
 
 Namespace Connector3
 

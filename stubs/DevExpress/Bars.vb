@@ -12,11 +12,6 @@ Namespace DevExpress.XtraBars
         Inherits Component
         Public Property Form As Control
         Public ReadOnly Property Items As New List(Of BarItem)()
-        Public Sub New()
-        End Sub
-        Public Sub New(container As IContainer)
-            container.Add(Me)
-        End Sub
     End Class
 
     Public Class ItemClickEventArgs
@@ -31,29 +26,24 @@ Namespace DevExpress.XtraBars
 
     Public Class BarItem
         Inherits Component
-        Public Property Manager As BarManager
         Public Property Caption As String = ""
         Public Property Tag As Object
-        Public Property Enabled As Boolean = True
         Public Event ItemClick As ItemClickEventHandler
-        Public Sub PerformClick(Optional link As BarItemLink = Nothing)
+        Friend Sub PerformClick(link As BarItemLink)
             RaiseEvent ItemClick(Me, New ItemClickEventArgs(Me, link))
         End Sub
     End Class
 
     Public Class BarButtonItem
         Inherits BarItem
-        Public Sub New()
-        End Sub
         Public Sub New(manager As BarManager, caption As String)
-            Me.Manager = manager : Me.Caption = caption
+            Me.Caption = caption
             If manager IsNot Nothing Then manager.Items.Add(Me)
         End Sub
     End Class
 
     Public Class BarItemLink
         Public ReadOnly Property Item As BarItem
-        Public Property BeginGroup As Boolean
         Friend Sub New(item As BarItem)
             Me.Item = item
         End Sub
@@ -63,36 +53,26 @@ Namespace DevExpress.XtraBars
     Public Class PopupMenu
         Inherits Component
         Private ReadOnly _links As New List(Of BarItemLink)()
-        Public Property Manager As BarManager
-        Public Sub New()
-        End Sub
+        Private ReadOnly _manager As BarManager
         Public Sub New(manager As BarManager)
-            Me.Manager = manager
+            _manager = manager
         End Sub
-        Public ReadOnly Property ItemLinks As IList(Of BarItemLink)
-            Get
-                Return _links
-            End Get
-        End Property
         Public Function AddItem(item As BarItem) As BarItemLink
             Dim l As New BarItemLink(item)
             _links.Add(l)
             Return l
         End Function
-        Public Sub ClearLinks()
-            _links.Clear()
-        End Sub
         Public Sub ShowPopup(screenPoint As Point)
             Dim menu As New ContextMenuStrip()
             For Each l In _links
-                If l.BeginGroup AndAlso menu.Items.Count > 0 Then menu.Items.Add(New ToolStripSeparator())
                 Dim link = l
-                Dim mi As New ToolStripMenuItem(l.Item.Caption) With {.Enabled = l.Item.Enabled}
+                Dim mi As New ToolStripMenuItem(l.Item.Caption)
                 AddHandler mi.Click, Sub() link.Item.PerformClick(link)
                 menu.Items.Add(mi)
             Next
             AddHandler menu.Closed, Sub() menu.BeginInvoke(New MethodInvoker(AddressOf menu.Dispose))
-            menu.Show(screenPoint)
+            Dim owner = If(_manager Is Nothing, Nothing, _manager.Form)
+            If owner IsNot Nothing Then menu.Show(owner, owner.PointToClient(screenPoint)) Else menu.Show(screenPoint)
         End Sub
     End Class
 End Namespace
@@ -113,16 +93,12 @@ Namespace DevExpress.XtraBars.Navigation
     End Enum
     Public Enum ScrollBarMode
         [Default]
-        Auto
-        Hidden
         Touch
-        Fluent
     End Enum
 
     Public Class AccordionControlElementAppearances
         Public ReadOnly Property Normal As New AppearanceObject()
         Public ReadOnly Property Hovered As New AppearanceObject()
-        Public ReadOnly Property Pressed As New AppearanceObject()
     End Class
 
     Public Class ElementClickEventArgs
@@ -178,23 +154,16 @@ Namespace DevExpress.XtraBars.Navigation
         Public ReadOnly Property Elements As AccordionControlElementCollection
         Public ReadOnly Property Appearance As New AccordionControlElementAppearances()
         Public ReadOnly Property ImageOptions As New ImageOptions()
-        Public Property OwnerElement As AccordionControlElement
+        Friend OwnerElement As AccordionControlElement
         Public Property Hint As String = ""
         Public Property Tag As Object
-        Public Property Name As String = ""
-        Public Property Enabled As Boolean = True
-        Public Event Click As EventHandler
 
         Public Sub New()
             _visible = True
             Elements = New AccordionControlElementCollection(Me, Nothing)
         End Sub
-        Public Sub New(style As ElementStyle)
-            Me.New()
-            _style = style
-        End Sub
 
-        Public ReadOnly Property AccordionControl As AccordionControl
+        Friend ReadOnly Property AccordionControl As AccordionControl
             Get
                 If Root IsNot Nothing Then Return Root
                 Return If(OwnerElement Is Nothing, Nothing, OwnerElement.AccordionControl)
@@ -235,9 +204,6 @@ Namespace DevExpress.XtraBars.Navigation
                 _visible = value : Changed()
             End Set
         End Property
-        Friend Sub RaiseClick()
-            RaiseEvent Click(Me, EventArgs.Empty)
-        End Sub
     End Class
 
     Public Class AccordionOptionsMinimizing
@@ -271,11 +237,8 @@ Namespace DevExpress.XtraBars.Navigation
         Private _updating As Integer
         Public ReadOnly Property Elements As AccordionControlElementCollection
         Public ReadOnly Property OptionsMinimizing As AccordionOptionsMinimizing
-        Public ReadOnly Property Appearance As New AccordionControlElementAppearances()
         Public Property ViewType As AccordionControlViewType
         Public Property ScrollBarMode As ScrollBarMode
-        Public Property AllowItemSelection As Boolean
-        Public Property SelectedElement As AccordionControlElement
         Public Event ElementClick As ElementClickEventHandler
 
         Public Sub New()
@@ -353,7 +316,7 @@ Namespace DevExpress.XtraBars.Navigation
             For Each row In _rows
                 Dim el = row.Item1, r = New Rectangle(0, row.Item2.Y, w, row.Item2.Height)
                 Dim a = el.Appearance.Normal
-                If el Is _hot OrElse el Is SelectedElement Then
+                If el Is _hot Then
                     Using br As New SolidBrush(If(el.Appearance.Hovered.Options.UseBackColor, el.Appearance.Hovered.BackColor, Color.FromArgb(40, SystemColors.Highlight)))
                         g.FillRectangle(br, r)
                     End Using
@@ -409,10 +372,9 @@ Namespace DevExpress.XtraBars.Navigation
                 Return
             End If
             Dim el = HitRow(e.Location)
-            If el Is Nothing OrElse Not el.Enabled Then Return
+            If el Is Nothing Then Return
             Dim args As New ElementClickEventArgs(el)
             RaiseEvent ElementClick(Me, args)
-            el.RaiseClick()
             If args.Handled Then Return
             If el.Style = ElementStyle.Group Then
                 ' A click on a group of the folded menu opens the menu first.
@@ -421,8 +383,6 @@ Namespace DevExpress.XtraBars.Navigation
                 Else
                     el.Expanded = Not el.Expanded
                 End If
-            ElseIf AllowItemSelection Then
-                SelectedElement = el : Invalidate()
             End If
         End Sub
     End Class

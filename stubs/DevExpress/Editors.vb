@@ -18,16 +18,14 @@ Namespace DevExpress.XtraEditors
         [Default]
         None
         Horizontal
-        Vertical
     End Enum
 
     Friend Module EditorLook
         Friend Function FlatFor(style As BorderStyles) As FlatStyle
-            Return If(style = BorderStyles.Default OrElse style = BorderStyles.Style3D OrElse style = BorderStyles.Office2003, FlatStyle.Standard, FlatStyle.Flat)
+            Return If(style = BorderStyles.Default OrElse style = BorderStyles.Office2003, FlatStyle.Standard, FlatStyle.Flat)
         End Function
         Friend Function BorderFor(style As BorderStyles) As BorderStyle
-            Return If(style = BorderStyles.NoBorder, System.Windows.Forms.BorderStyle.None,
-                      If(style = BorderStyles.Style3D, System.Windows.Forms.BorderStyle.Fixed3D, System.Windows.Forms.BorderStyle.FixedSingle))
+            Return If(style = BorderStyles.NoBorder, System.Windows.Forms.BorderStyle.None, System.Windows.Forms.BorderStyle.FixedSingle)
         End Function
     End Module
 

@@ -10,10 +10,8 @@ Namespace DevExpress.XtraEditors.Controls
         [Default]
         NoBorder
         Simple
-        Flat
         HotFlat
         UltraFlat
-        Style3D
         Office2003
     End Enum
     Public Enum TextEditStyles
@@ -22,30 +20,11 @@ Namespace DevExpress.XtraEditors.Controls
         HideTextEditor
     End Enum
     Public Enum ButtonPredefines
-        Glyph
-        Close
-        Right
-        Left
-        Up
-        Down
-        OK
-        Plus
-        Minus
-        Ellipsis
-        Delete
-        Undo
-        Redo
-        Search
-        Clear
-        Separator
         Combo
-        DropDown
     End Enum
 
     Public Class EditorButton
-        Public Property Kind As ButtonPredefines = ButtonPredefines.Ellipsis
-        Public Sub New()
-        End Sub
+        Public Property Kind As ButtonPredefines
         Public Sub New(kind As ButtonPredefines)
             Me.Kind = kind
         End Sub
@@ -98,8 +77,6 @@ Namespace DevExpress.XtraEditors.Controls
     Public Class RadioGroupItem
         Public Property Value As Object
         Public Property Description As String = ""
-        Public Sub New()
-        End Sub
         Public Sub New(value As Object, description As String)
             Me.Value = value
             Me.Description = description
@@ -199,10 +176,11 @@ Namespace DevExpress.XtraEditors.Calendar
 
     ' What lies under a point of a calendar.
     Public Class CalendarHitInfo
+        Public ReadOnly Property HitPoint As Point
         Public ReadOnly Property HitDate As Date
         Public ReadOnly Property IsInCell As Boolean
         Public Sub New(pt As Point, hitDate As Date, inCell As Boolean)
-            Me.HitDate = hitDate : IsInCell = inCell
+            HitPoint = pt : Me.HitDate = hitDate : IsInCell = inCell
         End Sub
     End Class
 End Namespace
@@ -210,11 +188,7 @@ End Namespace
 Namespace DevExpress.XtraEditors.Repository
     Public Enum CalendarView
         [Default]
-        Classic
         ClassicNew
-        Vista
-        TouchUI
-        Fluent
     End Enum
 
     ' Settings of an editor, kept apart from the control (as Properties, or as a grid column's editor).

@@ -8,7 +8,6 @@ Imports DevExpress.Utils
 Namespace DevExpress.XtraEditors
 
     Public Enum TileItemSize
-        [Default]
         Small
         Medium
         Wide
@@ -16,23 +15,11 @@ Namespace DevExpress.XtraEditors
     End Enum
     Public Enum TileItemContentAlignment
         [Default]
-        TopLeft
-        TopCenter
-        TopRight
-        MiddleLeft
         MiddleCenter
-        MiddleRight
-        BottomLeft
-        BottomCenter
-        BottomRight
-        Manual
     End Enum
     Public Enum TileControlImageToTextAlignment
         None
         Left
-        Top
-        Right
-        Bottom
     End Enum
 
     Public Class TileItemEventArgs
@@ -47,8 +34,6 @@ Namespace DevExpress.XtraEditors
     Public Class TileItemAppearances
         Public ReadOnly Property Normal As New AppearanceObject()
         Public ReadOnly Property Hovered As New AppearanceObject()
-        Public ReadOnly Property Pressed As New AppearanceObject()
-        Public ReadOnly Property Selected As New AppearanceObject()
     End Class
 
     Public Class TileItemElement
@@ -58,8 +43,6 @@ Namespace DevExpress.XtraEditors
         Public Property ImageAlignment As TileItemContentAlignment
         Public Property ImageSize As Size
         Public Property ImageToTextAlignment As TileControlImageToTextAlignment
-        Public Property ImageToTextIndent As Integer = 6
-        Public ReadOnly Property Appearance As New TileItemAppearances()
     End Class
 
     Public Class TileItemElementCollection
@@ -75,18 +58,6 @@ Namespace DevExpress.XtraEditors
         Public ReadOnly Property AppearanceItem As New TileItemAppearances()
         Public Property Name As String = ""
         Public Property Tag As Object
-        Public Property Enabled As Boolean = True
-        Public Event ItemClick As TileItemClickEventHandler
-        Public Property Text As String
-            Get
-                Return If(Elements.Count > 0, Elements(0).Text, "")
-            End Get
-            Set(value As String)
-                If Elements.Count = 0 Then Elements.Add(New TileItemElement())
-                Elements(0).Text = value
-                Changed()
-            End Set
-        End Property
         Public Property ItemSize As TileItemSize
             Get
                 Return _size
@@ -103,16 +74,13 @@ Namespace DevExpress.XtraEditors
                 _visible = value : Changed()
             End Set
         End Property
-        Public ReadOnly Property Control As TileControl
+        Friend ReadOnly Property Control As TileControl
             Get
                 Return If(Group Is Nothing, Nothing, Group.Control)
             End Get
         End Property
         Private Sub Changed()
             If Control IsNot Nothing Then Control.RefreshTiles()
-        End Sub
-        Friend Sub RaiseItemClick()
-            RaiseEvent ItemClick(Me, New TileItemEventArgs(Me))
         End Sub
     End Class
 
@@ -149,9 +117,7 @@ Namespace DevExpress.XtraEditors
         Inherits Component
         Friend Control As TileControl
         Public ReadOnly Property Items As TileItemCollection
-        Public Property Text As String = ""
         Public Property Name As String = ""
-        Public Property Visible As Boolean = True
         Public Sub New()
             Items = New TileItemCollection(Me)
         End Sub
@@ -190,7 +156,6 @@ Namespace DevExpress.XtraEditors
         Private _hot As TileItem
         Private _itemSize As Integer = 120, _indentItems As Integer = 12, _indentGroups As Integer = 56
         Public ReadOnly Property Groups As TileGroupCollection
-        Public ReadOnly Property AppearanceItem As New TileItemAppearances()
         Public Property AllowDrag As Boolean
         Public Property AllowDragTilesBetweenGroups As Boolean
         Public Event ItemClick As TileItemClickEventHandler
@@ -268,7 +233,6 @@ Namespace DevExpress.XtraEditors
             Dim groupWidth = 4 * _itemSize + 3 * _indentItems
             Dim gx = Padding.Left, gy = Padding.Top, bandBottom = gy, maxRight = 0
             For Each grp In Groups
-                If Not grp.Visible Then Continue For
                 If gx > Padding.Left AndAlso gx + groupWidth > ClientSize.Width - Padding.Right Then
                     gx = Padding.Left : gy = bandBottom + _indentGroups
                 End If
@@ -298,18 +262,7 @@ Namespace DevExpress.XtraEditors
         End Function
 
         Private Shared Function ToContent(a As TileItemContentAlignment, fallback As ContentAlignment) As ContentAlignment
-            Select Case a
-                Case TileItemContentAlignment.TopLeft : Return ContentAlignment.TopLeft
-                Case TileItemContentAlignment.TopCenter : Return ContentAlignment.TopCenter
-                Case TileItemContentAlignment.TopRight : Return ContentAlignment.TopRight
-                Case TileItemContentAlignment.MiddleLeft : Return ContentAlignment.MiddleLeft
-                Case TileItemContentAlignment.MiddleCenter : Return ContentAlignment.MiddleCenter
-                Case TileItemContentAlignment.MiddleRight : Return ContentAlignment.MiddleRight
-                Case TileItemContentAlignment.BottomLeft : Return ContentAlignment.BottomLeft
-                Case TileItemContentAlignment.BottomCenter : Return ContentAlignment.BottomCenter
-                Case TileItemContentAlignment.BottomRight : Return ContentAlignment.BottomRight
-                Case Else : Return fallback
-            End Select
+            Return If(a = TileItemContentAlignment.MiddleCenter, ContentAlignment.MiddleCenter, fallback)
         End Function
 
         Private Shared Function Place(area As Rectangle, sz As Size, a As ContentAlignment) As Rectangle
@@ -328,7 +281,7 @@ Namespace DevExpress.XtraEditors
             For Each kv In _bounds
                 Dim it = kv.Key, r = kv.Value
                 Dim n = it.AppearanceItem.Normal, h = it.AppearanceItem.Hovered
-                Dim back = If(n.Options.UseBackColor, n.BackColor, If(AppearanceItem.Normal.Options.UseBackColor, AppearanceItem.Normal.BackColor, Color.SteelBlue))
+                Dim back = If(n.Options.UseBackColor, n.BackColor, Color.SteelBlue)
                 Dim border = If(n.Options.UseBorderColor, n.BorderColor, back)
                 If it Is _hot Then
                     If h.Options.UseBackColor Then back = h.BackColor Else back = ControlPaint.Light(back, 0.2F)
@@ -345,30 +298,13 @@ Namespace DevExpress.XtraEditors
                     Dim imgSz = If(el.Image Is Nothing, Size.Empty, If(el.ImageSize.IsEmpty, el.Image.Size, el.ImageSize))
                     Dim txtSz = If(String.IsNullOrEmpty(el.Text), Size.Empty, TextRenderer.MeasureText(g, el.Text, font))
                     Dim textAlign = ToContent(el.TextAlignment, ContentAlignment.BottomLeft)
-                    If el.Image IsNot Nothing AndAlso Not txtSz.IsEmpty AndAlso el.ImageToTextAlignment <> TileControlImageToTextAlignment.None Then
-                        ' Picture and text as one block, the picture on the given side of the text.
-                        Dim horiz = el.ImageToTextAlignment = TileControlImageToTextAlignment.Left OrElse el.ImageToTextAlignment = TileControlImageToTextAlignment.Right
-                        Dim gap = el.ImageToTextIndent
-                        Dim block = If(horiz, New Size(imgSz.Width + gap + txtSz.Width, Math.Max(imgSz.Height, txtSz.Height)),
-                                              New Size(Math.Max(imgSz.Width, txtSz.Width), imgSz.Height + gap + txtSz.Height))
-                        Dim b = Place(area, block, textAlign)
-                        Dim imgR, txtR As Rectangle
-                        Select Case el.ImageToTextAlignment
-                            Case TileControlImageToTextAlignment.Left
-                                imgR = New Rectangle(b.X, b.Y + (b.Height - imgSz.Height) \ 2, imgSz.Width, imgSz.Height)
-                                txtR = New Rectangle(imgR.Right + gap, b.Y + (b.Height - txtSz.Height) \ 2, txtSz.Width, txtSz.Height)
-                            Case TileControlImageToTextAlignment.Right
-                                txtR = New Rectangle(b.X, b.Y + (b.Height - txtSz.Height) \ 2, txtSz.Width, txtSz.Height)
-                                imgR = New Rectangle(txtR.Right + gap, b.Y + (b.Height - imgSz.Height) \ 2, imgSz.Width, imgSz.Height)
-                            Case TileControlImageToTextAlignment.Top
-                                imgR = New Rectangle(b.X + (b.Width - imgSz.Width) \ 2, b.Y, imgSz.Width, imgSz.Height)
-                                txtR = New Rectangle(b.X + (b.Width - txtSz.Width) \ 2, imgR.Bottom + gap, txtSz.Width, txtSz.Height)
-                            Case Else
-                                txtR = New Rectangle(b.X + (b.Width - txtSz.Width) \ 2, b.Y, txtSz.Width, txtSz.Height)
-                                imgR = New Rectangle(b.X + (b.Width - imgSz.Width) \ 2, txtR.Bottom + gap, imgSz.Width, imgSz.Height)
-                        End Select
+                    If el.Image IsNot Nothing AndAlso Not txtSz.IsEmpty AndAlso el.ImageToTextAlignment = TileControlImageToTextAlignment.Left Then
+                        ' Picture and text as one block, the picture left of the text.
+                        Dim gap = 6
+                        Dim b = Place(area, New Size(imgSz.Width + gap + txtSz.Width, Math.Max(imgSz.Height, txtSz.Height)), textAlign)
+                        Dim imgR As New Rectangle(b.X, b.Y + (b.Height - imgSz.Height) \ 2, imgSz.Width, imgSz.Height)
                         g.DrawImage(el.Image, imgR)
-                        TextRenderer.DrawText(g, el.Text, font, txtR, fore, TextFormatFlags.NoPadding)
+                        TextRenderer.DrawText(g, el.Text, font, New Rectangle(imgR.Right + gap, b.Y + (b.Height - txtSz.Height) \ 2, txtSz.Width, txtSz.Height), fore, TextFormatFlags.NoPadding)
                     Else
                         If el.Image IsNot Nothing Then g.DrawImage(el.Image, Place(area, imgSz, ToContent(el.ImageAlignment, ContentAlignment.MiddleCenter)))
                         If Not txtSz.IsEmpty Then TextRenderer.DrawText(g, el.Text, font, Place(area, New Size(Math.Min(txtSz.Width, area.Width), txtSz.Height), textAlign), fore, TextFormatFlags.EndEllipsis)
@@ -390,9 +326,8 @@ Namespace DevExpress.XtraEditors
         Protected Overrides Sub OnMouseClick(e As MouseEventArgs)
             MyBase.OnMouseClick(e)
             Dim it = HitTile(e.Location)
-            If it Is Nothing OrElse Not it.Enabled Then Return
+            If it Is Nothing Then Return
             If e.Button = MouseButtons.Left Then
-                it.RaiseItemClick()
                 RaiseEvent ItemClick(Me, New TileItemEventArgs(it))
             ElseIf e.Button = MouseButtons.Right Then
                 RaiseEvent RightItemClick(Me, New TileItemEventArgs(it))

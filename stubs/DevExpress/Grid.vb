@@ -122,6 +122,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
                     RemoveHandler _grid.CellPainting, AddressOf Grid_CellPainting
                     RemoveHandler _grid.CellMouseEnter, AddressOf Grid_CellMouseEnter
                     RemoveHandler _grid.DoubleClick, AddressOf Grid_DoubleClick
+                    RemoveHandler _grid.MouseLeave, AddressOf Grid_MouseLeave
                 End If
                 _grid = value
                 If _grid IsNot Nothing Then
@@ -130,6 +131,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
                     AddHandler _grid.CellPainting, AddressOf Grid_CellPainting
                     AddHandler _grid.CellMouseEnter, AddressOf Grid_CellMouseEnter
                     AddHandler _grid.DoubleClick, AddressOf Grid_DoubleClick
+                    AddHandler _grid.MouseLeave, AddressOf Grid_MouseLeave
                     If _grid.MainView IsNot Me Then _grid.MainView = Me
                 End If
             End Set
@@ -303,9 +305,17 @@ Namespace DevExpress.XtraGrid.Views.Grid
         End Sub
 
         Private Sub Grid_CellMouseEnter(sender As Object, e As DataGridViewCellEventArgs)
-            If e.RowIndex = _hotRow Then Return
+            HotTrack(e.RowIndex)
+        End Sub
+
+        Private Sub Grid_MouseLeave(sender As Object, e As EventArgs)
+            HotTrack(-1)
+        End Sub
+
+        Private Sub HotTrack(row As Integer)
+            If row = _hotRow Then Return
             Dim old = _hotRow
-            _hotRow = e.RowIndex
+            _hotRow = row
             If OptionsSelection.EnableAppearanceHotTrackedRow <> DefaultBoolean.True Then Return
             If old >= 0 AndAlso old < _grid.RowCount Then _grid.InvalidateRow(old)
             If _hotRow >= 0 Then _grid.InvalidateRow(_hotRow)

@@ -7,17 +7,12 @@ Namespace DevExpress.XtraSplashScreen
 
     Public Enum SplashFormStartPosition
         [Default]
-        Manual
     End Enum
     Public Enum FluentLoadingIndicatorType
-        Dots
-        Ring
-        Gallery1
         Gallery2
     End Enum
     Public Enum FluentSplashScreenCommand
         UpdateStatus
-        SubscribeToCustomEvents
     End Enum
 
     Public Class FluentSplashScreenOptions
@@ -105,7 +100,6 @@ Namespace DevExpress.XtraSplashScreen
             If _default IsNot Nothing Then _default.Close()
             Dim m As New SplashScreenManager(560, 320, options.OpacityColor, Color.White)
             m.Apply(options)
-            If startPos = SplashFormStartPosition.Manual Then m._form.StartPosition = FormStartPosition.Manual : m._form.Location = location
             m.Open(If(parentForm, owner))
         End Sub
 
@@ -133,9 +127,6 @@ Namespace DevExpress.XtraSplashScreen
             t.Start()
         End Sub
 
-        Public Sub SetWaitFormCaption(caption As String)
-            OnForm(Sub() _caption.Text = caption)
-        End Sub
         Public Sub SetWaitFormDescription(description As String)
             OnForm(Sub() _description.Text = description)
         End Sub

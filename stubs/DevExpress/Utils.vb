@@ -29,16 +29,10 @@ Namespace DevExpress.Utils
     End Enum
     Public Enum Trimming
         [Default]
-        None
-        Character
-        Word
         EllipsisCharacter
-        EllipsisWord
-        EllipsisPath
     End Enum
     Public Enum FormatType
         None
-        Numeric
         DateTime
         Custom
     End Enum
@@ -47,8 +41,6 @@ Namespace DevExpress.Utils
     Public Class AppearanceOptions
         Private ReadOnly _owner As AppearanceObject
         Private _useFont, _useFore, _useBack, _useBorder, _useText As Boolean
-        Public Sub New()
-        End Sub
         Friend Sub New(owner As AppearanceObject)
             _owner = owner
         End Sub
@@ -102,8 +94,6 @@ Namespace DevExpress.Utils
     Public Class TextOptions
         Private ReadOnly _owner As AppearanceObject
         Private _h As HorzAlignment, _v As VertAlignment, _wrap As WordWrap, _trim As Trimming
-        Public Sub New()
-        End Sub
         Friend Sub New(owner As AppearanceObject)
             _owner = owner
         End Sub
@@ -161,7 +151,6 @@ Namespace DevExpress.Utils
             sf.LineAlignment = If(_v = VertAlignment.Top, StringAlignment.Near, If(_v = VertAlignment.Bottom, StringAlignment.Far, StringAlignment.Center))
             If _wrap = WordWrap.NoWrap Then sf.FormatFlags = sf.FormatFlags Or StringFormatFlags.NoWrap
             If _trim = Trimming.EllipsisCharacter Then sf.Trimming = StringTrimming.EllipsisCharacter
-            If _trim = Trimming.EllipsisWord Then sf.Trimming = StringTrimming.EllipsisWord
             Return sf
         End Function
     End Class
@@ -265,11 +254,6 @@ Namespace DevExpress.Utils
     Public Class FormatInfo
         Public Property FormatType As FormatType
         Public Property FormatString As String = ""
-        Public Function GetDisplayText(value As Object) As String
-            If value Is Nothing OrElse value Is DBNull.Value Then Return ""
-            If FormatString <> "" AndAlso TypeOf value Is IFormattable Then Return DirectCast(value, IFormattable).ToString(FormatString, Nothing)
-            Return value.ToString()
-        End Function
     End Class
 
     ' An image with its own size, as the image options of menu elements and splash screens keep it.
@@ -313,15 +297,8 @@ Namespace DevExpress.Utils
                 If Options.CloseOnOuterClick Then AddHandler _host.Deactivate, Sub() HidePopup()
             End If
             _host.ClientSize = sz
-            Dim p As Point
-            Select Case Options.AnchorType
-                Case Win.PopupToolWindowAnchor.Top : p = OwnerControl.PointToScreen(New Point(0, -_host.Height))
-                Case Win.PopupToolWindowAnchor.Left : p = OwnerControl.PointToScreen(New Point(-_host.Width, 0))
-                Case Win.PopupToolWindowAnchor.Right : p = OwnerControl.PointToScreen(New Point(OwnerControl.Width, 0))
-                Case Win.PopupToolWindowAnchor.Center : p = OwnerControl.PointToScreen(New Point((OwnerControl.Width - _host.Width) \ 2, (OwnerControl.Height - _host.Height) \ 2))
-                Case Else : p = OwnerControl.PointToScreen(New Point(0, OwnerControl.Height))
-            End Select
-            _host.Location = p
+            ' Below the owner (the one anchor the program uses).
+            _host.Location = OwnerControl.PointToScreen(New Point(0, OwnerControl.Height))
             If owner IsNot Nothing Then _host.Show(owner) Else _host.Show()
         End Sub
 
@@ -337,33 +314,19 @@ End Namespace
 
 Namespace DevExpress.Utils.Win
     Public Enum PopupToolWindowAnchor
-        Manual
-        Top
         Bottom
-        Left
-        Right
-        Center
-        TopRight
-        TopLeft
     End Enum
     Public Enum PopupToolWindowAnimation
-        Fade
         Slide
     End Enum
 End Namespace
 
 Namespace DevExpress.Utils.Svg
     ' An SVG image kept as its XML text (WinForms cannot draw SVG; controls take it and show no picture for it).
-    <Serializable>
     Public Class SvgImage
         Public ReadOnly Property Xml As String
         Public Sub New(xml As String)
             Me.Xml = xml
-        End Sub
-        Public Sub New(stream As IO.Stream)
-            Using r As New IO.StreamReader(stream)
-                Xml = r.ReadToEnd()
-            End Using
         End Sub
         Public Shared Function FromFile(path As String) As SvgImage
             Return New SvgImage(IO.File.ReadAllText(path))
@@ -378,17 +341,8 @@ Namespace DevExpress.Utils.Drawing
         Public Sub New(g As Graphics)
             Graphics = g
         End Sub
-        Public Sub New(e As PaintEventArgs)
-            Graphics = e.Graphics
-        End Sub
         Public Sub FillEllipse(brush As Brush, r As Rectangle)
             Graphics.FillEllipse(brush, r)
-        End Sub
-        Public Sub FillRectangle(brush As Brush, r As Rectangle)
-            Graphics.FillRectangle(brush, r)
-        End Sub
-        Public Sub DrawString(s As String, font As Font, brush As Brush, r As Rectangle, sf As StringFormat)
-            Graphics.DrawString(s, font, brush, r, sf)
         End Sub
     End Class
 End Namespace

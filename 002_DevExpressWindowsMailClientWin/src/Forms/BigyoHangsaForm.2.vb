@@ -141,6 +141,7 @@ Partial Public Class BigyoHangsaForm
         ' These copies are captured by the menu lambdas below, so each click acts on the range
         ' seen when the menu opened.
         Dim ctxStart As Integer = selStart, ctxEnd As Integer = selEnd
+        Dim ctxRows As New GridClickContext(Nothing) With {.FromRow = ctxStart, .ToRow = ctxEnd, .ClickArgs = e, .Form = Me}
         If ctxShare Is Nothing Then ctxShare = New ContextMenuStrip()
         ctxShare.Items.Clear()
 
@@ -152,7 +153,7 @@ Partial Public Class BigyoHangsaForm
         Next
         Dim shareMenuText As String = If(selCount > 1, "이 " & selCount & "줄 공유확정", "이 줄 공유확정")
         Dim itmShare As New ToolStripMenuItem(shareMenuText)
-        AddHandler itmShare.Click, AddressOf MenuShareConfirm
+        AddHandler itmShare.Click, AddressOf ctxRows.OnConfirmRowsClick
         ctxShare.Items.Add(itmShare)
 
         Dim confirmedCount As Integer = 0
@@ -166,7 +167,7 @@ Partial Public Class BigyoHangsaForm
         If confirmedCount > 0 Then
             Dim revokeText As String = If(confirmedCount > 1, "이 " & confirmedCount & "줄 공유 취소", "이 줄 공유 취소")
             Dim itmRevoke As New ToolStripMenuItem(revokeText)
-            AddHandler itmRevoke.Click, AddressOf MenuShareRevoke
+            AddHandler itmRevoke.Click, AddressOf ctxRows.OnUnshareClick
             ctxShare.Items.Add(itmRevoke)
         End If
 
@@ -188,7 +189,7 @@ Partial Public Class BigyoHangsaForm
         AddHandler itmInsAbove.Click, Sub(a0, ev) InsertEmptyAbove(ctxStart)
         ctxShare.Items.Add(itmInsAbove)
         Dim itmDel As New ToolStripMenuItem("행 삭제")
-        AddHandler itmDel.Click, Sub(a0, ev) DeleteMyRowsWithConfirm()
+        AddHandler itmDel.Click, AddressOf ctxRows.OnDeleteClick
         ctxShare.Items.Add(itmDel)
         '내 행들 날짜순 정렬
         Dim itmSortMine As New ToolStripMenuItem("내 행 날짜순 정렬")
@@ -385,7 +386,8 @@ Partial Public Class BigyoHangsaForm
             ' BeginInvoke queues the jump on the UI thread; if it throws, for example before the
             ' window handle exists, the jump is dropped.
             BeginInvoke(New UiCallback(Sub()
-                                           行事に移動(eventName, ymd)
+                                           Dim nav As New EventNavContext(Nothing) With {.SearchText = eventName, .SearchCode = ymd, .Form = Me}
+                                           nav.FindAndSelectRow()
                                        End Sub))
         Catch : End Try
     End Sub

@@ -238,8 +238,9 @@ Partial Public Class BigyoHangsaForm
                     pf.DocKind = "bigyo" : pf.DocGrade = 0 : pf.DocBan = 0
                     ' Each call builds a new exporter from the live Spread, so the document
                     ' reflects the grid at the moment the button is pressed.
-                    pf.MakeHwp = Function(p) New Modules.Bigyo.BigyoHwpExporter(bp, AppSettings.gYear, FixSchool(AppSettings.gSchool), Spread).MakeDocument(p)
-                    pf.MakeDocx = Function(p) New Modules.Bigyo.BigyoHwpExporter(bp, AppSettings.gYear, FixSchool(AppSettings.gSchool), Spread).MakeDocx(p)
+                    Dim ctx As New ExportContext With {.OutputFolder = bp, .Form = Me}
+                    pf.MakeHwp = AddressOf ctx.ExportHwp
+                    pf.MakeDocx = AddressOf ctx.ExportAndConvert
                     pf.Show(Me) : Exit Sub
                 End If
             End If

@@ -16,7 +16,7 @@ Imports DevExpress.WindowsMailClient.Win.Declarations.PageVariable
 
 Namespace Forms
 Partial Public Class BigyoHangsaForm
-    Inherits Utils.EduXtraForm
+    Inherits EduXtraForm
 
     ' 오토테스트용 침묵모드. True면 결과 MsgBox를 건너뛴다.
 

@@ -15,7 +15,7 @@ Partial Public Class BigyoHangsaForm
 
     Private Sub PopulateOwnerFilter()
         Try
-            Dim sortScope As New OwnerSortScope()
+            Dim sortScope As New OwnerSortScope(Nothing)
             ' Detached so that Clear and the SelectedIndex assignment below do not run FillGrid on
             ' a half-built list. The Finally block reattaches it even when building fails.
             RemoveHandler cboOwnerFilter.SelectedIndexChanged, AddressOf cboOwnerFilter_SelectedIndexChanged

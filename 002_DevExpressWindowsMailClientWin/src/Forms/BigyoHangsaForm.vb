@@ -65,8 +65,6 @@ Namespace Forms
 #End Region
 
 #Region "상수"
-        Private Const CreateSql As String =
-            "CREATE TABLE IF NOT EXISTS TB_HangsaBigyo (xNum INT, xSido VARCHAR(60), xSchool VARCHAR(100), xYear VARCHAR(10), xClassId VARCHAR(60), x1 VARCHAR(20), x2 VARCHAR(40), x3 VARCHAR(10), x4 VARCHAR(10), x5 VARCHAR(20), x6 VARCHAR(255), x7 VARCHAR(20), x8 VARCHAR(20), x9 TEXT, x10 VARCHAR(60), x11 VARCHAR(60), x12 VARCHAR(60), x13 VARCHAR(20), x14 TEXT, x15 VARCHAR(60), x16 VARCHAR(40))"
         ' 구 테이블에도 행사과목(x16) 열을 추가한다.
         Private Const AlterSubjectSql As String = "ALTER TABLE TB_HangsaBigyo ADD COLUMN IF NOT EXISTS x16 VARCHAR(40)"
 #End Region

@@ -18,7 +18,6 @@ Partial Public Class EduCurriculumEditForm
 
     ' ── 셀 변경 후 버튼 비활성화 ──
 
-    Private Const WM_SETREDRAW As Integer = &HB
 
     ' ================================================================
     '   표시 전용 비고 미러열 (col 49)

@@ -6,7 +6,6 @@ Partial Public Class EduCurriculumEditForm
 
     ' 현재 과목명 — 과목 전환 시 행사 채움 판단용
 
-    Private Const WM_SETREDRAW As Integer = &HB
 
     ''' <summary>행사 행: 학년 행사 자료로 행사 셀을 채우고 편집 가능한 열만 남겨 잠금</summary>
     Private Sub FillEventRows()

@@ -7,7 +7,6 @@ Namespace Forms
         Inherits EduXtraForm
 
         ' 선택한 학년·반·학기
-        Private Const WM_SETREDRAW As Integer = &HB
 
         ' ── 비교과 원본 데이터 저장소 (행 → {열번호 → 값}) ─────────────
 

@@ -8,7 +8,6 @@ Partial Public Class EduCurriculumEditForm
 
     ' 시간표 과목 조회 캐시
 
-    Private Const WM_SETREDRAW As Integer = &HB
 
     ''' <summary>
     ''' 🌟 AI 생성 결과를 미리보기(다듬기) DataGridView 에 띄우는 함수

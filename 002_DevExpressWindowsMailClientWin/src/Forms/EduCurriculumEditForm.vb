@@ -4,7 +4,6 @@ Namespace Forms
 Partial Public Class EduCurriculumEditForm
     Inherits EduXtraForm
 
-    Private tban As Integer
     Private relAreaForm As RelatedAreaStatusForm
     ''' <summary>
     ''' ReadOnly fields can be assigned only in their declaration or in a constructor. Every later

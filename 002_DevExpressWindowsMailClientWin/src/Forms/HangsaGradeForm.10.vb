@@ -15,9 +15,6 @@ Partial Public Class HangsaGradeForm
     ' 열 인덱스 (Spread 시트 1-based)
     ' ════════════════════════════════════════════════════
 
-    ' 열 인덱스 추가
-    Private Const COL_BIGO As Integer = 12
-    Private Const COL_PREP As Integer = 16
 
     ' ── 공용 상태 ─────────────────────────────────────
     '달력

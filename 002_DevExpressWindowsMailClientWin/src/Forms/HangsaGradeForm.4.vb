@@ -8,8 +8,6 @@ Namespace Forms
 Partial Public Class HangsaGradeForm
     Inherits EduXtraForm
 
-    ' ── 컬럼 인덱스
-    Private Const COL_BIGO As Integer = 12
     ' ── 교과목 드롭다운 값
     ' ── 변경 추적
 

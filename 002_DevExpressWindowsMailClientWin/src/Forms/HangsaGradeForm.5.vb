@@ -9,12 +9,6 @@ Namespace Forms
 Partial Public Class HangsaGradeForm
     Inherits EduXtraForm
 
-    ' ── 열 인덱스 상수 (총 19열, 기초조사서 서식) ──
-    '  0:순 | 1:날짜 | 2:요일 | 3:행사명(단원) | 4:시작 | 5:종료 | 6:적용과목
-    '  7:영역(과목, 숨김-데이터용) | 8:학습주제 | 9~11:관련영역1~3 | 12:비고
-    '  13:업무부서 | 14:차시 | 15:쪽수 | 16:준비물 | 17:평가계획 | 18:학습활동(참고)
-    Private Const COL_BIGO = 12, COL_DEPT = 13, COL_CHASI = 14, COL_PAGE = 15
-    Private Const COL_PREP = 16, COL_EVAL = 17, COL_ACTIVITY = 18
 
     ' ── 관련영역 항목 리스트 ──
 

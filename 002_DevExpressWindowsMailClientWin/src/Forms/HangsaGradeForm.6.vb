@@ -12,9 +12,6 @@ Partial Public Class HangsaGradeForm
 
     ' 데이터 로드 중 플래그 (ItemChanged 등 방어)
 
-    ' 데이터 영역 열 인덱스
-    Private Const COL_BIGO As Integer = 12     ' 비고
-    Private Const COL_PREP As Integer = 16     ' 준비물
 
     ' 고정 데이터 행 수
 

@@ -5,7 +5,6 @@ Imports FarPoint.Win.Spread
 Namespace Forms
 Partial Public Class HangsaGradeForm
     Inherits EduXtraForm
-    Private Const COL_BIGO As Integer = 12
 
     Private Sub SaveData()
         ' ── 편집 권한 가드: 그 학년 담임이 아니면 학년행사 변경 불가 ──

@@ -11,9 +11,6 @@ Namespace Forms
 Partial Public Class HangsaGradeForm
     Inherits EduXtraForm
 
-    ' 열 인덱스 (논리 구조 — sheet 데이터 위치)
-    Private Const COL_BIGO As Integer = 12
-    Private Const COL_PREP As Integer = 16
 
 
     ''' <summary>

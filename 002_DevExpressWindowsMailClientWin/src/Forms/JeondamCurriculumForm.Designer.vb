@@ -137,7 +137,7 @@ Namespace Forms
             btn1학기.Appearance.Options.UseFont = True
             btn1학기.Appearance.Options.UseForeColor = True
             btn1학기.Appearance.Options.UseTextOptions = True
-            btn1학기.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn1학기.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn1학기.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn1학기.Cursor = Cursors.Hand
             btn1학기.Location = New Point(266, 9)
@@ -154,7 +154,7 @@ Namespace Forms
             btn2학기.Appearance.Options.UseFont = True
             btn2학기.Appearance.Options.UseForeColor = True
             btn2학기.Appearance.Options.UseTextOptions = True
-            btn2학기.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn2학기.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn2학기.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn2학기.Cursor = Cursors.Hand
             btn2학기.Location = New Point(332, 9)
@@ -171,7 +171,7 @@ Namespace Forms
             btn다른학교.Appearance.Options.UseFont = True
             btn다른학교.Appearance.Options.UseForeColor = True
             btn다른학교.Appearance.Options.UseTextOptions = True
-            btn다른학교.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn다른학교.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn다른학교.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn다른학교.Cursor = Cursors.Hand
             btn다른학교.Location = New Point(406, 9)
@@ -188,7 +188,7 @@ Namespace Forms
             btn과목공유.Appearance.Options.UseFont = True
             btn과목공유.Appearance.Options.UseForeColor = True
             btn과목공유.Appearance.Options.UseTextOptions = True
-            btn과목공유.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn과목공유.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn과목공유.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn과목공유.Cursor = Cursors.Hand
             btn과목공유.Location = New Point(546, 9)
@@ -287,7 +287,7 @@ Namespace Forms
             btnU기본.Appearance.Options.UseFont = True
             btnU기본.Appearance.Options.UseForeColor = True
             btnU기본.Appearance.Options.UseTextOptions = True
-            btnU기본.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btnU기본.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btnU기본.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btnU기본.Cursor = Cursors.Hand
             btnU기본.Margin = New Padding(2, 0, 2, 0)
@@ -305,7 +305,7 @@ Namespace Forms
             UnitButton1.Appearance.Options.UseFont = True
             UnitButton1.Appearance.Options.UseForeColor = True
             UnitButton1.Appearance.Options.UseTextOptions = True
-            UnitButton1.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton1.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton1.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton1.Cursor = Cursors.Hand
             UnitButton1.Margin = New Padding(2, 0, 2, 0)
@@ -323,7 +323,7 @@ Namespace Forms
             UnitButton2.Appearance.Options.UseFont = True
             UnitButton2.Appearance.Options.UseForeColor = True
             UnitButton2.Appearance.Options.UseTextOptions = True
-            UnitButton2.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton2.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton2.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton2.Cursor = Cursors.Hand
             UnitButton2.Margin = New Padding(2, 0, 2, 0)
@@ -341,7 +341,7 @@ Namespace Forms
             UnitButton3.Appearance.Options.UseFont = True
             UnitButton3.Appearance.Options.UseForeColor = True
             UnitButton3.Appearance.Options.UseTextOptions = True
-            UnitButton3.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton3.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton3.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton3.Cursor = Cursors.Hand
             UnitButton3.Margin = New Padding(2, 0, 2, 0)
@@ -359,7 +359,7 @@ Namespace Forms
             UnitButton4.Appearance.Options.UseFont = True
             UnitButton4.Appearance.Options.UseForeColor = True
             UnitButton4.Appearance.Options.UseTextOptions = True
-            UnitButton4.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton4.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton4.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton4.Cursor = Cursors.Hand
             UnitButton4.Margin = New Padding(2, 0, 2, 0)
@@ -377,7 +377,7 @@ Namespace Forms
             UnitButton5.Appearance.Options.UseFont = True
             UnitButton5.Appearance.Options.UseForeColor = True
             UnitButton5.Appearance.Options.UseTextOptions = True
-            UnitButton5.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton5.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton5.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton5.Cursor = Cursors.Hand
             UnitButton5.Margin = New Padding(2, 0, 2, 0)
@@ -395,7 +395,7 @@ Namespace Forms
             UnitButton6.Appearance.Options.UseFont = True
             UnitButton6.Appearance.Options.UseForeColor = True
             UnitButton6.Appearance.Options.UseTextOptions = True
-            UnitButton6.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton6.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton6.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton6.Cursor = Cursors.Hand
             UnitButton6.Margin = New Padding(2, 0, 2, 0)
@@ -413,7 +413,7 @@ Namespace Forms
             UnitButton7.Appearance.Options.UseFont = True
             UnitButton7.Appearance.Options.UseForeColor = True
             UnitButton7.Appearance.Options.UseTextOptions = True
-            UnitButton7.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton7.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton7.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton7.Cursor = Cursors.Hand
             UnitButton7.Margin = New Padding(2, 0, 2, 0)
@@ -431,7 +431,7 @@ Namespace Forms
             UnitButton8.Appearance.Options.UseFont = True
             UnitButton8.Appearance.Options.UseForeColor = True
             UnitButton8.Appearance.Options.UseTextOptions = True
-            UnitButton8.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton8.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton8.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton8.Cursor = Cursors.Hand
             UnitButton8.Margin = New Padding(2, 0, 2, 0)
@@ -449,7 +449,7 @@ Namespace Forms
             UnitButton9.Appearance.Options.UseFont = True
             UnitButton9.Appearance.Options.UseForeColor = True
             UnitButton9.Appearance.Options.UseTextOptions = True
-            UnitButton9.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton9.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton9.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton9.Cursor = Cursors.Hand
             UnitButton9.Margin = New Padding(2, 0, 2, 0)
@@ -467,7 +467,7 @@ Namespace Forms
             UnitButton10.Appearance.Options.UseFont = True
             UnitButton10.Appearance.Options.UseForeColor = True
             UnitButton10.Appearance.Options.UseTextOptions = True
-            UnitButton10.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton10.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton10.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton10.Cursor = Cursors.Hand
             UnitButton10.Margin = New Padding(2, 0, 2, 0)
@@ -485,7 +485,7 @@ Namespace Forms
             UnitButton11.Appearance.Options.UseFont = True
             UnitButton11.Appearance.Options.UseForeColor = True
             UnitButton11.Appearance.Options.UseTextOptions = True
-            UnitButton11.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton11.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton11.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton11.Cursor = Cursors.Hand
             UnitButton11.Margin = New Padding(2, 0, 2, 0)
@@ -503,7 +503,7 @@ Namespace Forms
             UnitButton12.Appearance.Options.UseFont = True
             UnitButton12.Appearance.Options.UseForeColor = True
             UnitButton12.Appearance.Options.UseTextOptions = True
-            UnitButton12.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton12.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton12.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton12.Cursor = Cursors.Hand
             UnitButton12.Margin = New Padding(2, 0, 2, 0)
@@ -521,7 +521,7 @@ Namespace Forms
             UnitButton13.Appearance.Options.UseFont = True
             UnitButton13.Appearance.Options.UseForeColor = True
             UnitButton13.Appearance.Options.UseTextOptions = True
-            UnitButton13.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton13.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton13.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton13.Cursor = Cursors.Hand
             UnitButton13.Margin = New Padding(2, 0, 2, 0)
@@ -539,7 +539,7 @@ Namespace Forms
             UnitButton14.Appearance.Options.UseFont = True
             UnitButton14.Appearance.Options.UseForeColor = True
             UnitButton14.Appearance.Options.UseTextOptions = True
-            UnitButton14.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton14.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton14.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton14.Cursor = Cursors.Hand
             UnitButton14.Margin = New Padding(2, 0, 2, 0)
@@ -557,7 +557,7 @@ Namespace Forms
             UnitButton15.Appearance.Options.UseFont = True
             UnitButton15.Appearance.Options.UseForeColor = True
             UnitButton15.Appearance.Options.UseTextOptions = True
-            UnitButton15.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            UnitButton15.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             UnitButton15.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             UnitButton15.Cursor = Cursors.Hand
             UnitButton15.Margin = New Padding(2, 0, 2, 0)
@@ -609,7 +609,7 @@ Namespace Forms
             btn입력.Appearance.Options.UseFont = True
             btn입력.Appearance.Options.UseForeColor = True
             btn입력.Appearance.Options.UseTextOptions = True
-            btn입력.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn입력.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn입력.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn입력.Cursor = Cursors.Hand
             btn입력.Location = New Point(15, 8)
@@ -626,7 +626,7 @@ Namespace Forms
             btn삭제.Appearance.Options.UseFont = True
             btn삭제.Appearance.Options.UseForeColor = True
             btn삭제.Appearance.Options.UseTextOptions = True
-            btn삭제.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn삭제.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn삭제.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn삭제.Cursor = Cursors.Hand
             btn삭제.Location = New Point(135, 8)
@@ -643,7 +643,7 @@ Namespace Forms
             btn저장적용.Appearance.Options.UseFont = True
             btn저장적용.Appearance.Options.UseForeColor = True
             btn저장적용.Appearance.Options.UseTextOptions = True
-            btn저장적용.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn저장적용.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn저장적용.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn저장적용.Cursor = Cursors.Hand
             btn저장적용.Location = New Point(235, 8)
@@ -660,7 +660,7 @@ Namespace Forms
             btn증배.Appearance.Options.UseFont = True
             btn증배.Appearance.Options.UseForeColor = True
             btn증배.Appearance.Options.UseTextOptions = True
-            btn증배.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn증배.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn증배.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn증배.Cursor = Cursors.Hand
             btn증배.Location = New Point(370, 8)
@@ -677,7 +677,7 @@ Namespace Forms
             btn감축.Appearance.Options.UseFont = True
             btn감축.Appearance.Options.UseForeColor = True
             btn감축.Appearance.Options.UseTextOptions = True
-            btn감축.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn감축.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn감축.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn감축.Cursor = Cursors.Hand
             btn감축.Location = New Point(490, 8)
@@ -694,7 +694,7 @@ Namespace Forms
             btn되살리기.Appearance.Options.UseFont = True
             btn되살리기.Appearance.Options.UseForeColor = True
             btn되살리기.Appearance.Options.UseTextOptions = True
-            btn되살리기.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn되살리기.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn되살리기.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn되살리기.Cursor = Cursors.Hand
             btn되살리기.Location = New Point(625, 8)
@@ -711,7 +711,7 @@ Namespace Forms
             btn되살리기우.Appearance.Options.UseFont = True
             btn되살리기우.Appearance.Options.UseForeColor = True
             btn되살리기우.Appearance.Options.UseTextOptions = True
-            btn되살리기우.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn되살리기우.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn되살리기우.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn되살리기우.Cursor = Cursors.Hand
             btn되살리기우.Location = New Point(670, 8)
@@ -737,7 +737,7 @@ Namespace Forms
             btn검인정설정.Appearance.Options.UseFont = True
             btn검인정설정.Appearance.Options.UseForeColor = True
             btn검인정설정.Appearance.Options.UseTextOptions = True
-            btn검인정설정.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn검인정설정.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn검인정설정.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn검인정설정.Cursor = Cursors.Hand
             btn검인정설정.Location = New Point(870, 8)
@@ -754,7 +754,7 @@ Namespace Forms
             btn12학기.Appearance.Options.UseFont = True
             btn12학기.Appearance.Options.UseForeColor = True
             btn12학기.Appearance.Options.UseTextOptions = True
-            btn12학기.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn12학기.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn12학기.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn12학기.Cursor = Cursors.Hand
             btn12학기.Location = New Point(1000, 8)
@@ -771,7 +771,7 @@ Namespace Forms
             btn차시정렬.Appearance.Options.UseFont = True
             btn차시정렬.Appearance.Options.UseForeColor = True
             btn차시정렬.Appearance.Options.UseTextOptions = True
-            btn차시정렬.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn차시정렬.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn차시정렬.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn차시정렬.Cursor = Cursors.Hand
             btn차시정렬.Location = New Point(605, 8)
@@ -788,7 +788,7 @@ Namespace Forms
             btn출력.Appearance.Options.UseFont = True
             btn출력.Appearance.Options.UseForeColor = True
             btn출력.Appearance.Options.UseTextOptions = True
-            btn출력.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btn출력.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn출력.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn출력.Cursor = Cursors.Hand
             btn출력.Location = New Point(1130, 8)
@@ -806,7 +806,7 @@ Namespace Forms
             btnFontDown.Appearance.Options.UseFont = True
             btnFontDown.Appearance.Options.UseForeColor = True
             btnFontDown.Appearance.Options.UseTextOptions = True
-            btnFontDown.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btnFontDown.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btnFontDown.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btnFontDown.Cursor = Cursors.Hand
             btnFontDown.Location = New Point(1370, 8)
@@ -824,7 +824,7 @@ Namespace Forms
             btnFontUp.Appearance.Options.UseFont = True
             btnFontUp.Appearance.Options.UseForeColor = True
             btnFontUp.Appearance.Options.UseTextOptions = True
-            btnFontUp.Appearance.TextOptions.HAlignment = Utils.HorzAlignment.Center
+            btnFontUp.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btnFontUp.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btnFontUp.Cursor = Cursors.Hand
             btnFontUp.Location = New Point(1425, 8)

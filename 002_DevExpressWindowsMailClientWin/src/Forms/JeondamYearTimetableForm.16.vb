@@ -375,27 +375,9 @@ Partial Public Class JeondamYearTimetableForm
     ''' The rectangle is drawn at Width-1 and Height-1 so that its right and bottom edges stay
     ''' inside the client area.
     ''' </summary>
-    Private Sub PalettePanel_Paint(ByVal sender As Object, ByVal pe As PaintEventArgs)
-        Dim panel As Panel = CType(sender, Panel)
-        Using pen As New Pen(System.Drawing.Color.FromArgb(120, 120, 120), 1)
-            pe.Graphics.DrawRectangle(pen, 0, 0, panel.Width - 1, panel.Height - 1)
-        End Using
-        Using shadowPen As New Pen(System.Drawing.Color.FromArgb(180, 180, 180), 1)
-            pe.Graphics.DrawLine(shadowPen, 2, panel.Height, panel.Width, panel.Height)
-            pe.Graphics.DrawLine(shadowPen, panel.Width, 2, panel.Width, panel.Height)
-        End Using
-    End Sub
 
     Private Sub HidePalette()
-        If palettePanel IsNot Nothing Then
-            Me.Controls.Remove(palettePanel)
-            palettePanel.Dispose()
-            palettePanel = Nothing
-        End If
-        ' Setting -1 makes every palette handler's paletteRow < 2 check reject clicks until the
-        ' palette is opened again.
-        paletteRow = -1
-        paletteCol = -1
+        연간시수공용.팔레트닫기(Me, palettePanel, paletteRow, paletteCol)
     End Sub
     Private Function CalcSubjectHours() As Dictionary(Of String, Integer)
         ' Scans the whole active sheet from row 2 to the last row.

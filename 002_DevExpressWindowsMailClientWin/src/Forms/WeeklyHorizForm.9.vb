@@ -10,27 +10,6 @@ Namespace Forms
     Partial Public Class WeeklyHorizForm
         Inherits EduXtraForm
 
-        ' ============================================================
-        ' Fields
-        ' ============================================================
-        Private thak As Integer
-        Private tban As Integer
-        Private hakki As String
-        Private tyear As String
-        Private currentWeek As Integer
-        Private weekRanges As List(Of WeekRange)
-        Private currentData As WeeklyPlanData
-        Private periodsPerDay As Integer
-        Private Const COL_NOTE As Integer = 12 ' 비고 열
-
-        Private semStartWeek As Integer ' 학기 시작 절대주차
-        Private semEndWeek As Integer   ' 학기 종료 절대주차
-
-        Private _gaDebug As String
-        Private components As System.ComponentModel.IContainer
-
-        Friend WithEvents footerLabel As Label
-        Friend WithEvents fpSpread1 As FarPoint.Win.Spread.FpSpread
 
 #If DEBUG Then
         ''' <summary>

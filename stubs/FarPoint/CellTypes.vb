@@ -88,11 +88,6 @@ Namespace FarPoint.Win.Spread.CellType
 
     Public Class GeneralCellType
         Inherits EditBaseCellType
-        Public Overrides Function Parse(text As String) As Object
-            Dim d As Double
-            If Double.TryParse(text, d) Then Return d
-            Return text
-        End Function
     End Class
 
     Public Class RichTextCellType

@@ -649,7 +649,11 @@ Namespace FarPoint.Win.Spread
                 cb.Items.AddRange(combo.Items)
                 Dim cur = s.Cells(r, c).Text
                 If combo.Editable Then cb.Text = If(initial, cur) Else cb.SelectedIndex = Array.IndexOf(combo.Items, cur)
-                AddHandler cb.DropDownClosed, Sub() RaiseEvent ComboCloseUp(Me, New EditorNotifyEventArgs(New SpreadView(Me), cb, r, c))
+                ' Closing the list puts the picked item into the cell, then tells the handlers.
+                AddHandler cb.DropDownClosed, Sub()
+                                                  If _editor Is cb Then StopCellEditing()
+                                                  RaiseEvent ComboCloseUp(Me, New EditorNotifyEventArgs(New SpreadView(Me), cb, r, c))
+                                              End Sub
                 AddHandler cb.SelectedIndexChanged, Sub() RaiseEvent EditChange(Me, New EditorNotifyEventArgs(New SpreadView(Me), cb, r, c))
                 ed = cb
             Else
@@ -664,7 +668,9 @@ Namespace FarPoint.Win.Spread
             Dim back = s.Cells(r, c).BackColor
             ed.BackColor = If(back.IsEmpty, Color.White, back)
             ed.Bounds = New Rectangle(rect.X + 1, rect.Y + 1, Math.Max(8, rect.Width - 2), Math.Max(8, rect.Height - 2))
+            AddHandler ed.PreviewKeyDown, Sub(o, e) e.IsInputKey = e.IsInputKey OrElse e.KeyCode = Keys.Tab OrElse e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Escape
             AddHandler ed.KeyDown, AddressOf EditorKeyDown
+            AddHandler ed.Leave, Sub() If _editor Is ed Then StopCellEditing()
             _editor = ed : _editRow = r : _editCol = c : _editSheet = s
             Controls.Add(ed)
             ed.Focus()
@@ -693,7 +699,8 @@ Namespace FarPoint.Win.Spread
             If keep AndAlso r < s.RowCount AndAlso c < s.ColumnCount AndAlso ed.Text <> s.Cells(r, c).Text Then
                 s.Cells(r, c).Text = ed.Text : changed = True
             End If
-            Controls.Remove(ed) : ed.Dispose()
+            Controls.Remove(ed)
+            If IsHandleCreated Then BeginInvoke(New Action(AddressOf ed.Dispose)) Else ed.Dispose()
             Focus()
             RaiseEvent EditModeOff(Me, New EditModeEventArgs(s, r, c))
             If changed Then RaiseEvent Change(Me, New ChangeEventArgs(New SpreadView(Me), r, c))

@@ -230,17 +230,16 @@ Namespace FarPoint.Win.Spread
             Repaint()
         End Sub
 
-        ''' <summary>Sorts the rows (with their cells) by the values of one column.</summary>
+        ''' <summary>Sorts the rows (with their cells) by the values of one column; rows with no value there go last.</summary>
         Public Sub SortRows(column As Integer, ascending As Boolean, showIndicator As Boolean)
             Dim key = Function(l As LineData) As Object
                           Dim d As CellData = Nothing
                           Return If(l.Cells.TryGetValue(column, d), d.Value, Nothing)
                       End Function
-            Dim sorted = RowLines.OrderBy(key, New ValueComparer()).ToList()
-            If Not ascending Then
-                sorted = RowLines.OrderByDescending(key, New ValueComparer()).ToList()
-            End If
-            RowLines = sorted
+            Dim blank = Function(l As LineData) key(l) Is Nothing OrElse Convert.ToString(key(l)) = ""
+            Dim filled = RowLines.Where(Function(l) Not blank(l))
+            RowLines = If(ascending, filled.OrderBy(key, New ValueComparer()), filled.OrderByDescending(key, New ValueComparer())).
+                       Concat(RowLines.Where(blank)).ToList()
             If showIndicator AndAlso column >= 0 AndAlso column < ColLines.Count Then
                 ColLines(column).SortIndicator = If(ascending, SortIndicator.Ascending, SortIndicator.Descending)
             End If
@@ -291,7 +290,9 @@ Namespace FarPoint.Win.Spread
         Friend Iterator Function StyleChain(a As Area, r As Integer, c As Integer) As IEnumerable(Of StyleInfo)
             Dim d = CellAt(a, r, c, False)
             If d IsNot Nothing Then Yield d.Style
-            Dim rows = LinesOf(a, True), cols = LinesOf(a, False)
+            ' Headers take no style from the data rows and columns they share.
+            Dim rows = If(a = Area.RowHeader, New List(Of LineData), LinesOf(a, True))
+            Dim cols = If(a = Area.ColumnHeader, New List(Of LineData), LinesOf(a, False))
             If r >= 0 AndAlso r < rows.Count Then
                 Yield rows(r).Style
                 If rows(r).StyleName IsNot Nothing Then Yield NamedStyleOf(rows(r).StyleName)

@@ -42,8 +42,8 @@ Namespace FarPoint.Win.Spread
             End Select
         End Function
 
-        Private Function StyleElems(st As StyleInfo) As IEnumerable(Of XAttribute)
-            Dim res As New List(Of XAttribute)
+        Private Function StyleElems(st As StyleInfo) As IEnumerable(Of XObject)
+            Dim res As New List(Of XObject)
             For Each kv In st.Values
                 Dim v = kv.Value
                 Select Case True
@@ -53,10 +53,8 @@ Namespace FarPoint.Win.Spread
                         res.Add(New XAttribute(kv.Key, "f" & f.Name & "|" & f.Size.ToString(Inv) & "|" & CInt(f.Style)))
                     Case TypeOf v Is [Enum] : res.Add(New XAttribute(kv.Key, "e" & CInt(v)))
                     Case TypeOf v Is ICellType
-                        Dim extra = ""
-                        If TypeOf v Is TextCellType Then extra = "|" & CType(v, TextCellType).WordWrap & "|" & CType(v, TextCellType).Multiline
-                        If TypeOf v Is ComboBoxCellType Then extra = "|" & CType(v, ComboBoxCellType).Editable & "|" & String.Join(ChrW(31), CType(v, ComboBoxCellType).Items)
-                        res.Add(New XAttribute(kv.Key, "y" & v.GetType().FullName & extra))
+                        res.Add(New XElement("CellType", New XAttribute("Key", kv.Key), New XAttribute("Type", v.GetType().FullName),
+                            TypeProps(v.GetType()).Select(Function(p) PropElem(p.Name, p.GetValue(v)))))
                     Case Else
                         Dim a = ValueAttr(kv.Key, v)
                         If a IsNot Nothing Then res.Add(a)
@@ -76,23 +74,53 @@ Namespace FarPoint.Win.Spread
                     Case "e"c
                         Dim prop = GetType(StyleInfo).GetProperty(a.Name.LocalName)
                         If prop IsNot Nothing Then st.SetV(a.Name.LocalName, [Enum].ToObject(prop.PropertyType, CInt(t)))
-                    Case "y"c
-                        Dim p = t.Split("|"c)
-                        Dim ty = GetType(BaseCellType).Assembly.GetType(p(0))
-                        If ty Is Nothing OrElse ty.GetConstructor(Type.EmptyTypes) Is Nothing Then Continue For
-                        Dim ct = Activator.CreateInstance(ty)
-                        If TypeOf ct Is TextCellType AndAlso p.Length > 2 Then
-                            CType(ct, TextCellType).WordWrap = Boolean.Parse(p(1)) : CType(ct, TextCellType).Multiline = Boolean.Parse(p(2))
-                        ElseIf TypeOf ct Is ComboBoxCellType AndAlso p.Length > 2 Then
-                            CType(ct, ComboBoxCellType).Editable = Boolean.Parse(p(1))
-                            CType(ct, ComboBoxCellType).Items = String.Join("|", p.Skip(2)).Split(ChrW(31))
-                        End If
-                        st.SetV(a.Name.LocalName, ct)
                     Case Else
                         st.SetV(a.Name.LocalName, ReadValue(a))
                 End Select
             Next
+            For Each x In e.<CellType>
+                Dim ty = GetType(BaseCellType).Assembly.GetType(x.@Type)
+                If ty Is Nothing OrElse ty.GetConstructor(Type.EmptyTypes) Is Nothing Then Continue For
+                Dim ct = Activator.CreateInstance(ty)
+                For Each pe In x.<P>
+                    Dim prop = TypeProps(ty).FirstOrDefault(Function(p) p.Name = pe.@N)
+                    If prop Is Nothing Then Continue For
+                    If prop.PropertyType Is GetType(String()) Then
+                        prop.SetValue(ct, pe.<I>.Select(Function(i) i.Value).ToArray())
+                    ElseIf pe.Attribute("V") IsNot Nothing Then
+                        prop.SetValue(ct, PropValue(prop.PropertyType, pe.@V))
+                    End If
+                Next
+                st.SetV(x.@Key, ct)
+            Next
         End Sub
+
+        ''' <summary>A cell type's plain settings (text, numbers, flags, dates, lists of text).</summary>
+        Private Function TypeProps(t As Type) As IEnumerable(Of Reflection.PropertyInfo)
+            Return t.GetProperties().Where(Function(p) p.CanRead AndAlso p.CanWrite AndAlso p.GetIndexParameters().Length = 0 AndAlso
+                (p.PropertyType.IsPrimitive OrElse p.PropertyType.IsEnum OrElse p.PropertyType Is GetType(String) OrElse
+                 p.PropertyType Is GetType(Date) OrElse p.PropertyType Is GetType(String())))
+        End Function
+
+        Private Function PropElem(name As String, v As Object) As XElement
+            Dim e As New XElement("P", New XAttribute("N", name))
+            If TypeOf v Is String() Then
+                e.Add(CType(v, String()).Select(Function(i) New XElement("I", i)))
+            ElseIf TypeOf v Is Date Then
+                e.Add(New XAttribute("V", CDate(v).ToString("o", Inv)))
+            ElseIf TypeOf v Is [Enum] Then
+                e.Add(New XAttribute("V", Convert.ToInt64(v).ToString(Inv)))
+            ElseIf v IsNot Nothing Then
+                e.Add(New XAttribute("V", Convert.ToString(v, Inv)))
+            End If
+            Return e
+        End Function
+
+        Private Function PropValue(t As Type, text As String) As Object
+            If t Is GetType(Date) Then Return Date.Parse(text, Inv, DateTimeStyles.RoundtripKind)
+            If t.IsEnum Then Return [Enum].ToObject(t, Long.Parse(text, Inv))
+            Return Convert.ChangeType(text, t, Inv)
+        End Function
 
         Private Function CellElem(tag As String, col As Integer, d As CellData, dataOnly As Boolean) As XElement
             Dim e As New XElement(tag, New XAttribute("I", col), ValueAttr("V", d.Value), ValueAttr("Tag", d.Tag),

@@ -226,7 +226,10 @@ Namespace FarPoint.Win.Spread
     End Class
 
     Public Class EnhancedInterfaceRenderer
-        Public Shared Property ButtonStyles As Object
+        Public Enum ButtonStyles
+            Flat
+            Enhanced
+        End Enum
         Public Property ArrowColorDisabled As Color
         Public Property ArrowColorEnabled As Color
         Public Property GrayAreaColor As Color
@@ -250,7 +253,7 @@ Namespace FarPoint.Win.Spread
         Public Property TabStripButtonLowerActiveColor As Color
         Public Property TabStripButtonLowerNormalColor As Color
         Public Property TabStripButtonLowerPressedColor As Color
-        Public Property TabStripButtonStyle As Object
+        Public Property TabStripButtonStyle As ButtonStyles
         Public Property TabStripButtonUpperActiveColor As Color
         Public Property TabStripButtonUpperNormalColor As Color
         Public Property TabStripButtonUpperPressedColor As Color

@@ -245,7 +245,7 @@ Namespace Forms
                 Next
 
                 Dim 나무항목들 As New List(Of Integer())
-                For Each 학년 In New List(Of Integer)(학급별학년.Keys)
+                For Each 학년 As Integer In New List(Of Integer)(학급별학년.Keys)
                     Dim 번호s As List(Of Integer) = 학급별학년(학년)
                     번호s.Sort(Function(a, b) If(a = 0, 9999, a).CompareTo(If(b = 0, 9999, b)))   '  빈 칸 섹션이 제일 오른쪽으로
                 Next

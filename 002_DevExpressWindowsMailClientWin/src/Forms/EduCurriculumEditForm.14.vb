@@ -207,7 +207,7 @@ Namespace Forms
                                                       saveStr &= val
                                                   End If
                                               Next
-                                              DevExpress.WindowsMailClient.Win.Data.EasyEduDb.SaveSetting("업무부서목록", saveStr)
+                                              DevExpress.WindowsMailClient.Win.Data.EasyEduDb.SetSetting("업무부서목록", saveStr)
                                               ' This is the only place the list is written.
                                               ' Closing the window any other way discards the
                                               ' edits.

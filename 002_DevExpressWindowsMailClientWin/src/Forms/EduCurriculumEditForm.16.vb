@@ -176,7 +176,7 @@ Partial Public Class EduCurriculumEditForm
         End SyncLock
         Task.Run(Sub()
                      Try
-                         Modules.Curriculum.CurriculumSpreadCore.AutoFillCurriculumAll(gradeN, yr)
+                         Dim job As New AutoFillJob With {.Grade = gradeN, .Category = yr, .Key = mkey, .Owner = Me} : job.FillGradeInBackground()
                      Catch
                      Finally
                          ' Removed in Finally, so a failed fill can start again on the next open.

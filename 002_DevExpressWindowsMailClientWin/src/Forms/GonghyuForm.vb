@@ -328,5 +328,16 @@ Partial Public Class GonghyuForm
         EduMsg.Show("기본공휴일 서버 저장: " & result, "결과", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 
+    ' 개발용: 창 모습을 실행 폴더의 [이름].png 로 남긴다
+    Private Shared Sub CaptureForm(f As Form, 이름 As String)
+        Try
+            Using bmp As New Bitmap(Math.Max(1, f.Width), Math.Max(1, f.Height))
+                f.DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
+                bmp.Save(System.IO.Path.Combine(Application.StartupPath, 이름 & ".png"), System.Drawing.Imaging.ImageFormat.Png)
+            End Using
+        Catch
+        End Try
+    End Sub
+
 End Class
 End Namespace

@@ -568,7 +568,7 @@ Partial Public Class HangsaGradeForm
                 ' bad date skips the row in the same way.
                 If t1 <= 0 Then Continue For
 
-                Dim cs = 검사(종류.학년행사, d, t1, t2, thak, 0, "")
+                Dim cs = OverlapGuard.검사(종류.학년행사, d, t1, t2, thak, 0, "")
 
                 ' Only clashes of kind 수업없는날 or reason 비교과행사 count. Other results from 검사 never
                 ' clear periods.

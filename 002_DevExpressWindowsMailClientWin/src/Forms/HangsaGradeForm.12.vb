@@ -527,7 +527,7 @@ Partial Public Class HangsaGradeForm
                 If _templateCode = "1" Then
                     _ownerForm.btnHwpForm1_Click(Nothing, EventArgs.Empty)
                 Else
-                    출력양식플로팅.바로뽑기(_ownerForm, "hangsagrade", _templateCode, _ownerForm.thak, 0, "", "")
+                    OutputHubForm.문서로열기(_ownerForm, "hangsagrade", _templateCode, _ownerForm.thak, 0, "", "")
                 End If
             Catch ex As Exception
                 Try

@@ -342,7 +342,7 @@ Partial Public Class HangsaGradeForm
     End Sub
 
     Private Sub UpdateFooter()
-        footerLabel.Text = $"  VERSION {MyVer}  |  {thak}학년  |  학년 행사"
+        footerLabel.Text = $"  VERSION {AppSettings.MyVer}  |  {thak}학년  |  학년 행사"
     End Sub
 
 
@@ -415,7 +415,7 @@ Partial Public Class HangsaGradeForm
                 ' The exporter is created when the preview asks for the file and reads Grid at
                 ' that moment. Edits made while the preview is open are therefore included.
                 pf.MakeHwp = Function(realYangsik As String) New HangsaHwpExporter(basePath, thak, year, school, Grid).ExportToFile(realYangsik)
-                pf.MakeDocx = Function(realYangsik As String) New HangsaHwpExporter(basePath, thak, year, school, Grid).ExportToDocxFile(realYangsik)
+                pf.MakeDocx = Function(realYangsik As String) New HangsaHwpExporter(basePath, thak, year, school, Grid).ExportDocx(realYangsik)
                 pf.Show(Me)
             Else
                 ' 미리보기가 없으면 기존 방식 (즉시 변환 + 완료 알림)

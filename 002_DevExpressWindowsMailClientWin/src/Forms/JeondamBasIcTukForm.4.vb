@@ -10,7 +10,6 @@ Namespace Forms
 Partial Public Class JeondamBasicTukForm
     Inherits EduXtraForm
 
-    Private Const LC_SUM As Integer = 53
 
     ' ─── 선택 줄 표시 ───
     '   선택한 줄의 사람 칸은 짙은 파랑으로, 과목 칸(2·3열)은 강조색으로 칠하고

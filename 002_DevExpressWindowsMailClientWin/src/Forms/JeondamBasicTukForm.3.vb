@@ -16,7 +16,6 @@ Partial Public Class JeondamBasicTukForm
     Inherits EduXtraForm
 
     ' 화면 그리기
-    Const LC_SUM As Integer = 53
 
     ' 반이 어느 학년에서 위치 몇번째인지 알려주는 도움책
 

@@ -298,7 +298,7 @@ Partial Public Class JeondamCurriculumForm
         Dim capturedThak As Integer = thak
         Dim capturedTyear As String = tyear
         Task.Run(Sub()
-                     Dim filled = Modules.Curriculum.JeondamAutoFill.RunWithLots(capturedThak, capturedTyear)
+                     Dim filled = Modules.CurriculumSeedBuilder.AutoFillGradeFromWeb(capturedThak, capturedTyear)
                      If filled IsNot Nothing AndAlso filled.Count > 0 Then
                          ' UI 스레드에서 현재 과목 라벨 비교 후 리로드
                          Me.BeginInvoke(New MethodInvoker(Sub()

@@ -371,11 +371,6 @@ Partial Public Class JeondamYearTimetableForm
     End Sub
 
 
-    ''' <summary>
-    ''' The rectangle is drawn at Width-1 and Height-1 so that its right and bottom edges stay
-    ''' inside the client area.
-    ''' </summary>
-
     Private Sub HidePalette()
         연간시수공용.팔레트닫기(Me, palettePanel, paletteRow, paletteCol)
     End Sub

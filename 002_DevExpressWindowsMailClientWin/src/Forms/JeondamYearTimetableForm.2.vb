@@ -315,7 +315,7 @@ Partial Public Class JeondamYearTimetableForm
     Private _서버공유본없음 As Boolean = False
 
     ' 시수 조정 창 (한 장만 들고 다님)
-    Private _sisuAdjustForm As SisuAdjustForm = Nothing
+    Private _sisuAdjustForm As SiganpyoAdjustForm = Nothing
 
     ' 로그인 교사 ID 캐시
 

@@ -148,14 +148,10 @@ Partial Public Class JeondamYearTimetableForm
 
 #Region "순수 수업 시수 계산 (학기별 판정)"
 
-    '// 단축명 → 시수 합계 이름 변환
-
     '// 학기별 기준 시수 Dictionary 반환 (시수조정 데이터 기반)
     Private Function GetKijunHoursBySemester(sem As Integer) As Dictionary(Of String, Integer)
         Return 연간시수공용.학기기준시수(selectedGrade, sem)
     End Function
-
-    '// 행 단위 학기 시수 계산 헬퍼
 
     ' 학기별 교과별 실제 시수 계산 (시간표 셀 기반)
     Private Sub CalcSubjectHoursBySemester(ByRef sem1Hours As Dictionary(Of String, Integer),

@@ -237,8 +237,8 @@ Partial Public Class JeondamYearTimetableForm
 
         ' ── 읽히는 말 머리(문제·살펴볼 것 개수)
         ' 개수는 중구 제외 후 건강.짚은것들에서 직접 센다
-        Dim j문제개수 As Integer = 건강.짚은것들.Count(Function(x) x.무게 = DevExpress.WindowsMailClient.Win.Modules.YearTime.AiHealth.무게.문제)
-        Dim j살핌개수 As Integer = 건강.짚은것들.Count(Function(x) x.무게 = DevExpress.WindowsMailClient.Win.Modules.YearTime.AiHealth.무게.살핌)
+        Dim j문제개수 As Integer = 건강.짚은것들.Where(Function(x) x.무게 = DevExpress.WindowsMailClient.Win.Modules.YearTime.AiHealth.무게.문제).Count()
+        Dim j살핌개수 As Integer = 건강.짚은것들.Where(Function(x) x.무게 = DevExpress.WindowsMailClient.Win.Modules.YearTime.AiHealth.무게.살핌).Count()
         Dim jr As New System.Text.StringBuilder()
         jr.AppendLine("■ 시간표 건강진단 — " & If(j문제개수 = 0 AndAlso j살핌개수 = 0, "튼튼합니다 — 짚을 곳이 없습니다",
             $"문제 {j문제개수}가지 · 살펴볼 것 {j살핌개수}가지"))

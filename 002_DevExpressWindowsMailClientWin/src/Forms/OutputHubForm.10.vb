@@ -21,7 +21,8 @@ Namespace Forms
                 ' The draft flag also picks the one-page layout. The document is rebuilt on every
                 ' export rather than reusing doc, and a build that returns Nothing makes the
                 ' export return Nothing.
-                Dim 만들기 = Function(한장 As Boolean) JeungBaeDoc.Build증배감축문서(hak, ban, hakki, 과목, 초안, 한장:=한장)
+                Dim 만들기 = Function(한장 As Boolean) JeungBaeDoc.Build(hak, ban, hakki, AppSettings.gYear, 과목, 과목코드,
+                                                             If(한장, EduDocStyle.지면규격.콤팩트(), Nothing), 초안, 초안 IsNot Nothing)
                 Dim doc = 만들기(초안 IsNot Nothing)
                 If doc Is Nothing Then Return ""
                 Dim htmlPath = DocModelHtml.Write(doc, 과목 & "과 교육과정재구성(증배/감축) 운영계획",
@@ -214,10 +215,11 @@ Namespace Forms
                 pv.DocKind = If(영역별, "kanbyarea", "kanyeongan")
                 pv.DocGrade = hak
                 pv.DocBan = ban
-                pv.MakeHwp = Function(p) JindoDoc.MakeHwpx(hak, ban, hakki, True, p, 영역별)
-                pv.MakeDocx = Function(p) JindoDoc.MakeDocx(hak, ban, hakki, True, p, 영역별)
+                Dim 계획 As New ExportSettings With {.AreaMode = 영역별, .Grade = hak, .Semester = ban, .SubjectName = hakki}
+                pv.MakeHwp = AddressOf 계획.OpenHwpxPlan
+                pv.MakeDocx = AddressOf 계획.SaveDocxPlan
                 pv.GalleryKind = "진도"
-                pv.MakeDoc = Function(p) JindoDoc.Build문서(hak, ban, hakki, True, p, 영역별)
+                pv.MakeDoc = AddressOf 계획.BuildPlanDocument
                 pv.Show(owner)
                 Return outPath
             Catch
@@ -252,9 +254,11 @@ Namespace Forms
             ' The 성취/평가 options can turn on the simple or evaluation table whatever 양식 is.
             Dim 단순표 As Boolean = (양식 = "th") OrElse (옵션 IsNot Nothing AndAlso 옵션.성취)
             Dim 평가표 As Boolean = (양식 = "tp") OrElse (옵션 IsNot Nothing AndAlso 옵션.평가)
-            Dim 만들기 = Function(code As String) TallallForm.BuildTallallHtml(
-                    기본, 해당년도, hak, ban, hakki, code, 단순표, 평가표)
-            Dim tmp As String = 만들기(과목코드)
+            Dim 진도 As New ProgressTableArgs(Nothing) With {.IsHtmlOutput = 공식양식, .IsAllSubjects = 전과목,
+                .Grade = hak, .ClassNumber = ban, .Period = hakki, .Options = 옵션, .IncludeNotes = 단순표,
+                .IncludeActivities = 평가표, .ExtraText = 전담교사, .OutputFolder = 기본, .SchoolYear = 해당년도,
+                .FormName = 양식, .SubjectLabel = 과목이름, .ProgramCode = 과목코드}
+            Dim tmp As String = 진도.BuildHtmlFile(과목코드)
             If tmp = "" Then
                 If owner IsNot Nothing AndAlso Not _조용히 Then EduMsg.Show(owner, "뽑을 자료가 없습니다." & vbCrLf & "연간시간표에 그 학년·반 배치가 있어야 합니다.", "출력")
                 Return ""
@@ -271,14 +275,14 @@ Namespace Forms
                 pv.Show(owner)
                 Return tmp
             End If
-            pv.MakeHwp = Function(p) DevExpress.WindowsMailClient.Win.Forms.TallallForm.EvalHwpxDocController.스냅샷내보내기(p)
+            pv.MakeHwp = AddressOf 진도.OpenHwpxOutput
             ' The Word export differs between the all-subject and single-subject tables. The
             ' Hangul export is the same snapshot for both.
-            If 전과목 Then pv.MakeDocx = Function(p) TallallForm.AllSubjectsHtmlToDocxFile(p)
-            If Not 전과목 Then pv.MakeDocx = Function(p) TallallForm.TallallHtmlToDocxFile(p)
+            If 전과목 Then pv.MakeDocx = AddressOf 진도.ExportDocxOutput
+            If Not 전과목 Then pv.MakeDocx = AddressOf 진도.ExportDocxForProgress
             If 공식양식 Then
                 pv.GalleryKind = "진도"
-                pv.MakeDoc = Function(p) TallallForm.Build진도Hwpx문서(p)
+                pv.MakeDoc = AddressOf 진도.BuildHwpxDocument
             End If
             pv.Show(owner)
             Return tmp

@@ -305,14 +305,26 @@ Namespace Forms
                 frm.DocKind = "jindonotice"
                 frm.DocGrade = hak
                 frm.DocBan = ban
-                frm.MakeHwp = AddressOf OpenWithHwpx
-                frm.MakeDocx = AddressOf WriteGuideFile
+                Dim 안내 As New GuideExportContext(Nothing) With {.Title = 디이, .IncludeHeader = 칸넣나(문서옵션, "보호자칸"),
+                    .FilePath = 제목, .DisplayName = histPath, .Preview = frm,
+                    .Schedule = New ParentProgressArgs(Nothing) With {.Grade = hak, .ClassNumber = ban, .Subject = hakki, .Title = 과목코드, .Options = 옵션}}
+                frm.MakeHwp = AddressOf 안내.OpenWithHwpx
+                frm.MakeDocx = AddressOf 안내.WriteGuideFile
                 frm.Show(owner)
                 Return histPath
             Catch
                 Return ""
             End Try
         End Function
+
+        ' 행사 상세표 칼럼을 켜고 끄는 문서옵션 키 (출력 허브 맛보기 칸 이름과 같다).
+        Private Const 행사_적용학년_추가출력 As String = "적용학년"
+        Private Const 행사_시간 As String = "시간"
+        Private Const 행사_과목 As String = "적용과목"
+        Private Const 행사_주제 As String = "학습주제"
+        Private Const 행사_관련영역 As String = "관련영역"
+        Private Const 행사_업무 As String = "업무부서"
+        Private Const 행사_비고 As String = "비고"
 
         ''' <summary>행사 상세표의 칼럼 묶음. 문서옵션에서 끈 칸은 뺀다.</summary>
         Private Shared Sub 행사열고르기(문서옵션 As Dictionary(Of String, Boolean),

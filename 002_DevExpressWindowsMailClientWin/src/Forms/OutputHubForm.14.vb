@@ -163,7 +163,7 @@ Partial Public Class OutputHubForm
         Dim 들어간행사 As New HashSet(Of String)
         Dim 더 = Sub(d As DateTime, 이름 As String, 종류 As String)
                     모음.Add(New Modules.Output.HaksaNoticeHtml.항목 _
-                        With {.날짜 = d, .이름 = 이름, .종류 = 종류})
+                        With {.날짜 = d, .이름 = 이름, .갈래 = 종류})
                 End Sub
 
         Dim dtS = EasyEduDb.Get학사일정(hak)
@@ -259,8 +259,11 @@ Partial Public Class OutputHubForm
             Dim win As New OutputPreviewForm
             win.Setup(문서제목, tempPath, "")
             win.DocKind = "haksa" : win.DocGrade = hak : win.DocBan = 0
-            win.MakeHwp = AddressOf OpenGuideInHwpx
-            win.MakeDocx = AddressOf SaveGuideFile
+            Dim 안내 As New HaksaGuideExport With {.Title = 디자인이름, .IncludeHeader = 쉬는날, .IncludeFooter = 행사,
+                .IncludeSignature = 보조, .FilePath = 문서제목, .DisplayName = tempPath, .Preview = win,
+                .Holder = New GradeContext With {.Grade = hak}}
+            win.MakeHwp = AddressOf 안내.OpenGuideInHwpx
+            win.MakeDocx = AddressOf 안내.SaveGuideFile
             win.Show(owner)
             Return tempPath
         Catch
@@ -355,8 +358,11 @@ Partial Public Class OutputHubForm
             Dim win As New OutputPreviewForm
             win.Setup(제목, tempPath, "")
             win.DocKind = "hangsa" : win.DocGrade = hak : win.DocBan = 0
-            win.MakeHwp = AddressOf OpenGuideInHwpx
-            win.MakeDocx = AddressOf SaveGuideFile
+            Dim 안내 As New EventGuideExport With {.Title = 디자인이름, .IncludeHeader = 학년함께, .IncludeFooter = 대상보임,
+                .IncludeSignature = 해설, .FilePath = 제목, .DisplayName = tempPath, .Preview = win,
+                .Holder = New EventContext With {.Year = hak, .IsSpring = 학년문서}}
+            win.MakeHwp = AddressOf 안내.OpenGuideInHwpx
+            win.MakeDocx = AddressOf 안내.SaveGuideFile
             win.Show(owner)
             Return tempPath
         Catch
@@ -418,8 +424,11 @@ Partial Public Class OutputHubForm
             Dim win As New OutputPreviewForm
             win.Setup(제목, tempPath, "")
             win.DocKind = "basic" : win.DocGrade = hak : win.DocBan = ban
-            win.MakeHwp = AddressOf OpenKidHwpx
-            win.MakeDocx = AddressOf SaveKidDocx
+            Dim 시간표 As New KidExport(Nothing) With {.Title = 디자인이름, .IncludeNotes = 첫째위, .IncludeActivities = 마지막위,
+                .ExtraText = tempPath, .Preview = win,
+                .Options = New KidDocOptions(Nothing) With {.Grade = hak, .ClassNumber = ban, .Period = hakki}}
+            win.MakeHwp = AddressOf 시간표.OpenKidHwpx
+            win.MakeDocx = AddressOf 시간표.SaveKidDocx
             win.Show(owner)
             Return tempPath
         Catch

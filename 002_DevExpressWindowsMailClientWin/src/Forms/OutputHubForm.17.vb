@@ -337,9 +337,11 @@ Partial Public Class OutputHubForm
             창.DocGrade = hak
             창.DocBan = ban
             창.MakeHtml = Function(nb As String) 폼.BuildPreviewForVerify(nb)
-            창.MakeHwp = Function(dst As String) OutputHubForm.시수표채기(hak, ban, 시표뺀이, dst, 앱폴더)
-            창.MakeDocx = Function(dst As String) OutputHubForm.시수표채기(hak, ban, 시표뺀이, dst, 앱폴더, "xml1")
-            AddHandler 창.FormClosed, Sub() OutputHubForm.시수표찍기(폼.HakjaSiganForExport)
+            Dim 내보내기 As New SisupyoExport With {.Form = 폼, .SchoolName = 앱폴더, .Year = 시표뺀이,
+                .Settings = New SisupyoSettings With {.FirstSheet = hak, .SecondSheet = ban, .OutputName = If(양식, "1")}}
+            창.MakeHwp = AddressOf 내보내기.ExportToHwp
+            창.MakeDocx = AddressOf 내보내기.ExportToDocx
+            AddHandler 창.FormClosed, AddressOf 내보내기.OnFormClosed
             창.Show(owner)
             시 = Nothing
 

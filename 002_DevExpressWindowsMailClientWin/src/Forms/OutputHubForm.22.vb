@@ -82,5 +82,40 @@ Namespace Forms
             End Function
         End Class
 
+        ''' <summary>'여러 개 묶어 뽑기' 창 — 목록(ItemList)의 i 번째 칸이 DocList(i) 문서다.</summary>
+        Private NotInheritable Class BundleContext
+            Public Hub As OutputHubForm
+            Public OwnerForm As Form
+            Public ItemList As CheckedListBox
+            Public DocList As List(Of 문서)
+
+            Public Sub New(other As BundleContext)
+                If other IsNot Nothing Then
+                    Hub = other.Hub
+                    OwnerForm = other.OwnerForm
+                    ItemList = other.ItemList
+                    DocList = other.DocList
+                End If
+            End Sub
+
+            Friend Sub OnCloseClick(sender As Object, e As EventArgs)
+                OwnerForm.Close()
+            End Sub
+
+            ' 체크한 문서를 모아 창을 닫고 한 문서로 묶어 연다.
+            Friend Sub OnConfirmClick(sender As Object, e As EventArgs)
+                Dim 체크 As New List(Of 문서)
+                For Each i As Integer In ItemList.CheckedIndices
+                    체크.Add(DocList(i))
+                Next
+                If 체크.Count = 0 Then
+                    Utils.EduMsg.Show(OwnerForm, "묶을 문서를 하나 이상 고르십시오.", "출력")
+                    Return
+                End If
+                OwnerForm.Close()
+                Hub.묶어열기(체크)
+            End Sub
+        End Class
+
     End Class
 End Namespace

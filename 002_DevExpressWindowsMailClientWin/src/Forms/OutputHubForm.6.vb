@@ -38,6 +38,11 @@ Partial Public Class OutputHubForm
         End Try
     End Sub
 
+    ' 넣을 과목 체크가 바뀌면 맛보기를 다시 그린다.
+    Private Sub InvalidatePreview(sender As Object, e As EventArgs)
+        pnlPreview.Invalidate()
+    End Sub
+
     Private Sub 옵션복원()
         ' These two options default to on. They are set before reading so they stay on when the
         ' key or a value is missing.

@@ -48,20 +48,20 @@ Partial Public Class OutputHubForm
                 Select Case 실제양식
                     Case "basicdoc"
                         Return 학사방법B열기(hak, owner, "기본시간표", "basicdoc",
-                            Function(h) BasicScheduleDoc.Build(),
-                            Function(h, 사양) BasicScheduleDoc.BuildDoc(사양))
+                            Function(h) BasicTimeDoc.Build(h, ban, hakki),
+                            Function(h, 사양) BasicTimeDoc.BuildDoc(h, ban, hakki, 사양))
                     Case "yeardoc"
                         Return 학사방법B열기(hak, owner, "연간시간표", "yeardoc",
-                            Function(h) YearScheduleDoc.Build(),
-                            Function(h, 사양) YearScheduleDoc.BuildDoc(사양))
+                            Function(h) YearTimeDoc.Build(h, ban, hakki),
+                            Function(h, 사양) YearTimeDoc.BuildDoc(h, ban, hakki, 사양))
                     Case "yearweek"
                         Return 학사방법B열기(hak, owner, "교육과정 연간시간운영계획 (시간표)", "yearweek",
-                            Function(h) YearWeekDoc.Build(),
-                            Function(h, 사양) YearWeekDoc.BuildDoc(사양))
+                            Function(h) YearTimeDoc.Build(h, ban, hakki, 주별:=True),
+                            Function(h, 사양) YearTimeDoc.BuildDoc(h, ban, hakki, 사양, 주별:=True))
                     Case "yearsisu"
                         Return 학사방법B열기(hak, owner, "종합시수표", "yearsisu",
-                            Function(h) SisupyoDoc.Build(),
-                            Function(h, 사양) SisupyoDoc.BuildDoc(사양))
+                            Function(h) YearTimeDoc.Build종합(h, ban, hakki),
+                            Function(h, 사양) YearTimeDoc.BuildDoc종합(h, ban, hakki, 사양))
                     Case "year"
                         If 전담신분인가() Then
                             Return 전담연간열기(과목코드, hakki, owner)   ' 전담 교사
@@ -148,13 +148,13 @@ Partial Public Class OutputHubForm
                 Select Case 세부양식
                     Case "ilram"
                         Return 학사방법B열기(hak, owner, "연간 학사일정 및 학교 행사 일람표", If(IsSchool, "haksailramall", "haksailram"),
-                            Function(h) HaksaIlramDoc.Build(h, IsSchool), Function(h, 사양) HaksaIlramDoc.BuildDoc(h, 사양, IsSchool))
+                            Function(h) If(IsSchool, HaksaIlramDoc.BuildSchool(h), HaksaIlramDoc.Build(h)), Function(h, 사양) If(IsSchool, HaksaIlramDoc.BuildDocSchool(h, 사양), HaksaIlramDoc.BuildDoc(h, 사양)))
                     Case "sum"
                         Return 학사방법B열기(hak, owner, "주요 학사일정 요약", If(IsSchool, "haksasumall", "haksasum"),
-                            Function(h) HaksaSummaryDoc.Build(h, IsSchool), Function(h, 사양) HaksaSummaryDoc.BuildDoc(h, 사양, IsSchool))
+                            Function(h) If(IsSchool, HaksaSummaryDoc.BuildSchool(h), HaksaSummaryDoc.Build(h)), Function(h, 사양) If(IsSchool, HaksaSummaryDoc.BuildDocSchool(h, 사양), HaksaSummaryDoc.BuildDoc(h, 사양)))
                     Case "stat"
                         Return 학사방법B열기(hak, owner, "주요 학사일정(수업일수 통계)", If(IsSchool, "haksastatall", "haksastat"),
-                            Function(h) HaksaStatDoc.Build(h, IsSchool), Function(h, 사양) HaksaStatDoc.BuildDoc(h, 사양, IsSchool))
+                            Function(h) If(IsSchool, HaksaStatDoc.BuildSchool(h), HaksaStatDoc.Build(h)), Function(h, 사양) If(IsSchool, HaksaStatDoc.BuildDocSchool(h, 사양), HaksaStatDoc.BuildDoc(h, 사양)))
                     Case "cal"
                         Return 학사방법B열기(hak, owner, If(IsSchool, "달력형 학사일정(학교행사 전체학년)", "달력형 학사일정(학년행사)"), If(IsSchool, "haksacalall", "haksacal"),
                             Function(h) If(IsSchool, HaksaCalendarDoc.BuildSchool(h), HaksaCalendarDoc.Build(h)),
@@ -205,14 +205,14 @@ Partial Public Class OutputHubForm
                     Return ""
                 End If
                 Return 학사방법B열기(hak, owner, "주간학습안내 — " & WeeklyVertDoc.형식이름(Week), "weeklyplan",
-                    Function(h) WeeklyVertDoc.Build(h, Week, PlanAndSettings, WeeklyVertDoc.칸넣나),
-                    Function(h, 사양) WeeklyVertDoc.BuildDoc(h, Week, PlanAndSettings, WeeklyVertDoc.칸넣나, 사양))
+                    Function(h) WeeklyVertDoc.BuildHtml(Week, PlanAndSettings.Item1, PlanAndSettings.Item2),
+                    Function(h, 사양) WeeklyVertDoc.BuildDoc(Week, PlanAndSettings.Item1, PlanAndSettings.Item2, 사양))
             Case "specialroom"
                 ' 특별실 전체 배정표
                 Dim UseSchoolName As Boolean = If(양식, "") <> "simple"
                 Return 학사방법B열기(hak, owner, "특별실 전체 배정표", "specialroom",
-                    Function(h) DevExpress.WindowsMailClient.Win.Modules.Output.SpecialRoomDoc.Build(h, ban),
-                    Function(h, 사양) DevExpress.WindowsMailClient.Win.Modules.Output.SpecialRoomDoc.BuildDoc(h, ban, 사양, UseSchoolName))
+                    Function(h) DevExpress.WindowsMailClient.Win.Modules.Output.SpecialRoomDoc.Build(hakki, UseSchoolName),
+                    Function(h, 사양) DevExpress.WindowsMailClient.Win.Modules.Output.SpecialRoomDoc.BuildDoc(hakki, 사양, UseSchoolName))
             Case "sijeong"
                 ' 학급 시정표
                 Dim IncludeDetails As Boolean = (If(양식, "") <> "class")
@@ -224,8 +224,8 @@ Partial Public Class OutputHubForm
                 Catch ex As Exception
                 End Try
                 Return 학사방법B열기(hak, owner, "학급 시정표 (" & If(IncludeDetails, "학년별", "학급별") & ")", "sijeong",
-                    Function(h) DevExpress.WindowsMailClient.Win.Modules.Output.SijeongDoc.Build(h, Adjustments, IncludeDetails),
-                    Function(h, 사양) DevExpress.WindowsMailClient.Win.Modules.Output.SijeongDoc.BuildDoc(h, Adjustments, IncludeDetails, 사양))
+                    Function(h) DevExpress.WindowsMailClient.Win.Modules.Output.SijeongDoc.BuildHtml(Adjustments, IncludeDetails),
+                    Function(h, 사양) DevExpress.WindowsMailClient.Win.Modules.Output.SijeongDoc.BuildDoc(Adjustments, IncludeDetails, 사양))
             Case "bigyo"
                 ' 비교과 행사 계획
                 Return 학사방법B열기(hak, owner, "비교과 행사 계획", "bigyo",

@@ -242,7 +242,7 @@ Partial Public Class OutputHubForm
 
         ' 머리줄
         Dim 위치x = CSng(x0)
-        For Each 조각 In 열정보
+        For Each 조각 As Tuple(Of String, Integer) In 열정보
             머리칸(g, CInt(위치x), y0, CInt(조각.Item2 * 배율), 칸높이, 조각.Item1, True)
             위치x += 조각.Item2 * 배율
         Next
@@ -252,7 +252,7 @@ Partial Public Class OutputHubForm
         For 순 = 0 To 예시.Length - 1
             ' 행
             위치x = x0
-            For Each 조각 In 열정보
+            For Each 조각 As Tuple(Of String, Integer) In 열정보
                 Dim 조각너비 = 조각.Item2 * 배율
                 Dim 칸 As New RectangleF(위치x, 글y, 조각너비, 글높이)
                 Using 흰 As New SolidBrush(Color.White)
@@ -345,7 +345,7 @@ Partial Public Class OutputHubForm
 
         ' 머리줄
         Dim 위치x = CSng(x0)
-        For Each 조각 In 열정보
+        For Each 조각 As Tuple(Of String, Integer) In 열정보
             머리칸(g, CInt(위치x), y0, CInt(조각.Item2 * 배율), 칸높이, 조각.Item1, True)
             위치x += 조각.Item2 * 배율
         Next
@@ -354,7 +354,7 @@ Partial Public Class OutputHubForm
         For 순 = 0 To 예시.Length - 1
             ' 행
             위치x = x0
-            For Each 조각 In 열정보
+            For Each 조각 As Tuple(Of String, Integer) In 열정보
                 Dim 조각너비 = 조각.Item2 * 배율
                 Dim 칸 As New RectangleF(위치x, 글y, 조각너비, 글높이)
                 Using 흰 As New SolidBrush(Color.White)

@@ -529,7 +529,7 @@ Public Partial Class ScheduleCheckForm
             If grades.Contains(r.학년) Then rows.Add(r)
         Next
         Dim out = 중복정리(rows)
-        Dim 수없 As Integer = out.Count(Function(res) res.걸림.갈래 = "수업없는날")
+        Dim 수없 As Integer = out.Where(Function(res) res.걸림.갈래 = "수업없는날").Count()
         ' Overlaps are counted as the total left after duplicates are removed, minus the off-day
         ' rows.
         t.AppendLine("수업 없는 날 " & 수없 & "건 · 겹침 " & (out.Count - 수없) & "건")

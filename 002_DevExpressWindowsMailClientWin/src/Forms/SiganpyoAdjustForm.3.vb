@@ -428,7 +428,7 @@ Partial Public Class SiganpyoAdjustForm
             ' working area.
             Dim 위치맞추기 = Sub()
                              Dim wa As Rectangle = Screen.FromControl(Me).WorkingArea
-                             Dim desired = New Point(ClientToScreen(btnBasicSetting.Location).X - SystemInformation.FrameBorderSize.Width - 8, ClientToScreen(rowButtonPanel.Location).Y + rowButtonPanel.Height + 8)
+                             Dim desired = New Point(gradeButtonPanel.PointToScreen(btnBasicSetting.Location).X - SystemInformation.FrameBorderSize.Width - 8, gradeButtonPanel.PointToScreen(Point.Empty).Y + gradeButtonPanel.Height + 8)
                              promiseForm.Location = New Point(desired.X, Math.Max(wa.Top, Math.Min(desired.Y, wa.Bottom - promiseForm.Height)))
                          End Sub
             위치맞추기.Invoke()

@@ -60,7 +60,7 @@ Namespace Forms
                 Case Else
                     Dim 그교시 = 0
                     If Not String.IsNullOrEmpty(구분) Then Integer.TryParse(구분.Substring(0, 1), 그교시)
-                    Dim 도막 = dmol.FirstOrDefault(Function(z) z.첫교시 = 그교시)
+                    Dim 도막 = dmol.FirstOrDefault(Function(z) z.갈래 = "교시" AndAlso z.번호 = 그교시)
                     If 도막 Is Nothing Then Return "—"
                     Return 도막.시작글
             End Select

@@ -185,7 +185,7 @@ Partial Public Class SijeongForm
         End Try
 
         _줄.Clear()
-        For Each 열쇠 In SijeongStore.학급목록()
+        For Each 열쇠 As Tuple(Of Integer, Integer) In SijeongStore.학급목록()
             _줄.Add(SijeongStore.읽기(열쇠.Item1, 열쇠.Item2, ""))
         Next
         ' With no classes, _고른 stays -1 and the axis keeps its defaults. Every method that reads

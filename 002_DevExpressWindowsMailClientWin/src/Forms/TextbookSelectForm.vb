@@ -251,7 +251,7 @@ Public Class TextbookSelectForm
         ' 과목 표시 + 행 위치 계산
         Dim visibleCount As Integer = 0
 
-        For Each subName In subjects
+        For Each subName As String In subjects
             If allSubjectSets.ContainsKey(subName) Then
                 Dim objs = allSubjectSets(subName)
                 Dim rowY = 72 + visibleCount * 52
@@ -310,7 +310,7 @@ Public Class TextbookSelectForm
         Dim total = 0
         Me.Cursor = Cursors.WaitCursor
         Try
-            For Each subName In subjects
+            For Each subName As String In subjects
                 If Not allSubjectCombos.ContainsKey(subName) Then Continue For
                 Dim cbo = allSubjectCombos(subName)
                 cbo.Properties.Items.Clear()
@@ -513,7 +513,7 @@ Public Class TextbookSelectForm
         If EduApiClient.UseServerApi() Then
             Dim keyBySub As New Dictionary(Of String, String)()
             Dim serverKeys As New List(Of String)()
-            For Each subName In subjects
+            For Each subName As String In subjects
                 Dim k = MakeMyId(subName)
                 keyBySub(subName) = k
                 serverKeys.Add(k)
@@ -522,7 +522,7 @@ Public Class TextbookSelectForm
             If gum IsNot Nothing Then
                 serverChecked = True
                 Dim serverCount = 0
-                For Each subName In subjects
+                For Each subName As String In subjects
                     Dim k As String = keyBySub(subName)
                     If gum.ContainsKey(k) AndAlso gum(k).Trim() <> "" AndAlso allSubjectCombos.ContainsKey(subName) Then
                         allSubjectCombos(subName).Text = gum(k).Trim()
@@ -556,7 +556,7 @@ Public Class TextbookSelectForm
                 web.DBConnect = LegacyWebDb.Conn
                 If web.Connect() Then
                     Dim gcount = 0
-                    For Each subName In subjects
+                    For Each subName As String In subjects
                         Dim myid = MakeMyId(subName)
                         web.Close()
                         If web.ExecuteRead("Select gum From gum Where myid='" & myid.Replace("'", "''") & "'") Then
@@ -641,7 +641,7 @@ Public Class TextbookSelectForm
                 If EasyEduDb.DbPath = "" Then EasyEduDb.Initialize(basePath)
                 Using db = EasyEduDb.GetConnection()
                     Using tx = db.BeginTransaction()
-                        For Each subName In subjects
+                        For Each subName As String In subjects
                             Dim val = If(allSubjectCombos(subName).Text, "")
                             Using cmd As New SQLiteCommand("INSERT OR REPLACE INTO 설정 (키, 값) VALUES (@k, @v)", db, tx)
                                 cmd.Parameters.AddWithValue("@k", "검인정_" & thak & "_" & subName)
@@ -664,7 +664,7 @@ Public Class TextbookSelectForm
                 End Using
                 ' 2) 로컬 학교검인정선택 테이블에 저장 (학년 단위)
                 Try
-                    For Each subName In subjects
+                    For Each subName As String In subjects
                         Dim val = (If(allSubjectCombos(subName).Text, "")).Trim()
                         Dim subj = If(subName.Length > 0, subName.Substring(0, 1), "")
                         If subj = "" Then Continue For
@@ -702,7 +702,7 @@ Public Class TextbookSelectForm
                     If EduApiClient.UseServerApi() Then
                         Dim selections As New List(Of Dictionary(Of String, String))
                         Dim savedCount = 0
-                        For Each subName In subjects
+                        For Each subName As String In subjects
                             Dim val = (If(allSubjectCombos(subName).Text, "")).Trim()
                             If val <> "" Then savedCount += 1
                             selections.Add(New Dictionary(Of String, String) From {
@@ -723,7 +723,7 @@ Public Class TextbookSelectForm
                         web.DBConnect = LegacyWebDb.Conn
                         If web.Connect() Then
                             Dim savedCount = 0
-                            For Each subName In subjects
+                            For Each subName As String In subjects
                                 Dim myid = MakeMyId(subName)
                                 Dim val = If(allSubjectCombos(subName).Text, "")
                                 web.Close()

@@ -245,7 +245,8 @@ Partial Public Class WeeklyHorizForm
                 frm.MakeHwp = Function() 공식문서만들기(False)
                 frm.MakeDocx = Function() 공식문서만들기(True)
                 frm.RunWeb = Sub() OnWebPageExportClick(Nothing, EventArgs.Empty)
-                frm.OpenStyleConfig = Function() ShowStyleConfig()
+                Dim host As New PreviewHost With {.PreviewForm = frm}
+                frm.OpenStyleConfig = AddressOf host.ShowStyleDialog
                 ' 대화상자 안에서 바로 고쳤을 때 문서 HTML을 다시 받습니다.
                 frm.RefreshHtml = Function() 문서미리보기HTML()
                 frm.ShowDialog(Me)

@@ -223,12 +223,12 @@ Namespace Forms
             CreateGradeClassSelector()
             BuildGrid()
 
-            AddHandler btnPrevWeek.Click, AddressOf PrevWeek
-            AddHandler btnNextWeek.Click, AddressOf NextWeek
+            AddHandler btnPrevWeek.Click, AddressOf OnPrevWeekClick
+            AddHandler btnNextWeek.Click, AddressOf OnNextWeekClick
             AddHandler cmbWeekJump.SelectedIndexChanged, AddressOf OnWeekJumpChanged
-            AddHandler btnRefresh.Click, AddressOf ResetGradeHighlight
-            AddHandler btnHome.Click, AddressOf CloseForm
-            AddHandler btnSiganpyo.Click, AddressOf OpenYearTimetable
+            AddHandler btnRefresh.Click, AddressOf OnRefreshClick
+            AddHandler btnHome.Click, AddressOf OnCloseClick
+            AddHandler btnSiganpyo.Click, AddressOf OnYearTimetableClick
             AddHandler btnPrint.Click, AddressOf OnPrintClick
 
             ' 한글변환 + 웹용 출력 버튼 런타임 초기화
@@ -242,8 +242,8 @@ Namespace Forms
                 btnWebCircle.ForeColor = Color.FromArgb(0, 130, 80)
                 btnWebCircle.Font = New Font("맑은 고딕", 8.5F, FontStyle.Bold)
                 RemoveHandler btnWebCircle.MouseEnter, Nothing
-                AddHandler btnWebCircle.MouseEnter, AddressOf HighlightWebCircle
-                AddHandler btnWebCircle.MouseLeave, AddressOf ResetWebCircle
+                AddHandler btnWebCircle.MouseEnter, AddressOf OnWebCircleEnter
+                AddHandler btnWebCircle.MouseLeave, AddressOf OnWebCircleLeave
                 ' Placed 10 pixels right of the HWP button, so ApplyCircleButton must run on
                 ' btnHwpCircle first.
                 btnWebCircle.Location = New Point(btnHwpCircle.Right + 10, btnHwpCircle.Top)
@@ -264,7 +264,7 @@ Namespace Forms
             ' A failed bounds restore leaves the designer size and position.
             Try : RestoreFormBounds() : Catch : End Try
 
-            AddHandler Me.FormClosing, AddressOf SaveBoundsOnClose
+            AddHandler Me.FormClosing, AddressOf OnFormClosingSave
 
             Dim cms As New ContextMenuStrip()
             cms.Items.Add("잘라내기", Nothing, AddressOf OnContextCut)
@@ -312,7 +312,7 @@ Namespace Forms
                                             End Sub
 
             AddHandler fpSpread1.Change, AddressOf fpSpread1_Change
-            AddHandler fpSpread1.SizeChanged, AddressOf ResizeGridToFit
+            AddHandler fpSpread1.SizeChanged, AddressOf OnGridResize
             ' 이동버튼(>>/<<) 클릭 시 차시 자동증가
             AddHandler fpSpread1.ButtonClicked, AddressOf OnMoveChasiButton
             AddHandler fpSpread1.CellClick, AddressOf OnMoveChasiClick
@@ -320,7 +320,7 @@ Namespace Forms
             ' reach a closed form.
             AddHandler EasyEduDb.교육과정Changed, AddressOf OnCurriculumChanged
             ' 폼이 닫힐 때 이벤트 해제
-            AddHandler Me.FormClosed, AddressOf UnsubscribeCurriculumChanged
+            AddHandler Me.FormClosed, AddressOf OnFormClosedUnsubscribe
 
             ' Start with the first class button, then take the first button whose tag parses as
             ' "grade-ban" once the teacher's saved record for this semester and year is longer

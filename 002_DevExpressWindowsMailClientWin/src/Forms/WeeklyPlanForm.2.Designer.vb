@@ -45,6 +45,10 @@ Partial Class WeeklyPlanForm
         Public ApprovalToggleButton As System.Windows.Forms.Button
         Public OwnerForm As WeeklyPlanForm
 
+        Public Sub New(other As ApprovalSettingsHandler)
+            If other IsNot Nothing Then ApprovalToggleButton = other.ApprovalToggleButton : OwnerForm = other.OwnerForm
+        End Sub
+
         Friend Sub OnApprovalClick(sender As Object, e As EventArgs)
             ConfigureApproval()
         End Sub
@@ -68,6 +72,10 @@ Partial Class WeeklyPlanForm
     Friend NotInheritable Class ScrollBottomTimerState
         Public ScrollTimer As System.Windows.Forms.Timer
         Public Context As FormClosureState
+
+        Public Sub New(other As ScrollBottomTimerState)
+            If other IsNot Nothing Then ScrollTimer = other.ScrollTimer : Context = other.Context
+        End Sub
 
         Friend Sub OnScrollTimerTick(sender As Object, e As EventArgs)
             ScrollToLastVisibleRow()
@@ -94,6 +102,10 @@ Partial Class WeeklyPlanForm
     Friend NotInheritable Class FormClosureState
         Public ContextMenu As System.Windows.Forms.ContextMenuStrip
         Public OwnerForm As WeeklyPlanForm
+
+        Public Sub New(other As FormClosureState)
+            If other IsNot Nothing Then ContextMenu = other.ContextMenu : OwnerForm = other.OwnerForm
+        End Sub
 
         Friend Sub OnSpreadMouseDown(s2 As Object, e2 As MouseEventArgs)
             If e2.Button = MouseButtons.Right Then ContextMenu.Show(OwnerForm.PlanSpread, e2.Location)

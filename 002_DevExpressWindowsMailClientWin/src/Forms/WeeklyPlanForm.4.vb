@@ -150,7 +150,7 @@ Partial Public Class WeeklyPlanForm
 
             ' ── 보기토글 단추 ──
             Dim tabNames = New String() {"단원명", "학습제재", "차시", "준비물참고", "관련영역"}
-            For Each tab In tabNames
+            For Each tab As String In tabNames
                 ' The tag has spaces removed and is the key shared by toggleButtons, viewToggles
                 ' and SlotNameOfTag.
                 Dim b = New Button() With {.Text = tab, .Tag = tab.Replace(" ", "")}

@@ -264,7 +264,9 @@ Partial Public Class WeeklySubjectForm
                 Dim slotKey As String = FooterLabelOf(slot)
                 Dim slotButton As New Button() With {.Text = slotKey}
                 Style메뉴단추190(slotButton)
-                AddHandler slotButton.Click, Sub(s As Object, ev As EventArgs) OnSlotToggleClick(slotIndex, slotKey, s, ev)
+                Dim slotClosure As New SlotToggleClosure(Nothing) With {.SlotIndex = slotIndex, .SlotKey = slotKey,
+                    .Owner = New ContextMenuClosure(Nothing) With {.OwnerForm = Me}}
+                AddHandler slotButton.Click, AddressOf slotClosure.OnSlotToggleClick
                 menuPanel.Controls.Add(slotButton)
             Next
 
@@ -345,7 +347,8 @@ Partial Public Class WeeklySubjectForm
         ctxMenu.Items.Add("전체 주 일괄 한글변환", Nothing, AddressOf OnContextAllWeeksExport)
         ctxMenu.Items.Add("자료 백업", Nothing, AddressOf OnContextBackup)
         ' The menu is passed into the handler so a right-click can show it over the grid.
-        AddHandler fpSpread1.MouseDown, Sub(s As Object, ev As MouseEventArgs) OnSpreadMouseDown(ctxMenu, s, ev)
+        Dim menuClosure As New ContextMenuClosure(Nothing) With {.ContextMenu = ctxMenu, .OwnerForm = Me}
+        AddHandler fpSpread1.MouseDown, AddressOf menuClosure.OnSpreadMouseDown
 
         AddHandler fpSpread1.Change, AddressOf OnGridCellChanged
         AddHandler fpSpread1.CellDoubleClick, AddressOf OnCellDoubleClick

@@ -170,7 +170,7 @@ Partial Public Class YearTimetableForm
 
         ' By default the first character is used, e.g. "국어" becomes "국". The names below are
         ' overridden, e.g. "창체(자)" becomes "자". An empty Tag gives "", which clears cells.
-        Dim shortName As String = Left(subjectName, 1) '최대한 한글자로
+        Dim shortName As String = Strings.Left(subjectName, 1) '최대한 한글자로
         If subjectName = "바른생활" Then shortName = "바"
         If subjectName = "슬기" Then shortName = "슬"
         If subjectName = "즐거운생활" Then shortName = "즐"

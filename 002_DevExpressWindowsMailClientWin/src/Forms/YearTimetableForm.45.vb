@@ -303,16 +303,16 @@ Namespace Forms
             ' 모자란 과목을 빈칸에 채운다 — 빈자리 많은 주부터, 앞 교시에 이어서.
             Dim weekFillCount As New Dictionary(Of Integer, Integer)()
             Dim overflowWeekCount As Integer = 0
-            Dim baseDay As Integer = AiFitBaseDay()
+            Dim baseDay As Integer() = AiFitBaseDay()
             Dim lockFirstDay As Boolean = AiFitDayLockOn
             Dim pass4Mode As Integer = 0
             Dim firstPassMode As Boolean = False
             ' The lambda captures firstPassMode and pass4Mode as variables, not as values, so it
             ' tests whatever they hold at the moment a picker calls it. Each fill pass sets
             ' firstPassMode just before calling AiFitPickFill. While firstPassMode is True, only
-            ' cells on baseDay pass.
+            ' periods below the day's base period count (baseDay(day)) pass.
             Dim lockPeriodFilter As Func(Of Integer, Integer, Boolean) =
-                Function(mc As Integer, p4 As Integer) (firstPassMode AndAlso mc <> baseDay) OrElse
+                Function(mc As Integer, p4 As Integer) (firstPassMode AndAlso baseDay(mc) > 0 AndAlso p4 >= baseDay(mc)) OrElse
                                                        (p4 = 4 AndAlso mc = pass4Mode)
             Dim pass2Move As Integer = 0, pass3Move As Integer = 0, pass4Move As Integer = 0
             Dim fillState As New Dictionary(Of String, String)()
@@ -542,7 +542,7 @@ Namespace Forms
             ' subject and adds one to its After subject. A pull-forward pair X→Y, then Y→"", nets
             ' X −1 and Y 0.
             projected = New Dictionary(Of String, Integer)(assigned)
-            For Each move In plan
+            For Each move As AiFitMove In plan
                 If move.Before <> "" Then
                     Dim subjectKey As String = AiFitKey(move.Before)
                     If projected.ContainsKey(subjectKey) Then projected(subjectKey) -= 1

@@ -12,7 +12,7 @@ Partial Public Class YearTimetableForm
         Dim sb As New StringBuilder
         Dim minP As Integer = AiFitMinPeriods
         sb.AppendLine("=== 인공지능 시수맞춤 규칙 검증 " & DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") & "  " & thak & "학년 " & tban & "반 " & AppSettings.gYear & " ===")
-        Dim ruleCount = Function(rule As String) moves.Count(Function(mv) mv.Reason = rule)
+        Dim ruleCount = Function(rule As String) moves.Where(Function(mv) mv.Note = rule).Count()
         sb.AppendLine("하루 최소 교시(설정 AiFitMinPeriods) = " & minP & " · 변경 계획 " & moves.Count & "칸 " &
                       "(★단축 " & ruleCount("★단축") & " · ★짧은날정리 " & ruleCount("★짧은날정리") & " · ★계단 " & ruleCount("★계단") & " · " &
                       "★낙차 " & ruleCount("★낙차") & " · ★평준화 " & ruleCount("★평준화") & " · ★연간보정 " & ruleCount("★연간보정") & " · ★연속풀기 " & ruleCount("★연속풀기") & ")")

@@ -24,11 +24,6 @@ Namespace Forms
             Public 고정연도 As String = ""
         End Class
 
-        Private Class CellDateInfo
-            Public DateStr As String   ' "2026-04-22" or "2026-04-06~10"
-            Public Period As Integer   ' 어느 교시의 날짜인지
-        End Class
-
         Private Class MvPanel
             Inherits Panel
             Public Sub New()
@@ -153,7 +148,12 @@ Namespace Forms
         End Function
     End Class
 
-    ' 두 연간시간표 창(담임·전담)이 함께 쓰는 되살리기 기록, 시수표 휠 막기, 이동 이력
+    ' 두 연간시간표 창(담임·전담)이 함께 쓰는 칸 날짜, 되살리기 기록, 시수표 휠 막기, 이동 이력
+    Friend Class CellDateInfo
+        Public DateStr As String   ' "2026-04-22" or "2026-04-06~10"
+        Public Period As Integer   ' 어느 교시의 날짜인지
+    End Class
+
     Friend Class 되살리기수
         Public 이름 As String = ""
         Public 칸들 As New List(Of Tuple(Of Integer, Integer, String, Object, Color))  ' Row, Col, Text, Tag, BackColor

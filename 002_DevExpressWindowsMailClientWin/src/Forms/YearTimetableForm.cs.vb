@@ -167,7 +167,7 @@ Partial Public Class YearTimetableForm
                                                            ' set, so a single change cannot close the dialog
                                                            ' twice.
                                                            If np = AiFitMinPeriods OrElse dlg.DialogResult <> DialogResult.None Then Exit Sub
-                                                           AiFitMinPeriods = np
+                                                           SetAiFitMinPeriods(np)
                                                            ' AiFitConsolidateWeek always follows the new
                                                            ' minimum. Closing with Retry lets the caller
                                                            ' rebuild the plan with both values.
@@ -759,7 +759,14 @@ Partial Public Class YearTimetableForm
             ' visibility was set.
             positionDetailButton.Invoke()
 
-            dlg.ShowDialog(Me)
+            Dim 최소교시전 As Integer = AiFitMinPeriods
+            Select Case dlg.ShowDialog(Me)
+                Case DialogResult.OK
+                    AiFit적용(movePlan, tailMoves)
+                Case DialogResult.Retry
+                    ' Retry comes from a new minimum (rebuild) or from [기본시간표 조정].
+                    If AiFitMinPeriods <> 최소교시전 Then _aiFitWantRebuild = True Else _aiFitWantBaseFix = True
+            End Select
 
         Finally
             ' Disposing the dialog also disposes every control added to it.

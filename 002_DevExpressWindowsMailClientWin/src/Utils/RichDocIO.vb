@@ -30,7 +30,7 @@ Public Module RichDocIO
                 ' append the same text twice. Example: document 0–10 with a picture at 4–5 gives
                 ' text 0–4, then 5–10.
                 p = Math.Max(p, imgs(i).Range.[End].ToInt())
-                Dim b = Utils.RichDocIO.그림png(imgs(i).Image.NativeImage)
+                Dim b = RichDocIO.그림png(imgs(i).Image.NativeImage)
                 ' A picture that fails PNG conversion is skipped without a placeholder, so pl can
                 ' hold fewer entries than doc.Images.
                 If b IsNot Nothing Then pl.Add(b)

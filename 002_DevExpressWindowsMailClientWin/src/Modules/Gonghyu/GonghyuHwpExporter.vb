@@ -74,7 +74,7 @@ Namespace Modules.Gonghyu
                     "공휴일목록_" & System.DateTime.Now.ToString("yyyyMMdd_HHmmss") & ".html")
                 ' The UTF-8 encoder writes a byte-order mark, and the meta charset also declares
                 ' UTF-8, so HWP reads the Hangul text as UTF-8.
-                System.IO.File.WriteAllText(outPath, html, New Encoding.UTF8Encoding(True))
+                System.IO.File.WriteAllText(outPath, html, New UTF8Encoding(True))
 
                 ' InitHwp has already closed the wait form and shown its own message. Finally
                 ' still runs after this Return.

@@ -36,6 +36,7 @@ Namespace Modules.Hangsa
         ' DOCX 전용 변환 모드
         Private _docxOnly As Boolean = False
         Private _lastDocx As String = ""
+        Private _lastHwp As String = ""
 
         Public Sub New(basePath As String, thak As Integer, tyear As String, schoolName As String, fp1 As FpSpread)
             Me.basePath = basePath
@@ -58,6 +59,13 @@ Namespace Modules.Hangsa
             ' Stays empty when output is disabled, the template is missing, HWP fails to start or
             ' open, or the DOCX file was not created.
             Return _lastDocx
+        End Function
+
+        ''' HWP로 내보내고 저장한 파일 경로 반환 (실패 시 빈 문자열)
+        Public Function ExportToFile(yangsik As String) As String
+            _lastHwp = ""
+            Export(yangsik)
+            Return _lastHwp
         End Function
 
         ''' 한글 출력 파일 내보내기
@@ -120,6 +128,7 @@ Namespace Modules.Hangsa
 
                 ' HWP 저장 후 PDF 변환 (VB6와 동일)
                 hwp.SaveAs(savePath, "HWP", "")
+                If File.Exists(savePath) Then _lastHwp = savePath
 
                 Try
                     Dim pdfPath = savePath.Replace(".hwp", ".pdf")

@@ -76,7 +76,7 @@ Namespace Modules.Jeondam
                     Dim 칸들(칸수전체 - 1) As String
                     For i = 0 To 칸수전체 - 1 : 칸들(i) = "" : Next
                     Dim 시수합 As Integer = 0, 칸수 As Integer = 0
-                    For 학년 = 1 To 6
+                    For 학년 As Integer = 1 To 6
                         If Not 반목록.ContainsKey(학년) Then Continue For
                         Dim 반들 = 반목록(학년)
                         ' Only the first 15 classes of a grade get cells. Later classes are not

@@ -384,7 +384,7 @@ Public Module JeondamLastYear
         ' Whoever is left received no pairing at any of the three steps.
         R2.빈손.AddRange(후보)
 
-        Dim 그대로 = R2.짝들.Count(Function(p) p.붙인길 = "작년에 이어 그대로")
+        Dim 그대로 = R2.짝들.Where(Function(p) p.붙인길 = "작년에 이어 그대로").Count()
         If 그대로 > 0 Then R2.말.Add(String.Format("작년 그대로 이어받는 분 {0}명.", 그대로))
         If R2.못담음.Count > 0 Then R2.말.Add(String.Format("🔴올해 선생님이 모자라 {0}건은 담지 못했습니다 — ", R2.못담음.Count) &
                                                 String.Join(", ", R2.못담음.Select(Function(x) x.과목글() & " " & x.학년글())))

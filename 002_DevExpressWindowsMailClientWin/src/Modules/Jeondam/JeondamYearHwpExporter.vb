@@ -51,7 +51,7 @@ Namespace Modules.Jeondam
         ' ============================================
         Public Sub Export(hakki As String)
             ' 한글출력허용 OFF면 전체 스킵
-            If Not DevExpress.WindowsMailClient.Win.Utils.AppSettings.한글출력허용 Then Return
+            If Not DevExpress.WindowsMailClient.Win.AppSettings.한글출력허용 Then Return
 
             ' Any value other than "1학기", "2학기" or "연간" leaves both flags False. HWP is still
             ' started, and the run ends in the "no data" message.

@@ -69,7 +69,7 @@ Namespace Modules.Jeondam
 
                     Dim kept As New List(Of Dictionary(Of String, String))
                     Dim removed As New List(Of String)
-                    For Each cell In cells
+                    For Each cell As Dictionary(Of String, String) In cells
                         Dim gi = FirstInt(If(cell.ContainsKey("grade"), cell("grade"), ""))
                         Dim ci = FirstInt(If(cell.ContainsKey("cls"), cell("cls"), ""))
                         Dim subj = If(cell.ContainsKey("subject"), cell("subject"), "").Trim()

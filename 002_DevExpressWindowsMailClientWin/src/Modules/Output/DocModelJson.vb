@@ -295,7 +295,7 @@ Public NotInheritable Class DocModelJson
         Dim 총열수 As Integer = t.열폭.Length
         Dim b줄 As JsonElement = Nothing
         Dim 만든줄수 As Integer = 0
-        Dim 머리수 As Integer = If(원 IsNot Nothing, 원.줄들.Count(Function(r) r.머리행), 0)
+        Dim 머리수 As Integer = If(원 IsNot Nothing, 원.줄들.Where(Function(r) r.머리행).Count(), 0)
         If b.TryGetProperty("줄들", b줄) AndAlso b줄.ValueKind = JsonValueKind.Array Then
             Dim 머리표지 As Boolean = b줄.EnumerateArray().Any(Function(r) 참(r, "머리행", False))
             Dim idx As Integer = 0

@@ -311,7 +311,7 @@ Public NotInheritable Class HaksaNoticeDoc
         If 목록.Count = 0 Then Return
         Dim 표 As New Hwpx표 With {.열폭 = 비율분(0.7, 1.25, 2.3), .바깥테두리색 = "#C9D5E1"}
         Dim 머리 As New Hwpx표줄 With {.높이 = 600}
-        For Each 이름 In {"월", "날짜", "내용"}
+        For Each 이름 As String In {"월", "날짜", "내용"}
             머리.칸들.Add(New Hwpx표칸(이름, 10.5, True, "#FFFFFF") With {.배경 = 남색, .테두리색 = 남색})
         Next
         표.줄들.Add(머리)

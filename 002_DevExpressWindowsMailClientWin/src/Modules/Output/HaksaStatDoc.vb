@@ -236,7 +236,7 @@ Public Class HaksaStatDoc
         머리.칸들.Add(Th("월  별", 2, 1, 지면))
         For Each m In HaksaDocCommon.학년도달 : 머리.칸들.Add(Th(m.ToString, 1, 1, 지면)) : Next
         머리.칸들.Add(Th("합계", 1, 1, 지면)) : 표.줄들.Add(머리)
-        표줄(표, 지면, 높이, "일  수", 2, (From m In HaksaDocCommon.학년도달 Select 자료.일수(m).ToString).ToList, 자료.일수.Values.Sum().ToString, True)
+        표줄(표, 지면, 높이, "일  수", 2, (From m In HaksaDocCommon.학년도달 Select 글 = 자료.일수(m).ToString).ToList, 자료.일수.Values.Sum().ToString, True)
         Dim 첫 As Boolean = True
         For Each lead In {Tuple.Create("토요일", 자료.sat), Tuple.Create("일요일", 자료.sun), Tuple.Create("공휴일", 자료.pub), Tuple.Create("개교기념일", 자료.gae), Tuple.Create("재량휴업일", 자료.jae), Tuple.Create("방  학", 자료.vac)}
             Dim r As New Hwpx표줄 With {.높이 = 높이}
@@ -255,7 +255,7 @@ Public Class HaksaStatDoc
             Dim x As Integer = 자료.sat(m) + 자료.sun(m) + 자료.pub(m) + 자료.gae(m) + 자료.jae(m) + 자료.vac(m) : 휴계 += x : 계.칸들.Add(Td(점(x), 지면))
         Next
         계.칸들.Add(Td(휴계.ToString, 지면, "#000000", "#EEF2F9", True)) : 표.줄들.Add(계)
-        표줄(표, 지면, 높이, "수업일수", 2, (From m In HaksaDocCommon.학년도달 Select 자료.stu(m).ToString).ToList, (자료.학기1 + 자료.학기2).ToString, True)
+        표줄(표, 지면, 높이, "수업일수", 2, (From m In HaksaDocCommon.학년도달 Select 글 = 자료.stu(m).ToString).ToList, (자료.학기1 + 자료.학기2).ToString, True)
         문서.블록들.Add(표)
         문서.블록들.Add(New Hwpx문단 With {.Text = "", .SizePt = 4})
         Dim 열비 As Integer() = {2500, 4300, 지면.본문폭 - 2500 - 4300}

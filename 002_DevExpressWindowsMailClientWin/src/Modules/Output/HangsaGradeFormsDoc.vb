@@ -18,6 +18,7 @@ Namespace Modules.Output
             Public 학습주제 As String = ""
             Public 관련영역 As String = ""
             Public 비고 As String = ""
+            Public 대상 As String = ""      ' 학년행사는 "n학년", 학교행사는 적용학년
             ''' <summary>배당 칸 수 (종료-시작+1). 시작/종료 없으면 0</summary>
             Public ReadOnly Property 시간수 As Integer
                 Get
@@ -149,12 +150,13 @@ Namespace Modules.Output
             Return If(m.Success, CInt(m.Value), 0)
         End Function
 
-        Private Shared Function 자료(hak As Integer, 적용과목없으면제외 As Boolean) As List(Of 행)
+        Private Shared Function 자료(hak As Integer, 적용과목없으면제외 As Boolean, Optional 학교 As Boolean = False) As List(Of 행)
             Dim L As New List(Of 행)
             ' Any exception ends reading. The rows gathered up to that point are still sorted and
             ' returned.
             Try
-                Dim t = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get학년행사ByYear(hak, AppSettings.gYear)
+                Dim t = If(학교, DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get학교행사(),
+                           DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get학년행사ByYear(hak, AppSettings.gYear))
                 If t Is Nothing Then Return L
                 ' A missing column and a DBNull value both read as "".
                 Dim g = Function(row As DataRow, c As String) As String
@@ -176,6 +178,7 @@ Namespace Modules.Output
                         .학습주제 = g(row, "학습주제"),
                         .관련영역 = g(row, "관련영역1"),
                         .비고 = g(row, "비고"),
+                        .대상 = If(학교, g(row, "적용학년"), hak & "학년"),
                         .시작 = 교시값(g(row, "시작시간")),
                         .끝 = 교시값(g(row, "종료시간"))}
                     ' A row with only a start period counts as one period (3..3 gives 시간수 1). If
@@ -249,8 +252,11 @@ Namespace Modules.Output
 #Region "문서 생성"
 
         ''' <summary>hwpx 문서 생성</summary>
-        Public Shared Function BuildDoc(hak As Integer, 양식 As Integer, Optional 제외옵션 As Boolean = False, Optional 지면 As EduDocStyle.지면규격 = Nothing) As Hwpx문서
-            Dim L = 자료(hak, 제외옵션)
+        Public Shared Function BuildDoc(hak As Integer, 양식 As Integer, Optional 제외옵션 As Boolean = False, Optional 지면 As EduDocStyle.지면규격 = Nothing,
+                                        Optional 학교 As Boolean = False) As Hwpx문서
+            Dim L = 자료(hak, 제외옵션, 학교)
+            ' 학교행사 양식은 학년 없이(hak 0) 머리에 학교 이름만 적는다.
+            If 학교 Then hak = 0
             ' No rows yields Nothing here, and Build returns "" for the same case.
             If L.Count = 0 Then Return Nothing
             If 지면 Is Nothing Then 지면 = EduDocStyle.지면규격.콤팩트()
@@ -263,14 +269,15 @@ Namespace Modules.Output
         End Function
 
         ''' <summary>html 문서 생성</summary>
-        Public Shared Function Build(hak As Integer, 양식 As Integer, Optional 제외옵션 As Boolean = False) As String
-            Dim L = 자료(hak, 제외옵션)
+        Public Shared Function Build(hak As Integer, 양식 As Integer, Optional 제외옵션 As Boolean = False,
+                                     Optional 학교 As Boolean = False) As String
+            Dim L = 자료(hak, 제외옵션, 학교)
             If L.Count = 0 Then Return ""
             Dim 제목 = 양식제목(양식)
             Dim sb As New StringBuilder()
             sb.Append(EduDocStyle.문서머리(제목))
             sb.AppendLine("<div class=""sheet"">")
-            sb.Append(EduDocStyle.제목줄(제목, AppSettings.gYear & "학년도", AppSettings.gSchool & " " & hak & "학년"))
+            sb.Append(EduDocStyle.제목줄(제목, AppSettings.gYear & "학년도", AppSettings.gSchool & If(학교, "", " " & hak & "학년")))
             sb.AppendLine("<table style=""font-size:11px"">")
 
             Select Case 양식
@@ -286,7 +293,7 @@ Namespace Modules.Output
                     Dim i = 0 : Dim sum() As Integer = New Integer(3) {}
                     For Each G In 묶기(L)
                         i += 1 : Dim r0 = G(0)
-                        sb.Append($"<tr><td>{i}</td><td>{r0.행사명}</td><td>{r0.날짜.Month}.{r0.날짜.Day}({r0.요일})</td><td>{hak}학년</td>")
+                        sb.Append($"<tr><td>{i}</td><td>{r0.행사명}</td><td>{r0.날짜.Month}.{r0.날짜.Day}({r0.요일})</td><td>{r0.대상}</td>")
                         For k = 1 To 8
                             ' When periods overlap inside a group, LastOrDefault picks the later
                             ' row in sort order. Example: rows 1~3 and 2~2 show the 2~2 row's
@@ -325,7 +332,7 @@ Namespace Modules.Output
                     Dim i As Integer = 0
                     For Each G In 묶기(L)
                         i += 1 : Dim r0 = G(0)
-                        sb.AppendLine($"<tr><td>{i}</td><td>{r0.날짜.Month}.{r0.날짜.Day}</td><td>{r0.요일}</td><td>{r0.행사명}</td><td>{hak}학년</td>" &
+                        sb.AppendLine($"<tr><td>{i}</td><td>{r0.날짜.Month}.{r0.날짜.Day}</td><td>{r0.요일}</td><td>{r0.행사명}</td><td>{r0.대상}</td>" &
                             $"<td>{묶음시간(G)}</td><td class=""evt"">{String.Join("<br>", G.Select(Function(r) 편성글(r)).Where(Function(t) t <> ""))}</td>" &
                             $"<td class=""evt"">{String.Join("<br>", G.Where(Function(r) r.비고 <> "").Select(Function(r) r.비고))}</td></tr>")
                     Next
@@ -374,7 +381,7 @@ Namespace Modules.Output
             지면.여백적용(d)
             d.블록들.Add(New Hwpx문단() With {.Text = 제목, .SizePt = 지면.제목pt, .Bold = True, .Underline = True, .Color = "#1F3864", .Align = "CENTER"})
             d.블록들.Add(New Hwpx문단() With {.Text = "", .SizePt = 6})
-            d.블록들.Add(New Hwpx문단() With {.Text = AppSettings.gYear & "학년도 · " & AppSettings.gSchool & " " & hak & "학년", .SizePt = 지면.부제pt, .Align = "RIGHT", .Color = "#5C6B7C"})
+            d.블록들.Add(New Hwpx문단() With {.Text = AppSettings.gYear & "학년도 · " & AppSettings.gSchool & If(hak > 0, " " & hak & "학년", ""), .SizePt = 지면.부제pt, .Align = "RIGHT", .Color = "#5C6B7C"})
             Return d
         End Function
 
@@ -423,7 +430,7 @@ Namespace Modules.Output
                 줄.칸들.Add(Td($"{r0.날짜.Month}.{r0.날짜.Day}", 지면))
                 줄.칸들.Add(Td(r0.요일, 지면))
                 줄.칸들.Add(Td(r0.행사명, 지면))
-                줄.칸들.Add(Td($"{hak}학년", 지면))
+                줄.칸들.Add(Td(r0.대상, 지면))
                 줄.칸들.Add(Td(묶음시간(grp), 지면))
                 줄.칸들.Add(줄칸(grp.Select(Function(r) 편성글(r)).Where(Function(t) t <> ""), 지면))
                 줄.칸들.Add(줄칸(grp.Where(Function(r) r.비고 <> "").Select(Function(r) r.비고), 지면))
@@ -501,7 +508,7 @@ Namespace Modules.Output
                 줄.칸들.Add(Td($"{i}", 지면, 한줄))
                 줄.칸들.Add(Td(r.행사명, 지면))
                 줄.칸들.Add(Td($"{r.날짜.Month}.{r.날짜.Day}({r.요일})", 지면, 한줄))
-                줄.칸들.Add(Td($"{hak}학년", 지면, 한줄))
+                줄.칸들.Add(Td(r.대상, 지면, 한줄))
                 ' 그날의 각 교시 배치
                 For k = 1 To 8
                     Dim r1 As 행 = grp.LastOrDefault(Function(v) v.시간수 > 0 AndAlso k >= v.시작 AndAlso k <= v.끝)
@@ -568,5 +575,20 @@ Namespace Modules.Output
 
 #End Region
 
+    End Class
+
+    ''' <summary>학교행사(전교) 관련 서식 3종 — HangsaGradeFormsDoc 와 같은 양식을 학교행사 자료로 만든다.</summary>
+    Public Class HangsaSchoolFormsDoc
+        Public Shared Function 양식제목(양식 As Integer) As String
+            Return HangsaGradeFormsDoc.양식제목(양식)
+        End Function
+
+        Public Shared Function Build(hak As Integer, 양식 As Integer, Optional 제외옵션 As Boolean = False) As String
+            Return HangsaGradeFormsDoc.Build(hak, 양식, 제외옵션, 학교:=True)
+        End Function
+
+        Public Shared Function BuildDoc(hak As Integer, 양식 As Integer, Optional 제외옵션 As Boolean = False, Optional 지면 As EduDocStyle.지면규격 = Nothing) As Hwpx문서
+            Return HangsaGradeFormsDoc.BuildDoc(hak, 양식, 제외옵션, 지면, 학교:=True)
+        End Function
     End Class
 End Namespace

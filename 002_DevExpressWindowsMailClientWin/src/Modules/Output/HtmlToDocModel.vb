@@ -193,8 +193,8 @@ Namespace Modules.Output
                     칸.RowSpan = c.RowSpan
                     칸.테두리색 = "#9FB0C6"
                     칸.가로정렬 = c.정렬
-                    For Each t In c.글.Split(ControlChars.Lf)
-                        칸.줄들.Add(New Hwpx칸줄() With {.Text = t, .SizePt = 글pt,
+                    For Each 줄글 In c.글.Split(ControlChars.Lf)
+                        칸.줄들.Add(New Hwpx칸줄() With {.Text = 줄글, .SizePt = 글pt,
                                                         .Bold = c.굵게, .Color = c.색})
                     Next
                     If 칸.줄들.Count = 0 Then 칸.줄들.Add(New Hwpx칸줄() With {.Text = "", .SizePt = 글pt})

@@ -127,7 +127,7 @@ Namespace Modules.Output
                         Dim occupied(Math.Max(0, rowCnt - 1), Math.Max(0, colCnt - 1)) As Boolean
                         For ri = 0 To rowCnt - 1
                             Dim ci As Integer = 0
-                            For Each cell In 표.줄들(ri).칸들
+                            For Each cell As Hwpx표칸 In 표.줄들(ri).칸들
                                 While ci < colCnt AndAlso occupied(ri, ci)
                                     ci += 1
                                 End While
@@ -150,7 +150,7 @@ Namespace Modules.Output
                                 등록테두리(cell.배경, cell.테두리색, cell.테두리없음, False, 굵은변)
                                 등록문단(cell.가로정렬)
                                 If cell.줄들.Count = 0 Then 등록글자(10.0F, False, False, "#000000")
-                                For Each run In cell.줄들
+                                For Each run As Hwpx칸줄 In cell.줄들
                                     등록글자(run.SizePt, run.Bold, run.Underline, run.Color)
                                 Next
                                 ci += cs

@@ -112,7 +112,7 @@ Namespace Modules.Output
             빈.줄들.Add(New Hwpx칸줄() With {.Text = "", .SizePt = 6}) : 머리.칸들.Add(빈)
             Dim 빈2 As New Hwpx표칸() With {.테두리없음 = True}
             빈2.줄들.Add(New Hwpx칸줄() With {.Text = "", .SizePt = 6}) : 본문.칸들.Add(빈2)
-            For Each 이름 In 이름들
+            For Each 이름 As String In 이름들
                 머리.칸들.Add(칸(이름, 지면.머리pt, "#1F3864", "#D9E2F3", True, "CENTER"))
                 Dim c As New Hwpx표칸() With {.테두리색 = "#9FB0C6", .가로정렬 = "CENTER"}
                 c.줄들.Add(New Hwpx칸줄() With {.Text = "", .SizePt = 지면.본문pt})

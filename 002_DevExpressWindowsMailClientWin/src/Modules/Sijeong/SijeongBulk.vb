@@ -140,8 +140,8 @@ Public Module SijeongBulk
         If 학급들.Count < 6 Then
             s.AppendLine("→ 학급이 적어 1~6학년 3반씩인 가짜 학교로 셈을 봅니다")
             학급들.Clear()
-            For 학년 = 1 To 6
-                For 반 = 1 To 3
+            For 학년 As Integer = 1 To 6
+                For 반 As Integer = 1 To 3
                     학급들.Add(학급시정.표준형(학년, 반))
                 Next
             Next

@@ -245,6 +245,13 @@ Public Class 학급시정
                 End Select
             End Get
         End Property
+
+        ''' <summary>이 자리를 표에 적을 글 조각들 — 이름, 시작, 끝 (빈 것은 뺀다)</summary>
+        Public ReadOnly Property 글감들 As List(Of String)
+            Get
+                Return New List(Of String) From {이름, 시작글, 끝글}.Where(Function(t) t <> "").ToList()
+            End Get
+        End Property
     End Class
 End Class
 End Namespace

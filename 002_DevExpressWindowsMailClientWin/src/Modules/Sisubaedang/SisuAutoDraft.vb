@@ -304,7 +304,7 @@ Namespace Modules.Sisubaedang
                     ' the broken plans too.
                     Dim 줄목록 As List(Of SisuVerify.결과줄) = 검산.줄들.Where(Function(x) x.검사 <> "학년군 총계" _
                                                                             AndAlso x.검사 <> "학기 합").ToList()
-                    Dim 어긋남 As Integer = 줄목록.Count(Function(x) x.판정 = SisuVerify.등급.어긋남)
+                    Dim 어긋남 As Integer = 줄목록.Where(Function(x) x.판정 = SisuVerify.등급.어긋남).Count()
                     If 어긋남 > 0 Then 안됨 += 1
                     sb.AppendLine($"  [{안.이름}] " & If(어긋남 = 0, "검산 PASS", $"검산 FAIL {어긋남}건"))
                     sb.AppendLine($"    {안.증감글()}")

@@ -7,7 +7,7 @@ Namespace Modules.Today
     Public Module TodayClassService
 
         Private ReadOnly _json As New JsonSerializerOptions With {
-            .Encoder = Text.Encodings.Web.JavaScriptEncoder.UnsafeRelaxedJsonEscaping,
+            .Encoder = System.Text.Encodings.Web.JavaScriptEncoder.UnsafeRelaxedJsonEscaping,
             .PropertyNamingPolicy = JsonNamingPolicy.CamelCase,
             .WriteIndented = False
         }

@@ -99,8 +99,36 @@ Public Module WeeklyMode
             Next
         Catch
         End Try
+        ' 시수누계 수정(SisuNugeEditForm)에서 저장한 과목별 보정값을 더한다.
+        For Each kv In Load누계보정(학년, 학기, 연도)
+            result(kv.Key) = If(result.ContainsKey(kv.Key), result(kv.Key), 0) + kv.Value
+        Next
         Return result
     End Function
+
+    Private Function 누계보정키(ByVal 학년 As Integer, ByVal 학기 As String, ByVal 연도 As String) As String
+        Return "시수누계보정_" & 연도 & "_" & 학기 & "_" & 학년
+    End Function
+
+    ''' <summary>과목코드별 누계 보정값 ("국=2;수=-1" 형식으로 설정 테이블에 저장). 읽지 못하면 빈 사전.</summary>
+    Public Function Load누계보정(ByVal 학년 As Integer, ByVal 학기 As String, ByVal 연도 As String) As Dictionary(Of String, Integer)
+        Dim map As New Dictionary(Of String, Integer)()
+        Try
+            Dim raw As String = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting(누계보정키(학년, 학기, 연도), "")
+            For Each part In raw.Split(";"c)
+                Dim kv = part.Split("="c)
+                Dim n As Integer
+                If kv.Length = 2 AndAlso kv(0).Trim() <> "" AndAlso Integer.TryParse(kv(1), n) AndAlso n <> 0 Then map(kv(0).Trim()) = n
+            Next
+        Catch
+        End Try
+        Return map
+    End Function
+
+    Public Sub Save누계보정(ByVal 학년 As Integer, ByVal 학기 As String, ByVal 연도 As String, ByVal 보정 As Dictionary(Of String, Integer))
+        DevExpress.WindowsMailClient.Win.Data.EasyEduDb.SetSetting(누계보정키(학년, 학기, 연도),
+            String.Join(";", 보정.Where(Function(kv) kv.Value <> 0).Select(Function(kv) kv.Key & "=" & kv.Value)))
+    End Sub
     Private Function MdToInt(ByVal dateStr As String) As Integer
         Try
             Dim s As String = Trim(If(dateStr, ""))

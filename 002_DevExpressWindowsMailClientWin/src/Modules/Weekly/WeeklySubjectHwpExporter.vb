@@ -498,7 +498,7 @@ Namespace Modules.Weekly
             sbLg.Insert(0, "[과목형 한글 되읽기 대조] 필드 " & lastV.Count & "개 · 불일치 " & mC & Environment.NewLine)
 
             ' Overwrites the log in the application directory on every verified export.
-            Try : IO.File.WriteAllText(IO.Path.Combine(AppContext.BaseDirectory, "hwpweeklysub_verify.log"), sbLg.ToString(), Text.Encoding.UTF8) : Catch : End Try
+            Try : IO.File.WriteAllText(IO.Path.Combine(AppContext.BaseDirectory, "hwpweeklysub_verify.log"), sbLg.ToString(), System.Text.Encoding.UTF8) : Catch : End Try
 
         End Sub
 

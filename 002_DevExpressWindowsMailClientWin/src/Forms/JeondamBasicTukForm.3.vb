@@ -81,6 +81,7 @@ Partial Public Class JeondamBasicTukForm
                 .목표합 = 내목표.Sum(Function(t) t.시수),
                 .채운 = 결과.채운시수,
                 .자리없음 = 결과.못놓음.Count,
+                .못놓은것 = 결과.못놓음,
                 .방빈시간 = 방빈시간,
                 .교사명 = 옛.교사명,
                 .그리드 = 활성그리드(),

@@ -327,7 +327,7 @@ Partial Public Class SiganpyoAdjustForm
         Select Case yangsik
             Case "16", "군"
                 ' 1~6학년 데이터를 읽어 한 파일로 출력
-                Dim exporter As New DevExpress.WindowsMailClient.Win.Modules.Sisubaedang.SisubaedangHwpExporter(basePath, currentGrade, tyear, DevExpress.WindowsMailClient.Win.Forms.AppSettings.gSchool, Nothing)
+                Dim exporter As New DevExpress.WindowsMailClient.Win.Modules.Sisubaedang.SisubaedangHwpExporter(basePath, currentGrade, tyear, AppSettings.gSchool, Nothing)
                 If diagLog IsNot Nothing Then exporter.DiagLogPath = diagLog
                 Dim extraGrid As New FpSpread()
                 Try
@@ -344,12 +344,12 @@ Partial Public Class SiganpyoAdjustForm
                 End If
                 ' The proportional form always exports the all-grade sheet, whatever grade is on
                 ' screen.
-                Dim propExporter As New DevExpress.WindowsMailClient.Win.Modules.Sisubaedang.SisubaedangHwpExporter(basePath, "전", tyear, DevExpress.WindowsMailClient.Win.Forms.AppSettings.gSchool, fpSpreadAll)
+                Dim propExporter As New DevExpress.WindowsMailClient.Win.Modules.Sisubaedang.SisubaedangHwpExporter(basePath, "전", tyear, AppSettings.gSchool, fpSpreadAll)
                 If diagLog IsNot Nothing Then propExporter.DiagLogPath = diagLog
                 propExporter.ExportProportional()
             Case Else
                 Dim gridForExport As FpSpread = If(currentFp, fpSpreadAll)
-                Dim exporter As New DevExpress.WindowsMailClient.Win.Modules.Sisubaedang.SisubaedangHwpExporter(basePath, currentGrade, tyear, DevExpress.WindowsMailClient.Win.Forms.AppSettings.gSchool, gridForExport)
+                Dim exporter As New DevExpress.WindowsMailClient.Win.Modules.Sisubaedang.SisubaedangHwpExporter(basePath, currentGrade, tyear, AppSettings.gSchool, gridForExport)
                 If diagLog IsNot Nothing Then exporter.DiagLogPath = diagLog
                 exporter.ExportToHwp(yangsik)
         End Select

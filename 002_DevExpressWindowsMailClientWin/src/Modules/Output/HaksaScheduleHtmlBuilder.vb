@@ -1,4 +1,3 @@
-Imports System.Net
 Imports DevExpress.WindowsMailClient.Win.Modules.Haksa
 
 Namespace Modules.Output
@@ -85,7 +84,7 @@ Public NotInheritable Class HaksaScheduleHtmlBuilder
             sb.AppendLine("<tr><th style=""width:40px"">주</th><th style=""width:110px"">기 간</th><th style=""width:56px"">수업<br>일수</th><th>학사일정 및 주요행사</th></tr>")
             Dim 계 As Integer = 0
             For Each 줄 In 줄들.Where(Function(x) x.학기 = 학기)
-                sb.AppendLine($"<tr><td class=""grp"">{줄.번호}</td><td>{줄.기간}</td><td>{줄.일수}</td><td class=""evt"">{String.Join("<br>", 줄.일정.Select(Function(t) WebUtility.HtmlEncode(t)))}</td></tr>")
+                sb.AppendLine($"<tr><td class=""grp"">{줄.번호}</td><td>{줄.기간}</td><td>{줄.일수}</td><td class=""evt"">{String.Join("<br>", 줄.일정.Select(Function(t) t.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")))}</td></tr>")
                 계 += 줄.일수
             Next
             sb.AppendLine($"<tr class=""sum""><td colspan=""2"">계</td><td>{계}</td><td></td></tr>")

@@ -4,7 +4,7 @@ Imports System.Text
 
 Public Class Class_Sms
 
-    Public ServerIPAddresSms As String = "203.0.113.10"
+    Public ServerIPAddresSms As String = New Uri(서버("http://203.0.113.10")).Host
     Public ServerPortSms As String = "9201"
     Public Token As String = "YOUR_SMS_TOKEN"
 

@@ -7,7 +7,7 @@ Imports System.Web.Script.Serialization
 ''' /api/ye/* 호출 브리지
 ''' </summary>
 Public Class Class_YeApi
-    Public Shared BaseUrl As String = "https://api.service.example"
+    Public Shared BaseUrl As String = 서버("https://api.service.example")
     Public Shared ApiKey As String = "YOUR_API_KEY"
     Public Shared LastError As String = ""
     Private Shared 내메일추적 As String = ""

@@ -29,7 +29,7 @@ Public Class Form_0Start
         Dim MyImNotice As String = ""
         Try
             Application.DoEvents()
-            ServerVer = Myweb.DownloadString("http://updates.example/together/ver_al.txt")
+            ServerVer = Myweb.DownloadString(서버("http://updates.example/together/ver_al.txt"))
             Application.DoEvents()
 
             If ServerVer.Length <= 0 Then
@@ -43,7 +43,7 @@ Public Class Form_0Start
                 If MyIntImVer < MyIntVer Then
 
                     Application.DoEvents()
-                    MyNotice = Myweb.DownloadString("http://updates.example/together/informdn_al.txt")
+                    MyNotice = Myweb.DownloadString(서버("http://updates.example/together/informdn_al.txt"))
                     Application.DoEvents()
 
                     If Mid(MyNotice, 1, 2) <> "no" Then
@@ -62,7 +62,7 @@ Public Class Form_0Start
 
                 Else
                     Application.DoEvents()
-                    MyImNotice = Myweb.DownloadString("http://updates.example/together/inform_al.txt")
+                    MyImNotice = Myweb.DownloadString(서버("http://updates.example/together/inform_al.txt"))
 
                     If Mid(MyImNotice, 1, 2) <> "no" Then
                         Form_inform.안내 = MyImNotice
@@ -71,7 +71,7 @@ Public Class Form_0Start
 
                     Application.DoEvents()
 
-                    임시서버 = Myweb.DownloadString("http://updates.example/together/imsi_server.txt")
+                    임시서버 = Myweb.DownloadString(서버("http://updates.example/together/imsi_server.txt"))
                     Application.DoEvents()
 
                 End If

@@ -31,7 +31,7 @@ Partial Public Class Form_1Start
     Private Sub 이지에듀조회()
 
 
-        sqlUrl = "http://samples.example/"
+        sqlUrl = 서버("http://samples.example/")
 
 
         Dim myid As String

@@ -27,7 +27,7 @@ Public Class Form_Login
 
 
         Dim wc As WebClient = New WebClient()
-        Dim data = wc.DownloadString("http://download.example/together/ver_al.txt")
+        Dim data = wc.DownloadString(서버("http://download.example/together/ver_al.txt"))
         Label4.Text = "Ver." + Myver
 
 
@@ -330,9 +330,9 @@ Public Class Form_Login
         Dim datainfomdn = ""
 
         Try
-            dataver = wc.DownloadString("http://download.example/together/ver_al.txt")
-            datainfom = wc.DownloadString("http://download.example/together/inform_al.txt")
-            datainfomdn = wc.DownloadString("http://download.example/together/informdn_al.txt")
+            dataver = wc.DownloadString(서버("http://download.example/together/ver_al.txt"))
+            datainfom = wc.DownloadString(서버("http://download.example/together/inform_al.txt"))
+            datainfomdn = wc.DownloadString(서버("http://download.example/together/informdn_al.txt"))
 
             '안내문이 있습니다.
             If Mid(datainfomdn, 1, 2) <> "no" Then

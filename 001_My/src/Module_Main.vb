@@ -92,7 +92,15 @@ Module Module_Main
 	Public xData_Safe As New Class_Data_Safe
 	Public sqlUrl As String
 	Public sql As String
-	Public sqlLoginUrl As String = "https://eduportal.example/inf_api/"
+	Public sqlLoginUrl As String = 서버("https://eduportal.example/inf_api/")
+
+	' Every server address the code names goes through 서버: the registry value 서버주소 (for example
+	' "http://127.0.0.1:8099") takes the place of the address's scheme, host and port; empty keeps it as written.
+	Public Function 서버(ByVal url As String) As String
+		Dim s As String = ReadRegKey("Software\LanlenixInfo\LanlenixTogether", "서버주소", "")
+		If s = "" Then Return url
+		Return s.TrimEnd("/"c) & url.Substring(New Uri(url).GetLeftPart(UriPartial.Authority).Length)
+	End Function
 	Public wurl As String = ""
 
 

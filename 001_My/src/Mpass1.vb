@@ -96,7 +96,7 @@ Public Class Mpass1
             Dim lCount As Integer
 
             Dim 학교 As New ADODB.Recordset
-            학교.Open("http://school-service.example/schoolinfo.php?u1=" & 학교명 & "&u2=" & 시도명 & "&u3=" & 적용년도, , CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CommandTypeEnum.adCmdText)
+            학교.Open(서버("http://school-service.example/schoolinfo.php?u1=") & 학교명 & "&u2=" & 시도명 & "&u3=" & 적용년도, , CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CommandTypeEnum.adCmdText)
 
             If 학교.RecordCount <> 0 Then
                 lCount = 학교.RecordCount

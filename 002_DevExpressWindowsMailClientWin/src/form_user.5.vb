@@ -39,7 +39,7 @@ Partial Public Class form_user
 
 			Dim 학반목록 As New List(Of String)
 			' Looks up the key built from a header prefix such as "3-" or "전-".
-			Dim 있음 = Function(해더키 As String) ids.Contains(RosterLocalSync.키생성(해더키))
+			Dim 있음 = Function(해더키 As String) ids.Any(Function(x) x.StartsWith(RosterLocalSync.키생성(해더키)))
 			Dim 현재 As String
 			For 학 As Integer = 1 To 6
 				If 있음(학 & "-") Then 학반목록.Add(학.ToString())

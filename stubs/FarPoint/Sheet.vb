@@ -1188,6 +1188,16 @@ Namespace FarPoint.Win.Spread
         Public Sub AddRange(sheets As SheetView())
             For Each s In sheets : Add(s) : Next
         End Sub
+        ' 시트 수를 정하면 모자란 만큼 빈 시트를 붙이고 남는 만큼 뒤에서 뗀다.
+        Public Shadows Property Count As Integer
+            Get
+                Return MyBase.Count
+            End Get
+            Set(value As Integer)
+                While MyBase.Count < value : Add(New SheetView()) : End While
+                While MyBase.Count > Math.Max(0, value) : RemoveAt(MyBase.Count - 1) : End While
+            End Set
+        End Property
         Protected Overrides Sub InsertItem(index As Integer, item As SheetView)
             item.Owner = _spread
             MyBase.InsertItem(index, item)

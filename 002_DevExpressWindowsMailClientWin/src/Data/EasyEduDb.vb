@@ -51,14 +51,6 @@ Namespace Data
             RaiseEvent 연간시간표Live(학년, 반, 과목명, entries)
         End Sub
 
-        Private Const DDL비교과행사 As String = "CREATE TABLE IF NOT EXISTS 비교과행사 (" & _
-                                                 "id INTEGER PRIMARY KEY AUTOINCREMENT," & _
-                                                 "학반아이디 TEXT, 담당 TEXT, 순번 INTEGER," & _
-                                                 "날짜 TEXT NOT NULL, 요일 TEXT, 대상학년 INTEGER, 대상반 INTEGER," & _
-                                                 "행사명 TEXT NOT NULL, 적용과목 TEXT, 시작시간 TEXT, 종료시간 TEXT, 학습주제 TEXT," & _
-                                                 "관련영역1 TEXT, 관련영역2 TEXT, 관련영역3 TEXT, 시수 TEXT, 비고 TEXT," & _
-                                                 "수정일 TEXT DEFAULT (datetime('now','localtime')))"
-
         Private Shared _dbPath As String = ""
 
         ' ═══ [시험 모드] DB 격리 — 메인 실 DB 보호 ═══

@@ -408,7 +408,7 @@ Namespace Forms
                     Dim key As New Point(dayCol(day), perNo)
                     If jCells IsNot Nothing AndAlso jCells.ContainsKey(key) Then
                         ' DB의 과목명을 앱 기준 표준명으로 치환한 뒤 비교한다.
-                        Dim dVal = 단위등록표준명(과목명)
+                        Dim dVal = 전담과목표기(과목명)
                         Dim gVal = jCells(key)
                         ' An empty screen value is not counted as a difference, only a non-empty
                         ' value that disagrees with the DB.

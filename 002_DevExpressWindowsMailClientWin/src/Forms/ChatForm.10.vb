@@ -3,7 +3,6 @@ Partial Public Class ChatForm
     Inherits EduStdForm
 
 
-    Private Const REG_CHAT As String = "Software\EasyEdu\Chat"
 
     ' ── 건의 검토함 창 (담당자) — 플로팅 컴포넌트 ────────────────────────
     Private Sub ShowSuggestInbox()

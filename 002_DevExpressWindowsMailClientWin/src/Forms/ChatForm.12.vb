@@ -6,8 +6,6 @@ Namespace Forms
 Partial Public Class ChatForm
     Inherits EduStdForm
 
-    Private Const REG_READ As String = "Software\EasyEdu\Chat\Read"
-    Private Const REG_CHAT As String = "Software\EasyEdu\Chat"
 
     Private Sub LoadReads()
         Try

@@ -6,10 +6,6 @@ Namespace Forms
     Partial Public Class ChatForm
         Inherits EduStdForm
 
-        Private Const ANSWER_TAG As String = "🏢 quarivio 답변"
-        Private Const WM_NCLBUTTONDOWN As Integer = &HA1
-        Private Const WM_NCHITTEST As Integer = &H84
-        Private Const HTLEFT As Integer = 10
 
         Private Function ShowPrivacyConsentDialog() As Boolean
             Dim Highlighted As Boolean = chatDark

@@ -25,15 +25,12 @@ Namespace Forms
         ' 창 테두리 리사이즈 (폼이 FormBorderStyle.None + 자체 헤더UI — 커서만 바뀌고
         ' 안 움직이는 증상 해결: WM_NCHITTEST 에서 Windows OS가 테두리 드래그=크기조절을
         ' 직접 처리하도록 방향만 알려줌)
-        Private Const WM_NCHITTEST As Integer = &H84
-        Private Const HTLEFT As Integer = 10
 
         ' ── 입력창 확장/축소 토글 ──
 
         ' 투표 생성 버튼 (텍스트박스 오른쪽 내부, 그림 아이콘, 학교 측에게만 표시)
 
         ' 입력 패널 높이 (토글로 크게/작게)
-        Private Const INPUT_H_SMALL As Integer = 76
 
         ' 입력창 텍스트가 우측 오버레이 버튼 아래로 흐르도록 우측 여백 확보 (픽셀 단위 win32 메시지)
 

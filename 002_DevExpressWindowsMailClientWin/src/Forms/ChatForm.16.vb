@@ -10,8 +10,6 @@ Namespace Forms
         Inherits EduStdForm
 
 #Region "상태"
-        Private miInviteGroup As System.Windows.Forms.ToolStripMenuItem
-        Private Const HTLEFT As Integer = 10
 #End Region
 #Region "초대·다자방 전환"
         ''' <summary>

@@ -4,9 +4,6 @@ Namespace Forms
     Partial Public Class ChatForm
         Inherits EduStdForm
 
-        Private Const HTLEFT As Integer = 10, HTRIGHT As Integer = 11, HTTOP As Integer = 12, HTTOPLEFT As Integer = 13, HTTOPRIGHT As Integer = 14
-        Private Const INPUT_H_SMALL As Integer = 76, INPUT_H_BIG As Integer = 220
-        Private Const EM_SETMARGINS As Integer = &HD3
 
         Private Sub CreatePinBar()
             pinBar = New Panel With {.Height = 40, .Dock = DockStyle.Top, .BackColor = Color.FromArgb(255, 243, 191), .Visible = False}

@@ -29,7 +29,6 @@ Partial Public Class ChatForm
 #End Region
 
 #Region "Win32 API"
-    Private Const HTLEFT As Integer = 10, HTTOP As Integer = 12
 
 #End Region
 

@@ -6,12 +6,7 @@ Namespace Forms
         Inherits EduStdForm
         ' 따라잡기가 처리 중인 동안만 True.
 
-        <DllImport("user32.dll", EntryPoint:="GetForegroundWindow")>
-        Private Shared Function GetForegroundWindow() As IntPtr
-        End Function
 
-        Private Property pollTimer As System.Windows.Forms.Timer
-        Private Property badgeTimer As System.Windows.Forms.Timer
 
         Private Sub RunOpenGradeCategory()
             OpenGradeCategory()

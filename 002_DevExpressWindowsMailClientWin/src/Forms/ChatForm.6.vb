@@ -170,7 +170,7 @@ Namespace Forms
                                                      Where m.Num > 0 AndAlso (IsPoll(m.Content) OrElse IsAlert(m.Content))
                                                      Select m.Num).ToList()
                     If pollNums.Count > 0 Then
-                        For Each v In ChatWebApi.LoadVotes(pollNums)
+                        For Each v In ChatWebApi.LoadVotes(pollNums).Values.SelectMany(Function(x) x)
                             If msgVotes.ContainsKey(v.Num) = False Then msgVotes(v.Num) = New List(Of ChatVote)
                             msgVotes(v.Num).Add(v)
                         Next
@@ -270,7 +270,7 @@ Namespace Forms
             If readStates Is Nothing Then Return 0
 
             ' Counts members whose last read reached this message, leaving out the sender.
-            Return readStates.Count(Function(s) s.LastNum >= Message.Num AndAlso s.SenderKey <> Message.SenderKey)
+            Return readStates.Where(Function(s) s.LastNum >= Message.Num AndAlso s.SenderKey <> Message.SenderKey).Count()
         End Function
 
         Private Function CountReadSuggestAnswer(Message As ChatMsg) As Integer
@@ -296,7 +296,7 @@ Namespace Forms
             If SenderKey = "" Then Return 0
 
             ' Counts read states at or past the answer, leaving out the question's author.
-            Return readStates.Count(Function(s) s.LastNum >= Message.Num AndAlso s.SenderKey <> SenderKey)
+            Return readStates.Where(Function(s) s.LastNum >= Message.Num AndAlso s.SenderKey <> SenderKey).Count()
         End Function
 
         Private Function ReactsSignature() As String

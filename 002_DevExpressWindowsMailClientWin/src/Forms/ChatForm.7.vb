@@ -12,7 +12,6 @@ Partial Public Class ChatForm
     ''' <summary>
     ''' A text bubble starting with this prefix is drawn in the green auto answer colors.
     ''' </summary>
-    Private Const ANSWER_TAG As String = "🏢 이지에듀 답변"
 
     ' 본문 RichTextBox 각각에 걸어 둔 ContentsResized 핸들러
     ' 선택 클릭이 배선된 본문 RichTextBox
@@ -21,7 +20,6 @@ Partial Public Class ChatForm
     ''' Windows hit-test codes for WM_NCHITTEST. EM_LINESCROLL is the edit control line-scroll
     ''' message.
     ''' </summary>
-    Private Const HTLEFT As Integer = 10
 
 #Region "메시지 행 렌더"
 

@@ -7,7 +7,6 @@ Partial Public Class ChatForm
 
     ' ── 질문제안 메모·상태 ──
 
-    Private Const INPUT_H_SMALL As Integer = 76
 
     Private Sub ShowSettingsMenu(anchor As Control)
         Dim ctx As ChatContext = Nothing

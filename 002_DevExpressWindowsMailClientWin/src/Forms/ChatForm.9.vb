@@ -10,7 +10,6 @@ Namespace Forms
 
         ' ── 방 전환 ────────────────────────────────────────────
 
-        Private Const ANSWER_TAG As String = "🏢 한빛교육 답변"
 
         ' ─── 우클릭 메뉴 대상 ───
 

@@ -31,7 +31,6 @@ Partial Public Class ChatForm
     ''' <summary>
     ''' These are Win32 WM_NCHITTEST results for the resize edges.
     ''' </summary>
-    Private Const HTLEFT As Integer = 10
 
 #End Region
 

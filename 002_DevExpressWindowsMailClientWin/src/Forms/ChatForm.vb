@@ -126,10 +126,8 @@ Partial Public Class ChatForm
     Private btnTips As ToolTip
     Private lastAppendedMsg As ChatMsg
     Private bottomSpacer As Panel
-    Public Property MinimizeToTrayOnClose As Boolean
     Public Event NewMessagesArrived As NewMessagesArrivedEventHandler
     Public Event RequestFullExit As RequestFullExitEventHandler
-    Public Property SuppressAutoPopups As Boolean
     Private consentDone As Boolean
     Private Const REG_CHAT As String = "Software\LanleNix\Chat"
     Private workHeaderInit As Boolean

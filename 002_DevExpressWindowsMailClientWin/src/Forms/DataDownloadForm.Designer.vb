@@ -34,7 +34,7 @@ Partial Class DataDownloadForm
         '
         'headerPanel
         '
-        Me.headerPanel.BackColor = Global.DevExpress.WindowsMailClient.Win.EasyEduColors.HeaderBg
+        Me.headerPanel.BackColor = Global.DevExpress.WindowsMailClient.Win.LanleNixColors.HeaderBg
         Me.headerPanel.Controls.Add(Me.headerLabel)
         Me.headerPanel.Dock = System.Windows.Forms.DockStyle.Top
         Me.headerPanel.Name = "headerPanel"

@@ -367,7 +367,7 @@ Namespace Forms
             Dim bn As Integer = tban
             Try
                 System.Threading.Tasks.Task.Run(Sub()
-                                                    Dim lst = Modules.Hangsa.HangsaBigyoConflict.점검(th, bn)
+                                                    Dim lst = Modules.Hangsa.HangsaBigyoConflict.검사(th, bn)
                                                     '창이 이미 닫혔거나 핸들이 없으면 표시하지 않는다
                                                     If Me.IsDisposed OrElse Not Me.IsHandleCreated Then Exit Sub
                                                     '화면갱신 실패가 UI 흐름·알림창 전환을 방해하지 않게 분리

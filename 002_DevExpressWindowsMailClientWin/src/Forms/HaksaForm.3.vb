@@ -521,7 +521,7 @@ Partial Public Class HaksaForm
         Dim dbDay As Integer = If(fp Is fpCalendar, days1Arr(dayIdx), days2Arr(dayIdx))
         AddSemesterRow(s, semTitle, If(dbDay > 0, dbDay, semTotal))
 
-        For Each ms In monthSpans
+        For Each ms As Integer() In monthSpans
             Dim mr1 As Integer = ms(0), mr2 As Integer = ms(1), ms2 As Integer = ms(2)
             Dim span As Integer = mr2 - mr1 + 1
             If span > 1 Then s.AddSpanCell(mr1, 0, span, 1) : s.Cells(mr1, 0).VerticalAlignment = CellVerticalAlignment.Center

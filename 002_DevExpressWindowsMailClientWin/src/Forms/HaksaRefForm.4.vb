@@ -135,18 +135,23 @@ Partial Public Class HaksaRefForm
             fillingHaksa = True
             Try
                 fpHaksa.ActiveSheet.Cells(대표줄, 2).Value = d
-                fpHaksa.ActiveSheet.Cells(대표줄, 3).Value = DayKor(picked)
-                For i = 0 To haksaRows.Count - 1
-                    ' Every haksaRows entry with the same code gets the new date. Sheet rows are
-                    ' offset by one for the header.
-                    If haksaRows(i).Item3 = item.code Then fpHaksa.ActiveSheet.Cells(i + 1, 2).Value = d
-                Next
+                fpHaksa.ActiveSheet.Cells(대표줄, 1).Value = DayKor(picked)
             Finally
                 fillingHaksa = False
             End Try
-            학사추가자료에반영(item.code, d)
+            학사추가자료에반영(item, picked)
             lblStatus.Text = "학사 기준일을 바꾸었습니다 → [우리학교로 적용]을 누르면 저장·반영됩니다."
         End Sub)
+    End Sub
+
+    ''' <summary>학사 기준일 하나를 바꾼 것을 초안 자료(curHaksa)에 담고 수업일수를 다시 잰다.</summary>
+    Private Sub 학사추가자료에반영(항목명 As String, d As DateTime)
+        If curHaksa IsNot Nothing Then
+            For Each dic In curHaksa
+                If GetVal(dic, "항목명") = 항목명 Then dic("날짜") = d.ToString("yyyy-MM-dd") : dic("요일") = DayKor(d) : Exit For
+            Next
+        End If
+        초안재검산(항목명, d)
     End Sub
 
     ''' <summary>해석·검산 결과 — 날짜 칸을 직접 고쳤을 때. 고친 날짜와 요일을 표와 초안에

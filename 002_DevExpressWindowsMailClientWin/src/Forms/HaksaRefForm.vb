@@ -177,7 +177,7 @@ Partial Public Class HaksaRefForm
         Dim 타이머 As New Timer() With {.Interval = 4000}
         AddHandler 타이머.Tick, Sub(o, e)
             누적 += 1
-            btnWizNext_Click(Nothing, Nothing)
+            OnWizNextClick(Nothing, Nothing)
             ' The timer stops after n ticks or once the step passes WIZ_LAST. Only the second case
             ' marks the form applied and closes it.
             If wizardStep > WIZ_LAST OrElse 누적 >= n Then

@@ -31,7 +31,7 @@ Partial Class InputDialog
         '
         'headerPanel
         '
-        Me.headerPanel.BackColor = DevExpress.WindowsMailClient.Win.Forms.EasyEduColors.HeaderBg
+        Me.headerPanel.BackColor = DevExpress.WindowsMailClient.Win.LanleNixColors.HeaderBg
         Me.headerPanel.Controls.Add(Me.lblTitle)
         Me.headerPanel.Dock = System.Windows.Forms.DockStyle.Top
         Me.headerPanel.Location = New System.Drawing.Point(0, 0)

@@ -44,7 +44,7 @@ Namespace Forms
                 ' 2) 지금 과목의 해당 학기 줄들로 덮기(뒷줄은 비움, 더 많으면 첫 줄+외N과목)
                 If curIdx < 0 OrElse curIdx >= teachers.Count Then 덮기로그("빠짐: curIdx") : Return
                 Dim id As String = (teachers(curIdx).Id & "").Trim()
-                If 학기배당요약(id, "") = 학기배당요약(id, "") Then 덮기로그("빠짐: 두 학기 같음") : Return
+                If 학기배당요약(id, "1학기") = 학기배당요약(id, "2학기") Then 덮기로그("빠짐: 두 학기 같음") : Return
                 Dim 줄들 = 학기정본줄들(id, hakki) : 덮기로그("줄들=" & 줄들.Count & If(줄들.Count > 0, " 첫과목=" & 줄들(0).Item1, ""))
                 Dim first = 교사첫줄(curIdx) : Dim 묶음 = 0
                 For r = first To teachers.Count - 1
@@ -102,7 +102,7 @@ Namespace Forms
                 Dim id As String = (teachers(curIdx).Id & "").Trim()
                 Dim p As Tuple(Of String, String) = Nothing
                 If Not _학기요약캐시.TryGetValue(id, p) Then
-                    p = Tuple.Create(학기배당요약(id, ""), 학기배당요약(id, ""))
+                    p = Tuple.Create(학기배당요약(id, "1학기"), 학기배당요약(id, "2학기"))
                     _학기요약캐시(id) = p
                 End If
                 _sem1요약 = p.Item1 : _sem2요약 = p.Item2

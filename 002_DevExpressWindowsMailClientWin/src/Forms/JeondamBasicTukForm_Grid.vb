@@ -71,7 +71,7 @@ Partial Public Class JeondamBasicTukForm
         ' The target is the first goal whose class still has fewer cells on screen than its 시수. If
         ' every goal is full, the first goal is used.
         For Each goal In goals
-            Dim placed = screenCells.Count(Function(q) q.학년 = goal.학년 AndAlso q.반 = goal.반 AndAlso q.과목 = goal.줄.과목)
+            Dim placed = screenCells.Where(Function(q) q.학년 = goal.학년 AndAlso q.반 = goal.반 AndAlso q.과목 = goal.줄.과목).Count()
             If placed < goal.시수 Then
                 target = goal
                 Exit For

@@ -10,7 +10,6 @@ Partial Public Class JeondamTeacherPoolForm
     ''' The outer key is the slot name, not a teacher name: both 수정안실행 and 작년배정담기 index this
     ''' dictionary by slot.
     ''' </summary>
-    Private ReadOnly _banHours As Generic.Dictionary(Of String, Generic.Dictionary(Of String, Generic.Dictionary(Of Integer, Generic.Dictionary(Of Integer, Integer)))) '선생→과목→학년→{반:시수}
 
 #Region "수정사항 (207 AI)"
 
@@ -55,7 +54,7 @@ Partial Public Class JeondamTeacherPoolForm
             ' Only the first grid row with this teacher and subject is used. An edit for a pair
             ' not already in the grid is skipped without notice, so edits cannot add a new
             ' subject.
-            Dim dm = snapshot.FirstOrDefault(Function(s) s.Teacher = e.Item1 AndAlso s.과목 = e.Item2)
+            Dim dm = snapshot.FirstOrDefault(Function(s) s.Name = e.Item1 AndAlso s.Subjects.Contains(e.Item2))
             If dm Is Nothing Then Continue For
             Dim sn As String = dm.Slot
             ' A class-level edit stores 0 as a value. A grade-level edit with 0 instead removes

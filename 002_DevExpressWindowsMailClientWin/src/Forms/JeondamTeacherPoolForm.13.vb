@@ -135,7 +135,7 @@ Partial Public Class JeondamTeacherPoolForm
             AddHandler tcap.Tick,
                Sub()
                    Try
-                       For Each win In AiPickWindows()
+                       For Each win As Form In AiPickWindows()
                            ' Mode 4 also logs whether an AI window or some other form is active
                            ' before each capture.
                            If aipickcap = "4" Then

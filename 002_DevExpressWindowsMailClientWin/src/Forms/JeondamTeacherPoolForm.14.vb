@@ -67,14 +67,14 @@ Partial Public Class JeondamTeacherPoolForm
 
                 Dim 현재 As New HashSet(Of Integer)
                 ' Columns COL_GRADE1 to 18 map to grades 1 to 6 (13 is grade 1, 18 is grade 6).
-                For 학년 = COL_GRADE1 To 18
+                For 학년 As Integer = COL_GRADE1 To 18
                     If IsChecked(sv, 슬롯첫행(tt), 학년) Then
                         현재.Add(학년 - COL_GRADE1 + 1)
                     End If
                 Next
 
                 Dim 빠진 As New List(Of Integer)
-                For 학년 = 1 To 6
+                For 학년 As Integer = 1 To 6
                     If 열때(slot).Contains(학년) AndAlso Not 현재.Contains(학년) Then
                         빠진.Add(학년)
                     End If
@@ -346,7 +346,7 @@ Partial Public Class JeondamTeacherPoolForm
             Dim sv = fpTeacher.ActiveSheet
             For tt = 1 To 20
                 Dim eh As New HashSet(Of Integer)
-                For 학년 = COL_GRADE1 To 18
+                For 학년 As Integer = COL_GRADE1 To 18
                     If IsChecked(sv, 슬롯첫행(tt), 학년) Then eh.Add(학년 - COL_GRADE1 + 1)
                 Next
                 _열때학년(SlotName(tt - 1)) = eh

@@ -182,7 +182,7 @@ Partial Public Class JeondamTeacherPoolForm
                         Dim 전담줄 As Boolean = num >= 3 AndAlso num <= 41 AndAlso num Mod 2 = 1 AndAlso id <> ""
                         Dim 비교과줄 As Boolean = num >= 55 AndAlso Not num > 59
                         If Not 전담줄 AndAlso Not 비교과줄 Then Continue For
-                        For 학년 = 1 To 6
+                        For 학년 As Integer = 1 To 6
                             If Not 반목록.ContainsKey(학년) Then Continue For
                             For i As Integer = 0 To Math.Min(반목록(학년).Count, 15) - 1
                                 Dim 시수 As Integer = JeondamSummaryCalc.SisuAt(칸들, 학년, i)
@@ -268,7 +268,7 @@ Partial Public Class JeondamTeacherPoolForm
 
             ' ── 학년별 시수
             Dim 학년평균맵 As New Dictionary(Of Integer, Double)
-            For 학년 = 1 To 6
+            For 학년 As Integer = 1 To 6
                 If Not 반목록.ContainsKey(학년) Then Continue For
                 Dim 반열 = 반목록(학년)
                 ' Between 1 and 8 classes per grade are used.
@@ -329,7 +329,7 @@ Partial Public Class JeondamTeacherPoolForm
                     Tuple.Create(ROW_FIN_S2, Format(학년최종2, "0.00")),
                     Tuple.Create(ROW_FIN_YR, Format(학년연평균, "0.00"))
                     }
-                For Each pv In vals
+                For Each pv As Tuple(Of Integer, String) In vals
                     sv.Cells(pv.Item1, 시작열).Value = pv.Item2
                     sv.Cells(pv.Item1, 시작열).Font = New Font("맑은 고딕", If(pv.Item1 = ROW_FIN_YR, 13.0F, If(pv.Item1 = ROW_WK_1CHA, 12.5F, 11.5F)), If(pv.Item1 = ROW_WK_1CHA OrElse pv.Item1 = ROW_FIN_YR, FontStyle.Bold, FontStyle.Regular))
                     ' Values are merged across the visible class count, starting at the grade's

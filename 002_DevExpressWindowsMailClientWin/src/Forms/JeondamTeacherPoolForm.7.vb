@@ -14,7 +14,6 @@ Namespace Forms
         ''' <summary>
         ''' A start row of -1 means no press is being tracked.
         ''' </summary>
-        Private _끌기시작행 As Integer : Private _끌기시작열 As Integer : Private _끌던중 As Boolean
         ' 학년별 반수 캐시
 
         Private Sub 합줄채우기(s As SheetView)

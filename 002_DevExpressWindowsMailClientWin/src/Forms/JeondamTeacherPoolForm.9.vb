@@ -11,7 +11,7 @@ Imports DevExpress.WindowsMailClient.Win.Modules.Jeondam.TeacherMatchRules
 
 Namespace Forms
 Partial Public Class JeondamTeacherPoolForm
-    Inherits DevExpress.WindowsMailClient.Win.Utils.EduXtraForm
+    Inherits EduXtraForm
 
     Private Sub OnMatrixAddRow(sender As Object, e As EventArgs)
         Try

@@ -44,14 +44,10 @@ Partial Public Class JeondamTeacherPoolForm
     Private _타비교과칸캐시 As Dictionary(Of Integer, Integer)
 
     Private _비교과자리 As BigyoRoster.비교과자리
-    Private schoolFull As String
-    Private tyear As String
     Private cboYear207 As ComboBox
     Private _popup As Form
     Private fpMatrix As FpSpread
-    Private matrixTarget As Integer
     Private lblMatrixTotal As Label
-    Private matrixSlot As String
     Private Const MC_SUBJ As Integer = 0
     Private Const MC_SUM As Integer = 7
     Private Const MC_ROOM As Integer = 8

@@ -293,7 +293,7 @@ Public Class RealtimeShareHubForm
             Return
         End If
         Dim myId As String = If(AppSettings.gTeacher, "").Trim()
-        For Each tName In list
+        For Each tName As String In list
             ' Ownership is decided by comparing the trimmed teacher name with gTeacher. An empty
             ' gTeacher never matches, so nobody gets the apply button.
             Dim isMine As Boolean = (tName.Trim() = myId) AndAlso myId <> ""

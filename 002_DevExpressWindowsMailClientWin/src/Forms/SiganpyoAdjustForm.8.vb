@@ -330,6 +330,7 @@ Partial Public Class SiganpyoAdjustForm
                 Dim exporter As New DevExpress.WindowsMailClient.Win.Modules.Sisubaedang.SisubaedangHwpExporter(basePath, currentGrade, tyear, AppSettings.gSchool, Nothing)
                 If diagLog IsNot Nothing Then exporter.DiagLogPath = diagLog
                 Dim extraGrid As New FpSpread()
+                extraGrid.Sheets.Add(New SheetView())
                 Try
                     exporter.ExportMultiGrade(yangsik, Function(gradeIdx As Integer) extraGrid.Sheets(0))
                 Finally

@@ -204,7 +204,7 @@ Namespace Forms
                                     End Using
                                     g.DrawRectangle(선, 열x, 채운끝, _열폭, 행 - 채운끝)
                                 End If
-                                Dim 하교글 = 칸글(반시정, "")
+                                Dim 하교글 = 칸글(반시정, "하 교")
                                 Using 바탕 = New SolidBrush(If(내것, Color.FromArgb(255, 246, 224), Color.FromArgb(247, 249, 251)))
                                     g.FillRectangle(바탕, 열x, 행, _열폭, _행높이)
                                 End Using

@@ -16,7 +16,7 @@ Partial Public Class YearTimetableForm
     ''' 하루가 어느 학기인가: 1 = 1학기, 2 = 2학기, 0 = 학기 밖(방학·학년 전후).
     ''' 개학식이 2학기 시작일보다 앞서면(조기개학) 그 사이 날은 1학기로 본다.
     ''' </summary>
-    Friend Shared Function ClassifySemesterDay(day As DateTime, sem1Start As DateTime, sem1End As DateTime,
+    Public Shared Function ClassifySemesterDay(day As DateTime, sem1Start As DateTime, sem1End As DateTime,
                                                조기개학 As Boolean, 개학일 As DateTime,
                                                sem2Start As DateTime, yearEnd As DateTime) As Integer
         Dim d As DateTime = day.Date
@@ -1101,20 +1101,19 @@ Partial Public Class YearTimetableForm
         End Function
     End Class
 
-    ''' <summary>미리보기 창의 HTML — 지금 만든 글을 임시 파일로 두고 그 경로를 준다.</summary>
+    ''' <summary>미리보기 창의 화면 태그 → 미리보기 HTML 파일 경로(종합시수표 태그면 종합시수표, 아니면 연간시간표). 못 만들면 처음 만든 파일.</summary>
     Private NotInheritable Class PreviewDocumentSource
         Public _exportActions As HwpExportActions
         Public _previewForm As OutputPreviewForm
         Public _fallbackContent As String
 
         Public Function GetPreviewContent(tag As String) As String
-            Dim html As String = ""
-            Try : html = _exportActions._owner.BuildYearPreview() : Catch : End Try
-            If html = "" Then html = _fallbackContent
-            Dim p As String = Path.Combine(_exportActions._outputFolder, "프로그램자료", "Temp", "연간시간표미리보기_" & If(tag, "normal") & ".html")
-            Directory.CreateDirectory(Path.GetDirectoryName(p))
-            File.WriteAllText(p, html, Encoding.UTF8)
-            Return p
+            Dim p As String = ""
+            Try
+                p = If(tag = "sisupyo", _exportActions._owner.BuildSisupyoWebPreview(), _exportActions._owner.BuildYearPreview())
+            Catch
+            End Try
+            Return If(p <> "", p, _fallbackContent)
         End Function
     End Class
 

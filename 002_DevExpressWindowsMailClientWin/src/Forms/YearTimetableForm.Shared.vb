@@ -6,9 +6,9 @@ Namespace Forms
     ''' 함께 쓰는 한 벌: 기준 시수(전체·학기별), 요약 이름, 입력 팔레트 그리기·닫기.
     ''' 학년은 부르는 창이 넘긴다(담임 thak, 전담 selectedGrade).
     ''' </summary>
-    Friend Module 연간시수공용
+    Public Module 연간시수공용
 
-    Friend Function 기준시수(selectedGrade As Integer, SubjectToShort As Func(Of String, String)) As Dictionary(Of String, Integer)
+    Public Function 기준시수(selectedGrade As Integer, SubjectToShort As Func(Of String, String)) As Dictionary(Of String, Integer)
         Dim result As New Dictionary(Of String, Integer)
 
         ' 1) DB에서 해당 학년만 로드
@@ -90,7 +90,7 @@ Namespace Forms
         Return result
     End Function
 
-    Friend Function 학기기준시수(selectedGrade As Integer, sem As Integer) As Dictionary(Of String, Integer)
+    Public Function 학기기준시수(selectedGrade As Integer, sem As Integer) As Dictionary(Of String, Integer)
         Dim bySem As New Dictionary(Of String, Integer)
 
         Dim sDays1 As Integer = 0, sDays2 As Integer = 0, sDaysTotal As Integer = 0
@@ -313,7 +313,7 @@ Namespace Forms
         Return If(sem = 1, s1, s2)
     End Function
 
-    Friend Function ShortToSummaryName(shortName As String) As String
+    Public Function ShortToSummaryName(shortName As String) As String
         Select Case shortName
             Case "국" : Return "국어"
             Case "수" : Return "수학"
@@ -336,7 +336,7 @@ Namespace Forms
         End Select
     End Function
 
-    Friend Sub PalettePanel_Paint(ByVal sender As Object, ByVal pe As PaintEventArgs)
+    Public Sub PalettePanel_Paint(ByVal sender As Object, ByVal pe As PaintEventArgs)
         Dim panel As Panel = CType(sender, Panel)
         Using pen As New Pen(System.Drawing.Color.FromArgb(120, 120, 120), 1)
             pe.Graphics.DrawRectangle(pen, 0, 0, panel.Width - 1, panel.Height - 1)
@@ -347,7 +347,7 @@ Namespace Forms
         End Using
     End Sub
 
-    Friend Sub 팔레트닫기(host As Control, ByRef palettePanel As Panel, ByRef paletteRow As Integer, ByRef paletteCol As Integer)
+    Public Sub 팔레트닫기(host As Control, ByRef palettePanel As Panel, ByRef paletteRow As Integer, ByRef paletteCol As Integer)
         If palettePanel IsNot Nothing Then
             host.Controls.Remove(palettePanel)
             palettePanel.Dispose()

@@ -10,7 +10,6 @@ Partial Public Class JeondamTeacherPoolForm
     Private Const COL_ROOM As Integer = 12
     Private Const COL_AVG As Integer = 80
 
-    Private ReadOnly _banHours As Dictionary(Of String, Dictionary(Of String, Dictionary(Of Integer, Dictionary(Of Integer, Integer))))
     Private midBar As Panel
     Private _lblJeongbon As Label
     Private _lbl배정안 As Label

@@ -261,7 +261,7 @@ Namespace Modules
                 ' Element 2 of each entry must be an Integer array for this cast. The grade lists
                 ' match the grades used in JeondamPlan.
                 Dim 학년A() As Integer = CType(과(2), Integer())
-                For Each 학년 In 학년A
+                For Each 학년 As Integer In 학년A
                     For Each 학기 In {"1학기", "2학기"}
                         Try
                             ' 존재 확인과 저장은 약칭('과') 키로 한다.

@@ -143,10 +143,10 @@ Namespace Services
             Else
                 ' The computed holidays are used only when the draft is missing or has no
                 ' holidays.
-                For Each it As Tuple(Of Date, String, String) In HolidayCalc.학년도공휴일(연도)
+                For Each it As Tuple(Of Date, String) In HolidayCalc.학년도공휴일(연도)
                     Dim r = dt.NewRow()
                     r("학년") = 0 : r("날짜") = it.Item1.ToString("yyyy.MM.dd")
-                    r("요일") = 한글요일(it.Item1) : r("휴일명") = it.Item2 : r("비고") = If(it.Item3, "")
+                    r("요일") = 한글요일(it.Item1) : r("휴일명") = it.Item2 : r("비고") = ""
                     dt.Rows.Add(r)
                 Next
             End If

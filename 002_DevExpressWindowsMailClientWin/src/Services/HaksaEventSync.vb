@@ -72,7 +72,7 @@ Namespace Services
                         nr("행사명") = e(0) : nr("적용학년") = "전학년"
                         ' Columns 학년1 to 학년6 must exist in the fetched table. If they don't, the
                         ' outer Catch returns "" and nothing is saved.
-                        For 학년 = 1 To 6 : nr("학년" & 학년) = "1" : Next
+                        For 학년 As Integer = 1 To 6 : nr("학년" & 학년) = "1" : Next
                         dt.Rows.Add(nr)
                     Next
                     EasyEduDb.Save학교행사(dt)

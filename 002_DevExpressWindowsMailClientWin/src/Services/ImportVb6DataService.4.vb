@@ -100,7 +100,7 @@ Namespace Services
             If Not Directory.Exists(gradeFolder) Then Return result
 
             Dim dirs = Directory.GetDirectories(gradeFolder, $"{학년}학년*")
-            For Each dir In dirs
+            For Each dir As String In dirs
                 Dim folderName = Path.GetFileName(dir)
                 Dim num = ExtractBanNumber(folderName, 학년)
                 If num > 0 Then

@@ -9,8 +9,6 @@ Namespace Services
 
         Private ReadOnly basePath As String
         Private ReadOnly tyear As String
-        Public Property WebSido As String
-        Public Property WebSchool As String
 
         ' 진행률 추적
         Public Event ProgressChanged As ProgressChangedEventHandler

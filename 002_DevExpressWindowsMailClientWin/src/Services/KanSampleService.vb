@@ -383,7 +383,7 @@ Public Module KanShareUploader
             Try
                 ' A term whose load throws or returns Nothing is left out. 1학기 always comes before
                 ' 2학기, so row order decides the fingerprint.
-                dt = Data.LanleNixDb.GetAll교육과정2목록(hak, hakki, 연도)
+                dt = Data.EasyEduDb.GetAll교육과정2목록(hak, hakki, 연도)
             Catch
             End Try
             If dt Is Nothing Then Continue For

@@ -153,6 +153,18 @@ Namespace Services
             Return log.ToString()
         End Function
 
+        ''' <summary>
+        ''' 명부 머리(학년·전담·비교과)를 그 머리에 드는 학반 아이디의 앞부분으로 — "3", "3-" → "3-",
+        ''' "전담", "전-" → "전-", "비교과", "비-" → "비-".
+        ''' </summary>
+        Public Function 키생성(해더키 As String) As String
+            Dim h As String = If(해더키, "").Trim().TrimEnd("-"c)
+            If h.StartsWith("전") Then Return "전-"
+            If h.StartsWith("비") Then Return "비-"
+            Dim g As Integer = FirstNum(h)
+            Return If(g > 0, g & "-", h & "-")
+        End Function
+
         Private Function GetV(d As Dictionary(Of String, String), k As String) As String
             If d IsNot Nothing AndAlso d.ContainsKey(k) Then Return If(d(k), "")
             Return ""

@@ -44,6 +44,11 @@ Namespace Modules.Hangsa
             Return New List(Of 겹침)(결과)
         End Function
 
+        ''' <summary>학년·반의 행사/비교과 겹침 목록 — 검사와 같다(캐시를 함께 쓴다).</summary>
+        Public Function 겹침목록By학년반(학년 As Integer, 반 As Integer) As List(Of 겹침)
+            Return 검사(학년, 반)
+        End Function
+
         ''' <summary>실제 겹침 계산. 검사가 부른다.</summary>
         Private Function 계산(학년 As Integer, 반 As Integer) As List(Of 겹침)
             Dim 결과 As New List(Of 겹침)()
@@ -111,13 +116,13 @@ Namespace Modules.Hangsa
                 Dim dt As DataTable = EasyEduDb.Get학년행사(학년)
                 If dt Is Nothing Then Return 목록
                 For Each r As DataRow In dt.Rows
-                    Dim d = 날짜정규화(글(r, ""))      ' DB "2026-06-01"→ 키로
-                    Dim 이름 = 글(r, "")
+                    Dim d = 날짜정규화(글(r, "날짜"))      ' DB "2026-06-01"→ 키로
+                    Dim 이름 = 글(r, "행사명")
                     If d = "" OrElse 이름 = "" Then Continue For
-                    Dim 과목 = 글(r, "")
+                    Dim 과목 = 글(r, "적용과목")
                     Dim ev As New 시간칸() With {
-                        .날짜 = d, .이름 = 이름, .과목 = 과목, .담당 = 글(r, ""),
-                        .시작 = 교시(글(r, "")), .끝 = 교시(글(r, "")), .종일 = (과목 = "행사일")}
+                        .날짜 = d, .이름 = 이름, .과목 = 과목, .담당 = 글(r, "담당"),
+                        .시작 = 교시(글(r, "시작시간")), .끝 = 교시(글(r, "종료시간")), .종일 = (과목 = "행사일")}
                     If ev.끝 < ev.시작 Then ev.끝 = ev.시작
                     목록.Add(ev)
                 Next
@@ -132,17 +137,17 @@ Namespace Modules.Hangsa
                 Dim src As DataTable = BigyoSource.Load()
                 If src Is Nothing Then Return 목록
                 For Each r As DataRow In src.Rows
-                    Dim rgrd = 숫자(글(r, ""))
+                    Dim rgrd = 숫자(글(r, "대상학년"))
                     If rgrd <> 학년 Then Continue For
-                    Dim 자리반 = 반번호(글(r, ""))         '자리에 적힌 반. 0=전반
+                    Dim 자리반 = 반번호(글(r, "대상반"))         '자리에 적힌 반. 0=전반
                     If 자리반 <> 0 AndAlso 자리반 <> 반 Then Continue For ' 다른 반 것
-                    Dim d = 날짜정규화(글(r, ""))
-                    Dim 이름 = 글(r, "")
+                    Dim d = 날짜정규화(글(r, "날짜"))
+                    Dim 이름 = 글(r, "행사명")
                     If d = "" OrElse 이름 = "" Then Continue For
                     Dim bg As New 시간칸() With {
-                        .날짜 = d, .이름 = 이름, .과목 = 글(r, ""), .담당 = 글(r, ""),
+                        .날짜 = d, .이름 = 이름, .과목 = 글(r, "적용과목"), .담당 = 글(r, "담당"),
                         .반 = 자리반,
-                        .시작 = 교시(글(r, "")), .끝 = 교시(글(r, ""))}
+                        .시작 = 교시(글(r, "시작시간")), .끝 = 교시(글(r, "종료시간"))}
                     If bg.끝 < bg.시작 Then bg.끝 = bg.시작
                     목록.Add(bg)
                 Next

@@ -152,8 +152,8 @@ Namespace Modules.Hangsa
                 If 휴 IsNot Nothing Then
                     For Each r As DataRow In 휴.Rows
                         Dim d As Date
-                        If Not 날짜읽기(칸(r, ""), d) Then Continue For
-                        Dim 이름 = 칸(r, "")
+                        If Not 날짜읽기(칸(r, "날짜"), d) Then Continue For
+                        Dim 이름 = 칸(r, "휴일명")
                         If 이름 = "" Then Continue For
                         If Not _휴일.ContainsKey(d) Then _휴일(d) = 이름
                     Next
@@ -176,8 +176,8 @@ Namespace Modules.Hangsa
             If 사자료 IsNot Nothing Then
                 For Each r As DataRow In 사자료.Rows
                     Dim d As Date
-                    If Not 날짜읽기(칸(r, ""), d) Then Continue For
-                    Select Case 칸(r, "").Trim
+                    If Not 날짜읽기(칸(r, "날짜"), d) Then Continue For
+                    Select Case 칸(r, "항목명").Trim
                         Case "시업식" : _시업식 = d
                         Case "여름방학식" : _여름방학식 = d
                         Case "여름개학식" : _여름개학식 = d
@@ -195,10 +195,10 @@ Namespace Modules.Hangsa
                     If 행사자료 Is Nothing Then Continue For
                     For Each r As DataRow In 행사자료.Rows
                         Dim d As Date
-                        If Not 날짜읽기(칸(r, ""), d) Then Continue For
+                        If Not 날짜읽기(칸(r, "날짜"), d) Then Continue For
                         If d.DayOfWeek = DayOfWeek.Saturday Then _토요행사.Add(d)
-                        If 칸(r, "").Trim = "행사일" Then
-                            Dim 내용 = 칸(r, "").Trim
+                        If 칸(r, "적용과목").Trim = "행사일" Then
+                            Dim 내용 = 칸(r, "행사명").Trim
                             If Not _행사일.ContainsKey(d) Then _행사일(d) = If(내용 = "", "행사일", 내용)
                         End If
                     Next
@@ -324,36 +324,36 @@ Namespace Modules.Hangsa
                         If ct Is Nothing Then Return out
                         For Each r As DataRow In ct.Rows
                             Dim rd As Date
-                            If Not 날짜읽기(칸(r, ""), rd) OrElse rd <> d Then Continue For
-                            Dim 시작 = 교시읽기(칸(r, "")), 끝 = 교시읽기(칸(r, ""))
+                            If Not 날짜읽기(칸(r, "날짜"), rd) OrElse rd <> d Then Continue For
+                            Dim 시작 = 교시읽기(칸(r, "시작시간")), 끝 = 교시읽기(칸(r, "종료시간"))
                             If Not 교시겹침(s1, e1, 시작, 끝) Then Continue For
-                            out.Add(New 걸림 With {.갈래 = "겹침", .사유 = "학년행사", .상대 = 칸(r, ""), .주제 = 칸(r, ""), .날짜 = d, .교시 = If(s1 > 0, s1, 시작), .대상 = 대상표기(학년, 0)})
+                            out.Add(New 걸림 With {.갈래 = "겹침", .사유 = "학년행사", .상대 = 칸(r, "행사명"), .주제 = 칸(r, "학습주제"), .날짜 = d, .교시 = If(s1 > 0, s1, 시작), .대상 = 대상표기(학년, 0)})
                         Next
                     Case 종류.학교행사
                         Dim ct = EasyEduDb.Get학교행사()
                         If ct Is Nothing Then Return out
                         For Each r As DataRow In ct.Rows
                             Dim rd As Date
-                            If Not 날짜읽기(칸(r, ""), rd) OrElse rd <> d Then Continue For
+                            If Not 날짜읽기(칸(r, "날짜"), rd) OrElse rd <> d Then Continue For
                             If Not 학교행사적용(r, 학년) Then Continue For
-                            Dim 시작 = 교시읽기(칸(r, "")), 끝 = 교시읽기(칸(r, ""))
+                            Dim 시작 = 교시읽기(칸(r, "시작시간")), 끝 = 교시읽기(칸(r, "종료시간"))
                             If s1 <= 0 OrElse 시작 <= 0 Then Continue For
                             If Not 교시겹침(s1, e1, 시작, 끝) Then Continue For
-                            Dim 줄정체 = rd.ToString("yyyy-MM-dd") & "|" & 시작 & "|" & 끝 & "|" & 칸(r, "").Trim
+                            Dim 줄정체 = rd.ToString("yyyy-MM-dd") & "|" & 시작 & "|" & 끝 & "|" & 칸(r, "행사명").Trim
                             If 나자신키 <> "" AndAlso 나자신키 = 줄정체 Then Continue For
-                            out.Add(New 걸림 With {.갈래 = "겹침", .사유 = "학교행사", .상대 = 칸(r, ""), .주제 = 칸(r, ""), .날짜 = d, .교시 = If(s1 > 0, s1, 시작), .대상 = 대상표기(학년, 0)})
+                            out.Add(New 걸림 With {.갈래 = "겹침", .사유 = "학교행사", .상대 = 칸(r, "행사명"), .주제 = 칸(r, "학습주제"), .날짜 = d, .교시 = If(s1 > 0, s1, 시작), .대상 = 대상표기(학년, 0)})
                         Next
                     Case 종류.비교과
                         Dim ct = EasyEduDb.Get비교과행사()
                         If ct Is Nothing Then Return out
                         For Each r As DataRow In ct.Rows
                             Dim rd As Date
-                            If Not 날짜읽기(칸(r, ""), rd) OrElse rd <> d Then Continue For
-                            Dim 그학년 = 숫자(칸(r, "")), 그반 = 숫자(칸(r, ""))
+                            If Not 날짜읽기(칸(r, "날짜"), rd) OrElse rd <> d Then Continue For
+                            Dim 그학년 = 숫자(칸(r, "대상학년")), 그반 = 숫자(칸(r, "대상반"))
                             If Not 대상겹침(학년, 반, 그학년, 그반) Then Continue For
-                            Dim 시작 = 교시읽기(칸(r, "")), 끝 = 교시읽기(칸(r, ""))
+                            Dim 시작 = 교시읽기(칸(r, "시작시간")), 끝 = 교시읽기(칸(r, "종료시간"))
                             If Not 교시겹침(s1, e1, 시작, 끝) Then Continue For
-                            out.Add(New 걸림 With {.갈래 = "겹침", .사유 = "비교과행사", .상대 = 칸(r, ""), .담당 = 칸(r, ""), .주제 = 칸(r, ""), .날짜 = d, .교시 = If(s1 > 0, s1, 시작), .대상 = 대상표기(그학년, 그반)})
+                            out.Add(New 걸림 With {.갈래 = "겹침", .사유 = "비교과행사", .상대 = 칸(r, "행사명"), .담당 = 칸(r, "담당"), .주제 = 칸(r, "학습주제"), .날짜 = d, .교시 = If(s1 > 0, s1, 시작), .대상 = 대상표기(그학년, 그반)})
                         Next
                     Case 종류.고정시간
                         ' 고정시간은 1·2학기 자료를 모두 본다.
@@ -362,15 +362,15 @@ Namespace Modules.Hangsa
                             If ct Is Nothing Then Continue For
                             For Each r As DataRow In ct.Rows
                                 Dim rd As Date
-                                If Not 날짜읽기(칸(r, ""), rd) OrElse rd <> d Then Continue For
-                                Dim 교시 = 교시읽기(칸(r, ""))
+                                If Not 날짜읽기(칸(r, "날짜"), rd) OrElse rd <> d Then Continue For
+                                Dim 교시 = 교시읽기(칸(r, "교시"))
                                 If Not 교시겹침(s1, e1, 교시, 교시) Then Continue For
                                 Dim 줄정체 = rd.ToString("yyyy-MM-dd") & "|" & 교시
                                 If 나자신키 <> "" AndAlso 나자신키 = 줄정체 Then Continue For
-                                Dim 주제표기 = 칸(r, "")
-                                Dim 세주제 = 칸(r, "")
+                                Dim 주제표기 = 칸(r, "단원명")
+                                Dim 세주제 = 칸(r, "학습내용")
                                 If 세주제 <> "" Then 주제표기 = If(주제표기 = "", 세주제, 주제표기 & " · " & 세주제)
-                                out.Add(New 걸림 With {.갈래 = "겹침", .사유 = "고정시간", .상대 = 칸(r, ""), .주제 = 주제표기, .날짜 = d, .교시 = 교시, .대상 = 대상표기(학년, 0)})
+                                out.Add(New 걸림 With {.갈래 = "겹침", .사유 = "고정시간", .상대 = 칸(r, "과목"), .주제 = 주제표기, .날짜 = d, .교시 = 교시, .대상 = 대상표기(학년, 0)})
                             Next
                         Next
                 End Select
@@ -421,16 +421,16 @@ Namespace Modules.Hangsa
                     If tabf Is Nothing Then Continue For
                     For Each r As DataRow In tabf.Rows
                         Dim rd As Date
-                        If Not 날짜읽기(칸(r, ""), rd) Then Continue For
-                        Dim 교시 = 교시읽기(칸(r, ""))
+                        If Not 날짜읽기(칸(r, "날짜"), rd) Then Continue For
+                        Dim 교시 = 교시읽기(칸(r, "교시"))
                         Dim 줄정체 = rd.ToString("yyyy-MM-dd") & "|" & 교시
-                        Dim 붙임 = 칸(r, "")
-                        Dim 단원 = 칸(r, "")
-                        Dim 주제 = 칸(r, "")
+                        Dim 붙임 = 칸(r, "과목")
+                        Dim 단원 = 칸(r, "단원명")
+                        Dim 주제 = 칸(r, "학습내용")
                         If 단원 <> "" Then 붙임 = 붙임 & " " & 단원
                         If 주제 <> "" Then 붙임 = 붙임 & " · " & 주제
                         For Each 때 In 검사(종류.고정시간, rd, 교시, 교시, 학년, 0, 줄정체)
-                            out.Add(New 점검행 With {.학년 = 학년, .내자료 = "고정시간", .내이름 = 붙임, .내과목 = 칸(r, ""), .내단원 = 단원, .내주제 = 주제, .걸림 = 때})
+                            out.Add(New 점검행 With {.학년 = 학년, .내자료 = "고정시간", .내이름 = 붙임, .내과목 = 칸(r, "과목"), .내단원 = 단원, .내주제 = 주제, .걸림 = 때})
                         Next
                     Next
                 Next
@@ -442,14 +442,14 @@ Namespace Modules.Hangsa
                 If 학년행사T IsNot Nothing Then
                     For Each r As DataRow In 학년행사T.Rows
                         Dim rd As Date
-                        If Not 날짜읽기(칸(r, ""), rd) Then Continue For
-                        If 칸(r, "").Trim = "행사일" Then Continue For
-                        Dim s1 As Integer = 교시읽기(칸(r, "")), 끝 As Integer = 교시읽기(칸(r, ""))
-                        Dim 붙임 = 칸(r, "")
-                        Dim 주제 = 칸(r, "")
+                        If Not 날짜읽기(칸(r, "날짜"), rd) Then Continue For
+                        If 칸(r, "적용과목").Trim = "행사일" Then Continue For
+                        Dim s1 As Integer = 교시읽기(칸(r, "시작시간")), 끝 As Integer = 교시읽기(칸(r, "종료시간"))
+                        Dim 붙임 = 칸(r, "행사명")
+                        Dim 주제 = 칸(r, "학습주제")
                         If 주제 <> "" Then 붙임 = 붙임 & " · " & 주제
                         For Each 때 In 검사(종류.학년행사, rd, s1, 끝, 학년, 0)
-                            out.Add(New 점검행 With {.학년 = 학년, .내자료 = "학년행사", .내이름 = 붙임, .내과목 = 칸(r, ""), .내주제 = 주제, .걸림 = 때})
+                            out.Add(New 점검행 With {.학년 = 학년, .내자료 = "학년행사", .내이름 = 붙임, .내과목 = 칸(r, "적용과목"), .내주제 = 주제, .걸림 = 때})
                         Next
                     Next
                 End If
@@ -460,13 +460,13 @@ Namespace Modules.Hangsa
                 Dim 비교T = EasyEduDb.Get비교과행사()
                 If 비교T IsNot Nothing Then
                     For Each r As DataRow In 비교T.Rows
-                        Dim 그학년 = 숫자(칸(r, ""))
+                        Dim 그학년 = 숫자(칸(r, "대상학년"))
                         If 그학년 <> 학년 Then Continue For
                         Dim rd As Date
-                        If Not 날짜읽기(칸(r, ""), rd) Then Continue For
-                        Dim 그반 = 숫자(칸(r, "")), s1 As Integer = 교시읽기(칸(r, "")), 끝 As Integer = 교시읽기(칸(r, ""))
+                        If Not 날짜읽기(칸(r, "날짜"), rd) Then Continue For
+                        Dim 그반 = 숫자(칸(r, "대상반")), s1 As Integer = 교시읽기(칸(r, "시작시간")), 끝 As Integer = 교시읽기(칸(r, "종료시간"))
                         For Each 때 In 검사(종류.비교과, rd, s1, 끝, 그학년, 그반)
-                            out.Add(New 점검행 With {.학년 = 학년, .내자료 = "비교과행사", .내이름 = 칸(r, ""), .내과목 = 칸(r, ""), .내주제 = 칸(r, ""), .걸림 = 때})
+                            out.Add(New 점검행 With {.학년 = 학년, .내자료 = "비교과행사", .내이름 = 칸(r, "행사명"), .내과목 = 칸(r, "적용과목"), .내주제 = 칸(r, "학습주제"), .걸림 = 때})
                         Next
                     Next
                 End If
@@ -483,10 +483,10 @@ Namespace Modules.Hangsa
                 If 싣자료 Is Nothing Then Return out
                 For Each r As DataRow In 싣자료.Rows
                     Dim rd As Date
-                    If Not 날짜읽기(칸(r, ""), rd) Then Continue For
-                    If 칸(r, "").Trim = "행사일" Then Continue For   ' 행사일은 표식 — 겹침 대상이 아니다.
-                    Dim s1 = 교시읽기(칸(r, "")), 끝 = 교시읽기(칸(r, ""))
-                    Dim 정체 = rd.ToString("yyyy-MM-dd") & "|" & s1 & "|" & 끝 & "|" & 칸(r, "").Trim
+                    If Not 날짜읽기(칸(r, "날짜"), rd) Then Continue For
+                    If 칸(r, "적용과목").Trim = "행사일" Then Continue For   ' 행사일은 표식 — 겹침 대상이 아니다.
+                    Dim s1 = 교시읽기(칸(r, "시작시간")), 끝 = 교시읽기(칸(r, "종료시간"))
+                    Dim 정체 = rd.ToString("yyyy-MM-dd") & "|" & s1 & "|" & 끝 & "|" & 칸(r, "행사명").Trim
                     ' 이 행사가 적용되는 첫 학년(1~6)을 찾는다.
                     Dim 주는학년 As Integer = 0
                     Dim 학 = 1
@@ -501,7 +501,7 @@ Namespace Modules.Hangsa
                     For Each 때 In 검사(종류.학교행사, rd, s1, 끝, 주는학년, 0, 정체)
                         ' 행사일 때문에 수업이 없는 날로 걸린 것은 뺀다.
                         If 때.갈래 = "수업없는날" AndAlso 때.사유.StartsWith("행사일") Then Continue For
-                        out.Add(New 점검행 With {.학년 = 주는학년, .내자료 = "학교행사", .내이름 = 칸(r, ""), .내과목 = 칸(r, ""), .내주제 = 칸(r, ""), .걸림 = 때})
+                        out.Add(New 점검행 With {.학년 = 주는학년, .내자료 = "학교행사", .내이름 = 칸(r, "행사명"), .내과목 = 칸(r, "적용과목"), .내주제 = 칸(r, "학습주제"), .걸림 = 때})
                     Next
                 Next
             Catch
@@ -516,7 +516,7 @@ Namespace Modules.Hangsa
                 If s <> "" Then Return (s = "1" OrElse s.ToUpper() = "O" OrElse s = "√" OrElse s = "Y")  ' 1 · O · √ · Y = 포함
             Catch
             End Try
-            Dim 적용 = 칸(r, "")
+            Dim 적용 = 칸(r, "적용학년")
             If 적용 = "" Then Return True   ' 빈 칸 = 전체 학년
             If 적용.Contains("전") Then Return True
             Return 적용.Contains(학년.ToString)

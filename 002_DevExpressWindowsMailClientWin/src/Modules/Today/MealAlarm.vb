@@ -13,13 +13,13 @@ Public Module MealAlarm
         Dim s As New MealAlarmSetting()
         Try
             ' Any value other than "0" counts as on, so a missing setting means on.
-            s.on = (Data.LanleNixDb.GetSetting("급식알림_켬", "1") <> "0")
-            Dim md As String = Data.LanleNixDb.GetSetting("급식알림_시각모드", "시정표")
+            s.on = (Data.EasyEduDb.GetSetting("급식알림_켬", "1") <> "0")
+            Dim md As String = Data.EasyEduDb.GetSetting("급식알림_시각모드", "시정표")
             ' Unknown mode values fall back to "시정표".
             s.mode = If(md = "직접", "직접", "시정표")
-            s.start = Data.LanleNixDb.GetSetting("급식알림_시작", "")
-            s.end = Data.LanleNixDb.GetSetting("급식알림_끝", "")
-            s.pet = (Data.LanleNixDb.GetSetting("급식알림_구름이", "1") <> "0")
+            s.start = Data.EasyEduDb.GetSetting("급식알림_시작", "")
+            s.end = Data.EasyEduDb.GetSetting("급식알림_끝", "")
+            s.pet = (Data.EasyEduDb.GetSetting("급식알림_구름이", "1") <> "0")
         Catch
         End Try
         Return s
@@ -27,12 +27,12 @@ Public Module MealAlarm
 
     Public Sub Save(s As MealAlarmSetting)
         Try
-            Data.LanleNixDb.SetSetting("급식알림_켬", If(s.on, "1", "0"))
-            Data.LanleNixDb.SetSetting("급식알림_시각모드", If(s.mode = "직접", "직접", "시정표"))
+            Data.EasyEduDb.SetSetting("급식알림_켬", If(s.on, "1", "0"))
+            Data.EasyEduDb.SetSetting("급식알림_시각모드", If(s.mode = "직접", "직접", "시정표"))
             ' Times that cannot be normalized are stored as "".
-            Data.LanleNixDb.SetSetting("급식알림_시작", 시각정리(s.start))
-            Data.LanleNixDb.SetSetting("급식알림_끝", 시각정리(s.end))
-            Data.LanleNixDb.SetSetting("급식알림_구름이", If(s.pet, "1", "0"))
+            Data.EasyEduDb.SetSetting("급식알림_시작", 시각정리(s.start))
+            Data.EasyEduDb.SetSetting("급식알림_끝", 시각정리(s.end))
+            Data.EasyEduDb.SetSetting("급식알림_구름이", If(s.pet, "1", "0"))
         Catch
         End Try
     End Sub

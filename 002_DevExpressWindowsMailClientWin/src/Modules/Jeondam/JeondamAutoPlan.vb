@@ -103,34 +103,21 @@ Public Module JeondamAutoPlan
     End Function
 
     ''' <summary>
-    ''' 명부 줄(id, name, subjects) → 선생님×과목 줄, 슬롯 0..최대-1. 선생님의 첫 과목은 아이디 글자 자리
-    ''' (A-교사 → 0, B-교사 → 1 …)에, 나머지 과목과 자리가 없는 선생님은 비어 있는 가장 앞 자리에 둔다.
-    ''' 자리가 모자라면 그 과목 줄은 빠진다.
+    ''' 명부 줄(id, name, subjects) → 선생님×과목 줄. 명부 차례대로 한 선생님의 과목 줄을 잇달아 슬롯 0부터
+    ''' 놓는다(208 표의 계획행 3+슬롯×2). 최대를 넘는 줄은 빠진다.
     ''' </summary>
     Public Function 줄배정(tukList As List(Of Dictionary(Of String, String)), 최대 As Integer) As List(Of 줄정보)
         Dim out As New List(Of 줄정보)
         If tukList Is Nothing Then Return out
-        Dim 쓴자리 As New HashSet(Of Integer)
-        For Each r In tukList
-            Dim 자 = 아이디자리(값(r, "id"))
-            If 값(r, "name").Trim() <> "" AndAlso 자 >= 0 AndAlso 자 < 최대 Then 쓴자리.Add(자)
-        Next
-        Dim 다음 = 0
         For Each r In tukList
             Dim id = 값(r, "id").Trim(), nm = 값(r, "name").Trim()
             If id = "" OrElse nm = "" Then Continue For
-            Dim 과목들 = 과목쪼개기(값(r, "subjects"))
-            For j = 0 To 과목들.Count - 1
-                Dim 자 = 아이디자리(id)
-                If j > 0 OrElse 자 < 0 OrElse 자 >= 최대 Then
-                    Do While 다음 < 최대 AndAlso 쓴자리.Contains(다음) : 다음 += 1 : Loop
-                    If 다음 >= 최대 Then Exit For
-                    자 = 다음 : 쓴자리.Add(자)
-                End If
-                out.Add(New 줄정보 With {.슬롯 = 자, .교사id = id, .교사명 = nm, .과목 = 과목들(j)})
+            For Each s In 과목쪼개기(값(r, "subjects"))
+                If out.Count >= 최대 Then Return out
+                out.Add(New 줄정보 With {.슬롯 = out.Count, .교사id = id, .교사명 = nm, .과목 = s})
             Next
         Next
-        Return out.OrderBy(Function(x) x.슬롯).ToList()
+        Return out
     End Function
 
     ''' <summary>"A-교사" → 0 … "T-교사" → 19. 글자가 A~T가 아니면 -1.</summary>

@@ -32,7 +32,7 @@ Namespace Forms
 			If subjectCode = "종" Then
 				LoadChangcheSummary()
 				Return
-			ElseIf subjectCode = "학" Then
+			ElseIf subjectCode = "학" AndAlso Not _학일반로드 Then
 				LoadSchoolAutonomySummary()
 				Return
 			End If

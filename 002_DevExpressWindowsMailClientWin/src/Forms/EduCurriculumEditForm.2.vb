@@ -522,7 +522,7 @@ Namespace Forms
                                              Dim tag13 As String = s13Probe
                                              Try
                                                  Me.BeginInvoke(New Action(Sub()
-                                                                               RunEffectiveCode(tag13)
+                                                                               SelectSubjectTab(tag13)
                                                                            End Sub))
                                              Catch
                                              End Try

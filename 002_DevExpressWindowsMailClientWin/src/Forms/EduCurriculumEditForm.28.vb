@@ -351,10 +351,10 @@ Namespace Forms
                                               ' filtering.
                                               Dim pick As String = tbl.Rows(radList.SelectedIndex)("출판사").ToString()
                                               Try
-                                                  Dim row = LanleNixDb.Get교육과정원본(thak, hakkiCode, currentSubject, pick, tyear)
-                                                  ' A missing row or a DBNull jdata stops here with
-                                                  ' the dialog still open and the grid untouched.
-                                                  If row Is Nothing OrElse IsDBNull(row("jdata")) Then
+                                                  Dim json As String = LanleNixDb.Get교육과정원본(thak, hakkiCode, currentSubject, pick, tyear)
+                                                  ' A missing original stops here with the dialog
+                                                  ' still open and the grid untouched.
+                                                  If String.IsNullOrEmpty(json) OrElse json.Length < 10 Then
                                                       EduMsg.Show("원본 데이터를 읽지 못했습니다.", "오류",
                                                                         MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                       Return
@@ -364,40 +364,20 @@ Namespace Forms
                                                   ' saves use the same 학기 label.
                                                   dlg.Close()
                                                   hakki = hakkiCode
-                                                  ' 2026-07-29: rebuild grid from original JSON.
-                                                  ' Closes existing sheets first, then rebuilds.
-                                                  If fpSpread.Sheets.Count > 0 Then fpSpread.Sheets.Clear()
-                                                  ClearCurriculumRowChanges()
-                                                  ' Loads from 저장시작행(), the same start row the save
-                                                  ' path serialises from, so rows go back where they
-                                                  ' came from.
-                                                  CurriculumGridJson.LoadJsonToSheet(fpSpread.ActiveSheet, row("jdata").ToString(), 저장시작행())
-                                                  ' Each follow-up step has its own Try so one failure
-                                                  ' does not skip the rest. The three steps below
-                                                  ' report their errors in a diagnostic box instead.
-                                                  Try : fpSpread.ActiveSheet.Redraw = True : Catch : End Try
-                                                  Try : 원본불러오기_빈칸채우기() : Catch : End Try
-                                                  Try : 원본불러오기_130_순번열감추기() : Catch : End Try
-                                                  Try : Redraw_all()
-                                                  Catch ex As Exception
-                                                      XtraMessageBox.Show("Redraw_all 실패: " & ex.Message, "진단",
-                                                                          MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                                  ' The grid is cleared from the data start row and
+                                                  ' refilled from the original, then the date,
+                                                  ' event and 비교과 rows are laid over it again.
+                                                  isLoading = True
+                                                  Try
+                                                      JsonToCurriculumGrid(json, Nothing, True)
+                                                  Finally
+                                                      isLoading = False
                                                   End Try
-                                                  Try : 평가활용_양식복원()
-                                                      Console.WriteLine("[LoadOriginal] 평가활용_양식복원 호출됨")
-                                                  Catch ex As Exception
-                                                      XtraMessageBox.Show("평가활용_양식복원 실패: " & ex.Message, "진단",
-                                                                          MessageBoxButtons.OK, MessageBoxIcon.Error)
-                                                  End Try
-                                                  Try : 셀작업_행위기반() : Console.WriteLine("[LoadOriginal] 셀작업_행위기반() OK")
-                                                  Catch ex As Exception
-                                                      XtraMessageBox.Show("셀작업_행위기반() 실패: " & ex.Message, "진단",
-                                                                          MessageBoxButtons.OK, MessageBoxIcon.Error)
-                                                  End Try
-                                                  ' Render border line on active Sheet.
-                                                  Try : fpSpread.ActiveSheet.Rows(It_Is_범위최대행()).Border =
-                                                      New FarPoint.Win.LineBorder(Color.LightGray, 1)
-                                                  Catch : End Try
+                                                  Try : Fill창체영역빈칸() : Catch : End Try
+                                                  Try : ApplyScheduleToRowHeader(Nothing) : Catch : End Try
+                                                  Try : FillEventRows() : Catch : End Try
+                                                  Try : Fill비교과Rows() : Catch : End Try
+                                                  Try : SetupRelatedAreaCombos() : Catch : End Try
                                                   ' Set after every rebuild step, because the grid now
                                                   ' matches the stored original.
                                                   isDirty = False

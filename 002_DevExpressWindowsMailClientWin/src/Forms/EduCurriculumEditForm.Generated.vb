@@ -54,16 +54,16 @@ Namespace Forms
             End If
 
             ' 조정안 계산 — 모래시계를 띄운 채 계산한다.
-            Dim AddResult As AdjustPreview = Nothing
+            Dim AddResult As RelatedAreaService.AutoAddResult = Nothing
             Dim ErrorMessage As String = ""
             EduBusy.Run(Me, "관련영역 자동 조정",
                 Sub(ctx)
                     Try
-                        ctx.Report("영역 조정안을 계산하고 있습니다…")
-                        ' Only thak, tyear, ExcludedAreas and Topic vary here; the other arguments
-                        ' are always Nothing or False.
-                        AddResult = RelatedAreaService.AdjustKanToAlc(thak, tyear, Nothing,
-                            ExcludedAreas, Nothing, Topic, Nothing, False)
+                        ctx.Step("영역 조정안을 계산하고 있습니다…", 0, 0)
+                        ' Only thak, tyear, ExcludedAreas and Topic vary here; the preview is a dry
+                        ' run over every semester and subject.
+                        AddResult = RelatedAreaService.AutoAddByTopic(thak, "전체", "", tyear, True,
+                            Topic, Nothing, ExcludedAreas)
                     Catch ex As Exception
                         ErrorMessage = ex.Message
                     End Try
@@ -94,7 +94,7 @@ Namespace Forms
             Dim curAdd As Integer = If(Topic <> "" AndAlso AddResult.ByAreaQuota.ContainsKey(Topic), AddResult.ByAreaQuota(Topic), 0)
             Dim dr As System.Windows.Forms.DialogResult
             ' 창 표시 안정화 — 창이 그려질 때까지 모래시계를 붙잡는다.
-            Dim BusyDialog As EduBusy = EduBusy.ShowSticky(Me, "관련영역 자동 조정", "미리보기를 준비하고 있습니다…")
+            Dim BusyDialog As Form = EduBusy.ShowSticky(Me, "관련영역 자동 조정", "미리보기를 준비하고 있습니다…")
             ' curAdd is the preview's quota for the single chosen area. It is 0 when several areas
             ' are chosen or when the area has no quota entry.
             Using pf As New KanAutoPreviewForm(Topic, AddResult, thak, tyear, curAdd)
@@ -131,11 +131,11 @@ Namespace Forms
                 ' ── 자동 조정 쓰기 ──
                 EduBusy.Run(Me, "관련영역 자동 조정",
                     Sub(ctx)
-                        ctx.Report("조정 중입니다…")
+                        ctx.Step("조정 중입니다…", 0, 0)
                         ' ApplyAutoPreview returns how many items were applied. The shortfall
                         ' against the checked count is reported as excluded, so 5 checked and 4
                         ' applied show "(1건 제외)".
-                        AppliedCount = ApplyAutoPreview(PendingItems, AddResult, thak)
+                        AppliedCount = RelatedAreaService.ApplyPending(thak, tyear, PendingItems)
                     End Sub,
                     False)
 
@@ -204,9 +204,9 @@ Namespace Forms
                     Dim FixResult As String = ""
                     EduBusy.Run(Me, "이름 정리",
                         Sub(ctx)
-                            ctx.Report("이름 정리 중입니다…")
+                            ctx.Step("이름 정리 중입니다…", 0, 0)
                             ' The returned text is shown unchanged as the completion message.
-                            FixResult = CleanupAreaNames(FixMap, FixKeys, thak)
+                            FixResult = RelatedAreaService.ApplyUnsetFix(thak, tyear, FixMap, FixKeys, False)
                         End Sub,
                         False)
 

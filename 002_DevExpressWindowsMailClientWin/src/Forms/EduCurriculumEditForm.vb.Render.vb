@@ -9,7 +9,7 @@ Namespace Forms
         Private Function PickSavedDraft(band As Integer, subj As String) As DataTable
             Dim rows As List(Of EduDataRepository.AiDraftRow) = Nothing
             Utils.EduBusy.Run(Me, "만들어 둔 초안", Sub(ctx As Utils.EduBusy.Ctx)
-                                                 rows = New EduDataRepository(EduClient3.Current()).GetAiDraftList(band, subj)
+                                                 rows = New EduDataRepository().GetAiDraftList(band, subj)
                                              End Sub, False)
             If rows Is Nothing OrElse rows.Count = 0 Then
                 Utils.EduMsg.Show("아직 보관된 초안이 없습니다." & vbCrLf &
@@ -141,7 +141,7 @@ Namespace Forms
             Dim table As DataTable = Nothing
             Utils.EduBusy.Run(Me, "만들어 둔 초안",
                 Sub(ctx As Utils.EduBusy.Ctx)
-                    table = New EduDataRepository(EduClient3.Current()).GetAiDraftTable(sel)
+                    table = New EduDataRepository().GetAiDraftTable(sel)
                 End Sub, False)
             ' A draft that comes back with no rows is treated the same as a failed fetch.
             If table Is Nothing OrElse table.Rows.Count = 0 Then

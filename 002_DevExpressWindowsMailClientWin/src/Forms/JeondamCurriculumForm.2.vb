@@ -323,14 +323,21 @@ Partial Public Class JeondamCurriculumForm
     End Sub
 
     Private Sub UpdateSemesterButtons()
+        학기단추칠하기(hakki, btn1학기, btn2학기)
+    End Sub
+
+    ' 학기 단추 색 — 고른 학기 단추는 파란 바탕·흰 글자, 나머지는 반대. 교육과정 편집 창(연간 단추 포함)도 같이 쓴다.
+    Friend Shared Sub 학기단추칠하기(hakki As String, btn1 As DevExpress.XtraEditors.SimpleButton, btn2 As DevExpress.XtraEditors.SimpleButton, Optional btnYear As DevExpress.XtraEditors.SimpleButton = Nothing)
         Try
-            ' The active semester button is filled blue with white text, and the other button uses
+            ' The active semester button is filled blue with white text, and the other buttons use
             ' the inverse colours.
-            Dim firstActive As Boolean = Not hakki.Contains("2")
-            btn1학기.Appearance.BackColor = If(firstActive, Color.FromArgb(47, 111, 180), Color.White)
-            btn1학기.Appearance.ForeColor = If(firstActive, Color.White, Color.FromArgb(47, 111, 180))
-            btn2학기.Appearance.BackColor = If(firstActive, Color.White, Color.FromArgb(47, 111, 180))
-            btn2학기.Appearance.ForeColor = If(firstActive, Color.FromArgb(47, 111, 180), Color.White)
+            Dim yearActive As Boolean = btnYear IsNot Nothing AndAlso hakki = "연간"
+            Dim firstActive As Boolean = Not yearActive AndAlso Not hakki.Contains("2")
+            For Each p In {Tuple.Create(btn1, firstActive), Tuple.Create(btn2, Not yearActive AndAlso Not firstActive), Tuple.Create(btnYear, yearActive)}
+                If p.Item1 Is Nothing Then Continue For
+                p.Item1.Appearance.BackColor = If(p.Item2, Color.FromArgb(47, 111, 180), Color.White)
+                p.Item1.Appearance.ForeColor = If(p.Item2, Color.White, Color.FromArgb(47, 111, 180))
+            Next
         Catch
         End Try
     End Sub

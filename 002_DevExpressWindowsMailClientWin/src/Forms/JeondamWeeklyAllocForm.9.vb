@@ -123,11 +123,12 @@ Partial Public Class JeondamWeeklyAllocForm
     End Class
 
     ''' <summary>
-    ''' 명부 → 선생님×과목 줄(계획·실시 두 행). 선생님 첫 과목은 아이디 글자 자리(A-교사 → 3행), 나머지 과목과
-    ''' 자리가 없는 선생님은 빈 자리 가장 앞에 편다(JeondamAutoPlan.줄배정과 같은 규칙, 최대과목줄까지).
+    ''' 명부 → 선생님×과목 줄(계획·실시 두 행). 명부에 이름이 있는 선생님(MarkUsedSlot)만, 명부 차례대로
+    ''' 한 선생님의 과목 줄을 잇달아 편다(JeondamAutoPlan.줄배정과 같은 차례, 최대과목줄까지).
     ''' </summary>
     Friend NotInheritable Class RosterBuilder
         Public Owner As JeondamWeeklyAllocForm
+        ''' <summary>이름이 있는 선생님의 아이디 자리(A-교사 → 0 …).</summary>
         Public UsedSlots As HashSet(Of Integer)
         Public Unplaced As List(Of String)
         Public NextSlot As ResultFactory(Of Integer)
@@ -142,31 +143,26 @@ Partial Public Class JeondamWeeklyAllocForm
         End Sub
 
         Friend Sub MarkUsedSlot(id As String, name As String)
-            Dim 자 = JeondamAutoPlan.아이디자리(id)
-            If If(name, "").Trim() <> "" AndAlso 자 >= 0 AndAlso 자 < 최대과목줄 Then UsedSlots.Add(자)
+            If If(name, "").Trim() <> "" Then UsedSlots.Add(JeondamAutoPlan.아이디자리(id))
         End Sub
 
         Friend Function AllocateSlot() As Integer
-            Do While SlotCounter < 최대과목줄 AndAlso UsedSlots.Contains(SlotCounter)
-                SlotCounter += 1
-            Loop
             If SlotCounter >= 최대과목줄 Then Return -1
-            UsedSlots.Add(SlotCounter)
-            Return SlotCounter
+            SlotCounter += 1
+            Return SlotCounter - 1
         End Function
 
         Friend Sub AddSubjectRows(id As String, name As String, subjects As String, gCount As String, room As String, desc As String)
-            If If(id, "").Trim() = "" OrElse If(name, "").Trim() = "" Then Return
+            If If(id, "").Trim() = "" OrElse Not UsedSlots.Contains(JeondamAutoPlan.아이디자리(id)) Then Return
             Dim 과목들 = JeondamAutoPlan.과목쪼개기(subjects)
             Dim 방들 = If(room, "").Split("|"c)
             For j As Integer = 0 To 과목들.Count - 1
-                Dim 자 = JeondamAutoPlan.아이디자리(id)
-                If j > 0 OrElse 자 < 0 OrElse 자 >= 최대과목줄 Then 자 = NextSlot.Invoke()
+                Dim 자 = NextSlot.Invoke()
                 If 자 < 0 Then
-                    Unplaced.Add(name.Trim() & " " & 과목들(j))
+                    Unplaced.Add(If(name, "").Trim() & " " & 과목들(j))
                     Continue For
                 End If
-                PlaceAction.Invoke(자, id.Trim(), name.Trim(), 과목들(j), If(gCount, ""), If(j < 방들.Length, 방들(j).Trim(), ""), If(desc, ""))
+                PlaceAction.Invoke(자, id.Trim(), If(name, "").Trim(), 과목들(j), If(gCount, ""), If(j < 방들.Length, 방들(j).Trim(), ""), If(desc, ""))
             Next
         End Sub
 

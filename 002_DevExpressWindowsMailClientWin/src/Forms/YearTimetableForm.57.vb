@@ -89,13 +89,9 @@ Partial Public Class YearTimetableForm
                     Select Case ChangcheRule.영역판정(txt)
                         Case 창체영역.입학초 : rawIp1 += 1
                         Case 창체영역.미정 : rawChang1 += 1
-                        Case 창체영역.기타
-                        Case Else
-                            Select Case ChangcheRule.영역열키(txt)
-                                Case "자" : rawJa1 += 1
-                                Case "동" : rawDong1 += 1
-                                Case "진" : rawJin1 += 1
-                            End Select
+                        Case 창체영역.자율 : rawJa1 += 1
+                        Case 창체영역.동아리 : rawDong1 += 1
+                        Case 창체영역.진로 : rawJin1 += 1
                     End Select
                 End If
             Next
@@ -182,10 +178,8 @@ Partial Public Class YearTimetableForm
                     Case 창체영역.미정, 창체영역.기타
                         Dim m As String = Nothing
                         If areaMap IsNot Nothing AndAlso areaMap.TryGetValue(r & "_" & c, m) AndAlso (m = "동" OrElse m = "진") Then k = m
-                    Case 창체영역.입학초
-                    Case Else
-                        Dim ek As String = ChangcheRule.영역열키(txt)
-                        If ek = "동" OrElse ek = "진" Then k = ek
+                    Case 창체영역.동아리 : k = "동"
+                    Case 창체영역.진로 : k = "진"
                 End Select
                 If sem = 2 Then
                     If k = "동" Then dong2 += 1 Else If k = "진" Then jin2 += 1 Else ja2 += 1

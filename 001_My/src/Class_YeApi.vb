@@ -156,7 +156,7 @@ Public Class Class_YeApi
                 Case "fshare" : w("share") = v
                 Case "fsido" : w("sido") = v
                 Case "fschool" : w("school") = v
-                Case "fye" : w("_fye") = v
+                Case "fye" : w("fye") = v
             End Select
         Next
         ' The \b stops names ending in "id", such as myid, from matching. Only an unquoted integer
@@ -186,7 +186,7 @@ Public Class Class_YeApi
         ' ExecuteCount forces count even when the SELECT is not a count(...).
         body("op") = If(isCount, "count", "list")
         For Each k As String In New String() {"mail", "year", "haki", "sub", "sub2", _
-                               "hak", "hak2", "hak2ne", "share", "sido", "school", "keyword"}
+                               "hak", "hak2", "hak2ne", "share", "sido", "school", "keyword", "fye"}
             If w.ContainsKey(k) Then body(k) = w(k)
         Next
         If w.ContainsKey("id") Then body("id") = CInt(w("id"))
@@ -217,10 +217,12 @@ Public Class Class_YeApi
         Dim gy As Boolean, ol As Boolean
         Dim w = ParseWhere(Sql, gy, ol)
         Dim d As Dictionary(Of String, Object)
-        ' Delete by id sends only id and mail. Any other conditions in the WHERE are not sent.
+        ' Delete by id sends id, mail and the fye condition when the WHERE has one.
         If w.ContainsKey("id") Then
-            d = Post("/api/ye/deleteid", New Dictionary(Of String, Object) From {{"id", CInt(w("id"))}, _
-                     {"mail", If(w.ContainsKey("mail"), w("mail"), MailFallback())}})
+            Dim b As New Dictionary(Of String, Object) From {{"id", CInt(w("id"))}, _
+                     {"mail", If(w.ContainsKey("mail"), w("mail"), MailFallback())}}
+            If w.ContainsKey("fye") Then b("fye") = w("fye")
+            d = Post("/api/ye/deleteid", b)
         Else
             Dim b As New Dictionary(Of String, Object)()
             ' hak, share, sido, school and keyword are not part of a bulk delete.

@@ -418,6 +418,11 @@ Partial Public Class Form_1Start
 
     End Sub
 
+    ' The MYINFO panel around the school and ID labels opens my account (password, sub-ID).
+    Private Sub MYINFO_Click(sender As Object, e As EventArgs) Handles MYINFO.Click
+        Form_MyInfo.ShowDialog(Me)
+    End Sub
+
     Private Sub school_Click(sender As Object, e As EventArgs) Handles school.Click, 내아이디라벨.Click
 
         ' The label is disabled while the handler runs, so clicks arriving during its DoEvents are

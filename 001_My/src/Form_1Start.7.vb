@@ -580,7 +580,7 @@ Partial Public Class Form_1Start
         적용과목2 = "선별"
         조회()
     End Sub
-    Private Sub J1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles J1.LinkClicked, J2.LinkClicked, J3.LinkClicked, J4.LinkClicked, J5.LinkClicked, J6.LinkClicked, J7.LinkClicked, J8.LinkClicked, J9.LinkClicked, J10.LinkClicked
+    Private Sub J1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles J1.LinkClicked, J2.LinkClicked, J3.LinkClicked, J4.LinkClicked, J5.LinkClicked, J6.LinkClicked, J7.LinkClicked, J8.LinkClicked, J9.LinkClicked, J10.LinkClicked, J11.LinkClicked, J12.LinkClicked, J13.LinkClicked, J14.LinkClicked
         적용과목 = sender.text
         적용과목2 = "선별"
         조회()

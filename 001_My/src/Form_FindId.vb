@@ -105,7 +105,7 @@ Public Class Form_FindId
                 Exit Sub
             Else
                 Dim PassWordUrl As String = sqlLoginUrl & "common.php"
-                Dim ReturnValue As String = SendFindIdEmail(PassWordUrl, "area", "school_name", CheckSchoolName, m_email_id)
+                Dim ReturnValue As String = SendFindIdEmail(PassWordUrl, m_area, m_school_name, CheckSchoolName, m_email_id)
                 '입력한 id로 가야 한다.... 
                 Dim sVal1() As String = Split(ReturnValue, "@")
 

@@ -120,11 +120,12 @@ Public Class Form_Login
             Exit Sub
         End If
 
-        sql = "select mb_email_certify from g5_member_Lanlenix where mb_id = '" + SqlText(TextBox5.Text) + "' and mb_password = password('" + SqlText(TextBox4.Text) + "')"
+        sql = "select mb_email_certify, mb_no from g5_member_Lanlenix where mb_id = '" + SqlText(TextBox5.Text) + "' and mb_password = password('" + SqlText(TextBox4.Text) + "')"
         comp.Close()
         If comp.ExecuteReadTarget(sql, sqlLoginUrl) Then
             Do While comp.ReadNext()
                 mb_email_certify = comp.Read(0)
+                mb_no = comp.Read(1)
             Loop
         Else
             ShowMsgBox("나의 예문관리", "오류가 발생했습니다. 잠시 후에 다시 이용해 주세요.", False, "")
@@ -140,6 +141,7 @@ Public Class Form_Login
         알리미로그인여부 = True
         If 알리미로그인여부 = True Then
             알리미로그인서버아이디 = mb_no
+            알리미로그인아이디 = TextBox5.Text
             알리미로그인서버비밀번호 = TextBox4.Text
 
 

@@ -34,7 +34,7 @@ Public Class Form_MyInfo
 
             sqlcmd.Close()
 
-            sql = "Select Count(*) as Cnt from g5_member_Lanlenix_Lanlenix where  mb_password=password('" & MySqlHelper.EscapeString(TextBox1.Text) & "') and mb_no='" & 알리미로그인서버아이디 & "'"
+            sql = "Select Count(*) as Cnt from g5_member_Lanlenix where  mb_password=password('" & MySqlHelper.EscapeString(TextBox1.Text) & "') and mb_no='" & 알리미로그인서버아이디 & "'"
             If sqlcmd.ExecuteReadTarget(sql, sqlLoginUrl) Then
                 While (sqlcmd.ReadNext())
                     cnt1 = CInt(sqlcmd.Read(0))
@@ -52,7 +52,7 @@ Public Class Form_MyInfo
 
             If sqlcmd.ExecuteTarget(sql, sqlLoginUrl) = True Then
                 ShowMsgBox("나의 예문관리", "비밀번호를 변경했습니다.", False, "")
-                Call WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_PWD", "")
+                Call WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_PWD_Lanlenix", "")
                 Me.Close()
             Else
                 ShowMsgBox("나의 예문관리", "비밀번호 변경에 실패했습니다.", False, "")

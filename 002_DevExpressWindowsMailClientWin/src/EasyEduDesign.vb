@@ -377,6 +377,18 @@ Public Module EasyEduDesign
         Catch
         End Try
     End Sub
+
+    ''' <summary>팝업 창을 둥근 모서리로 자른다 (크기가 바뀌면 다시 불러야 한다).</summary>
+    Public Sub ApplyRoundRegion(frm As Form, Optional radius As Integer = 12)
+        If frm Is Nothing OrElse frm.Width <= 2 OrElse frm.Height <= 2 Then Exit Sub
+        frm.Region = RoundedRegion(frm.Width, frm.Height, radius)
+    End Sub
+
+    ''' <summary>팝업 창 가장자리에 도드라진 3D 테두리를 그린다 (Paint 에서).</summary>
+    Public Sub PaintBorder3D(frm As Form, e As PaintEventArgs)
+        If frm Is Nothing OrElse e Is Nothing Then Exit Sub
+        ControlPaint.DrawBorder3D(e.Graphics, frm.ClientRectangle, Border3DStyle.Raised)
+    End Sub
 #End Region
 
 #Region " 다크모드 다이어로그 재적용 "

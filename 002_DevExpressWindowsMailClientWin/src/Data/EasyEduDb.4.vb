@@ -164,6 +164,42 @@ Namespace Data
             End Using
         End Sub
 
+        ''' <summary>
+        ''' 행사 한 건 고치기 — 학년·날짜에서 시작교시~종료교시와 겹치는 행의 행사명·적용과목·영역·관련영역·학습주제·비고를
+        ''' 바꾼다. 학년행사는 연도별 DB 에 있어 연도로는 거르지 않는다. 바뀐 행이 있으면 True.
+        ''' </summary>
+        Public Shared Function Update학년행사(학년 As Integer, 연도 As String, 날짜 As String, 시작교시 As String,
+                                           행사명 As String, 적용과목 As String, 영역 As String,
+                                           관련영역1 As String, 관련영역2 As String, 관련영역3 As String,
+                                           종료교시 As String, 학습주제 As String, 비고 As String) As Boolean
+            Dim p1 As Integer = 0, p2 As Integer = 0
+            Integer.TryParse(If(시작교시, "").Replace("교시", "").Trim(), p1)
+            If Not Integer.TryParse(If(종료교시, "").Replace("교시", "").Trim(), p2) Then p2 = p1
+            Using cn As SQLiteConnection = GetConnection()
+                Dim sql As String =
+                    "UPDATE 학년행사 SET 행사명=@행사명, 적용과목=@적용과목, 영역=@영역, 관련영역1=@관1, 관련영역2=@관2, 관련영역3=@관3, " &
+                    "학습주제=@학습주제, 비고=@비고, 수정일=datetime('now','localtime') " &
+                    "WHERE 학년=@학년 AND substr(날짜,1,10)=@날짜 " &
+                    "AND CAST(REPLACE(REPLACE(시작시간,'교시',''),' ','') AS INTEGER) <= @p2 " &
+                    "AND CAST(REPLACE(REPLACE(종료시간,'교시',''),' ','') AS INTEGER) >= @p1"
+                Using cmd As New SQLiteCommand(sql, cn)
+                    cmd.Parameters.AddWithValue("@행사명", If(행사명, ""))
+                    cmd.Parameters.AddWithValue("@적용과목", If(적용과목, ""))
+                    cmd.Parameters.AddWithValue("@영역", If(영역, ""))
+                    cmd.Parameters.AddWithValue("@관1", If(관련영역1, ""))
+                    cmd.Parameters.AddWithValue("@관2", If(관련영역2, ""))
+                    cmd.Parameters.AddWithValue("@관3", If(관련영역3, ""))
+                    cmd.Parameters.AddWithValue("@학습주제", If(학습주제, ""))
+                    cmd.Parameters.AddWithValue("@비고", If(비고, ""))
+                    cmd.Parameters.AddWithValue("@학년", 학년)
+                    cmd.Parameters.AddWithValue("@날짜", 날짜)
+                    cmd.Parameters.AddWithValue("@p1", p1)
+                    cmd.Parameters.AddWithValue("@p2", p2)
+                    Return cmd.ExecuteNonQuery() > 0
+                End Using
+            End Using
+        End Function
+
         Public Shared Sub Save학년행사(학년 As Integer, dt As DataTable)
             Using cn As SQLiteConnection = GetConnection()
                 Using tx As SQLiteTransaction = cn.BeginTransaction()

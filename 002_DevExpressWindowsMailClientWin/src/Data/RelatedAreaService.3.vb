@@ -88,7 +88,7 @@ Partial Public Module RelatedAreaService
         ' handler is attached at most once.
         _chasiHooked = True
         Try
-            AddHandler DevExpress.WindowsMailClient.Win.Data.LanleNixDb.교육과정Changed,
+            AddHandler LanleNixDb.교육과정Changed,
                 AddressOf InvalidateChasiCache
         Catch
         End Try

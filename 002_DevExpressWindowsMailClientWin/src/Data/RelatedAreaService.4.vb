@@ -389,7 +389,20 @@ Namespace Data
             If dryRun AndAlso shortage.Count > 0 Then
                 Dim relaxed As Integer = 0
                 Dim hasFreeSlot As StateFunc(Of AutoRowState, Boolean) = Function(stX As AutoRowState) String.IsNullOrEmpty(stX.RelatedArea1) OrElse String.IsNullOrEmpty(stX.RelatedArea2) OrElse String.IsNullOrEmpty(stX.RelatedArea3)
-                Dim addPending As New StateNameBasisAction(Of AutoRowState, String, String)(AddressOf AddPendingArea)
+                ' A relaxed suggestion takes the first empty slot, as in the main pass above; the
+                ' callers check hasFreeSlot first.
+                Dim addPending As StateNameBasisAction(Of AutoRowState, String, String) =
+                    Sub(st As AutoRowState, pendArea As String, pendBasis As String)
+                        If String.IsNullOrEmpty(st.RelatedArea1) Then
+                            st.RelatedArea1 = pendArea
+                        ElseIf String.IsNullOrEmpty(st.RelatedArea2) Then
+                            st.RelatedArea2 = pendArea
+                        Else
+                            st.RelatedArea3 = pendArea
+                        End If
+                        st.changed = True
+                        result.Pending.Add(MakePendingItem(pendArea, st, pendBasis))
+                    End Sub
                 Dim mock As Boolean
 
                 ' Keys are copied with ToList because the loop writes shortage(shortArea). Under
@@ -445,7 +458,7 @@ Namespace Data
                             progress("AI가 교육활동 의미를 해석하고 있습니다… (후보 " & CStr(candIdx.Count) & "차시)", 0, 0)
                             ' Each need entry is (area, "", remaining count).
                             Dim needList As List(Of Tuple(Of String, String, Integer)) = shortage.Where(Function(kv) kv.Value > 0).Select(Function(kv) Tuple.Create(kv.Key, "", kv.Value)).ToList()
-                            Dim rowList As List(Of Tuple(Of Integer, String, String, String, String)) = candIdx.Select(New Func(Of Integer, Tuple(Of Integer, String, String, String, String))(AddressOf ToRowTuple)).ToList()
+                            Dim rowList As List(Of Tuple(Of Integer, String, String, String, String)) = candIdx.Select(Function(ci) Tuple.Create(ci, rows(ci).교과명, rows(ci).단원, rows(ci).주제, rows(ci).Competency)).ToList()
                             Dim aiHits As List(Of Tuple(Of Integer, String, Integer, String)) = EduApiClient.KanAiMatch(thak, needList, rowList)
                             If aiHits IsNot Nothing Then
                                 For Each hit As Tuple(Of Integer, String, Integer, String) In aiHits

@@ -418,7 +418,7 @@ Partial Public Module RelatedAreaService
     Public Class UnsetTagInfo
         Public Tag As String = ""
         Public Count As Integer = 0
-        Public Examples As New List(Of String)
+        Public OrigVariants As New List(Of String)
     End Class
 
     Public Class ReplaceTagsResult

@@ -412,7 +412,7 @@ Namespace Forms
                                          If own IsNot Nothing Then
                                              pd.Location = New Point(own.Left + (own.Width - pd.Width) \ 2, own.Top + (own.Height - pd.Height) \ 2)
                                          Else
-                                             pd.CenterToScreen()
+                                             Dim wa = Screen.FromControl(pd).WorkingArea : pd.Location = New Point(wa.Left + (wa.Width - pd.Width) \ 2, wa.Top + (wa.Height - pd.Height) \ 2)
                                          End If
                                      End Sub
                 pd.ShowDialog(Me)

@@ -302,7 +302,7 @@ Partial Public Class EduCurriculumEditForm
         Return sb.ToString()
     End Function
 
-    Private Shared Sub EtcCapture(frm As System.Windows.Forms.Form, fileName As String)
+    Friend Shared Sub EtcCapture(frm As System.Windows.Forms.Form, fileName As String)
         Try
             frm.BringToFront()
             System.Windows.Forms.Application.DoEvents()

@@ -380,8 +380,6 @@ Partial Public Class JeondamBasicTukForm
         예상연간 = JeondamFitEngine.예상글(m.내기존칸.Concat(r.놓음), m)
         오차합 = r.오차합
         Dim 결과 As New JeondamAutoPlan.결과 With {.놓음 = r.놓음, .못놓음 = r.못놓음, .채운시수 = r.채운시수}
-        ' 목표가 없을 때의 안내(배당 없음)도 못 놓은 까닭으로 돌려준다.
-        If m.목표들.Count = 0 Then 결과.못놓음.AddRange(r.말)
         Return 결과
     End Function
 

@@ -13,7 +13,7 @@ Partial Public Class JeondamCurriculumForm
     ' 머리글 — 과목 이름과 담당(학년-반)·학기. 과목이 없으면 화면 이름.
     Private Sub UpdateHeader()
         Dim title As String = If(currentSubjectName <> "", currentSubjectName, "전담 교육과정 편집")
-        headerLabel.Text = title & "  ▸ " & If(thak >= 1 AndAlso thak <= 6, MakeCaption("", thak, currentBan) & "학년 ", "") & hakki
+        headerLabel.Text = title & "  ▸ " & If(thak >= 1 AndAlso thak <= 6, thak & "학년 " & If(currentBan >= 1, currentBan & "반 ", ""), "") & hakki
     End Sub
 
     ''' <summary>

@@ -509,7 +509,7 @@ Partial Public Class JeondamCurriculumForm
                                              Dim oldId As Integer = 0
                                              ' A Tag that will not convert leaves oldId at 0.
                                              Try : oldId = CInt(Grid.CurrentRow.Tag) : Catch : End Try
-                                             DeleteShare_Inline(oldId, AppSettings.gName)
+                                             DeleteShare_Inline(oldId, AppSettings.gTeacher)
                                              OnDone()
                                          End Sub
                 AddHandler OwnOnlyCheck.CheckedChanged, Sub(s2, e2) OnDone()

@@ -21,7 +21,7 @@ Namespace Forms
             log.AppendLine("=== 055 지시묶음 자동검증 (kan055verify) === " & DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"))
             ' Every capture goes to a file named inside capDir.
             Dim cap As Action(Of String) =
-                Sub(fn As String) kanFinalCap(Me, Path.Combine(capDir, fn))
+                Sub(fn As String) EduCurriculumEditForm.EtcCapture(Me, Path.Combine(capDir, fn))
             ' Takes a snapshot of three values. The first is the left sheet's bottom-row total in
             ' column 6, or 0 if it does not parse. The second is the column-2 label of the last
             ' group row seen, where a group row has empty columns 12 and 13. The third is the
@@ -33,7 +33,7 @@ Namespace Forms
                     ' The bottom row of fpF1 is read as the totals row, so the sheet must have at
                     ' least one row.
                     Integer.TryParse((If(msh3.Cells(msh3.RowCount - 1, 6).Value, "0")).ToString(), capSum)
-                    Dim sC = fpChu.ActiveSheet
+                    Dim sC = SubjectSpread.ActiveSheet
                     Dim hdr As String = "", cnt As Integer = 0
                     For gri As Integer = 1 To sC.RowCount - 1
                         Dim gy = (If(sC.Cells(gri, 12).Value, "")).ToString()
@@ -51,7 +51,7 @@ Namespace Forms
                 End Function
             Dim sumCheck As Action(Of String, String) =
                 Sub(title As String, fn As String)
-                    Dim sSum = fpChu.ActiveSheet
+                    Dim sSum = SubjectSpread.ActiveSheet
                     Dim mism As Integer = 0
                     Dim gCnt As Integer = 0, gRatio As Integer = 0
                     Dim badAddr As String = ""
@@ -140,7 +140,7 @@ Namespace Forms
                 ' ── 0c) 체크3 즉시반영: 축소ON ↔ 축소OFF ↔ 체크해제(열 폭 측정으로 검증) ──
                 chkAchievement.Checked = True : chkActivity.Checked = True : chkCompact.Checked = True
                 Application.DoEvents()
-                Dim jC As SheetView = fpChu.ActiveSheet
+                Dim jC As SheetView = SubjectSpread.ActiveSheet
                 Dim w1a As Integer = CInt(jC.Columns(14).Width), w2a As Integer = CInt(jC.Columns(15).Width)
                 chkCompact.Checked = False : Application.DoEvents()
                 Dim w1b As Integer = CInt(jC.Columns(14).Width), w2b As Integer = CInt(jC.Columns(15).Width)
@@ -192,7 +192,7 @@ Namespace Forms
                 If Not unsetOk Then ok = False
                 log.AppendLine((If(unsetOk, "[PASS] ", "[FAIL] ")) & "선택 해제 복귀 — 콤보='" & (If(cboArea.SelectedItem, "")).ToString() & "' 패널라벨='" & addAreaLabel.Text & "'")
                 ' ── 0f) 미설정 진단: 주입한 명칭이 '계획에 없는 명칭'으로 검출되는가 ──
-                Dim sC As SheetView = fpChu.ActiveSheet, im As Integer = -1
+                Dim sC As SheetView = SubjectSpread.ActiveSheet, im As Integer = -1
                 For r = 1 To sC.RowCount - 1
                     If (If(sC.Cells(r, 13).Value, "")).ToString() <> "" Then im = r : Exit For
                 Next
@@ -391,7 +391,7 @@ Namespace Forms
                     End Try
                     Application.DoEvents()
                     Dim leftTop As Integer = fpF1.GetViewportTopRow(0, 0)
-                    Dim rightTop As Integer = fpChu.GetViewportTopRow(0, 0)
+                    Dim rightTop As Integer = SubjectSpread.GetViewportTopRow(0, 0)
                     ' The right side is compared by row key, not index, so a rebuilt sheet passes
                     ' as long as the same row stays on top. An empty key fails.
                     Dim rightKey As String = ChuRowKey(rightTop)
@@ -403,7 +403,7 @@ Namespace Forms
                     swSave.Stop()
                     VerifySilent = False
                     Application.DoEvents()
-                    Dim rightTopAfter As Integer = fpChu.GetViewportTopRow(0, 0)
+                    Dim rightTopAfter As Integer = SubjectSpread.GetViewportTopRow(0, 0)
                     Dim rightKeyAfter As String = ChuRowKey(rightTopAfter)
                     Dim keepOk As Boolean = _selectedAreaName = selBefore AndAlso
                                             (If(cboArea.SelectedItem, "")).ToString() = comboBefore AndAlso
@@ -444,7 +444,7 @@ Namespace Forms
                         RefreshLeftCounts()
                         ApplyAreaSelection(askName)
                         Application.DoEvents()
-                        Dim sy2 = fpChu.ActiveSheet, matchRow As Integer = -1, matchCnt As Integer = 0, dateAsc As Boolean = True
+                        Dim sy2 = SubjectSpread.ActiveSheet, matchRow As Integer = -1, matchCnt As Integer = 0, dateAsc As Boolean = True
                         Dim prevDate As Integer = -1
                         ' Turns an "M. D" date into a sortable number. Months below 3 get 12 added
                         ' so a March-to-February year sorts in order: "3. 2" gives 302, "12. 24"

@@ -302,7 +302,7 @@ Namespace Forms
         ''' </summary>
         Private Sub btnOtherSample_Click(sender As Object, e As EventArgs) Handles btnOtherSample.Click
             Try
-                Dim result As Dictionary(Of String, List(Of KanSampleService.SampleEntry)) = Nothing
+                Dim result As List(Of KanSampleService.SampleEntry) = Nothing
                 ' Exits without a message whenever EduBusy.Run returns False.
                 If Not EduBusy.Run(Me, "다른학교 샘플", Sub(ctx) result = KanSampleService.ListSharedWithFallback(ctx), True) Then Exit Sub
                 ' A Nothing result is reported as a server connection failure; an empty result
@@ -336,7 +336,7 @@ Namespace Forms
             Cursor = Cursors.WaitCursor
             ' In silent mode no progress window is created, so ctx is Nothing for both CloseSticky
             ' calls.
-            Dim ctx As Utils.EduBusy.Ctx = If(VerifySilent, Nothing, Utils.EduBusy.ShowSticky(Me, "다른학교 샘플", "자료를 내려받고 있습니다…"))
+            Dim ctx As Form = If(VerifySilent, Nothing, Utils.EduBusy.ShowSticky(Me, "다른학교 샘플", "자료를 내려받고 있습니다…"))
             Try
                 Dim v As New Vb6RawViewerForm()
                 AddHandler v.Shown, Sub(s, e2) Utils.EduBusy.CloseSticky(ctx)

@@ -157,7 +157,7 @@ Partial Public Module CurriculumSeedBuilder
                             If j2 = "{}" OrElse j2.Length < 20 Then
                                 sb.AppendLine("   로컬  : 건너뜀(내용 없음)")
                             Else
-                                DevExpress.WindowsMailClient.Win.Data.LanleNixDb.Save교육과정원본(
+                                LanleNixDb.Save교육과정원본(
                                     grade, halfLabel, jCode, jName2, ver, year, j2, "ss7push")
                                 sb.AppendLine("   로컬  : 마스터 저장 " & j2.Length & "자")
                             End If
@@ -295,7 +295,7 @@ Partial Public Module CurriculumSeedBuilder
                 sb.AppendLine("웹 수신: 실패(무응답/0행) → 웹 실패→로컬 폴백")
                 Dim fb As String = ""
                 Try
-                    fb = DevExpress.WindowsMailClient.Win.Data.LanleNixDb.Get교육과정원본(grade, "1학기", "국", "기본", year)
+                    fb = LanleNixDb.Get교육과정원본(grade, "1학기", "국", "기본", year)
                 Catch exFb As Exception
                     sb.AppendLine("로컬 폴백 조회 오류: " & exFb.Message)
                 End Try

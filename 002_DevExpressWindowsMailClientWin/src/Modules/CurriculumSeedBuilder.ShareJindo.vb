@@ -54,9 +54,10 @@ Partial Public Module CurriculumSeedBuilder
                 sp.Open(tpl)
                 If sp.Sheets.Count > 0 Then sheet = sp.Sheets(0)
             End If
-            ' 양식이 없으면 열 지도만큼 넓은 빈 시트에 채운다.
-            If sheet Is Nothing Then sheet = BlankCurriSheet(isChangche, 0)
-            ApplyRowsToGrid(sheet, got.Item1, isChangche, Nothing)
+            ' 양식이 없으면 열 지도만큼 넓은 빈 시트에, 머리 행(0행)은 비워 두고 채운다.
+            Dim skip As HashSet(Of Integer) = Nothing
+            If sheet Is Nothing Then sheet = BlankCurriSheet(isChangche, 0) : skip = New HashSet(Of Integer) From {0}
+            ApplyRowsToGrid(sheet, got.Item1, isChangche, skip)
             Data.EasyEduDb.Save교육과정2(grade, hakki, code, name, year, CurriculumGridJson.SheetToJson(sheet, 0, -1))
         Finally
             If sp IsNot Nothing Then Try : sp.Dispose() : Catch : End Try
@@ -64,7 +65,7 @@ Partial Public Module CurriculumSeedBuilder
         Return "적용 " & got.Item1.Rows.Count & "차시"
     End Function
 
-    ' 교육과정2 JSON → 웹 행 표 (차시나 학습주제가 있는 행만, _gridRow 없이)
+    ' 교육과정2 JSON → 웹 행 표 (머리 행(0행)을 빼고 차시나 학습주제가 있는 행만, _gridRow 없이 — CurriculumRowsReader 와 같은 규칙)
     Private Function JsonToWebRows(json As String, code As String) As DataTable
         Dim isChangche As Boolean = IsChangcheCode(code)
         Dim colCount As Integer = 0
@@ -74,7 +75,8 @@ Partial Public Module CurriculumSeedBuilder
         CurriculumGridJson.ApplyJsonToSheet(sheet, json, 0, Nothing, False)
         Dim dt = ExtractRowsFromGrid(sheet, isChangche)
         For i = dt.Rows.Count - 1 To 0 Step -1
-            If dt.Rows(i)("cha").ToString().Trim() = "" AndAlso dt.Rows(i)("ju").ToString().Trim() = "" Then dt.Rows.RemoveAt(i)
+            If CInt(dt.Rows(i)("_gridRow")) = 0 OrElse
+               (dt.Rows(i)("cha").ToString().Trim() = "" AndAlso dt.Rows(i)("ju").ToString().Trim() = "") Then dt.Rows.RemoveAt(i)
         Next
         dt.Columns.Remove("_gridRow")
         Return dt

@@ -434,11 +434,15 @@ Namespace Services
         Public Shared Function SendFile(room As String, filePath As String, ByRef num As Long, dept As String, senderKey As String) As String
             Dim up = UploadImage(room, filePath, dept)
             If up.IsFailed Then Return up.Error
-            Dim r = Ask("send", Req("room", room, "content", "", "fileId", up.Value.FileId, "fileName", up.Value.FileName, "dept", If(dept, ""),
+            num = SendUploaded(room, up.Value.FileId, up.Value.FileName, dept, senderKey)
+            Return If(num > 0, "", If(LastError = "", "저장 실패", LastError))
+        End Function
+
+        ''' <summary>이미 올린 파일(fileId)을 글로 남긴다. 글 번호, 실패 0.</summary>
+        Public Shared Function SendUploaded(room As String, fileId As Long, fileName As String, dept As String, Optional senderKey As String = "") As Long
+            Dim r = Ask("send", Req("room", room, "content", "", "fileId", fileId, "fileName", If(fileName, ""), "dept", If(dept, ""),
                                      "senderKey", If(String.IsNullOrEmpty(senderKey), MySenderKey(), senderKey), "sender", MyDisplayName()))
-            If Not EduApiClient.JOk(r) Then Return If(LastError = "", "저장 실패", LastError)
-            num = JLong(r, "num")
-            Return ""
+            Return If(EduApiClient.JOk(r), JLong(r, "num"), 0)
         End Function
 
         ''' <summary>파일 올리기(base64). 글은 남기지 않는다 — 돌려받은 FileId 로 따로 보낸다.</summary>

@@ -130,6 +130,16 @@ Public Class KanSampleService
         Return _all
     End Function
 
+    ''' <summary>
+    ''' 진행창(ctx)에 알리며 목록을 받는다 — 전국 자료방(서버) 공유본을 앞에, 파일 서버 자료를 뒤에(ListAll).
+    ''' 둘 다 못 받으면 Nothing.
+    ''' </summary>
+    Public Shared Function ListSharedWithFallback(ctx As Utils.EduBusy.Ctx) As List(Of SampleEntry)
+        If ctx IsNot Nothing Then ctx.Step("전국 목록을 받는 중…")
+        Dim err As String = ""
+        Return ListAll(err)
+    End Function
+
     ''' <summary>전국 자료방(서버)에 올라온 신버전 공유 자료를 SampleEntry 목록으로.</summary>
     Private Shared Function ListFromApi(ByRef err As String) As List(Of SampleEntry)
         err = ""

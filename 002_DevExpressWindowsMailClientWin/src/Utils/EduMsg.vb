@@ -59,6 +59,11 @@ Public Module EduMsg
         Return ShowCore(owner, text, caption, buttons)
     End Function
 
+    ''' <summary>예/아니오로 묻는다.</summary>
+    Public Function Ask(owner As IWin32Window, text As String, caption As String) As DialogResult
+        Return ShowCore(owner, text, caption, MessageBoxButtons.YesNo)
+    End Function
+
     Private Function MF(size As Single, Optional bold As Boolean = False) As Font
         Return New Font("맑은 고딕", size, If(bold, FontStyle.Bold, FontStyle.Regular))
     End Function

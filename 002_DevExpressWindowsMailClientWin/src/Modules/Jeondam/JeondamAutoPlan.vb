@@ -203,6 +203,7 @@ Public Module JeondamAutoPlan
 
             ' 울타리 — 학년별 요일 교시 수(학년 약속, 없으면 기본값)
             For g = 1 To 6
+                If Not m.반목록.ContainsKey(g) AndAlso Not m.목표들.Any(Function(t) t.학년 = g) Then Continue For
                 Dim 설정 As Dictionary(Of String, String) = Nothing
                 Try
                     설정 = EduApiClient.GradeSettingLoad(sido, school, yr, g)

@@ -65,6 +65,11 @@ Namespace FarPoint.Win
         Public Sub New(color As Color, width As Integer)
             Me.Color = color : Me.Width = width
         End Sub
+        Public Sub New(color As Color, width As Integer, dashStyle As Drawing2D.DashStyle, compoundArray As Single(), dashPattern As Single())
+            Me.Color = color : Me.Width = width
+            If dashStyle = Drawing2D.DashStyle.Dot Then Style = ComplexBorderSideStyle.Dotted
+            If dashStyle = Drawing2D.DashStyle.Dash Then Style = ComplexBorderSideStyle.Dashed
+        End Sub
         Friend Sub PaintLine(g As Graphics, x1 As Integer, y1 As Integer, x2 As Integer, y2 As Integer)
             If Not Draw Then Return
             Using p As New Pen(Color, If(Style = ComplexBorderSideStyle.DoubleLine, 3, Width))

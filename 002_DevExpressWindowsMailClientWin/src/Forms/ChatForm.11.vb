@@ -130,6 +130,7 @@ Partial Public Class ChatForm
             .ForeColor = If(dark, Color.FromArgb(228, 233, 242), Color.FromArgb(40, 45, 55))}
         ' An empty draft leaves the box blank instead of assigning an empty string.
         If draftText <> "" Then draftBox.Text = draftText
+        card.Tag = New SuggestCardCtx With {.Msg = m, .Reload = reload, .Draft = draftBox}
 
         ' 타입 배지 — 접수 배지 옆 같은 줄(한 줄로)
         Dim bxType As Integer = pad, hasType As Boolean = Not String.IsNullOrEmpty(sType)
@@ -173,7 +174,7 @@ Partial Public Class ChatForm
                 ' fid is declared inside the loop, so each background task and handler sees its
                 ' own image's id.
                 Dim fid As Integer = im.FileId, imFileName As String = If(im.FileName, "image.png")
-                Dim pb As New PictureBox With {.Location = New Point(ix, ioy), .Size = New Size(168, 120),
+                Dim pb As New PictureBox With {.Location = New Point(ix, ioy), .Size = New Size(168, 120), .Tag = im,
                     .SizeMode = PictureBoxSizeMode.Zoom, .Cursor = Cursors.Hand,
                     .BackColor = If(dark, Color.FromArgb(34, 40, 56), Color.FromArgb(232, 236, 242)),
                     .BorderStyle = BorderStyle.FixedSingle}
@@ -184,9 +185,8 @@ Partial Public Class ChatForm
                 Task.Run(Sub()
                              Dim src As Image = Nothing
                              Try
-                                 DBSet()
-                                 Dim files = BizFactory.Client.GetFileList(Num, fid)
-                                 If files IsNot Nothing AndAlso files.Count > 0 Then src = files(0).File
+                                 Dim f = ChatWebApi.DownloadFile(fid)
+                                 If f IsNot Nothing AndAlso f.Item2 IsNot Nothing Then src = Image.FromStream(New System.IO.MemoryStream(f.Item2))
                              Catch
                              End Try
                              If src Is Nothing Then Return

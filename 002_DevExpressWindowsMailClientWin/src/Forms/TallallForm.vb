@@ -802,7 +802,7 @@ Partial Public Class TallallForm
 
         Dim rsData As String = ""
         Try
-            rsData = DevExpress.WindowsMailClient.Win.Data.LanleNixDb.Get교육과정2(thak, hakki, curriCode, tyear)
+            rsData = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get교육과정2(thak, hakki, curriCode, tyear)
         Catch
         End Try
 

@@ -77,7 +77,7 @@ Public Module WeeklyMode
         ' ★ endMd를 월일 정수로 변환 (1월·2월은 12월 뒤로 오도록 보정)
         Dim endMdNum As Integer = NormalizeMd(MdToInt(endMd))
         Try
-            Dim dt As DataTable = DevExpress.WindowsMailClient.Win.Data.LanleNixDb.Get교과고정시간(학년, 학기, 연도, 반)
+            Dim dt As DataTable = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get교과고정시간(학년, 학기, 연도, 반)
             If dt Is Nothing Then Return result
 
             Dim occupied As New Dictionary(Of String, String)

@@ -71,9 +71,22 @@ Module EduApi
         {"tuk/total/clear", "tuktotal|sido,school,hakki"}, {"shareaudit/deletebyitem", "shareaudit|sido,school,year,item"},
         {"curri/share/delete", "currishare|sido,school,ban,grade,hakki,code,year"}}
 
-    Private ReadOnly Opts As New JsonSerializerOptions With {.Encoder = JavaScriptEncoder.UnsafeRelaxedJsonEscaping}
+    Public ReadOnly Opts As New JsonSerializerOptions With {.Encoder = JavaScriptEncoder.UnsafeRelaxedJsonEscaping}
+
+    ''' <summary>The paths this stand-in (with EduApiFiles) answers; /api/chat/ is the chat stand-in's.</summary>
+    Public Function Serves(p As String) As Boolean
+        Return (p.StartsWith("/api/") AndAlso Not p.StartsWith("/api/chat/")) OrElse p = "/health" OrElse p.StartsWith("/blob/") OrElse p = "/list" OrElse p = "/down"
+    End Function
 
     Public Sub Handle(ctx As HttpListenerContext, p As String)
+        If p.StartsWith("/blob/") Then
+            EduApiFiles.Blob(ctx, p.Substring(6))
+            Return
+        End If
+        If p = "/list" OrElse p = "/down" Then
+            EduApiFiles.FileService(ctx, p)
+            Return
+        End If
         If p = "/health" Then
             Dim db As Boolean
             Try
@@ -138,8 +151,8 @@ Module EduApi
         If Deletes.TryGetValue(op, spec) Then
             Dim f = spec.Split("|"c)
             Dim n = 0
-            For Each heads In {True, False}
-                For Each r In Rows(cn, f(0), heads, req, f(1))
+            For Each h In {True, False}
+                For Each r In Rows(cn, f(0), h, req, f(1))
                     n += Cmd(cn, "delete from edu_doc where id = @p0", r.Id).ExecuteNonQuery()
                 Next
             Next

@@ -1,8 +1,9 @@
-' Stand-in for the outside servers 001_My reaches (SQL gateway, mail, web API, update files, SMS), which can't
-' be had here: the router. Listens on 127.0.0.1 only, keeps its data in MariaDB, and hands each request to the
-' file of its service.
+' Stand-in for the outside servers 001_My and 002 reach (SQL gateway, mail, web APIs, update files, SMS, file
+' service), which can't be had here: the router. Listens on 127.0.0.1 only, keeps its data in MariaDB, and hands
+' each request to the file of its service.
 ' Settings: first argument or STUB_SERVER_PORT (8099), STUB_SMS_PORT (9201), STUB_SERVER_DB (connection string),
-' STUB_OUTBOX (./outbox), STUB_FILES (./files), STUB_YE_API_KEY (YOUR_API_KEY), STUB_SMS_TOKEN (YOUR_SMS_TOKEN).
+' STUB_OUTBOX (./outbox), STUB_FILES (./files), STUB_YE_API_KEY (YOUR_API_KEY), STUB_SMS_TOKEN (YOUR_SMS_TOKEN),
+' STUB_UPLOAD_PORT (3800); the 002 API's in EduApi*.vb.
 Imports System.Globalization
 Imports System.Threading
 
@@ -25,6 +26,7 @@ Module Program
         End Using
 
         SmsService.Start(CInt(Setting("STUB_SMS_PORT", "9201")))
+        EduApiFiles.StartUpload(CInt(Setting("STUB_UPLOAD_PORT", "3800")))
         Dim listener As New HttpListener()
         listener.Prefixes.Add("http://127.0.0.1:" & Port & "/")
         listener.Start()
@@ -39,12 +41,16 @@ Module Program
         ' RawUrl keeps a doubled slash ("//common.php") as the client sent it; only the end of the path counts.
         Dim p As String = ctx.Request.RawUrl.Split("?"c)(0)
         Try
-            If p.EndsWith("/query.php") OrElse p.EndsWith("/queryvb6.php") OrElse p.EndsWith("/query_secure.php") Then
+            If p.EndsWith("/query.php") OrElse p.EndsWith("/queryvb6.php") OrElse p.EndsWith("/query_secure.php") OrElse p.EndsWith("/queryvb.php") Then
                 SqlGateway.Handle(ctx)
             ElseIf p.EndsWith("/common.php") Then
                 MailService.Handle(ctx)
+            ElseIf p.StartsWith("/api/chat/") Then
+                ChatApi.Handle(ctx, p.Substring(10))
             ElseIf p.StartsWith("/api/ye/") Then
                 YeApi.Handle(ctx, p.Substring(8))
+            ElseIf EduApi.Serves(p) Then
+                EduApi.Handle(ctx, p)
             ElseIf ctx.Request.HttpMethod = "GET" Then
                 UpdateFiles.Handle(ctx, p)
             Else

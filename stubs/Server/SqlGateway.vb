@@ -1,7 +1,8 @@
 ' Stand-in for the SQL-over-HTTP gateway (query.php, queryvb6.php, query_secure.php) that Class_Data and
-' Class_Data_Safe post to: runs the posted SQL on MariaDB and answers in the form their Execute/Read/ReadNext split.
-' type=1: "1" when the statement ran, else "0" and the error. type=2: each field followed by Chr(&H7F), each row
-' followed by Chr(3); no rows, or an error, gives an empty answer.
+' Class_Data_Safe post to, and queryvb.php that 002's Class_Data posts to: runs the posted SQL on MariaDB and answers
+' in the form their Execute/Read/ReadNext split. type=1: "1" when the statement ran, else "0" and the error.
+' type=2: each field followed by Chr(&H7F), each row followed by Chr(3) (queryvb.php: Chr(13)); no rows, or an
+' error, gives an empty answer. queryvb.php's query comes form-encoded.
 Module SqlGateway
     Public Sub Handle(ctx As HttpListenerContext)
         ' The clients post "type=N&query=<SQL>" without form-encoding, so all after "&query=" is the SQL as written.
@@ -12,7 +13,9 @@ Module SqlGateway
             Return
         End If
         Dim type = body.Substring(5, q - 5)
+        Dim vb = ctx.Request.RawUrl.Split("?"c)(0).EndsWith("/queryvb.php")
         Dim sql = body.Substring(q + 7)
+        If vb Then sql = WebUtility.UrlDecode(sql)
 
         Using cn = OpenDb(), cmd As New MySqlCommand(sql, cn)
             If type = "1" Then
@@ -32,7 +35,7 @@ Module SqlGateway
                         For f = 0 To rd.FieldCount - 1
                             sb.Append(FieldText(rd, f)).Append(ChrW(&H7F))
                         Next
-                        sb.Append(ChrW(3))
+                        sb.Append(If(vb, ChrW(13), ChrW(3)))
                     End While
                 End Using
             Catch ex As MySqlException

@@ -115,3 +115,82 @@ CREATE TABLE IF NOT EXISTS sms_log (
   result CHAR(2) NOT NULL DEFAULT '',
   raw TEXT
 ) DEFAULT CHARSET=utf8mb4;
+
+-- 002's web API (EduApi*.vb): each save as a head row (seq 0, the request's plain fields) and its list's items
+-- (seq 1..), JSON in data; k = the key a save replaces; stamp = the share stamp of the save; hits = downloads/views.
+CREATE TABLE IF NOT EXISTS edu_doc (
+  id BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  kind VARCHAR(64) NOT NULL,
+  k VARCHAR(600) NOT NULL DEFAULT '',
+  seq INT NOT NULL DEFAULT 0,
+  data LONGTEXT NOT NULL,
+  stamp VARCHAR(255) NOT NULL DEFAULT '',
+  hits INT NOT NULL DEFAULT 0,
+  updated DATETIME NOT NULL DEFAULT CURRENT_TIMESTAMP ON UPDATE CURRENT_TIMESTAMP,
+  KEY (kind, k(190), seq)
+) DEFAULT CHARSET=utf8mb4;
+
+-- class passwords of 002's older screens, through queryvb.php (KPASS as the client writes it)
+CREATE TABLE IF NOT EXISTS N_PASS_NEW (
+  KSIDO VARCHAR(255) NOT NULL DEFAULT '',
+  KSCHOOL VARCHAR(255) NOT NULL DEFAULT '',
+  KID VARCHAR(255) NOT NULL DEFAULT '',
+  KYEAR VARCHAR(10) NOT NULL DEFAULT '',
+  KPASS VARCHAR(255) NOT NULL DEFAULT '',
+  KGROUP VARCHAR(255) NOT NULL DEFAULT '',
+  KBIGO VARCHAR(255) NOT NULL DEFAULT '',
+  KCHANGE VARCHAR(255) NOT NULL DEFAULT '',
+  KEY (KSCHOOL(100), KID(100))
+) DEFAULT CHARSET=utf8mb4;
+
+-- purchases (licences) of a school and year; empty here: no school has paid
+CREATE TABLE IF NOT EXISTS g4_item_order (
+  od_id BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  regi_number VARCHAR(255) NOT NULL DEFAULT '',
+  item_type VARCHAR(255) NOT NULL DEFAULT '',
+  sc_type VARCHAR(255) NOT NULL DEFAULT '',
+  item_ip VARCHAR(255) NOT NULL DEFAULT '',
+  item_serial VARCHAR(255) NOT NULL DEFAULT '',
+  school_name VARCHAR(255) NOT NULL DEFAULT '',
+  school_area VARCHAR(255) NOT NULL DEFAULT '',
+  item_version VARCHAR(10) NOT NULL DEFAULT '',
+  KEY (school_area, school_name, item_version)
+) DEFAULT CHARSET=utf8mb4;
+
+-- 002 chat (ChatApi.vb): messages per room and scope (sido|school, '' for national rooms), files, pins, reactions,
+-- votes, read marks, groups and members, subscriptions to grade/work rooms, reports of messages
+CREATE TABLE IF NOT EXISTS chat_msg (
+  num BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  scope VARCHAR(255) NOT NULL DEFAULT '',
+  room VARCHAR(190) NOT NULL,
+  sender_key VARCHAR(255) NOT NULL DEFAULT '',
+  sender VARCHAR(255) NOT NULL DEFAULT '',
+  content LONGTEXT NOT NULL,
+  time DATETIME NOT NULL,
+  file_id BIGINT NOT NULL DEFAULT 0,
+  file_name VARCHAR(255) NOT NULL DEFAULT '',
+  reply_to BIGINT NOT NULL DEFAULT 0,
+  reply_sender VARCHAR(255) NOT NULL DEFAULT '',
+  reply_text TEXT NOT NULL,
+  dept VARCHAR(64) NOT NULL DEFAULT '',
+  ver BIGINT NOT NULL DEFAULT 0,
+  deleted INT NOT NULL DEFAULT 0,
+  deleted_by VARCHAR(255) NOT NULL DEFAULT '',
+  edited INT NOT NULL DEFAULT 0,
+  updated DATETIME NOT NULL,
+  KEY (room, scope, num),
+  KEY (sender_key)
+) DEFAULT CHARSET=utf8mb4;
+CREATE TABLE IF NOT EXISTS chat_file (id BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY, name VARCHAR(255) NOT NULL DEFAULT '', data LONGBLOB NOT NULL) DEFAULT CHARSET=utf8mb4;
+CREATE TABLE IF NOT EXISTS chat_pin (scope VARCHAR(255) NOT NULL, room VARCHAR(190) NOT NULL, num BIGINT NOT NULL DEFAULT 0, text TEXT NOT NULL,
+  sender VARCHAR(255) NOT NULL DEFAULT '', owner_key VARCHAR(255) NOT NULL DEFAULT '', PRIMARY KEY (scope(190), room)) DEFAULT CHARSET=utf8mb4;
+CREATE TABLE IF NOT EXISTS chat_react (num BIGINT NOT NULL, sender_key VARCHAR(255) NOT NULL, emoji VARCHAR(64) NOT NULL, PRIMARY KEY (num, sender_key(190), emoji)) DEFAULT CHARSET=utf8mb4;
+CREATE TABLE IF NOT EXISTS chat_vote (num BIGINT NOT NULL, sender_key VARCHAR(255) NOT NULL, opt INT NOT NULL DEFAULT 0, PRIMARY KEY (num, sender_key(190))) DEFAULT CHARSET=utf8mb4;
+CREATE TABLE IF NOT EXISTS chat_read (scope VARCHAR(255) NOT NULL, room VARCHAR(190) NOT NULL, sender_key VARCHAR(255) NOT NULL, last_num BIGINT NOT NULL DEFAULT 0,
+  PRIMARY KEY (scope(100), room(100), sender_key(100))) DEFAULT CHARSET=utf8mb4;
+CREATE TABLE IF NOT EXISTS chat_group (id BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY, scope VARCHAR(255) NOT NULL DEFAULT '', cross_room INT NOT NULL DEFAULT 0,
+  title VARCHAR(255) NOT NULL DEFAULT '') DEFAULT CHARSET=utf8mb4;
+CREATE TABLE IF NOT EXISTS chat_member (room VARCHAR(190) NOT NULL, id VARCHAR(255) NOT NULL, PRIMARY KEY (room, id(190))) DEFAULT CHARSET=utf8mb4;
+CREATE TABLE IF NOT EXISTS chat_sub (user_key VARCHAR(255) NOT NULL, room VARCHAR(190) NOT NULL, anchor BIGINT NOT NULL DEFAULT 0, PRIMARY KEY (user_key(190), room)) DEFAULT CHARSET=utf8mb4;
+CREATE TABLE IF NOT EXISTS chat_report (id BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY, msg_num BIGINT NOT NULL, reason TEXT NOT NULL, reporter_key VARCHAR(255) NOT NULL DEFAULT '',
+  note TEXT NOT NULL, status VARCHAR(32) NOT NULL DEFAULT '') DEFAULT CHARSET=utf8mb4;

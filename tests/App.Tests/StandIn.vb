@@ -28,11 +28,10 @@ Public Class Session
             For Each n In k.GetValueNames() : saved(n) = k.GetValue(n) : Next
             k.SetValue("서버주소", Address)
             ' the teacher of class 3-1, first semester, subject 국어; no auto-login, no sharing yet
-            For Each kv In {({"LoginID", "3-1"}), ({"이지에듀아이디", ""}), ({"내예문시작점", ""}), ({"이지에듀학기", "1학기"}),
-                            ({"내예문대분류", "교과"}), ({"내예문관리과목", "국어"}), ({"시도명", "경기"}), ({"학교명", "투게더초등학교"}),
-                            ({"SAVE_TA_AutoLogin_Lanlenix", "False"}), ({"내예문공유여부", "False"})}
-                k.SetValue(kv(0), kv(1))
-            Next
+            Dim values = {"LoginID", "3-1", "이지에듀아이디", "", "내예문시작점", "", "이지에듀학기", "1학기", "내예문대분류", "교과",
+                          "내예문관리과목", "국어", "시도명", "경기", "학교명", "투게더초등학교", "SAVE_TA_AutoLogin_Lanlenix", "False",
+                          "내예문공유여부", "False", "SAVE_TA_ID_Lanlenix", "", "SAVE_TA_PWD_Lanlenix", ""}
+            For i = 0 To values.Length - 1 Step 2 : k.SetValue(values(i), values(i + 1)) : Next
         End Using
         For Each s In {"sang1", "sang2"}
             Db.Exec("insert into yemun (myid, young, dan, sang, jung, ha) values ('경기사랑해요31국어국정', '듣기', '1단원', @p0, @p1, '')", s & Run, "jung" & Run)
@@ -94,7 +93,7 @@ End Module
 ''' <summary>The stand-in mail service writes each mail into stubs/Server/outbox.</summary>
 Public Module Outbox
     Public Function Mails(address As String) As String()
-        Dim d = New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Dim d = New DirectoryInfo(Path.GetDirectoryName(GetType(Session).Assembly.Location))
         Do Until Directory.Exists(Path.Combine(d.FullName, "stubs", "Server"))
             d = d.Parent
         Loop
@@ -112,11 +111,12 @@ Public Module Outbox
     End Function
 End Module
 
-''' <summary>Answers the program's modal dialogs (Form_MsgBox, Form_MessageBox, Form_QuetionBox, Form_ConfirmBox and
-''' plain message boxes) from a WinForms timer while they wait, and keeps their texts.</summary>
+''' <summary>Answers the program's modal dialogs (Form_MsgBox, Form_MessageBox, Form_QuetionBox, Form_ConfirmBox, Form_MyInfo
+''' and plain message boxes) from a WinForms timer while they wait, and keeps their texts.</summary>
 Public Class Dialogs
     Implements IDisposable
     Public ReadOnly Seen As New List(Of String)
+    Public ReadOnly Opened As New List(Of String)
     Public Answer As Boolean = True
     Private WithEvents Tick As New Timer With {.Interval = 50}
 
@@ -129,7 +129,8 @@ Public Class Dialogs
             If TypeOf f Is Form_QuetionBox Then DirectCast(f, Form_QuetionBox).Result = Answer
             If TypeOf f Is Form_ConfirmBox Then DirectCast(f, Form_ConfirmBox).Result = Answer
             If TypeOf f Is Form_MsgBox OrElse TypeOf f Is Form_MessageBox OrElse TypeOf f Is Form_QuetionBox OrElse
-               TypeOf f Is Form_ConfirmBox OrElse f.GetType().Name = "MessageBoxForm" Then
+               TypeOf f Is Form_ConfirmBox OrElse (TypeOf f Is Form_MyInfo AndAlso f.Modal) OrElse f.GetType().Name = "MessageBoxForm" Then
+                Opened.Add(f.GetType().Name)
                 Seen.Add(String.Join(" ", {"RichTextBox1", "Description_Label1", "Description_Label2"}.
                     SelectMany(Function(n) f.Controls.Find(n, True)).Select(Function(c) c.Text)).Trim())
                 f.Close()
@@ -156,8 +157,9 @@ Public Module Ui
         Return DirectCast(f.Controls.Find(name, True).First(), T)
     End Function
 
-    Public Sub Click(c As Control)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+    Public Sub Click(c As Object)
+        Dim t = If(TypeOf c Is ToolStripItem, GetType(ToolStripItem), GetType(Control))
+        t.GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
         Pump()
     End Sub
 
@@ -168,7 +170,7 @@ Public Module Ui
     End Sub
 
     ''' <summary>A member of a form or module the test can't name (Friend), read or called by reflection.</summary>
-    Public Function Member(o As Object, name As String, ParamArray args() As Object) As Object
+    Public Function Internal(o As Object, name As String, ParamArray args() As Object) As Object
         Dim t = If(TypeOf o Is Type, DirectCast(o, Type), o.GetType())
         Dim target = If(TypeOf o Is Type, Nothing, o)
         Const all = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Static

@@ -292,7 +292,7 @@ Partial Public Class ChatForm
     End Function
 
     ''' <summary>건의함 정렬·거르기에서 쓰는 함수 모음(인스턴스 하나).</summary>
-    Friend NotInheritable Class DelegateCache
+    Private NotInheritable Class DelegateCache
         Public Shared ReadOnly Instance As New DelegateCache()
 
         Friend Function GetMessageNum(m As ChatMsg) As Long

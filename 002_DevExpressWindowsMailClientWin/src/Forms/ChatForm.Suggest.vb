@@ -26,40 +26,33 @@ Partial Public Class ChatForm
         If m Is Nothing Then Return
         Dim reason = ShowInputPrompt("신고 사유를 입력하세요.", "🚩 신고")
         If String.IsNullOrWhiteSpace(reason) Then Return
-        Dim num = m.Num
-        Task.Run(Sub()
-                     Dim ok = ServerApiClient.ReportMessage(num, reason, myKey, currentRoom)
-                     Try : BeginInvoke(New UiCallback(Sub() ShowNotice(If(ok, "신고가 접수되었습니다.", "신고하지 못했습니다.")))) : Catch : End Try
-                 End Sub)
+        Dim st As New ReportMessageState With {.MessageNum = m.Num, .ReportReason = reason, .Owner = Me}
+        Task.Run(AddressOf st.SubmitReport)
     End Sub
 
-    ''' <summary>본사 신고함: 접수된 신고 목록, 고른 신고의 글 삭제/무시.</summary>
+    ''' <summary>본사 신고함: 신고 카드(글 삭제/무시), 처리하면 목록과 배지를 새로.</summary>
     Private Sub ShowReportInbox()
-        Dim pw = LoadReportPw()
-        Dim list = ServerApiClient.ReportsApi(pw)
-        If list Is Nothing Then ShowNotice("신고함을 열지 못했습니다. " & ServerApiClient.LastError) : Return
-        Using f As New Form With {.Text = "🚩 신고함", .Size = New Size(420, 420), .StartPosition = FormStartPosition.CenterParent, .FormBorderStyle = FormBorderStyle.FixedDialog}
-            Dim lb As New ListBox With {.Dock = DockStyle.Top, .Height = 320, .Font = New Font("맑은 고딕", 10.0F)}
-            For Each it In list
-                lb.Items.Add("신고 #" & it.Id & " · 글 #" & it.MsgNum)
-            Next
-            Dim act = Sub(action As String)
-                          If lb.SelectedIndex < 0 Then Return
-                          Dim it = list(lb.SelectedIndex)
-                          If ServerApiClient.ResolveReportApi(it.Id, it.MsgNum, action, pw) Then
-                              list.RemoveAt(lb.SelectedIndex) : lb.Items.RemoveAt(lb.SelectedIndex)
-                              SetReportBadge(list.Count)
-                          Else
-                              ShowNotice("처리하지 못했습니다.")
-                          End If
-                      End Sub
-            Dim bDel As New Button With {.Text = "글 삭제", .Location = New Point(12, 332), .Size = New Size(100, 32)}
-            Dim bIgn As New Button With {.Text = "무시", .Location = New Point(120, 332), .Size = New Size(100, 32)}
-            AddHandler bDel.Click, Sub() act("delete")
-            AddHandler bIgn.Click, Sub() act("ignore")
-            f.Controls.AddRange(New Control() {lb, bDel, bIgn})
-            f.ShowDialog(Me)
-        End Using
+        Dim st As New ReportInboxState(Nothing) With {.Owner = Me, .IsDarkTheme = chatDark, .ListKey = LoadReportPw(),
+            .TextColor3 = If(chatDark, Color.FromArgb(210, 218, 230), Color.FromArgb(60, 68, 80)),
+            .CardColor = If(chatDark, Color.FromArgb(48, 56, 76), Color.FromArgb(244, 247, 251))}
+        st.PreviewForm = New Form With {.FormBorderStyle = FormBorderStyle.None, .Size = New Size(600, 560), .StartPosition = FormStartPosition.CenterParent,
+                                        .KeyPreview = True, .ShowInTaskbar = False, .BackColor = If(chatDark, Color.FromArgb(40, 48, 66), Color.White)}
+        st.ReportList = New FlowLayoutPanel With {.Location = New Point(20, 56), .Size = New Size(560, 440), .AutoScroll = True,
+                                                  .FlowDirection = FlowDirection.TopDown, .WrapContents = False}
+        st.OnChanged = Sub()
+                           st.LoadReportCards()
+                           PollReportCountAsync()
+                       End Sub
+        Dim closeBtn As New Button With {.Text = "닫기", .Size = New Size(100, 34), .Location = New Point(480, 510)}
+        AddHandler closeBtn.Click, AddressOf st.OnCloseRequested
+        AddHandler st.PreviewForm.Paint, AddressOf st.PaintBorder
+        AddHandler st.PreviewForm.KeyDown, AddressOf st.HandleKeyDown
+        st.PreviewForm.Controls.Add(New Label With {.Text = "🚩 신고함", .Location = New Point(20, 16), .AutoSize = True, .Font = New Font("맑은 고딕", 13.0F, FontStyle.Bold),
+                                                    .ForeColor = st.TextColor3, .BackColor = Color.Transparent})
+        st.PreviewForm.Controls.Add(st.ReportList)
+        st.PreviewForm.Controls.Add(closeBtn)
+        st.LoadReportCards()
+        st.PreviewForm.ShowDialog(Me)
     End Sub
 
     Private Sub SetReportBadge(count As Integer)

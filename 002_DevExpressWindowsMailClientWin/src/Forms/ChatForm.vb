@@ -6,7 +6,7 @@ Namespace Forms
 Partial Public Class ChatForm
     Inherits EduStdForm
 
-    Private ReadOnly clrBlue As Color
+    Private ReadOnly clrBlue As Color = Color.FromArgb(41, 128, 195)
     Private clrMineBubble As Color
     Private clrOtherBubble As Color
     Private clrCream As Color
@@ -16,7 +16,7 @@ Partial Public Class ChatForm
     Private clrOtherBorder As Color
     Private clrTimeText As Color
 
-    Private ReadOnly palette() As Color
+    Private ReadOnly palette() As Color = {Color.FromArgb(41, 128, 195), Color.FromArgb(40, 170, 90), Color.FromArgb(120, 90, 200), Color.FromArgb(214, 125, 60), Color.FromArgb(229, 57, 53), Color.FromArgb(52, 120, 200), Color.FromArgb(150, 90, 0), Color.FromArgb(30, 100, 155)}
 
     Private roomButtons() As Button
 
@@ -28,21 +28,21 @@ Partial Public Class ChatForm
     Private isPolling As Boolean
     Private pollStartUtc As DateTime
     ' UI에 실제로 표시되는 메시지.
-    Private displayed As List(Of ChatMsg)
-    Dim suggestRawAll As List(Of ChatMsg)
-    Dim suggestRawNums As HashSet(Of Long)
-    Private msgReacts As Dictionary(Of Long, List(Of ChatReact))
+    Private displayed As New List(Of ChatMsg)
+    Dim suggestRawAll As New List(Of ChatMsg)
+    Dim suggestRawNums As New HashSet(Of Long)
+    Private msgReacts As New Dictionary(Of Long, List(Of ChatReact))
     Private readStates As List(Of ChatRead)
-    Private msgVotes As Dictionary(Of Long, List(Of ChatVote))
+    Private msgVotes As New Dictionary(Of Long, List(Of ChatVote))
     Private Const POLL_PREFIX As String = "[[POLL]]"
     Private Const ALERT_PREFIX As String = "[[ALERT]]"
     Private Const SYS_PREFIX As String = "[[SYS]]"
 
-    Private ReadOnly reactNames() As String
-    Private ReadOnly reactEmojis() As String
+    Private ReadOnly reactNames() As String = {"like", "heart", "laugh", "wow", "sad", "check"}
+    Private ReadOnly reactEmojis() As String = {"👍", "❤️", "😂", "😮", "😢", "✅"}
 
-    Private displayedNums As HashSet(Of Long)
-    Private expandedMsgs As HashSet(Of Long)
+    Private displayedNums As New HashSet(Of Long)
+    Private expandedMsgs As New HashSet(Of Long)
 
     Private Const COLLAPSE_LINES As Integer = 16
 
@@ -139,9 +139,9 @@ Partial Public Class ChatForm
     Private lblHeaderSettings As Label
     Private lblLeaveRoom As Label
     Private chipsPanel As FlowLayoutPanel
-    Private ReadOnly deptChips() As String
+    Private ReadOnly deptChips() As String = {"전체", "교감"}
     Private currentDept As String
-    Private ReadOnly gradeChips() As String
+    Private ReadOnly gradeChips() As String = {"유치원", "1학년", "2학년", "3학년", "4학년", "5학년", "6학년", "전담"}
     Private currentGrade As String
     Private Const GRADE_HUB As String = "gradehub"
     Private Const WORK_HUB As String = "workhub"
@@ -150,35 +150,35 @@ Partial Public Class ChatForm
     Private chipMode As String
     Private deptExpanded As Boolean
     Private amGyogam As Boolean
-    Private joinedAnchors As Dictionary(Of String, Long)
+    Private joinedAnchors As New Dictionary(Of String, Long)
     Private Const SUB_PENDING As Long = -1L
     Private Const REG_SUBROOMS As String = "Software\LanleNix\Chat\SubRooms"
     Private Const SUB_KEEP As Integer = 5
     Private subJoinReturnRoom As String
-    Private groupTipCache As Dictionary(Of String, String)
-    Private groupMemCountCache As Dictionary(Of String, Integer)
-    Private ReadOnly groupTipFetching As HashSet(Of String)
+    Private groupTipCache As New Dictionary(Of String, String)
+    Private groupMemCountCache As New Dictionary(Of String, Integer)
+    Private ReadOnly groupTipFetching As New HashSet(Of String)
     Private fittingChips As Boolean
-    Private dmCtrls As List(Of Control)
-    Private groupTitles As Dictionary(Of String, String)
-    Private joinedDynamic As HashSet(Of String)
+    Private dmCtrls As New List(Of Control)
+    Private groupTitles As New Dictionary(Of String, String)
+    Private joinedDynamic As New HashSet(Of String)
     Private dmSig As String
     Private dmRefreshCnt As Integer
     Private pinnedRooms As HashSet(Of String)
     Private collapsedSecs As HashSet(Of String)
-    Private grpMemberNamesCache As Dictionary(Of String, List(Of String))
-    Private grpMemberPairsCache As Dictionary(Of String, List(Of Tuple(Of String, String, String)))
+    Private grpMemberNamesCache As New Dictionary(Of String, List(Of String))
+    Private grpMemberPairsCache As New Dictionary(Of String, List(Of Tuple(Of String, String, String)))
     Private reactPushBackup As Integer
-    Private ReadOnly rtbPool As Stack(Of RichTextBox)
+    Private ReadOnly rtbPool As New Stack(Of RichTextBox)
     Private Const RTB_POOL_MAX As Integer = 80
-    Private ReadOnly rtbResizeHandlers As Dictionary(Of RichTextBox, ContentsResizedEventHandler)
-    Private ReadOnly selectWiredRtbs As HashSet(Of RichTextBox)
-    Private ReadOnly _fontCache As Dictionary(Of String, Font)
+    Private ReadOnly rtbResizeHandlers As New Dictionary(Of RichTextBox, ContentsResizedEventHandler)
+    Private ReadOnly selectWiredRtbs As New HashSet(Of RichTextBox)
+    Private ReadOnly _fontCache As New Dictionary(Of String, Font)
     Private _emojiChipFont As Font
     Private lblSettings As Label
-    Private proposerRunning As Dictionary(Of Long, DateTime)
+    Private proposerRunning As New Dictionary(Of Long, DateTime)
     Private chatFontIdxCache As Integer
-    Private lastServerRead As Dictionary(Of String, Long)
+    Private lastServerRead As New Dictionary(Of String, Long)
     Private readDebounce As Timer
     Private pendingReadRoom As String
     Private pendingReadNum As Long

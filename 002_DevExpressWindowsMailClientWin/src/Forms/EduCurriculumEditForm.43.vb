@@ -104,6 +104,25 @@ Partial Public Class EduCurriculumEditForm
         If f IsNot Nothing Then CurriculumTileEngine.Rearrange()
     End Sub
 
+    ''' <summary>
+    ''' 시간표 창에서 바슬즐·창체 나눔 모드가 바뀌었을 때 — 탭 보이기·잠금을 다시 정하고 지금 과목을 다시 읽는다.
+    ''' 저장하지 않은 내용은 먼저 저장한다.
+    ''' </summary>
+    Public Sub RefreshForMode()
+        If IsDisposed OrElse isViewOnly Then Return
+        If isDirty Then OnSave(Nothing, Nothing)
+        _사용기타 = Nothing
+        UpdateSubjectTabsVisibility()
+        isLoading = True
+        Try
+            LoadSubjectData(currentSubject)
+        Finally
+            isLoading = False
+        End Try
+        UpdateHeader()
+        UpdateInfoPanel()
+    End Sub
+
     ' 과목 탭을 코드로 고른다 (탭 단추를 누른 것과 같다)
     Private Sub SelectSubjectTab(code As String)
         If allTabButtons Is Nothing OrElse Not allTabButtons.ContainsKey(code) Then Return

@@ -42,8 +42,8 @@ Partial Public Class EduCurriculumEditForm
     Private currentHakJohoe As String
     Private johoeSpacer As Label
 
-    Private ReadOnly dataCols As Integer()
-    Private ReadOnly changcheDataCols As Integer()
+    Private ReadOnly dataCols As Integer() = {20, 22, 24, 25, 27, 28, 30, 31, 32, 34, 36, 38, 39, 40, 41, 42, 43, 44, 45, 46}
+    Private ReadOnly changcheDataCols As Integer() = {0, 1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12, 13, 15, 24, 25, 35}
 
     Private _blockRowSilent As Boolean
     Private _blockRowLastMsg As String
@@ -62,7 +62,7 @@ Partial Public Class EduCurriculumEditForm
     Private _flickerSw As System.Diagnostics.Stopwatch
     Private Const BIGO_MIRROR As Integer = 49
 
-    Private stretchOrigW As Dictionary(Of Integer, Single)
+    Private stretchOrigW As New Dictionary(Of Integer, Single)
     Private _lastResizeW As Integer
     ''' <summary>
     ''' Zoom is held between ZOOM_MIN and ZOOM_MAX, 0.6 to 1.6, that is 60% to 160% of normal size.
@@ -91,12 +91,12 @@ Partial Public Class EduCurriculumEditForm
     Private toolHidden As Boolean
     Private toolExpandedHeight As Integer
     Private restoreInHeader As Boolean
-    Private ReadOnly ToolRK As String
+    Private ReadOnly ToolRK As String = "HKEY_CURRENT_USER\" & AppSettings.RegRoot & "\FormSettings"
     Private toolShown As Boolean
-    Private _비교과원본 As Dictionary(Of Integer, Dictionary(Of Integer, Object))
-    Private _행사원본 As Dictionary(Of Integer, Dictionary(Of Integer, Object))
+    Private _비교과원본 As New Dictionary(Of Integer, Dictionary(Of Integer, Object))
+    Private _행사원본 As New Dictionary(Of Integer, Dictionary(Of Integer, Object))
 
-    Private ReadOnly textbookSubjects As String()
+    Private ReadOnly textbookSubjects As String() = {"사", "수", "과", "실", "체", "음", "미", "영"}
     ''' <summary>
     ''' Friend makes this list visible to other code in the same assembly, not only to this form.
     ''' The tuple element names (code, name, amount, raw, path) exist only at compile time. At run

@@ -6,16 +6,9 @@ Partial Public Class HomeForm
     Private lbl홈서버 As DevExpress.XtraEditors.LabelControl = Nothing
 
     ' ── 윗줄 칩 ──────────────────────────────────────────────────────────────
-    ' 이지에듀채팅: 채팅 창은 하나만 연다. room 을 주면 그 방으로 연다(채팅 창이 읽는 마지막 방).
+    ' 이지에듀채팅: 채팅 창은 하나만 연다. room 을 주면 그 방으로 연다(채팅 창이 열 때 가져가는 방).
     Private Sub LaunchChatChip(room As String)
-        If If(room, "") <> "" Then
-            Try
-                Using k = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\EasyEdu\Chat")
-                    k.SetValue("LastRoom", room)
-                End Using
-            Catch
-            End Try
-        End If
+        If If(room, "") <> "" Then Services.ChatWebApi.PendingRoom = room
         WriteChatIdentity()
         LaunchForm(Of ChatForm)()
     End Sub

@@ -1,9 +1,8 @@
 ' Stand-in for the chat server the 002 client talks to (ChatWebApi and the report members of ServerApiClient),
 ' which can't be had here: every POST /api/chat/<op>. Rooms, messages, files, pins, reactions, votes, reads, groups,
 ' subscriptions and reports live in MariaDB (chat_* tables in schema.sql). School-side rooms are kept apart per
-' (sido|school); national rooms (dmx_, grpx_, grade_) share one scope. Push (the SignalR hub) is not stood in:
-' without a push URL the client polls. Settings: STUB_EDU_API_KEY (YOUR_EDU_API_KEY), STUB_HQ_PW (YOUR_HQ_PW).
-' See /work/brief/002-chat-endpoints.md for the fields.
+' (sido|school); national rooms (dmx_, grpx_, grade_) share one scope. Push goes through the SignalR hub in
+' ChatHub.vb; without a push URL the client polls. Settings: STUB_EDU_API_KEY (YOUR_EDU_API_KEY), STUB_HQ_PW (YOUR_HQ_PW).
 Imports System.Text.Json
 Imports System.Text.Json.Nodes
 Imports System.Text.Encodings.Web

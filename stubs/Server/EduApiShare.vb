@@ -114,7 +114,7 @@ Module EduApiShare
             Case "regno"
                 Dim school = Norm("school", S(req, "school"))
                 Dim n = CLng(Cmd(cn, "select count(*) from g4_item_order where school_area = @p0 and school_name in (@p1, @p2) and regi_number <> '' and regi_number = @p3",
-                                 S(req, "sido"), school, school.Substring(0, school.Length - 4), S(req, "regno").Trim()).ExecuteScalar())
+                                 S(req, "sido"), school, If(school = "", "", school.Substring(0, school.Length - 4)), S(req, "regno").Trim()).ExecuteScalar())
                 Return If(n > 0, Ok(), Fail("학교 등록번호가 맞지 않습니다"))
             Case "make"
                 If has Then Return Fail("이미 비밀번호가 있습니다")

@@ -27,6 +27,7 @@ Module Program
 
         SmsService.Start(CInt(Setting("STUB_SMS_PORT", "9201")))
         EduApiFiles.StartUpload(CInt(Setting("STUB_UPLOAD_PORT", "3800")))
+        ChatHub.Start(CInt(Setting("STUB_HUB_PORT", "8098")))
         Dim listener As New HttpListener()
         listener.Prefixes.Add("http://127.0.0.1:" & Port & "/")
         listener.Start()

@@ -33,7 +33,7 @@ Partial Public Class EduCurriculumEditForm
     ''' The default string comparer makes lookups ordinal and case-sensitive. Adding a code that is
     ''' already present keeps a single entry.
     ''' </summary>
-    Private _lockedCodes As HashSet(Of String)
+    Private _lockedCodes As New HashSet(Of String)
     Private johoeLabel As Label
     Private _assemblyButtons As Dictionary(Of String, DevExpress.XtraEditors.SimpleButton)
     Private currentJohoe As String

@@ -420,7 +420,7 @@ Partial Public Class Form_1Start
 
     ' The MYINFO panel around the school and ID labels opens my account (password, sub-ID).
     Private Sub MYINFO_Click(sender As Object, e As EventArgs) Handles MYINFO.Click
-        Form_MyInfo.ShowDialog(Me)
+        Form_MyInfo.Show()
     End Sub
 
     Private Sub school_Click(sender As Object, e As EventArgs) Handles school.Click, 내아이디라벨.Click

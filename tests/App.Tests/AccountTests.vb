@@ -98,10 +98,7 @@ Public Class AccountTests
                 Find(Of CheckBox)(l, "CheckBox1").Checked = True
                 Click(Find(Of Button)(l, "Button47"))
                 Click(Find(Of Panel)(Open(Of Form_1Start)(), "MYINFO"))
-                Assert.Contains("Form_MyInfo", d.Opened)
-                Dim f As New Form_MyInfo()
-                f.Show()
-                Pump()
+                Dim f = Open(Of Form_MyInfo)()
                 Find(Of TextBox)(f, "TextBox1").Text = "wrong-password"
                 Find(Of TextBox)(f, "TextBox2").Text = "password2"
                 Find(Of TextBox)(f, "TextBox3").Text = "password2"

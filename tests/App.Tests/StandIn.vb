@@ -111,12 +111,11 @@ Public Module Outbox
     End Function
 End Module
 
-''' <summary>Answers the program's modal dialogs (Form_MsgBox, Form_MessageBox, Form_QuetionBox, Form_ConfirmBox, Form_MyInfo
-''' and plain message boxes) from a WinForms timer while they wait, and keeps their texts.</summary>
+''' <summary>Answers the program's modal dialogs (Form_MsgBox, Form_MessageBox, Form_QuetionBox, Form_ConfirmBox and
+''' plain message boxes) from a WinForms timer while they wait, and keeps their texts.</summary>
 Public Class Dialogs
     Implements IDisposable
     Public ReadOnly Seen As New List(Of String)
-    Public ReadOnly Opened As New List(Of String)
     Public Answer As Boolean = True
     Private WithEvents Tick As New Timer With {.Interval = 50}
 
@@ -129,8 +128,7 @@ Public Class Dialogs
             If TypeOf f Is Form_QuetionBox Then DirectCast(f, Form_QuetionBox).Result = Answer
             If TypeOf f Is Form_ConfirmBox Then DirectCast(f, Form_ConfirmBox).Result = Answer
             If TypeOf f Is Form_MsgBox OrElse TypeOf f Is Form_MessageBox OrElse TypeOf f Is Form_QuetionBox OrElse
-               TypeOf f Is Form_ConfirmBox OrElse (TypeOf f Is Form_MyInfo AndAlso f.Modal) OrElse f.GetType().Name = "MessageBoxForm" Then
-                Opened.Add(f.GetType().Name)
+               TypeOf f Is Form_ConfirmBox OrElse f.GetType().Name = "MessageBoxForm" Then
                 Seen.Add(String.Join(" ", {"RichTextBox1", "Description_Label1", "Description_Label2"}.
                     SelectMany(Function(n) f.Controls.Find(n, True)).Select(Function(c) c.Text)).Trim())
                 f.Close()

@@ -144,7 +144,7 @@ Partial Public Module EduApiClient
     ''' <summary>간지(kkan) 데이터 저장. items: (순번, 부호, 영역명, 시수) per row.</summary>
     Public Function SaveKkan(sido As String, school As String, year As String, hak As String, bigo As String, items As List(Of Dictionary(Of String, String))) As Boolean?
         Try
-            Dim arr = If(items, New List(Of Dictionary(Of String, String)())).
+            Dim arr = If(items, New List(Of Dictionary(Of String, String))()).
                 Select(Function(m) New With {.num = If(m IsNot Nothing AndAlso m.ContainsKey("순번"), m("순번"), ""), .buho = If(m IsNot Nothing AndAlso m.ContainsKey("부호"), m("부호"), ""), .data = If(m IsNot Nothing AndAlso m.ContainsKey("영역명"), m("영역명"), ""), .sisu = If(m IsNot Nothing AndAlso m.ContainsKey("시수"), m("시수"), "")}).ToList()
             ' bigo is one value for the whole call, while LoadKkan reads it back per row as "비고".
             ' Unlike bigo, sido, school, year and hak are sent as given, with no "" fallback.

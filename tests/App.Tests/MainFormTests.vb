@@ -69,6 +69,8 @@ Public Class MainFormTests
                 Assert.Equal("나의 선별예문 (자율(자치))", Find(Of Label)(f, "Label7").Text)
                 Click(Find(Of Button)(f, "Button5"))
                 Assert.Equal("나의 선별예문 (교과(국어))", Find(Of Label)(f, "Label7").Text)
+                Follow(Find(Of LinkLabel)(f, "J11"))
+                Assert.Equal("나의 선별예문 (학습태도)", Find(Of Label)(f, "Label7").Text)
                 Using k = Registry.CurrentUser.OpenSubKey(Session.Key)
                     Assert.Equal("행동종합", k.GetValue("내예문대분류"))
                 End Using

@@ -25,11 +25,8 @@ Partial Public Class EduCurriculumEditForm
 
     Private Sub SetBtnActive(btn As SimpleButton)
         If btn Is Nothing Then Return
-        If allTabButtons IsNot Nothing Then
-            For Each b In allTabButtons.Values
-                If b IsNot btn AndAlso b Is activeSubjectBtn Then SetBtnInactive(b)
-            Next
-        End If
+        ' 앞서 켜 둔 탭은 끈다
+        If activeSubjectBtn IsNot Nothing AndAlso activeSubjectBtn IsNot btn Then SetBtnInactive(activeSubjectBtn)
         btn.Appearance.BackColor = clrBlue
         btn.Appearance.ForeColor = Color.White
         btn.Appearance.Options.UseBackColor = True
@@ -137,7 +134,7 @@ Partial Public Class EduCurriculumEditForm
         For Each b As SimpleButton In New SimpleButton() {btn업무부서, btn차시사이트, btnSs7가져오기, btn이름정리, btn관련영역추천, btn편성참고, btn닫기}
             If b Is Nothing Then Continue For
             Dim target = b
-            menu.Items.Add(b.Text, Nothing, Sub() target.PerformClick())
+            menu.Items.Add(b.Text, Nothing, Sub() InvokeOnClick(target, EventArgs.Empty))
         Next
         Dim c = TryCast(sender, Control)
         If c IsNot Nothing Then menu.Show(c, New Point(0, c.Height)) Else menu.Show(Cursor.Position)

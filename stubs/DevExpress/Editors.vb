@@ -159,6 +159,10 @@ Namespace DevExpress.XtraEditors
     ' A push button; Appearance sets its normal look, AppearanceHovered the look under the mouse.
     Public Class SimpleButton
         Inherits BaseButton
+        ' Clicks also when AllowFocus is off (the WinForms PerformClick needs a selectable button).
+        Public Shadows Sub PerformClick()
+            If Enabled AndAlso Visible Then OnClick(EventArgs.Empty)
+        End Sub
         Private Shared ReadOnly Tips As New ToolTip()
         Private _style As BorderStyles
         Private _tip As String = ""

@@ -148,6 +148,18 @@ Partial Public Class EasyEduDb
 
     ' ── 교과고정시간 CRUD ──
 
+    ''' <summary>
+    ''' 단원코드·과목코드 값을 전담키("월.일|교시")의 한 쪽 꼴로 맞춘다: 날짜는 "3.5"(0 없이),
+    ''' 숫자(교시)는 "3", 그 밖은 앞뒤 공백만 뺀 그대로.
+    ''' </summary>
+    Public Shared Function 뒤단원정규화코드(ByVal code As String) As String
+        Dim s As String = If(code, "").Replace("교시", "").Trim()
+        Dim n As Integer, d As DateTime
+        If Integer.TryParse(s, n) Then Return n.ToString()
+        If DateTime.TryParse(s.Replace(".", "-"), d) Then Return d.Month & "." & d.Day
+        Return s
+    End Function
+
     Public Shared Sub Save교과고정시간(ByVal 학년 As Integer, ByVal 학기 As String, ByVal 연도 As String,
                                        ByVal 날짜 As String, ByVal 요일 As String, ByVal 교시 As Integer,
                                        ByVal 과목 As String, ByVal 과목코드 As String,

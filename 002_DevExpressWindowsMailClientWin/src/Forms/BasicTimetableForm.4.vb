@@ -265,7 +265,7 @@ Partial Public Class BasicTimetableForm
     End Function
 
     ''' <summary>전담 과목 표기를 창체 표시 이름에 맞춥니다. 창체가 아니면 읽어 온 그대로 둡니다.</summary>
-    Private Function 전담과목표기(raw As String) As String
+    Friend Shared Function 전담과목표기(raw As String) As String
         Dim t As String = NormalizeSubjectName((If(raw, "")).Trim())
         ' "." counts as no subject, so the cell is left unfilled.
         If t = "" OrElse t = "." Then Return ""

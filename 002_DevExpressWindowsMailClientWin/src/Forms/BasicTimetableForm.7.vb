@@ -304,7 +304,7 @@ Partial Public Class BasicTimetableForm
         Return v.ToString()
     End Function
 
-    Private Function NormalizeSubjectName(name As String) As String
+    Private Shared Function NormalizeSubjectName(name As String) As String
         Select Case name
             Case "즐거운" : Return "즐거운생활"
             Case "슬기" : Return "슬기로운생활"

@@ -313,7 +313,7 @@ Namespace Forms
                 _녹색진단.AppendLine("  " & _전담반영기록)
                 For Each kv In 전담상세맵().Take(20)
                     _녹색진단.AppendLine($"  [전담과목] {kv.Key} {kv.Value.Item1}/원문[{kv.Value.Item2}]" &
-                                        $" → 표기[{YearTimetableForm.전담과목표기(kv.Value.Item2)}]")
+                                        $" → 표기[{BasicTimetableForm.전담과목표기(kv.Value.Item2)}]")
                 Next
                 For Each key In exHeadKeys.Take(20)
                     _녹색진단.AppendLine("  [비교과키] " & key)

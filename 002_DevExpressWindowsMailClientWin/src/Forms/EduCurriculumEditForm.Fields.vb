@@ -72,7 +72,7 @@ Partial Class EduCurriculumEditForm
         If jmap Is Nothing OrElse jmap.Count = 0 Then Return list
 
         Dim codes As HashSet(Of String) = BuildScheduleMatchCodes()
-        Dim isMatch As Func(Of String, Boolean) = Function(형) codes.Contains(YearTimetableForm.과목코드(If(형, "")))
+        Dim isMatch As Func(Of String, Boolean) = Function(형) codes.Contains(ScheduleCheckForm.과목코드로(If(형, "")))
 
         ' 본문 중 남길 셀과 그 키(이미 있는 키는 전담 추가에서 제외)
         Dim out As New List(Of YearGridEntry)
@@ -123,7 +123,7 @@ Partial Class EduCurriculumEditForm
             ' DateStr comes from the key itself, so it has the same "m.d" form as the body
             ' entries' DateStr.
             ne.EntryDate = dt : ne.DateStr = kv.Key.Split("|"c)(0) : ne.DayOfWeek = dow(dt.DayOfWeek) : ne.Period = pr
-            ne.Value = YearTimetableForm.전담과목표기(kv.Value.Item2)
+            ne.Value = BasicTimetableForm.전담과목표기(kv.Value.Item2)
             ' 날짜순 삽입(동일 날짜 내 교시 순)
             Dim idx As Integer = out.Count
             For k As Integer = 0 To out.Count - 1

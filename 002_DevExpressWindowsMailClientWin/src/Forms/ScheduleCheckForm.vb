@@ -250,7 +250,7 @@ Public Partial Class ScheduleCheckForm
     End Sub
 
     ''' <summary>과목 이름을 과목 약어(한 글자)로 바꾼다</summary>
-    Private Shared Function 과목코드로(과목 As String) As String
+    Friend Shared Function 과목코드로(과목 As String) As String
         Dim s = If(과목, "").Trim()
         If s = "" Then Return ""
         If s.Length = 1 Then Return s

@@ -503,7 +503,7 @@ Partial Public Class YearTimetableForm
     ''' 옛 규칙(설정 "전담옛방식"=1): 전담은 시간만 차지하고 칸 글자와 저장값은 담임 것.
     ''' 새 규칙(기본): 전담이 시간과 과목을 함께 차지한다.
     ''' </summary>
-    Private ReadOnly Property 전담옛방식 As Boolean
+    Friend Shared ReadOnly Property 전담옛방식 As Boolean
         Get
             Try
                 Return EasyEduDb.GetSetting("전담옛방식", "0") = "1"

@@ -52,6 +52,18 @@ Namespace DevExpress.XtraEditors
             IconOptions = New FormIconOptions(Me)
             AddHandler Appearance.Changed, Sub() Appearance.ApplyTo(Me)
         End Sub
+        ' Mono's Windows Forms has no Control.DeviceDpi / LogicalToDeviceUnits (.NET 4.7): the forms built on
+        ' this one read them, so they are answered here from the screen's resolution.
+        Public Shadows ReadOnly Property DeviceDpi As Integer
+            Get
+                Using g = CreateGraphics()
+                    Return CInt(g.DpiX)
+                End Using
+            End Get
+        End Property
+        Public Shadows Function LogicalToDeviceUnits(value As Integer) As Integer
+            Return CInt(value * DeviceDpi / 96.0)
+        End Function
     End Class
 
     Public Class PanelControl

@@ -46,7 +46,7 @@ Module ChatApi
             {"num", rd.GetInt64(0)}, {"senderKey", FieldText(rd, 1)}, {"sender", FieldText(rd, 2)}, {"content", FieldText(rd, 3)},
             {"time", FieldText(rd, 4)}, {"fileId", rd.GetInt64(5)}, {"fileName", FieldText(rd, 6)}, {"replyTo", rd.GetInt64(7)},
             {"replySender", FieldText(rd, 8)}, {"replyText", FieldText(rd, 9)}, {"ver", rd.GetInt64(10)}, {"deleted", rd.GetInt32(11) <> 0},
-            {"deletedBy", FieldText(rd, 12)}, {"edited", rd.GetInt32(13) <> 0}, {"updatedt", FieldText(rd, 14)}}
+            {"deletedBy", FieldText(rd, 12)}, {"edited", rd.GetInt32(13) <> 0}, {"updatedt", FieldText(rd, 14).Replace(" ", "T")}}
         If rd.GetInt32(11) <> 0 Then o("content") = "(삭제된 메시지)"
         Return o
     End Function

@@ -40,6 +40,9 @@ Module EduApiFiles
                 For Each g In Rows(cn, kind, True).GroupBy(Function(r) S(r.Data, "cat"))
                     o(g.Key) = g.Count()
                 Next
+                For Each c In {"우리", "요청"}
+                    o(c) = Materials(cn, kind, New JsonObject From {{"cat", c}, {"sido", S(req, "sido")}, {"school", S(req, "school")}}).Count
+                Next
                 Return o
             Case "file/list"
                 Dim arr As New JsonArray
@@ -78,11 +81,15 @@ Module EduApiFiles
         Return Nothing
     End Function
 
-    ''' <summary>The materials a list shows: of the category (all for "" or 전체), with the keyword in title or memo;
+    ''' <summary>The materials a list shows: of the category (all for "" or 전체; "우리" = the asking school's of every
+    ''' category; "요청" = the requests, their count shown as 요청), with the keyword in title or memo;
     ''' notices first, then the newest.</summary>
     Private Function Materials(cn As MySqlConnection, kind As String, req As JsonObject) As List(Of EduApi.Row)
         Dim cat = S(req, "cat"), word = S(req, "keyword")
-        Return Rows(cn, kind, True).Where(Function(r) (cat = "" OrElse cat = "전체" OrElse S(r.Data, "cat") = cat) AndAlso
+        Dim lst = Rows(cn, If(cat = "요청", kind.Replace("file:", "filerequest:"), kind), True)
+        If cat = "요청" Then lst.ForEach(Sub(r) r.Data("fileCount") = "요청")
+        Return lst.Where(Function(r) (cat = "" OrElse cat = "전체" OrElse cat = "요청" OrElse S(r.Data, "cat") = cat OrElse
+                                      (cat = "우리" AndAlso Matches(r.Data, req, "sido,school"))) AndAlso
                                               (word = "" OrElse S(r.Data, "title").Contains(word) OrElse S(r.Data, "memo").Contains(word))).
             OrderByDescending(Function(r) S(r.Data, "notice") = "공지").ThenByDescending(Function(r) r.Id).ToList()
     End Function

@@ -485,6 +485,7 @@ Namespace Forms
                 DoSendAnon(SenderKey)
             Else
                 btnSend.Enabled = False
+                VoiceSafeDelete(0)
                 ' Room, department and reply fields are copied to locals so the background task
                 ' never reads form fields or replyTarget.
                 Dim RoomId As String = currentRoom
@@ -500,8 +501,8 @@ Namespace Forms
                 ' The send button stays disabled until the server answers. Both outcomes go back
                 ' to the UI thread through BeginInvoke before touching controls.
                 Task.Run(Sub()
-                             Dim reply As ChatWebApi.SendReply = ChatWebApi.Send(RoomId, SenderKey, Kind, ReplyTo, Payload, Tag)
-                             If reply Is Nothing Then
+                             Dim reply As Boolean = transport.SendText(RoomId, SenderKey, ReplyTo, Payload, Tag, Kind)
+                             If Not reply Then
                                  Me.BeginInvoke(Sub()
                                                     Me.btnSend.Enabled = True
                                                     Me.ShowNotice("메시지를 보내지 못했습니다. 네트워크 상태를 확인하고 다시 시도해 주세요.")

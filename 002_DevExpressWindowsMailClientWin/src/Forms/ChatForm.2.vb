@@ -340,8 +340,9 @@ Partial Public Class ChatForm
                            displayed.AddRange(sorted)
                            ' Incoming messages are merged and displayed is sorted again by Num,
                            ' because a push can carry numbers lower than ones already shown.
-                           displayed = displayed.OrderBy(Function(x) x.Num).ToList()
+                           displayed = displayed.GroupBy(Function(x) x.Num).Select(Function(g) g.Last()).OrderBy(Function(x) x.Num).ToList()
                            For Each mx In sorted : displayedNums.Add(mx.Num) : Next
+                           RenderAll(IsNearBottom())
                            ' Any push into the current room ends selection mode and clears the
                            ' selection.
                            If selectMode Then selectMode = False : selectedMsgs.Clear() : RenderSelPanel()

@@ -184,10 +184,10 @@ Public Class DataManageForm
                 Dim cnt As Integer = 0 : Dim bytes As Long = 0
                 For Each srcFile In IO.Directory.GetFiles(dir, "*", IO.SearchOption.AllDirectories)
                     Try
-                        Dim rel = srcFile.Substring(dir.Length).TrimStart("\"c)
-                        ' The trailing backslash means only files inside DB백업 are skipped, keeping
+                        Dim rel = srcFile.Substring(dir.Length).TrimStart(IO.Path.DirectorySeparatorChar)
+                        ' The trailing separator means only files inside DB백업 are skipped, keeping
                         ' automatic and pre-restore snapshots out of the export.
-                        If rel.StartsWith("DB백업\", StringComparison.OrdinalIgnoreCase) Then Continue For
+                        If rel.StartsWith("DB백업" & IO.Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase) Then Continue For
                         Dim ext = IO.Path.GetExtension(srcFile).ToLowerInvariant()
                         If ext = ".ldb" OrElse ext = ".tmp" OrElse ext = "-journal" Then Continue For
                         Dim dst = IO.Path.Combine(target, rel)
@@ -272,8 +272,8 @@ Public Class DataManageForm
                     ' rel is the path under the live folder, e.g. live "C:\Edu" and file
                     ' "C:\Edu\sub\a.db" give "sub\a.db". DB백업 is skipped so earlier snapshots are
                     ' not copied into the new one inside that same folder.
-                    Dim rel = cur.Substring(live.Length).TrimStart("\"c)
-                    If rel.StartsWith("DB백업\", StringComparison.OrdinalIgnoreCase) Then Continue For
+                    Dim rel = cur.Substring(live.Length).TrimStart(IO.Path.DirectorySeparatorChar)
+                    If rel.StartsWith("DB백업" & IO.Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase) Then Continue For
                     Dim dst = IO.Path.Combine(pre, rel)
                     IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(dst))
                     Try : IO.File.Copy(cur, dst, True) : Catch : End Try
@@ -285,7 +285,7 @@ Public Class DataManageForm
                     ' Paths are taken relative to the chosen folder, so its contents land at the
                     ' root of the live folder, overwriting files with the same names. Files that
                     ' cannot be copied are counted as locked, and the loop goes on.
-                    Dim rel = src.Substring(backupDir.Length).TrimStart("\"c)
+                    Dim rel = src.Substring(backupDir.Length).TrimStart(IO.Path.DirectorySeparatorChar)
                     Dim dst = IO.Path.Combine(live, rel)
                     IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(dst))
                     IO.File.Copy(src, dst, True)

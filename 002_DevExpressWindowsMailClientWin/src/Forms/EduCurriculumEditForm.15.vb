@@ -155,8 +155,8 @@ Namespace Forms
 								Path.Combine(AppContext.BaseDirectory, "130test.log"),
 								$"[연간로드] 진입 subject={subjectCode} 자료시작={자료시작행()}" & Environment.NewLine, System.Text.Encoding.UTF8)
 						End If
-						Dim json연간 As String = EasyEduDb.Get교육과정2(thak, "", subjectCode, tyear)
-						Dim json연간2 As String = EasyEduDb.Get교육과정2(thak, "", subjectCode, tyear)
+						Dim json연간 As String = EasyEduDb.Get교육과정2(thak, "1학기", subjectCode, tyear)
+						Dim json연간2 As String = EasyEduDb.Get교육과정2(thak, "2학기", subjectCode, tyear)
 
 						' 1학기 데이터: 단일 스프레드에 로드
 						Dim n1 As Integer = 0

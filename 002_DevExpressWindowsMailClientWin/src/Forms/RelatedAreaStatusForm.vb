@@ -181,6 +181,7 @@ Public Class RelatedAreaStatusForm
 
         Dim cellStyle As New DataGridViewCellStyle()
         cellStyle.Font = New Font("맑은 고딕", 9.5F)
+        cellStyle.ForeColor = dgv.ForeColor   ' an unset colour draws no text under Mono
         cellStyle.SelectionBackColor = Color.FromArgb(180, 210, 240)
         cellStyle.SelectionForeColor = Color.FromArgb(20, 20, 20)
         dgv.DefaultCellStyle = cellStyle

@@ -221,7 +221,7 @@ Partial Public Class StartForm
             비번유무 = WebPassExists(학반)
             If 비번유무 >= 0 Then passExistsCache(학반) = 비번유무
         End If
-        If 비번유무 < 0 Then Return True       ' 유무 확인 불가면 막지 않는다
+        If 비번유무 <= 0 Then Return True      ' 비번이 없거나 유무 확인 불가면 막지 않는다
 
         ' 비번 있음 => 사이드 패널을 펼치고(접힌 경우), 비번칸을 보인다
         If sideCollapsed Then SetSideCollapsed(False)

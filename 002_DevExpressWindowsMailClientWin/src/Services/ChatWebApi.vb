@@ -64,11 +64,6 @@ Namespace Services
             Public LastTime As String = ""
         End Class
 
-        ''' <summary>보낸 글의 서버 번호(6인자 Send).</summary>
-        Public Class SendReply
-            Public Num As Long
-        End Class
-
         Public Class UploadedFile
             Public FileId As Long
             Public FileName As String = ""
@@ -407,13 +402,6 @@ Namespace Services
             If Not EduApiClient.JOk(r) Then Return False
             num = JLong(r, "num")
             Return True
-        End Function
-
-        ''' <summary>채팅창 입력 보내기. 실패 Nothing.</summary>
-        Public Shared Function Send(room As String, content As String, dept As String, replyTo As Long, replySender As String, replyText As String) As SendReply
-            Dim num As Long = 0
-            If Not Send(room, content, replyTo, replySender, replyText, num, dept, "") Then Return Nothing
-            Return New SendReply With {.Num = num}
         End Function
 
         ''' <summary>부서 방에 그대로 올리기(태그 없는 시스템 글 등).</summary>

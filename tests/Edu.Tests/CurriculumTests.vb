@@ -1,0 +1,197 @@
+Imports FarPoint.Win.Spread
+Imports DevExpress.WindowsMailClient.Win
+Imports DevExpress.WindowsMailClient.Win.Data
+Imports DevExpress.WindowsMailClient.Win.Forms
+Imports DevExpress.WindowsMailClient.Win.Modules
+Imports DevExpress.WindowsMailClient.Win.Modules.Weekly
+Imports DevExpress.WindowsMailClient.Win.Services
+
+''' <summary>
+''' Curriculum editing and related areas (issue 12), on grade 5 class 2 so no other test's grade is touched;
+''' each test removes what it stored.
+''' </summary>
+Public Class CurriculumTests
+    Private Const Hak As Integer = 5
+
+    ' 교과 양식 시트에 (대단원, 차시, 학습주제, 관련영역1) 줄들을 채운 것
+    Private Shared Function SubjectSheet(ParamArray rows As String()()) As FpSpread
+        Dim sp As New FpSpread() With {.Visible = False, .Size = New Size(100, 100)}
+        sp.Open(CurriculumSeedBuilder.FormTemplatePath(False))
+        CurriculumSeedBuilder.ApplyRowsToGrid(sp.Sheets(0), RowTable(rows), False, Nothing)
+        Return sp
+    End Function
+
+    Private Shared Function RowTable(rows As String()()) As DataTable
+        Dim dt As New DataTable()
+        For Each c In EduApiClient.CurriRowCols : dt.Columns.Add(c) : Next
+        For Each r In rows
+            Dim dr = dt.NewRow()
+            dr("de") = r(0) : dr("cha") = r(1) : dr("ju") = r(2) : dr("k1") = r(3)
+            dt.Rows.Add(dr)
+        Next
+        Return dt
+    End Function
+
+    Private Shared Sub SaveCurriculum(학기 As String, ParamArray rows As String()())
+        Using sp = SubjectSheet(rows)
+            EasyEduDb.Save교육과정2(Hak, 학기, "국", "국어", AppSettings.gYear, CurriculumGridJson.SheetToJson(sp.Sheets(0), 0, -1))
+        End Using
+    End Sub
+
+    ' 연간시간표: 3월 첫 월요일 주(1학기)와 9월 첫 월요일 주(2학기). 9월 주의 화요일은 공휴일.
+    Private Shared Function FirstMonday(month As Integer) As Date
+        Dim d As New Date(CInt(AppSettings.gYear), month, 1)
+        While d.DayOfWeek <> DayOfWeek.Monday : d = d.AddDays(1) : End While
+        Return d
+    End Function
+
+    Private Shared Sub SaveAnnualTimetable()
+        Dim day = Function(ParamArray v As String()) "[" & String.Join(",", Enumerable.Range(0, 10).Select(Function(i) """" & If(i < v.Length, v(i), "") & """")) & "]"
+        Dim week = Function(n As Integer, m As Date, days As String, tags As String) _
+            "{""week"":" & n & ",""period"":""" & m.Month & "." & m.Day & "-" & m.AddDays(4).Month & "." & m.AddDays(4).Day & """,""days"":5," & days & ",""tags"":{" & tags & "},""bigo"":""""}"
+        Dim sem1 = week(1, FirstMonday(3), """mon"":" & day("국", "수") & ",""tue"":" & day() & ",""wed"":" & day() & ",""thu"":" & day() & ",""fri"":" & day() & ",""sat"":" & day(), "")
+        Dim sem2 = week(2, FirstMonday(9), """mon"":" & day("국", "수", "창") & ",""tue"":" & day("국") & ",""wed"":" & day("자", "국") & ",""thu"":" & day() & ",""fri"":" & day() & ",""sat"":" & day(),
+                        """tue"":" & day(Enumerable.Repeat("holiday", 10).ToArray()))
+        EasyEduDb.Save연간시간표2(Hak, 2, "연간", AppSettings.gYear, "", "{""weeks"":[" & sem1 & "," & sem2 & "]}")
+    End Sub
+
+    Private Shared Sub CleanUp()
+        Using cn = EasyEduDb.GetConnection()
+            For Each t In {"관련영역", "교육과정2", "교육과정"}
+                Using cmd As New System.Data.SQLite.SQLiteCommand("DELETE FROM " & t & " WHERE 학년=@h", cn)
+                    cmd.Parameters.AddWithValue("@h", Hak)
+                    cmd.ExecuteNonQuery()
+                End Using
+            Next
+        End Using
+        EasyEduDb.Delete연간시간표2(Hak, 2, AppSettings.gYear)
+        RelatedAreaService.InvalidateChasiCache()
+    End Sub
+
+    <Fact>
+    Public Sub ChangcheRule_JudgesAreasAndWritesCellsInTheSchoolsMode()
+        EduEnv.Init(Hak, 2)
+        Dim cases As New Dictionary(Of String, 창체영역) From {
+            {"자", 창체영역.자율}, {"창체(자)", 창체영역.자율}, {"자율자치활동", 창체영역.자율}, {"봉사활동", 창체영역.동아리},
+            {" 동 아 리 ", 창체영역.동아리}, {"진로", 창체영역.진로}, {"창", 창체영역.미정}, {"창체종합", 창체영역.미정},
+            {"입학초기적응", 창체영역.입학초}, {"안전한생활", 창체영역.기타}, {"창(정보)", 창체영역.기타},
+            {"국어", 창체영역.없음}, {"", 창체영역.없음}}
+        For Each kv In cases
+            Assert.Equal(kv.Value, ChangcheRule.영역판정(kv.Key))
+        Next
+        Assert.Equal(창체영역.없음, ChangcheRule.영역판정(Nothing))
+        Dim split = AppSettings.gChangcheSplit
+        Try
+            AppSettings.gChangcheSplit = True
+            Assert.Equal({"자", "동", "진", "창", "입", "안", "국어"}, {"자율", "봉사", "진로활동", "창체", "입학초기적응", "안전", "국어"}.Select(AddressOf ChangcheRule.모드코드))
+            AppSettings.gChangcheSplit = False
+            Assert.Equal({"창", "창", "창", "안"}, {"자율", "봉사", "진로활동", "안전"}.Select(AddressOf ChangcheRule.모드코드))
+        Finally
+            AppSettings.gChangcheSplit = split
+        End Try
+        Assert.Equal({"창체(자)", "창체(동)", "창체(진)", "창체", "입학초기적응", ""}, {"자", "봉", "진", "창", "입", "국"}.Select(AddressOf ChangcheRule.표시이름))
+        Assert.Equal({"자", "봉", "동", "진", ""}, {"자율", "봉사", "동아리", "진로", "창"}.Select(AddressOf ChangcheRule.영역열키))
+        Assert.Equal({"자율자치활동", "봉사활동", "동아리활동", "진로활동", "국어"}, {"자율", "봉사활동", "동", "진", " 국어 "}.Select(AddressOf ChangcheRule.영역이름정규화))
+        Assert.True(ChangcheRule.총합포함("보건")) : Assert.False(ChangcheRule.총합포함("수학"))
+    End Sub
+
+    <Fact>
+    Public Sub CurriculumRows_GoIntoTheFormAndComeBackOut_SkippingNoticeAndHeldRows()
+        EduEnv.Init(Hak, 2)
+        Assert.True(CurriculumSeedBuilder.IsChangcheCode("동")) : Assert.False(CurriculumSeedBuilder.IsChangcheCode("국"))
+        Dim rows = RowTable({({"1. 재미있는 말", "1/10", "시 읽기", "인성교육"}), ({"1. 재미있는 말", "2/10", "시 낭송하기", ""}), ({"2. 문단", "", "", ""})})
+        Using sp As New FpSpread() With {.Visible = False, .Size = New Size(100, 100)}
+            sp.Open(CurriculumSeedBuilder.FormTemplatePath(False))
+            Dim s = sp.Sheets(0)
+            Dim notice = Enumerable.Range(0, s.RowCount).Where(Function(r) CurriculumSeedBuilder.IsCurriNoticeRow(s, r)).ToList()
+            Assert.NotEmpty(notice)
+            Dim held = notice.Max() + 2
+            CurriculumSeedBuilder.ApplyRowsToGrid(s, rows, False, New HashSet(Of Integer) From {held})
+            Assert.True(notice.All(Function(r) CurriculumSeedBuilder.IsCurriNoticeRow(s, r)))
+            Dim back = CurriculumSeedBuilder.ExtractRowsFromGrid(s, False)
+            Assert.Equal({"1/10", "2/10", ""}, back.Rows.Cast(Of DataRow).Select(Function(r) r("cha").ToString()))
+            Assert.Equal({"시 읽기", "시 낭송하기", ""}, back.Rows.Cast(Of DataRow).Select(Function(r) r("ju").ToString()))
+            Assert.Equal("인성교육", back.Rows(0)("k1"))
+            Assert.DoesNotContain(held, back.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("_gridRow"))))
+            Assert.DoesNotContain(back.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("_gridRow"))), Function(r) notice.Contains(r))
+            ' 웹 올리기: 차시도 주제도 없는 줄은 빠진다
+            Assert.Equal(2, CurriculumSeedBuilder.ExtractRowsForWeb(s).Rows.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RelatedAreasMappedToRows_ShowInTheStatusHours()
+        EduEnv.Init(Hak, 2)
+        Try
+            Dim msg As String = ""
+            Assert.Equal(2, RelatedAreaService.AddMasterAreas(Hak, New List(Of String) From {"인성교육", "안전교육", "인성교육"}, True, msg))
+            Assert.Equal(0, RelatedAreaService.AddMasterAreas(Hak, New List(Of String) From {"◆ 안전교육"}, True, msg))
+            SaveCurriculum("2학기", {"1. 재미있는 말", "1/10", "시 읽기", ""}, {"1. 재미있는 말", "2/10", "시 낭송하기", ""})
+            Dim phys As New List(Of Integer)
+            Using sp = SubjectSheet({"1. 재미있는 말", "1/10", "시 읽기", ""}, {"1. 재미있는 말", "2/10", "시 낭송하기", ""})
+                phys = CurriculumSeedBuilder.ExtractRowsFromGrid(sp.Sheets(0), False).Rows.Cast(Of DataRow).Select(Function(r) CInt(r("_gridRow"))).ToList()
+            End Using
+            Dim edit = Function(row As Integer, a1 As String, a2 As String) New CurriculumSeedBuilder.Curri2AreaEdit With {
+                .학년 = Hak, .학기 = "2학기", .교과코드 = "국", .교과명 = "국어", .물리행 = row, .관1 = a1, .관2 = a2, .관3 = ""}
+            ' 두 줄을 한 묶음(학년·학기·교과)으로 저장 → 1
+            Assert.Equal(1, CurriculumSeedBuilder.SyncRelatedAreasToCurri2(AppSettings.gYear, New List(Of CurriculumSeedBuilder.Curri2AreaEdit) From {
+                edit(phys(0), "인성교육", "환경교육"), edit(phys(1), "인성교육", "")}))
+            ' 시트 밖 줄, 저장된 교육과정이 없는 학기, 빈 목록은 아무것도 저장하지 않는다
+            Assert.Equal(0, CurriculumSeedBuilder.SyncRelatedAreasToCurri2(AppSettings.gYear, New List(Of CurriculumSeedBuilder.Curri2AreaEdit) From {edit(99999, "안전교육", "")}))
+            Dim other = edit(phys(0), "안전교육", "") : other.학기 = "1학기"
+            Assert.Equal(0, CurriculumSeedBuilder.SyncRelatedAreasToCurri2(AppSettings.gYear, New List(Of CurriculumSeedBuilder.Curri2AreaEdit) From {other}))
+            Assert.Equal(0, CurriculumSeedBuilder.SyncRelatedAreasToCurri2(AppSettings.gYear, Nothing))
+            RelatedAreaService.InvalidateChasiCache()
+            Dim st = RelatedAreaService.GetStatusSummary(Hak).Rows.Cast(Of DataRow).ToDictionary(Function(r) r("영역명").ToString())
+            Assert.Equal({1, 0, 2, 2, 1}, {st("인성교육")("계획"), st("인성교육")("1학기"), st("인성교육")("2학기"), st("인성교육")("합계"), CInt(st("인성교육")("비고"))})
+            Assert.Equal("-1", st("안전교육")("비고"))
+            Assert.Equal("목록밖", st("⚠ 환경교육")("비고"))
+        Finally
+            CleanUp()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SubjectDateMapper_GivesEachSemestersLessonSlotsInOrder_SkippingHolidays()
+        EduEnv.Init(Hak, 2)
+        Try
+            SaveAnnualTimetable()
+            Dim m As New SubjectDateMapper(Hak, 2, AppSettings.gYear, False)
+            Dim sep = FirstMonday(9), mar = FirstMonday(3)
+            Dim lbl = Function(d As Date, p As Integer) d.Month & "." & d.ToString("dd") & "-" & p
+            Assert.Equal({lbl(sep, 1), lbl(sep.AddDays(2), 2)}, m.DateSlotsFor("2학기", "국"))
+            ' 창체 세부 과목은 나뉘지 않은 '창' 칸도 센다
+            Assert.Equal({lbl(sep, 3), lbl(sep.AddDays(2), 1)}, m.DateSlotsFor("2학기", "자"))
+            Assert.Equal({lbl(mar, 1)}, m.DateSlotsFor("1학기", "국"))
+            Assert.Equal({mar.Month & "." & mar.ToString("dd")}, m.DatesFor("1학기", "국"))
+            Assert.Empty(m.DateSlotsFor("2학기", "영"))
+        Finally
+            CleanUp()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EditForm_ReopensTheSavedSemester_AndTheYearViewShowsBothSemesters()
+        EduEnv.Init(Hak, 2)
+        Try
+            SaveAnnualTimetable()   ' 들어오기 검사(CurriculumEntryGuard)가 그냥 열게 한다
+            SaveCurriculum("1학기", {"1. 봄", "1/8", "봄 노래 부르기", ""})
+            SaveCurriculum("2학기", {"1. 재미있는 말", "1/10", "시 낭송하기", ""})
+            ' 교육과정이 있으면 자동 채움은 덮어쓰지 않는다
+            Assert.False(CurriculumSeedBuilder.AutoFillSubjectWebFirst(Hak, "2학기", "국", "국어", "", AppSettings.gYear))
+            Using f As New EduCurriculumEditForm("2학기", "국")
+                f.Show() : Application.DoEvents()
+                Dim topics = Function() Enumerable.Range(0, f.fpSpread.ActiveSheet.RowCount).Select(Function(r) CurriculumSeedBuilder.CurriCell(f.fpSpread.ActiveSheet, r, 31)).ToList()
+                Assert.Contains("시 낭송하기", topics()) : Assert.DoesNotContain("봄 노래 부르기", topics())
+                f.SwitchSemester("연간")
+                Dim year = topics()
+                Assert.InRange(year.IndexOf("봄 노래 부르기"), 0, year.IndexOf("시 낭송하기") - 1)
+                f.SwitchSemester("1학기")
+                Assert.Contains("봄 노래 부르기", topics()) : Assert.DoesNotContain("시 낭송하기", topics())
+                f.Close()
+            End Using
+        Finally
+            CleanUp()
+        End Try
+    End Sub
+End Class

@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports FarPoint.Win.Spread
 Imports DevExpress.WindowsMailClient.Win
 Imports DevExpress.WindowsMailClient.Win.Data
@@ -27,6 +28,7 @@ Public Class CurriculumTests
         For Each r In rows
             Dim dr = dt.NewRow()
             dr("de") = r(0) : dr("cha") = r(1) : dr("ju") = r(2) : dr("k1") = r(3)
+            If r.Length > 4 Then dr("so") = r(4)
             dt.Rows.Add(dr)
         Next
         Return dt
@@ -45,13 +47,19 @@ Public Class CurriculumTests
         Return d
     End Function
 
+    Private Shared Function Day(ParamArray v As String()) As String
+        Return "[" & String.Join(",", Enumerable.Range(0, 10).Select(Function(i) """" & If(i < v.Length, v(i), "") & """")) & "]"
+    End Function
+
+    Private Shared Function Week(n As Integer, m As Date, mon As String, tue As String, wed As String, tags As String) As String
+        Return "{""week"":" & n & ",""period"":""" & m.Month & "." & m.Day & "-" & m.AddDays(4).Month & "." & m.AddDays(4).Day & """,""days"":5," &
+            """mon"":" & mon & ",""tue"":" & tue & ",""wed"":" & wed & ",""thu"":" & Day() & ",""fri"":" & Day() & ",""sat"":" & Day() &
+            ",""tags"":{" & tags & "},""bigo"":""""}"
+    End Function
+
     Private Shared Sub SaveAnnualTimetable()
-        Dim day = Function(ParamArray v As String()) "[" & String.Join(",", Enumerable.Range(0, 10).Select(Function(i) """" & If(i < v.Length, v(i), "") & """")) & "]"
-        Dim week = Function(n As Integer, m As Date, days As String, tags As String) _
-            "{""week"":" & n & ",""period"":""" & m.Month & "." & m.Day & "-" & m.AddDays(4).Month & "." & m.AddDays(4).Day & """,""days"":5," & days & ",""tags"":{" & tags & "},""bigo"":""""}"
-        Dim sem1 = week(1, FirstMonday(3), """mon"":" & day("국", "수") & ",""tue"":" & day() & ",""wed"":" & day() & ",""thu"":" & day() & ",""fri"":" & day() & ",""sat"":" & day(), "")
-        Dim sem2 = week(2, FirstMonday(9), """mon"":" & day("국", "수", "창") & ",""tue"":" & day("국") & ",""wed"":" & day("자", "국") & ",""thu"":" & day() & ",""fri"":" & day() & ",""sat"":" & day(),
-                        """tue"":" & day(Enumerable.Repeat("holiday", 10).ToArray()))
+        Dim sem1 = Week(1, FirstMonday(3), Day("국", "수"), Day(), Day(), "")
+        Dim sem2 = Week(2, FirstMonday(9), Day("국", "수", "창"), Day("국"), Day("자", "국"), """tue"":" & Day(Enumerable.Repeat("holiday", 10).ToArray()))
         EasyEduDb.Save연간시간표2(Hak, 2, "연간", AppSettings.gYear, "", "{""weeks"":[" & sem1 & "," & sem2 & "]}")
     End Sub
 
@@ -99,7 +107,7 @@ Public Class CurriculumTests
     Public Sub CurriculumRows_GoIntoTheFormAndComeBackOut_SkippingNoticeAndHeldRows()
         EduEnv.Init(Hak, 2)
         Assert.True(CurriculumSeedBuilder.IsChangcheCode("동")) : Assert.False(CurriculumSeedBuilder.IsChangcheCode("국"))
-        Dim rows = RowTable({({"1. 재미있는 말", "1/10", "시 읽기", "인성교육"}), ({"1. 재미있는 말", "2/10", "시 낭송하기", ""}), ({"2. 문단", "", "", ""})})
+        Dim rows = RowTable({({"1. 재미있는 말", "1/10", "시 읽기", "인성교육"}), ({"1. 재미있는 말", "2/10", "시 낭송하기", ""}), ({"2. 문단", "", "", "", "문단 읽기"}), ({"3. 대단원만", "", "", ""})})
         Using sp As New FpSpread() With {.Visible = False, .Size = New Size(100, 100)}
             sp.Open(CurriculumSeedBuilder.FormTemplatePath(False))
             Dim s = sp.Sheets(0)
@@ -109,6 +117,7 @@ Public Class CurriculumTests
             CurriculumSeedBuilder.ApplyRowsToGrid(s, rows, False, New HashSet(Of Integer) From {held})
             Assert.True(notice.All(Function(r) CurriculumSeedBuilder.IsCurriNoticeRow(s, r)))
             Dim back = CurriculumSeedBuilder.ExtractRowsFromGrid(s, False)
+            ' 대단원만 있는 줄은 자료 줄이 아니다
             Assert.Equal({"1/10", "2/10", ""}, back.Rows.Cast(Of DataRow).Select(Function(r) r("cha").ToString()))
             Assert.Equal({"시 읽기", "시 낭송하기", ""}, back.Rows.Cast(Of DataRow).Select(Function(r) r("ju").ToString()))
             Assert.Equal("인성교육", back.Rows(0)("k1"))
@@ -143,7 +152,7 @@ Public Class CurriculumTests
             Assert.Equal(0, CurriculumSeedBuilder.SyncRelatedAreasToCurri2(AppSettings.gYear, Nothing))
             RelatedAreaService.InvalidateChasiCache()
             Dim st = RelatedAreaService.GetStatusSummary(Hak).Rows.Cast(Of DataRow).ToDictionary(Function(r) r("영역명").ToString())
-            Assert.Equal({1, 0, 2, 2, 1}, {st("인성교육")("계획"), st("인성교육")("1학기"), st("인성교육")("2학기"), st("인성교육")("합계"), CInt(st("인성교육")("비고"))})
+            Assert.Equal("1|0|2|2|+1", String.Join("|", st("인성교육").ItemArray.Skip(2)))
             Assert.Equal("-1", st("안전교육")("비고"))
             Assert.Equal("목록밖", st("⚠ 환경교육")("비고"))
         Finally

@@ -48,6 +48,7 @@ Public Class OutputTests
         Using owner As New Form, holder As New Panel
             For Each c In cases
                 Dim line = c(0) & "/" & c(1) & ": "
+                File.AppendAllText("/tmp/h15_sweep.txt", "> " & line & vbLf)
                 Try
                     Dim html = OutputHubForm.열기(c(0), 3, 1, "1학기", "국", c(1), Nothing)
                     If html <> "" AndAlso File.Exists(html) Then html = File.ReadAllText(html)
@@ -78,9 +79,8 @@ Public Class OutputTests
                 Catch ex As Exception
                     line &= " EX " & ex.GetType().Name & ": " & ex.Message & " @ " & ex.StackTrace.Split(ChrW(10)).FirstOrDefault()
                 End Try
-                log.AppendLine(line)
+                File.AppendAllText("/tmp/h15_sweep.txt", line & vbLf)
             Next
         End Using
-        File.WriteAllText("/tmp/h15_sweep.txt", log.ToString())
     End Sub
 End Class

@@ -1,40 +1,282 @@
+Imports System.IO
+Imports System.Reflection
 Imports DevExpress.WindowsMailClient.Win
 Imports DevExpress.WindowsMailClient.Win.Data
 Imports DevExpress.WindowsMailClient.Win.Forms
+Imports DevExpress.WindowsMailClient.Win.Modules.Basic
+Imports DevExpress.WindowsMailClient.Win.Modules.Jeondam
+Imports DevExpress.WindowsMailClient.Win.Modules.YearTime
+Imports DevExpress.WindowsMailClient.Win.Services
+Imports AP = DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamAutoPlan
 
 Public Class TimetableTests
-    <Fact>
-    Public Sub Probe()
-        EduEnv.Init(3, 1)
-        Dim bt As New DataTable()
-        For Each c In {"요일", "교시", "과목명"} : bt.Columns.Add(c) : Next
-        Dim pat = {"국어", "수학", "사회", "과학", "체육"}
+    Private Const 학년 As Integer = 4, 반 As Integer = 2
+    Private Shared ReadOnly 교시과목 As String() = {"국어", "수학", "사회", "과학", "체육"}
+
+    Private Shared Function Table(cols As String, ParamArray rows As String()()) As DataTable
+        Dim dt As New DataTable()
+        For Each c In cols.Split(","c) : dt.Columns.Add(c) : Next
+        For Each r In rows : dt.Rows.Add(r) : Next
+        Return dt
+    End Function
+
+    ' Closes the program's modal message boxes (the licence notice among them) while a test waits on them.
+    Private Shared Function 대화닫기() As Timer
+        Dim t As New Timer With {.Interval = 150}
+        AddHandler t.Tick, Sub()
+                               For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList() : f.Close() : Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    ' A class's basic timetable (the same five subjects every day), a holiday and a grade event, as the other forms save them.
+    Private Shared Sub 재료넣기()
+        EduEnv.Init(학년, 반)
+        EasyEduDb.Save학사일정(학년, Table("항목명,날짜,요일,학기", {"시업식", "2027-03-02", "화", "1학기"}, {"여름방학식", "2027-07-16", "금", "1학기"}, {"2학기시작일", "2027-08-17", "화", "2학기"}, {"종업식", "2028-01-06", "목", "2학기"}))
+        EasyEduDb.Save공휴일(학년, Table("날짜,요일,휴일명", {"2027-04-21", "수", "개교기념일"}))
+        EasyEduDb.Save학년행사(학년, Table("순번,날짜,요일,행사명,시작시간,종료시간,적용과목", {"1", "2027-04-15", "목", "현장체험학습", "1", "4", "창"}))
+        Dim bt = Table("요일,교시,과목명")
         For Each d In {"월", "화", "수", "목", "금"}
-            For p = 1 To 5 : bt.Rows.Add(d, p, pat(p - 1)) : Next
+            For p = 1 To 5 : bt.Rows.Add(d, p, 교시과목(p - 1)) : Next
         Next
-        EasyEduDb.Save기본시간표(3, 1, "1학기", AppSettings.gYear, bt)
-        EasyEduDb.Save기본시간표(3, 1, "2학기", AppSettings.gYear, bt)
+        EasyEduDb.Save기본시간표(학년, 반, "1학기", AppSettings.gYear, bt)
+        EasyEduDb.Save기본시간표(학년, 반, "2학기", AppSettings.gYear, bt)
+        EasyEduDb.Delete연간시간표2(학년, 반, "연간", AppSettings.gYear)
+    End Sub
+
+    Private Shared Sub 재료빼기()
+        EasyEduDb.Save공휴일(학년, Table("날짜,요일,휴일명"))
+        EasyEduDb.Save학년행사(학년, Table("순번,날짜,요일,행사명,시작시간,종료시간,적용과목"))
+        EasyEduDb.Save학사일정(학년, Table("항목명,날짜,요일,학기"))
+        EasyEduDb.Save기본시간표(학년, 반, "1학기", AppSettings.gYear, Table("요일,교시,과목명"))
+        EasyEduDb.Save기본시간표(학년, 반, "2학기", AppSettings.gYear, Table("요일,교시,과목명"))
+        EasyEduDb.Delete연간시간표2(학년, 반, "연간", AppSettings.gYear)
+    End Sub
+
+    Private Shared Function 주행(s As FarPoint.Win.Spread.SheetView, 시작 As String) As Integer
+        For r = 2 To s.RowCount - 1
+            If s.Cells(r, 2).Text.Replace(" ", "").StartsWith(시작) Then Return r
+        Next
+        Return -1
+    End Function
+
+    <Fact>
+    Public Sub Occupancy_HigherRankWins_EqualRankReplaces_NothingIsNeverStored()
+        Dim m As New 점유지도()
+        Assert.True(m.설정(3, 10, 점유주체.전담, "영"))
+        Assert.True(m.설정(3, 10, 점유주체.행사, "운동회"))
+        Assert.False(m.설정(3, 10, 점유주체.비교과, "상담"))
+        Assert.True(m.설정(3, 10, 점유주체.공휴일, "어린이날"))
+        Assert.False(m.설정(3, 10, 점유주체.방학, "여름"))
+        Assert.True(m.설정(3, 10, 점유주체.공휴일, "대체공휴일"))
+        Assert.Equal("대체공휴일", m.정보(3, 10).표시)
+        Assert.False(m.설정(4, 10, 점유주체.없음))
+        Assert.False(m.교과막힘(4, 10))
+        Assert.True(m.교과막힘(3, 10))
+        Assert.Equal(1, m.개수별(점유주체.공휴일))
+        Assert.True(점유지도.순위(점유주체.행사일) > 점유지도.순위(점유주체.행사))
+    End Sub
+
+    <Fact>
+    Public Sub YearTimetable_BuildsFromBasic_WithHolidayAndEvent_AndSummaryCountsTheCells()
+        재료넣기()
         Dim f As New YearTimetableForm()
-        f.Show()
-        Application.DoEvents()
-        Dim sb As New System.Text.StringBuilder()
-        Dim s = f.fpHoursSummary.ActiveSheet
-        For r = 0 To s.RowCount - 1
-            For c = 0 To s.ColumnCount - 1 : sb.Append(s.Cells(r, c).Text & "|") : Next
-            sb.AppendLine()
+        Try
+            f.Show()
+            For i = 1 To 20 : Application.DoEvents() : Next
+            Dim s = f.Spread.ActiveSheet
+            Dim w2 = 주행(s, "3.8-"), 휴 = 주행(s, "4.19-"), 행 = 주행(s, "4.12-")
+            Assert.True(w2 > 0 AndAlso 휴 > 0 AndAlso 행 > 0)
+            For p = 0 To 4 : Assert.Equal(SubjectCatalog.NameToCode(교시과목(p)), s.Cells(w2, 8 + p).Text) : Next
+            Assert.Equal("holiday", CStr(s.Cells(휴, 28).Tag))          ' 수요일 4/21
+            Assert.Equal("사", s.Cells(휴, 40).Text)                    ' 그 주 목요일은 기본시간표대로
+            For p = 0 To 3 : Assert.Equal("event", CStr(s.Cells(행, 38 + p).Tag)) : Next
+            Assert.Equal("체", s.Cells(행, 42).Text)                    ' 행사 뒤 5교시는 그대로
+
+            ' 시수 요약의 1학기 국어 = 1학기 줄들의 '국' 칸 수
+            Dim 끝 = Enumerable.Range(2, s.RowCount - 2).First(Function(r) CStr(s.Cells(r, 0).Tag) = "sem2_separator")
+            Dim 센 = 0
+            For r = 2 To 끝 - 1
+                For c = 8 To 67
+                    If s.Cells(r, c).Text = "국" AndAlso CStr(s.Cells(r, c).Tag) <> "event" Then 센 += 1
+                Next
+            Next
+            Dim h = f.fpHoursSummary.ActiveSheet
+            Dim 국열 = Enumerable.Range(1, h.ColumnCount - 1).First(Function(c) h.Cells(0, c).Text = "국어")
+            Assert.True(센 > 50)
+            Assert.Equal(센.ToString(), h.Cells(1, 국열).Text)
+        Finally
+            f.Dispose()
+            재료빼기()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub YearHwp_LicenceGateWritesNothing_TheFillBehindItWritesTheWeeks()
+        재료넣기()
+        Dim f As New YearTimetableForm()
+        Try
+            f.Show()
+            For i = 1 To 10 : Application.DoEvents() : Next
+            Dim 출력 = Path.Combine(AppSettings.GetBasePath(), "한글출력자료")
+            Dim 전 = If(Directory.Exists(출력), Directory.GetFiles(출력).Length, 0)
+            Dim ex As New YearTimetableHwpExporter(AppSettings.GetBasePath(), "테스트초등학교", AppSettings.gYear, 학년, "2반", f.Spread, 6, f.fpHoursSummary.ActiveSheet)
+            Using 닫개 = 대화닫기()
+                ex.Export("1학기")
+            End Using
+            Assert.Equal(전, If(Directory.Exists(출력), Directory.GetFiles(출력).Length, 0))
+
+            ' behind the gate: the exporter's own fill of a template and its save
+            Dim bf = BindingFlags.NonPublic Or BindingFlags.Instance
+            Dim T = GetType(YearTimetableHwpExporter)
+            Assert.True(CBool(T.GetMethod("InitHwp", bf).Invoke(ex, Nothing)))
+            Dim hwp = T.GetField("hwp", bf).GetValue(ex)
+            Dim tpl = Path.Combine(Path.GetTempPath(), "연간시간표-시험.ssh")
+            File.WriteAllText(tpl, "{년학기}" & vbLf & String.Join(vbLf, Enumerable.Range(1, 3).Select(Function(w) "|" & String.Join("|", {1, 2, 4, 5, 6, 7, 8}.Select(Function(c) "{" & w.ToString("D2") & c.ToString("D2") & "}")) & "|")))
+            Assert.True(hwp.Open(tpl, "", ""))
+            Dim 범위 As Object() = {f.Spread.ActiveSheet, "1학기", 0, 0}
+            T.GetMethod("FindSemesterRange", bf).Invoke(ex, 범위)
+            T.GetMethod("FillFields", bf).Invoke(ex, {"1학기", 6, 0, 범위(2), 범위(3), False})
+            Dim 파일 = Path.Combine(Path.GetTempPath(), "연간시간표-시험.hwp")
+            Assert.True(hwp.SaveAs(파일, "HWP", ""))
+            Dim 글 = File.ReadAllText(파일)
+            Assert.Contains("data-field=""0204"">국<", 글)               ' 2주 월1교시
+            Assert.Contains(AppSettings.gYear & "학년도 1학기", 글)
+        Finally
+            f.Dispose()
+            재료빼기()
+        End Try
+    End Sub
+
+    Private Shared Function 재료(Optional 등교 As Integer = 18) As BasicFitEngine.재료
+        Dim m As New BasicFitEngine.재료 With {.학년 = 학년, .반 = 반, .학기 = 1}
+        m.목표 = New Dictionary(Of String, Integer) From {{"국어", 6 * 등교}, {"수학", 4 * 등교}, {"사회", 3 * 등교}, {"과학", 3 * 등교}, {"체육", 3 * 등교}, {"음악", 2 * 등교}, {"미술", 2 * 등교}, {"영어", 2 * 등교}}
+        m.울타리 = {6, 5, 5, 6, 3}
+        Dim d As New Date(2027, 3, 8)
+        For i = 0 To 등교 * 7 - 1
+            If d.AddDays(i).DayOfWeek <> DayOfWeek.Saturday AndAlso d.AddDays(i).DayOfWeek <> DayOfWeek.Sunday Then m.등교일.Add(d.AddDays(i))
         Next
-        GetType(YearTimetableForm).GetMethod("UpdateHoursSummary", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {True})
-        sb.AppendLine("---")
-        For r = 0 To s.RowCount - 1
-            For c = 0 To s.ColumnCount - 1 : sb.Append(s.Cells(r, c).Text & "|") : Next
-            sb.AppendLine()
+        For Each x In m.등교일 : m.요일등교(CInt(x.DayOfWeek) - 1) += 1 : Next
+        Return m
+    End Function
+
+    <Fact>
+    Public Sub BasicFit_CountsOnlyInsideTheDayLimit_CoversWinOnTheirDate_AndTheFillKeepsTheRules()
+        EduEnv.Init(학년, 반)
+        Dim m = 재료()
+        Dim pat(4, 7) As String
+        pat(0, 0) = "국어" : pat(0, 6) = "국어" : pat(4, 2) = "미술" : pat(4, 3) = "미술"   ' 월7·금4는 울타리 밖
+        m.날짜덮개.Add(Tuple.Create(New Date(2027, 3, 8), 1, "창체"))
+        Dim n = BasicFitEngine.가상조립(pat, m)
+        Assert.Equal(m.요일등교(0) - 1, n("국어"))
+        Assert.Equal(m.요일등교(4), n("미술"))
+        Assert.Equal(1, n("창체"))
+
+        m.전담칸(1 * 10 + 2) = "영어"                                        ' 화2 전담
+        Dim r = BasicFitEngine.자동배치(m, Nothing, True)
+        Assert.Equal("영어", r.패턴(1, 1))
+        For w = 0 To 4
+            For p = 0 To 7
+                If p < m.울타리(w) Then Assert.NotEqual("", If(r.패턴(w, p), "")) Else Assert.True(String.IsNullOrEmpty(r.패턴(w, p)))
+            Next
+            For Each g In Enumerable.Range(0, m.울타리(w)).GroupBy(Function(p) BasicFitEngine.묶음키(r.패턴(w, p)))
+                Assert.True(g.Count() <= 2, g.Key & " 하루 " & g.Count())
+            Next
+            For p = 2 To m.울타리(w) - 1
+                Dim k = BasicFitEngine.묶음키(r.패턴(w, p))
+                Assert.False(k = BasicFitEngine.묶음키(r.패턴(w, p - 1)) AndAlso k = BasicFitEngine.묶음키(r.패턴(w, p - 2)))
+            Next
         Next
-        Dim h1 As Dictionary(Of String, Integer) = Nothing, h2 As Dictionary(Of String, Integer) = Nothing
-        Dim args As Object() = {Nothing, Nothing}
-        GetType(YearTimetableForm).GetMethod("CalcSubjectHoursBySemester", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, args)
-        h1 = args(0)
-        sb.AppendLine(String.Join(",", h1.Select(Function(kv) kv.Key & "=" & kv.Value)))
-        IO.File.WriteAllText("/tmp/h77/probe.txt", sb.ToString())
-        f.Close()
+    End Sub
+
+    Private Shared Function 목표(id As String, 과목 As String, 학년 As Integer, 반 As Integer, 시수 As Integer) As AP.목표
+        Return New AP.목표 With {.줄 = New AP.줄정보 With {.교사id = id, .교사명 = id, .과목 = 과목}, .학년 = 학년, .반 = 반, .시수 = 시수}
+    End Function
+
+    <Fact>
+    Public Sub AutoPlan_TwoTeachersShareOneRoom_NoClash_WithinAllowedPeriods()
+        Dim 목표들 = New List(Of AP.목표) From {목표("A-김", "과학", 3, 1, 3), 목표("A-김", "과학", 3, 2, 3), 목표("B-이", "과학", 4, 1, 3), 목표("B-이", "과학", 4, 2, 3)}
+        Dim 있던 = New List(Of AP.칸) From {New AP.칸 With {.교사id = "C-박", .요일 = 0, .교시 = 1, .과목 = "영어", .학년 = 3, .반 = 1}}
+        Dim 방수용 = New Dictionary(Of String, Integer) From {{"과학실", 1}}
+        Dim 울타리 = New Dictionary(Of Integer, Integer()) From {{3, {4, 4, 4, 4, 4}}, {4, {5, 5, 5, 5, 5}}}
+        Dim 방표 = New Dictionary(Of String, String) From {{"A-김|과학", "과학실"}, {"B-이|과학", "과학실"}}
+        Dim 옵 = AP.짜기옵션.기본() : 옵.끝교시 = 6
+        Dim r = AP.짜기(목표들, 있던, 방수용, 울타리, 방표, 옵)
+        Assert.Empty(r.못놓음)
+        Assert.Equal(12, r.채운시수)
+        Assert.Equal(12, r.놓음.Count)
+        Dim 모두 = r.놓음.Concat(있던).ToList()
+        Assert.Empty(AP.겹침검사(모두, 방수용))
+        Assert.All(r.놓음, Sub(k) Assert.True(k.교시 <= 울타리(k.학년)(k.요일) AndAlso k.특별실 = "과학실"))
+        Assert.DoesNotContain(r.놓음, Function(k) k.학년 = 3 AndAlso k.반 = 1 AndAlso k.요일 = 0 AndAlso k.교시 = 1)
+        Assert.Equal(12, 모두.Where(Function(k) k.특별실 = "과학실").Select(Function(k) k.요일 & "|" & k.교시).Distinct().Count())
+
+        ' 겹침검사 itself reports a teacher, class and room clash
+        Dim 나쁜 = New List(Of AP.칸) From {New AP.칸 With {.교사id = "A-김", .요일 = 1, .교시 = 2, .과목 = "과학", .학년 = 3, .반 = 1, .특별실 = "과학실"},
+                                         New AP.칸 With {.교사id = "A-김", .요일 = 1, .교시 = 2, .과목 = "과학", .학년 = 3, .반 = 1, .특별실 = "과학실"}}
+        Assert.Equal(3, AP.겹침검사(나쁜, 방수용).Count)
+    End Sub
+
+    <Fact>
+    Public Sub AutoPlan_TwoInARow_AndWhatCannotBePlacedIsListedWithItsReason()
+        Dim 방수용 = New Dictionary(Of String, Integer) From {{"음악실", 1}}
+        Dim 방표 = New Dictionary(Of String, String) From {{"A-김|음악", "음악실"}, {"B-이|음악", "음악실"}}
+        Dim 옵 = AP.짜기옵션.기본() : 옵.두시간잇달아 = True
+        Dim r = AP.짜기(New List(Of AP.목표) From {목표("A-김", "음악", 5, 1, 2)}, Nothing, 방수용, Nothing, 방표, 옵)
+        Assert.Equal(2, r.놓음.Count)
+        Assert.Equal(r.놓음(0).요일, r.놓음(1).요일)
+        Assert.Equal(r.놓음(0).교시 + 1, r.놓음(1).교시)
+
+        ' 1교시만 쓰면 한 방에 주 5칸 — 두 선생님 8시간 중 3시간은 못 놓고 까닭을 적는다
+        Dim 좁은 = AP.짜기옵션.기본() : 좁은.끝교시 = 1
+        Dim r2 = AP.짜기(New List(Of AP.목표) From {목표("A-김", "음악", 5, 1, 4), 목표("B-이", "음악", 6, 1, 4)}, Nothing, 방수용, Nothing, 방표, 좁은)
+        Assert.Equal(5, r2.채운시수)
+        Assert.Single(r2.못놓음)
+        Assert.Contains("6-1 음악 3시간", r2.못놓음(0))
+        Assert.Contains("음악실이(가) 차 있습니다", r2.못놓음(0))
+
+        Dim 판 = AP.칸판정(목표("A-김", "음악", 3, 1, 1), "", 2, 6, Nothing, Nothing, New Dictionary(Of Integer, Integer()) From {{3, {5, 5, 5, 5, 5}}}, Nothing)
+        Assert.False(판.가능)
+        Assert.Equal("3학년은 수요일 5교시까지입니다.", 판.까닭)
+    End Sub
+
+    <Fact>
+    Public Sub Allocation_SumsPerTeacher_ClassOverridesWin_AndTheBandRule()
+        EduEnv.Init(학년, 반)
+        Dim 반수 = New Dictionary(Of Integer, Integer) From {{3, 3}, {4, 2}, {5, 4}}
+        Dim t As New JeondamHoursCalc.TeacherAlloc With {.Name = "김과학", .Subjects = New List(Of String) From {"과학", "영어"}, .Grades = New List(Of Integer) From {3, 5}}
+        Assert.Equal((2 + 2) * 3 + (3 + 3) * 4, JeondamHoursCalc.교사주당Alloc(t, 반수))
+        t.BanMap = New Dictionary(Of String, Dictionary(Of Integer, Dictionary(Of Integer, Integer))) From {{"과학", New Dictionary(Of Integer, Dictionary(Of Integer, Integer)) From {{3, New Dictionary(Of Integer, Integer) From {{1, 0}, {2, 3}}}}}}
+        Assert.Equal((0 + 3 + 2) + 2 * 3 + (3 + 3) * 4, JeondamHoursCalc.교사주당Alloc(t, 반수))
+        Assert.Equal(4, JeondamHoursCalc.전담시수맵({t})(3))
+        Assert.Equal(986 / 34.0 - 4, JeondamHoursCalc.담임실수업맵({t})(3), 6)
+
+        Assert.Equal(JeondamRule.시수판정.모자람, JeondamRule.판정(17))
+        Assert.Equal(JeondamRule.시수판정.잘맞음, JeondamRule.판정(18))
+        Assert.Equal(JeondamRule.시수판정.잘맞음, JeondamRule.판정(22))
+        Assert.Equal(JeondamRule.시수판정.많음, JeondamRule.판정(25))
+        Assert.Equal(JeondamRule.시수판정.넘침, JeondamRule.판정(26))
+        Assert.Equal(JeondamRule.시수판정.모자람, JeondamRule.판정(0))
+        ' 35학급 이상이면 3학년 이상 학급으로 센다
+        Assert.Equal(7, JeondamRule.적정전담수(New Dictionary(Of Integer, Integer) From {{1, 4}, {2, 4}, {3, 7}, {4, 7}, {5, 7}, {6, 7}}))
+        Assert.Equal(4, JeondamRule.적정전담수(New Dictionary(Of Integer, Integer) From {{1, 3}, {2, 3}, {3, 3}, {4, 3}, {5, 3}, {6, 3}}))
+    End Sub
+
+    <Fact>
+    Public Sub Allocation_IsPushedToTheServerHoursTable()
+        EduEnv.Init(학년, 반)
+        Dim 시도 = "서울", 학교 = "시간표검사초등학교", 해 = AppSettings.gYear
+        Dim 반들 = {"3-1", "3-2", "4-1"}.Select(Function(x, i) New Dictionary(Of String, String) From {{"grade", x(0) & "학년"}, {"cls", x}, {"sort", (i + 1).ToString()}}).ToList()
+        Assert.True(EduApiClient.GradeClassSave(시도, 학교, "t", Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), 해, 반들))
+        Dim 명부 = New List(Of Dictionary(Of String, String)) From {New Dictionary(Of String, String) From {{"id", "A-김"}, {"name", "김과학"}, {"subjects", "과학"}}}
+        Dim 학년별 = New Dictionary(Of String, Dictionary(Of String, Dictionary(Of Integer, Integer))) From {{"A-김", New Dictionary(Of String, Dictionary(Of Integer, Integer)) From {{"과학", New Dictionary(Of Integer, Integer) From {{3, 2}, {4, 3}}}}}}
+        Dim r = JeondamAllocSync.계획을208로(시도, 학교, 해, "1학기", Nothing, 학년별, True, 명부)
+        Assert.True(r.성공, r.오류)
+        Assert.Equal(7, r.시간합)
+        Dim 줄 = EduApiClient.TukTeacher2Load(시도, 학교, 해, "1학기").Item2.First(Function(d) d("num") = "3")
+        Dim 칸 = 줄("sisu").Split(ChrW(2))
+        Assert.Equal({"2", "2", "3"}, {칸(30), 칸(31), 칸(45)})
+        Assert.Equal("과학", 줄("subject"))
     End Sub
 End Class

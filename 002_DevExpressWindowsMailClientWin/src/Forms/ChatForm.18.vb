@@ -150,6 +150,7 @@ Namespace Forms
                 txtInput.Select(fromIndex, txtInput.TextLength - fromIndex)
                 SendMessageStr(txtInput.Handle, 194, New IntPtr(1), "")  ' EM_REPLACESEL
             Catch
+                txtInput.SelectedText = ""   ' Mono: user32 에 SendMessageW 가 없다
             End Try
         End Sub
 

@@ -68,6 +68,7 @@ Public Partial Class ScheduleCheckForm
         grid.GridColor = Color.FromArgb(214, 222, 232)
         grid.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
         grid.AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.AllCells
+        grid.RowTemplate.Height = 44   ' Mono는 AllCells로 줄 높이를 키우지 않아 안쪽 여백에 글이 가려진다 — 두 줄 높이로 시작
 
         ' 언제 / 구분 / 원인 / 빠지는 과목 / 내용 / 대상 / 삭제 / 열기
         grid.Columns.Add("cWhen", "언제")

@@ -513,7 +513,7 @@ Namespace Modules.Hangsa
         Private Function 학교행사적용(r As DataRow, 학년 As Integer) As Boolean
             Try
                 Dim s = 칸(r, "학년" & 학년)
-                If s <> "" Then Return (s = "1" OrElse s.ToUpper() = "O" OrElse s = "√" OrElse s = "Y")  ' 1 · O · √ · Y = 포함
+                If s <> "" Then Return (s = "1" OrElse s.ToUpper() = "O" OrElse s = "√" OrElse s = "Y" OrElse s.ToUpper() = "TRUE")  ' 1 · O · √ · Y · True(학교행사 화면의 체크) = 포함
             Catch
             End Try
             Dim 적용 = 칸(r, "적용학년")

@@ -149,6 +149,7 @@ Namespace Modules.Weekly
             End If
 
             Dim allWeeks = WeeklyPlanService.ParseAllWeeks(json)
+            If jeondamTeacher = "" AndAlso jsonOverride Is Nothing Then allWeeks = allWeeks.Where(Function(w) 학기의주(w.StartMd, hakki)).ToList()
 
             Dim weekData = allWeeks.FirstOrDefault(Function(w) w.WeekNumber = weekNumber)
 
@@ -263,11 +264,22 @@ Namespace Modules.Weekly
             Return json
         End Function
 
+        ''' <summary>
+        '''   연간 JSON은 두 학기의 주를 함께 담고 주차 번호가 학기마다 1부터 다시 시작한다:
+        '''   1학기는 3~7월, 2학기는 그 밖의 달에 시작하는 주만 남긴다 (날짜 없는 주는 둔다).
+        ''' </summary>
+        Private Shared Function 학기의주(startMd As String, hakki As String) As Boolean
+            If hakki <> "1학기" AndAlso hakki <> "2학기" Then Return True
+            Dim m As Integer = WeeklyPlanService.ParseMonthDay(startMd) \ 100
+            If m <= 0 Then Return True
+            Return (m >= 3 AndAlso m <= 7) = (hakki = "1학기")
+        End Function
+
         ''' <summary>주차 범위 목록</summary>
         Public Function LoadWeekRanges(haknyun As Integer, ban As Integer,
                                         hakki As String, year As String) As List(Of WeekRange)
             Dim json = GetYearJson(haknyun, ban, hakki, year)
-            Dim result = WeeklyPlanService.ParseWeekRanges(json)
+            Dim result = WeeklyPlanService.ParseWeekRanges(json).Where(Function(w) 학기의주(w.StartMd, hakki)).ToList()
             FillEmptyWeekRangesFromHaksa(result, haknyun, hakki, year)
             Return result
         End Function
@@ -296,7 +308,7 @@ Namespace Modules.Weekly
             Catch ex As Exception
                 Debug.WriteLine("LoadWeekRangesForGrade 오류 (DB): " & ex.Message)
             End Try
-            Dim result = WeeklyPlanService.ParseWeekRanges(json)
+            Dim result = WeeklyPlanService.ParseWeekRanges(json).Where(Function(w) 학기의주(w.StartMd, hakki)).ToList()
             FillEmptyWeekRangesFromHaksa(result, haknyun, hakki, year)
             Return result
         End Function

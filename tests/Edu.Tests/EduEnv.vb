@@ -7,8 +7,8 @@ Imports DevExpress.WindowsMailClient.Win.Data
 
 ''' <summary>
 ''' Gives the tests the program's own data layout in a fresh folder: 프로그램자료 copied from the build output,
-''' a new local database in 0내자료, and the school/class the tests act as. The stand-in server (stubs/Server)
-''' is the one build-and-test.sh starts; its address comes from the same registry values the run scripts write.
+''' a new local database in 0내자료, and the school/class the tests act as. The program's server settings point at
+''' the stand-in server (stubs/Server, started by build-and-test.sh), as 002's run.sh writes them.
 ''' </summary>
 Friend Module EduEnv
     Private _base As String = ""
@@ -24,6 +24,15 @@ Friend Module EduEnv
                 Directory.CreateDirectory(Path.GetDirectoryName(t))
                 File.Copy(f, t, True)
             Next
+            Dim web As String = "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("STUB_SERVER_PORT"), "8099")
+            Using k = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\EasyEdu\Main")
+                For Each kv In {({"ServerUrl", web}), ({"DbUrl", web & "/"}), ({"FileServerHost", "127.0.0.1"}),
+                                ({"FileServerPort", New Uri(web).Port.ToString()}), ({"UploadHost", "127.0.0.1"}),
+                                ({"UploadPort", If(Environment.GetEnvironmentVariable("STUB_UPLOAD_PORT"), "3800")}),
+                                ({"DownloadHost", "127.0.0.1"}), ({"DownloadPort", New Uri(web).Port.ToString()})}
+                    k.SetValue(kv(0), kv(1))
+                Next
+            End Using
             AppSettings.gBasePath = _base
             AppSettings.gCity = "서울"
             AppSettings.gSchool = "테스트초등학교"

@@ -12,6 +12,7 @@ Imports AP = DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamAutoPlan
 Public Class TimetableTests
     Private Const 학년 As Integer = 4, 반 As Integer = 2
     Private Shared ReadOnly 교시과목 As String() = {"국어", "수학", "사회", "과학", "체육"}
+    Private Shared _옛공휴 As DataTable
 
     Private Shared Function Table(cols As String, ParamArray rows As String()()) As DataTable
         Dim dt As New DataTable()
@@ -34,23 +35,22 @@ Public Class TimetableTests
     Private Shared Sub 재료넣기()
         EduEnv.Init(학년, 반)
         EasyEduDb.Save학사일정(학년, Table("항목명,날짜,요일,학기", {"시업식", "2027-03-02", "화", "1학기"}, {"여름방학식", "2027-07-16", "금", "1학기"}, {"2학기시작일", "2027-08-17", "화", "2학기"}, {"종업식", "2028-01-06", "목", "2학기"}))
-        EasyEduDb.Save공휴일(학년, Table("날짜,요일,휴일명", {"2027-04-21", "수", "개교기념일"}))
+        ' 공휴일은 공휴일 화면처럼 학교 공용(0)으로 — 있던 것은 재료빼기에서 되돌린다
+        _옛공휴 = Table("날짜,요일,휴일명", EasyEduDb.Get공휴일(0).Rows.Cast(Of DataRow)().Where(Function(r) CInt(r("학년")) = 0).Select(Function(r) {CStr(r("날짜")), CStr(r("요일")), CStr(r("휴일명"))}).ToArray())
+        EasyEduDb.Save공휴일(0, Table("날짜,요일,휴일명", {"2027-04-21", "수", "개교기념일"}))
         EasyEduDb.Save학년행사(학년, Table("순번,날짜,요일,행사명,시작시간,종료시간,적용과목", {"1", "2027-04-15", "목", "현장체험학습", "1", "4", "창"}))
         Dim bt = Table("요일,교시,과목명")
         For Each d In {"월", "화", "수", "목", "금"}
             For p = 1 To 5 : bt.Rows.Add(d, p, 교시과목(p - 1)) : Next
         Next
-        EasyEduDb.Save기본시간표(학년, 반, "1학기", AppSettings.gYear, bt)
-        EasyEduDb.Save기본시간표(학년, 반, "2학기", AppSettings.gYear, bt)
+        For Each hk In {"1학기", "2학기"} : EasyEduDb.Save기본시간표(학년, 반, hk, AppSettings.gYear, bt) : Next
         EasyEduDb.Delete연간시간표2(학년, 반, "연간", AppSettings.gYear)
     End Sub
 
     Private Shared Sub 재료빼기()
-        EasyEduDb.Save공휴일(학년, Table("날짜,요일,휴일명"))
+        EasyEduDb.Save공휴일(0, _옛공휴) : EasyEduDb.Save학사일정(학년, Table("항목명,날짜,요일,학기"))
         EasyEduDb.Save학년행사(학년, Table("순번,날짜,요일,행사명,시작시간,종료시간,적용과목"))
-        EasyEduDb.Save학사일정(학년, Table("항목명,날짜,요일,학기"))
-        EasyEduDb.Save기본시간표(학년, 반, "1학기", AppSettings.gYear, Table("요일,교시,과목명"))
-        EasyEduDb.Save기본시간표(학년, 반, "2학기", AppSettings.gYear, Table("요일,교시,과목명"))
+        For Each hk In {"1학기", "2학기"} : EasyEduDb.Save기본시간표(학년, 반, hk, AppSettings.gYear, Table("요일,교시,과목명")) : Next
         EasyEduDb.Delete연간시간표2(학년, 반, "연간", AppSettings.gYear)
     End Sub
 
@@ -64,16 +64,11 @@ Public Class TimetableTests
     <Fact>
     Public Sub Occupancy_HigherRankWins_EqualRankReplaces_NothingIsNeverStored()
         Dim m As New 점유지도()
-        Assert.True(m.설정(3, 10, 점유주체.전담, "영"))
-        Assert.True(m.설정(3, 10, 점유주체.행사, "운동회"))
-        Assert.False(m.설정(3, 10, 점유주체.비교과, "상담"))
-        Assert.True(m.설정(3, 10, 점유주체.공휴일, "어린이날"))
-        Assert.False(m.설정(3, 10, 점유주체.방학, "여름"))
-        Assert.True(m.설정(3, 10, 점유주체.공휴일, "대체공휴일"))
+        ' 전담 < 행사 > 비교과, 공휴일 > 방학, 같은 공휴일끼리는 나중 것이 덮는다
+        Assert.Equal({True, True, False, True, False, True}, {(점유주체.전담, "영"), (점유주체.행사, "운동회"), (점유주체.비교과, "상담"), (점유주체.공휴일, "어린이날"), (점유주체.방학, "여름"), (점유주체.공휴일, "대체공휴일")}.Select(Function(x) m.설정(3, 10, x.Item1, x.Item2)).ToArray())
         Assert.Equal("대체공휴일", m.정보(3, 10).표시)
         Assert.False(m.설정(4, 10, 점유주체.없음))
-        Assert.False(m.교과막힘(4, 10))
-        Assert.True(m.교과막힘(3, 10))
+        Assert.True(m.교과막힘(3, 10) AndAlso Not m.교과막힘(4, 10))
         Assert.Equal(1, m.개수별(점유주체.공휴일))
         Assert.True(점유지도.순위(점유주체.행사일) > 점유지도.순위(점유주체.행사))
     End Sub
@@ -93,15 +88,9 @@ Public Class TimetableTests
             Assert.Equal("사", s.Cells(휴, 40).Text)                    ' 그 주 목요일은 기본시간표대로
             For p = 0 To 3 : Assert.Equal("event", CStr(s.Cells(행, 38 + p).Tag)) : Next
             Assert.Equal("체", s.Cells(행, 42).Text)                    ' 행사 뒤 5교시는 그대로
-
             ' 시수 요약의 1학기 국어 = 1학기 줄들의 '국' 칸 수
             Dim 끝 = Enumerable.Range(2, s.RowCount - 2).First(Function(r) CStr(s.Cells(r, 0).Tag) = "sem2_separator")
-            Dim 센 = 0
-            For r = 2 To 끝 - 1
-                For c = 8 To 67
-                    If s.Cells(r, c).Text = "국" AndAlso CStr(s.Cells(r, c).Tag) <> "event" Then 센 += 1
-                Next
-            Next
+            Dim 센 = Enumerable.Range(2, 끝 - 2).Sum(Function(r) Enumerable.Range(8, 60).Count(Function(c) s.Cells(r, c).Text = "국" AndAlso CStr(s.Cells(r, c).Tag) <> "event"))
             Dim h = f.fpHoursSummary.ActiveSheet
             Dim 국열 = Enumerable.Range(1, h.ColumnCount - 1).First(Function(c) h.Cells(0, c).Text = "국어")
             Assert.True(센 > 50)
@@ -122,11 +111,8 @@ Public Class TimetableTests
             Dim 출력 = Path.Combine(AppSettings.GetBasePath(), "한글출력자료")
             Dim 전 = If(Directory.Exists(출력), Directory.GetFiles(출력).Length, 0)
             Dim ex As New YearTimetableHwpExporter(AppSettings.GetBasePath(), "테스트초등학교", AppSettings.gYear, 학년, "2반", f.Spread, 6, f.fpHoursSummary.ActiveSheet)
-            Using 닫개 = 대화닫기()
-                ex.Export("1학기")
-            End Using
+            Using 닫개 = 대화닫기() : ex.Export("1학기") : End Using
             Assert.Equal(전, If(Directory.Exists(출력), Directory.GetFiles(출력).Length, 0))
-
             ' behind the gate: the exporter's own fill of a template and its save
             Dim bf = BindingFlags.NonPublic Or BindingFlags.Instance
             Dim T = GetType(YearTimetableHwpExporter)
@@ -149,14 +135,11 @@ Public Class TimetableTests
         End Try
     End Sub
 
-    Private Shared Function 재료(Optional 등교 As Integer = 18) As BasicFitEngine.재료
-        Dim m As New BasicFitEngine.재료 With {.학년 = 학년, .반 = 반, .학기 = 1}
-        m.목표 = New Dictionary(Of String, Integer) From {{"국어", 6 * 등교}, {"수학", 4 * 등교}, {"사회", 3 * 등교}, {"과학", 3 * 등교}, {"체육", 3 * 등교}, {"음악", 2 * 등교}, {"미술", 2 * 등교}, {"영어", 2 * 등교}}
-        m.울타리 = {6, 5, 5, 6, 3}
-        Dim d As New Date(2027, 3, 8)
-        For i = 0 To 등교 * 7 - 1
-            If d.AddDays(i).DayOfWeek <> DayOfWeek.Saturday AndAlso d.AddDays(i).DayOfWeek <> DayOfWeek.Sunday Then m.등교일.Add(d.AddDays(i))
-        Next
+    ' 18주 동안의 평일(요일마다 18일), 요일별 교시 수 6·5·5·6·3, 주당 25시간에 맞춘 목표
+    Private Shared Function 재료() As BasicFitEngine.재료
+        Dim m As New BasicFitEngine.재료 With {.학년 = 학년, .반 = 반, .학기 = 1, .울타리 = {6, 5, 5, 6, 3}}
+        For Each kv In {("국어", 6), ("수학", 4), ("사회", 3), ("과학", 3), ("체육", 3), ("음악", 2), ("미술", 2), ("영어", 2)} : m.목표(kv.Item1) = kv.Item2 * 18 : Next
+        m.등교일 = Enumerable.Range(0, 18 * 7).Select(Function(i) New Date(2027, 3, 8).AddDays(i)).Where(Function(d) d.DayOfWeek <> DayOfWeek.Saturday AndAlso d.DayOfWeek <> DayOfWeek.Sunday).ToList()
         For Each x In m.등교일 : m.요일등교(CInt(x.DayOfWeek) - 1) += 1 : Next
         Return m
     End Function
@@ -172,7 +155,6 @@ Public Class TimetableTests
         Assert.Equal(m.요일등교(0) - 1, n("국어"))
         Assert.Equal(m.요일등교(4), n("미술"))
         Assert.Equal(1, n("창체"))
-
         m.전담칸(1 * 10 + 2) = "영어"                                        ' 화2 전담
         Dim r = BasicFitEngine.자동배치(m, Nothing, True)
         Assert.Equal("영어", r.패턴(1, 1))
@@ -211,7 +193,6 @@ Public Class TimetableTests
         Assert.All(r.놓음, Sub(k) Assert.True(k.교시 <= 울타리(k.학년)(k.요일) AndAlso k.특별실 = "과학실"))
         Assert.DoesNotContain(r.놓음, Function(k) k.학년 = 3 AndAlso k.반 = 1 AndAlso k.요일 = 0 AndAlso k.교시 = 1)
         Assert.Equal(12, 모두.Where(Function(k) k.특별실 = "과학실").Select(Function(k) k.요일 & "|" & k.교시).Distinct().Count())
-
         ' 겹침검사 itself reports a teacher, class and room clash
         Dim 나쁜 = New List(Of AP.칸) From {New AP.칸 With {.교사id = "A-김", .요일 = 1, .교시 = 2, .과목 = "과학", .학년 = 3, .반 = 1, .특별실 = "과학실"},
                                          New AP.칸 With {.교사id = "A-김", .요일 = 1, .교시 = 2, .과목 = "과학", .학년 = 3, .반 = 1, .특별실 = "과학실"}}
@@ -227,7 +208,6 @@ Public Class TimetableTests
         Assert.Equal(2, r.놓음.Count)
         Assert.Equal(r.놓음(0).요일, r.놓음(1).요일)
         Assert.Equal(r.놓음(0).교시 + 1, r.놓음(1).교시)
-
         ' 1교시만 쓰면 한 방에 주 5칸 — 두 선생님 8시간 중 3시간은 못 놓고 까닭을 적는다
         Dim 좁은 = AP.짜기옵션.기본() : 좁은.끝교시 = 1
         Dim r2 = AP.짜기(New List(Of AP.목표) From {목표("A-김", "음악", 5, 1, 4), 목표("B-이", "음악", 6, 1, 4)}, Nothing, 방수용, Nothing, 방표, 좁은)
@@ -235,7 +215,6 @@ Public Class TimetableTests
         Assert.Single(r2.못놓음)
         Assert.Contains("6-1 음악 3시간", r2.못놓음(0))
         Assert.Contains("음악실이(가) 차 있습니다", r2.못놓음(0))
-
         Dim 판 = AP.칸판정(목표("A-김", "음악", 3, 1, 1), "", 2, 6, Nothing, Nothing, New Dictionary(Of Integer, Integer()) From {{3, {5, 5, 5, 5, 5}}}, Nothing)
         Assert.False(판.가능)
         Assert.Equal("3학년은 수요일 5교시까지입니다.", 판.까닭)
@@ -251,13 +230,8 @@ Public Class TimetableTests
         Assert.Equal((0 + 3 + 2) + 2 * 3 + (3 + 3) * 4, JeondamHoursCalc.교사주당Alloc(t, 반수))
         Assert.Equal(4, JeondamHoursCalc.전담시수맵({t})(3))
         Assert.Equal(986 / 34.0 - 4, JeondamHoursCalc.담임실수업맵({t})(3), 6)
-
-        Assert.Equal(JeondamRule.시수판정.모자람, JeondamRule.판정(17))
-        Assert.Equal(JeondamRule.시수판정.잘맞음, JeondamRule.판정(18))
-        Assert.Equal(JeondamRule.시수판정.잘맞음, JeondamRule.판정(22))
-        Assert.Equal(JeondamRule.시수판정.많음, JeondamRule.판정(25))
-        Assert.Equal(JeondamRule.시수판정.넘침, JeondamRule.판정(26))
-        Assert.Equal(JeondamRule.시수판정.모자람, JeondamRule.판정(0))
+        ' 목표 20±2: 0·17 모자람, 18·22 잘맞음, 25 많음, 26 넘침
+        Assert.Equal({0, 0, 1, 1, 2, 3}, {0, 17, 18, 22, 25, 26}.Select(Function(h) CInt(JeondamRule.판정(h))).ToArray())
         ' 35학급 이상이면 3학년 이상 학급으로 센다
         Assert.Equal(7, JeondamRule.적정전담수(New Dictionary(Of Integer, Integer) From {{1, 4}, {2, 4}, {3, 7}, {4, 7}, {5, 7}, {6, 7}}))
         Assert.Equal(4, JeondamRule.적정전담수(New Dictionary(Of Integer, Integer) From {{1, 3}, {2, 3}, {3, 3}, {4, 3}, {5, 3}, {6, 3}}))

@@ -85,7 +85,7 @@ Partial Public Class JeondamAutoOptionForm
                 If(학기 = "모두", If(_후보("1학기").Count > 0, _후보("1학기"), _후보("2학기")), _후보(학기))
             과목줄채우기(표시, _시작행)
         End If
-        잇달아기본적용(If(고른과목이름() <> "", 고른과목이름(), lblTarget.Text))
+        잇달아기본적용(If(고른과목이름() <> "", 고른과목이름(), If(학기 = "모두", _대상글("1학기"), lblTarget.Text)))
     End Sub
 
     Private Sub 학기라디오(sender As Object, e As EventArgs) Handles rbSem1.CheckedChanged, rbSem2.CheckedChanged, rbSemBoth.CheckedChanged

@@ -131,9 +131,9 @@ Namespace Forms
                 Dim 제목 = If(학교행사냐, "학사일정 및 주요행사", $"{hak}학년 학사일정 및 주요행사")
                 pv.Setup(제목, path, "")
                 Dim 파일머리 As String = 제목
-                pv.MakeDoc = Function(p) HaksaDoc.Build학년(hak, p)
-                pv.MakeHwp = Function(p) HaksaDoc.Build학년(hak, p)?.MakeHwpxFile(p, 파일머리)
-                pv.MakeDocx = Function(p) HaksaDoc.Build학년(hak, p)?.MakeDocxFile(p, 파일머리)
+                pv.MakeDoc = Function(p) HaksaDoc.Build학년(hak, p, 학교행사냐)
+                pv.MakeHwp = Function(p) HaksaDoc.Build학년(hak, p, 학교행사냐)?.MakeHwpxFile(p, 파일머리)
+                pv.MakeDocx = Function(p) HaksaDoc.Build학년(hak, p, 학교행사냐)?.MakeDocxFile(p, 파일머리)
                 pv.Show(owner)
                 Return "haksastd"
             Catch ex As Exception

@@ -61,10 +61,10 @@ Public NotInheritable Class HaksaNoticeDoc
             d = "letter"
         End If
 
-        Dim 일정들 = HaksaNoticeHtml.날짜묶기(항목들, "")
-        Dim 행사들 = If(행사넣나, HaksaNoticeHtml.날짜묶기(항목들, ""),
+        Dim 일정들 = HaksaNoticeHtml.날짜묶기(항목들, HaksaNoticeHtml.갈래_일정)
+        Dim 행사들 = If(행사넣나, HaksaNoticeHtml.날짜묶기(항목들, HaksaNoticeHtml.갈래_행사),
                                New List(Of HaksaNoticeHtml.날))
-        Dim 휴일들 = If(쉬는날넣나, HaksaNoticeHtml.이어묶기(HaksaNoticeHtml.날짜묶기(항목들, "")),
+        Dim 휴일들 = If(쉬는날넣나, HaksaNoticeHtml.이어묶기(HaksaNoticeHtml.날짜묶기(항목들, HaksaNoticeHtml.갈래_휴일)),
                                  New List(Of HaksaNoticeHtml.날))
 
         If 문서.블록들.Count > 0 Then 문서.블록들.Add(New Hwpx문단 With {.Text = "", .SizePt = 2, .PageBreak = True})

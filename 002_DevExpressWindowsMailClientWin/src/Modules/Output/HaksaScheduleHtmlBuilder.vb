@@ -95,9 +95,9 @@ Public NotInheritable Class HaksaScheduleHtmlBuilder
         Return sb.ToString()
     End Function
 
-    ''' <summary>학년 학사일정 문서(학기마다 표 하나). 자료가 없으면 Nothing.</summary>
-    Public Shared Function BuildDoc(hak As Integer, Optional 지면 As EduDocStyle.지면규격 = Nothing) As Hwpx문서
-        Dim 줄들 = 자료(hak, False)
+    ''' <summary>학년(학교행사냐면 학교 전체) 학사일정 문서(학기마다 표 하나). 자료가 없으면 Nothing.</summary>
+    Public Shared Function BuildDoc(hak As Integer, Optional 지면 As EduDocStyle.지면규격 = Nothing, Optional 학교행사냐 As Boolean = False) As Hwpx문서
+        Dim 줄들 = 자료(hak, 학교행사냐)
         If 줄들 Is Nothing OrElse 줄들.Count = 0 Then Return Nothing
         If 지면 Is Nothing Then 지면 = EduDocStyle.지면규격.콤팩트()
         Dim doc As New Hwpx문서 With {.용지가로 = False}
@@ -110,7 +110,7 @@ Public NotInheritable Class HaksaScheduleHtmlBuilder
                                               .Color = HaksaDocCommon.남색, .Align = "CENTER", .PageBreak = Not 첫장})
             첫장 = False
             doc.블록들.Add(New Hwpx문단 With {.Text = "", .SizePt = 6})
-            doc.블록들.Add(New Hwpx문단 With {.Text = AppSettings.gYear & "학년도 " & 학기 & " · " & 소속(hak, False),
+            doc.블록들.Add(New Hwpx문단 With {.Text = AppSettings.gYear & "학년도 " & 학기 & " · " & 소속(hak, 학교행사냐),
                                               .SizePt = 지면.부제pt, .Align = "RIGHT", .Color = "#5C6B7C"})
             Dim t As New Hwpx표 With {.열폭 = 열폭, .바깥테두리색 = 지면.바깥테두리}
             Dim 머리 As New Hwpx표줄 With {.머리행 = True, .높이 = 1500}
@@ -152,14 +152,15 @@ Public NotInheritable Class HaksaDoc
     Private Sub New()
     End Sub
 
-    ''' <summary>그 학년의 표준 학사일정 문서(HaksaScheduleHtmlBuilder). 자료가 없으면 Nothing.</summary>
-    Public Shared Function Build학년(hak As Integer, tag As String) As Hwpx문서
-        Return HaksaScheduleHtmlBuilder.BuildDoc(hak, Nothing)
+    ''' <summary>그 학년(학교행사냐면 학교 전체)의 표준 학사일정 문서(HaksaScheduleHtmlBuilder). 자료가 없으면 Nothing.</summary>
+    Public Shared Function Build학년(hak As Integer, tag As String, Optional 학교행사냐 As Boolean = False) As Hwpx문서
+        Return HaksaScheduleHtmlBuilder.BuildDoc(hak, Nothing, 학교행사냐)
     End Function
 
-    ''' <summary>미리보기 HTML 을 문서 모델로 바꿔 .hwpx 로 쓰고 연다(형식 "DOCX" 면 .docx 로 쓴다). 쓴 경로.</summary>
+    ''' <summary>미리보기 HTML(또는 그 HTML 파일의 경로)을 문서 모델로 바꿔 .hwpx 로 쓰고 연다(형식 "DOCX" 면 .docx 로 쓴다). 쓴 경로.</summary>
     Public Shared Function HtmlToHwpx(html As String, tag As String, 파일머리 As String,
                                       Optional h2마다장 As Boolean = False, Optional 형식 As String = "HWP") As String
+        If IO.File.Exists(html) Then html = IO.File.ReadAllText(html)
         Dim 문서 As Hwpx문서 = HtmlToDocModel.변환(html, Nothing, "", h2마다장)
         If 문서 Is Nothing Then Return ""
         If 형식 = "DOCX" Then Return 문서.MakeDocxFile(tag, 파일머리)

@@ -61,9 +61,9 @@ Namespace Modules.Sisubaedang
             For Each row As DataRow In dt.Rows
                 Dim k As String = SisuRules.이름맞춤(row("교과명").ToString())
                 If k = "" Then Continue For
-                m(k) = New Integer() {숫자(row, "국가기준"),
-                                      숫자(row, "증감수"),
-                                      숫자(row, "총시수")}
+                m(k) = New Integer() {숫자(row, "기준시수"),
+                                      숫자(row, "증감시수"),
+                                      숫자(row, "편성시수")}
             Next
             Return m
         End Function
@@ -232,7 +232,7 @@ Namespace Modules.Sisubaedang
             If dt.Columns.Contains("일학기시수") AndAlso dt.Columns.Contains("이학기시수") Then
                 For Each row As DataRow In dt.Rows
                     Dim k As String = SisuRules.이름맞춤(row("교과명").ToString())
-                    Dim a1 As Integer = 숫자(row, "일학기시수"), a2 As Integer = 숫자(row, "이학기시수"), y As Integer = 숫자(row, "총시수")
+                    Dim a1 As Integer = 숫자(row, "일학기시수"), a2 As Integer = 숫자(row, "이학기시수"), y As Integer = 숫자(row, "편성시수")
                     If a1 + a2 = 0 AndAlso y = 0 Then Continue For
                     If a1 + a2 <> y Then 학기어긋난.Add(String.Format("{0} {1}+{2}≠{3}", k, a1, a2, y))
                 Next

@@ -1,0 +1,234 @@
+Imports System.IO
+Imports System.Data
+Imports Microsoft.Win32
+Imports DevExpress.WindowsMailClient.Win
+Imports DevExpress.WindowsMailClient.Win.Data
+Imports DevExpress.WindowsMailClient.Win.Modules
+Imports DevExpress.WindowsMailClient.Win.Modules.Haksa
+Imports DevExpress.WindowsMailClient.Win.Modules.Hangsa
+Imports DevExpress.WindowsMailClient.Win.Modules.Sijeong
+Imports DevExpress.WindowsMailClient.Win.Modules.Sisubaedang
+Imports DevExpress.WindowsMailClient.Win.Services
+Imports FarPoint.Win.Spread
+
+''' <summary>학사·공휴일·행사 겹침·시정표·시간배당 — 프로그램의 클래스 그대로.</summary>
+Public Class CalendarTests
+
+    ' 2027학년도 학사: 시업 3.2 · 여름방학 7.16 · 2학기 8.18 · 겨울방학/종업 2028.1.6 (화면의 기본 초안과 같다)
+    Private Shared ReadOnly 학사 As New 학사일정입력 With {
+        .시업식 = #3/2/2027#, .입학식 = #3/2/2027#, .여름방학식 = #7/16/2027#, .여름개학식 = #8/18/2027#,
+        .이학기시작일 = #8/18/2027#, .겨울방학식 = #1/6/2028#, .졸업식 = #1/6/2028#, .종업식 = #1/6/2028#}
+
+    ''' <summary>표 하나를 잠시 바꿔 두고, 끝나면 처음 것으로 되돌린다.</summary>
+    Private Shared Sub 잠시(읽기 As Func(Of DataTable), 쓰기 As Action(Of DataTable), 일 As Action)
+        Dim 처음 = 읽기()
+        Try : 일() : Finally : 쓰기(처음) : End Try
+    End Sub
+
+    Private Shared Function 표(cols As String, ParamArray rows()() As String) As DataTable
+        Dim t As New DataTable()
+        For Each c In cols.Split(","c) : t.Columns.Add(c) : Next
+        For Each r In rows : t.Rows.Add(r) : Next
+        Return t
+    End Function
+
+    Private Shared Sub 달력넣기()
+        Dim 공 = 표("학년,날짜,요일,휴일명,비고")
+        For Each h In HolidayCalc.학년도공휴일(2027)
+            공.Rows.Add("0", h.Item1.ToString("yyyy.MM.dd"), "", h.Item2, "")
+        Next
+        EasyEduDb.Save공휴일(0, 공)
+        EasyEduDb.Save학사일정(0, 표("연도,학기,항목명,날짜,요일,비고",
+            {"2027", "", "시업식", "2027.03.02", "", ""}, {"2027", "", "여름방학식", "2027.07.16", "", ""},
+            {"2027", "", "여름개학식", "2027.08.18", "", ""}, {"2027", "", "종업식", "2028.01.06", "", ""}))
+        OverlapGuard.달력읽기(3, True)
+    End Sub
+
+    Private Shared Sub 달력째로(일 As Action)
+        EduEnv.Init(3, 1)
+        잠시(Function() EasyEduDb.Get공휴일(0), Sub(t) EasyEduDb.Save공휴일(0, t),
+            Sub() 잠시(Function() EasyEduDb.Get학사일정(0), Sub(t) EasyEduDb.Save학사일정(0, t),
+                Sub()
+                    달력넣기()
+                    Try : 일() : Finally : OverlapGuard.달력읽기(3, True) : End Try
+                End Sub))
+    End Sub
+
+    <Fact>
+    Public Sub 공휴일을_넣은_달력이_학기별_수업일수를_낸다()
+        Dim 휴 = HolidayCalc.학년도공휴일(2027)
+        Dim 날 = New HashSet(Of Date)(휴.Select(Function(t) t.Item1))
+        ' 음력 명절과 대체공휴일: 부처님오신날 5.13, 추석 9.14~16, 광복절·개천절·한글날·성탄절의 대체일
+        For Each d In {#5/13/2027#, #9/14/2027#, #9/15/2027#, #9/16/2027#, #8/16/2027#, #10/4/2027#, #10/11/2027#, #12/27/2027#}
+            Assert.Contains(d, 날)
+        Next
+        Assert.DoesNotContain(#10/9/2027#.AddDays(1), 날)   ' 한글날(토)의 대체일은 일요일이 아니라 월요일(10.11)
+        Dim 일수 = 학사일정계산기.학년수업일수(학사, 3, 날, New HashSet(Of Date))
+        Assert.Equal(97, 일수.일학기)      ' 화면(학사일정)에서 본 값과 같다
+        Assert.Equal(96, 일수.이학기)
+        ' 토요일은 토요 행사일로 적혀 있을 때만 수업일이다
+        Assert.Equal(5, 학사일정계산기.수업일수(#3/1/2027#, #3/7/2027#, New HashSet(Of Date)({#3/1/2027#}), New HashSet(Of Date)({#3/6/2027#})))
+    End Sub
+
+    <Fact>
+    Public Sub 학년행사는_비교과와_고정시간에_막히고_수업없는날도_알린다()
+        달력째로(
+            Sub()
+                잠시(Function() EasyEduDb.Get비교과행사ByOwner("비-시험"), Sub(t) EasyEduDb.Save비교과행사("비-시험", t),
+                    Sub()
+                        EasyEduDb.Save비교과행사("비-시험", 표("담당,날짜,대상학년,대상반,행사명,적용과목,시작시간,종료시간",
+                            {"보건", "2027-04-06", "3", "1", "성교육", "창체", "3", "3"}))
+                        Dim 걸 = OverlapGuard.검사(OverlapGuard.종류.학년행사, #4/6/2027#, 2, 4, 3, 1)
+                        Assert.Equal("성교육", Assert.Single(걸).상대)
+                        Assert.Equal("비교과행사", 걸(0).사유)
+                        Assert.Empty(OverlapGuard.검사(OverlapGuard.종류.학년행사, #4/6/2027#, 4, 5, 3, 1))   ' 교시가 안 겹침
+                        Assert.Empty(OverlapGuard.검사(OverlapGuard.종류.학년행사, #4/6/2027#, 2, 4, 3, 2))   ' 다른 반
+                        Assert.Empty(OverlapGuard.검사(OverlapGuard.종류.학년행사, #4/6/2027#, 2, 4, 4, 1))   ' 다른 학년
+                    End Sub)
+                Dim 휴일 = Assert.Single(OverlapGuard.검사(OverlapGuard.종류.학년행사, #5/13/2027#, 1, 1, 3, 1))
+                Assert.Equal("수업없는날", 휴일.갈래) : Assert.Equal("부처님오신날", 휴일.사유)
+                Assert.Equal("여름방학", OverlapGuard.수업없는사유(3, #8/2/2027#))
+                Assert.Equal("학기 시작 전", OverlapGuard.수업없는사유(3, #2/26/2027#))
+                Assert.Equal("토요일", OverlapGuard.수업없는사유(3, #4/10/2027#))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub 학교전체행사_화면이_저장한_학년체크로_학교행사끼리_겹침을_찾는다()
+        달력째로(
+            Sub()
+                잠시(AddressOf EasyEduDb.Get학교행사, AddressOf EasyEduDb.Save학교행사,
+                    Sub()
+                        ' 학교전체행사 화면은 학년 칸을 체크 값(True/False) 그대로 저장한다
+                        EasyEduDb.Save학교행사(표("날짜,행사명,적용학년,학년1,학년2,학년3,학년4,학년5,학년6,시작시간,종료시간,적용과목",
+                            {"2027.05.04", "학부모상담", "3학년", "False", "False", "True", "False", "False", "False", "1", "3", "창체(자)"},
+                            {"2027.05.04", "체육대회", "전학년", "True", "True", "True", "True", "True", "True", "2", "4", "창체(자)"},
+                            {"2027.05.04", "1학년 입학식", "1학년", "True", "False", "False", "False", "False", "False", "1", "2", "창체(자)"}))
+                        Dim 줄 = OverlapGuard.전수점검_학교행사().Where(Function(r) r.걸림.갈래 = "겹침").ToList()
+                        Assert.Contains(줄, Function(r) r.학년 = 3 AndAlso r.내이름 = "학부모상담" AndAlso r.걸림.상대 = "체육대회")
+                        Assert.DoesNotContain(줄, Function(r) r.학년 = 3 AndAlso r.걸림.상대 = "1학년 입학식")
+                        Assert.Contains(줄, Function(r) r.학년 = 1 AndAlso r.걸림.상대 = "1학년 입학식" OrElse r.내이름 = "1학년 입학식")
+                    End Sub)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub 행사표_같은날_겹침과_행사일을_줄마다_짚는다()
+        Dim sh As New SheetView() With {.RowCount = 7, .ColumnCount = 6}
+        Dim 줄 = Sub(r As Integer, d As String, n As String, s As String, e As String, subj As String)
+                    sh.Cells(r, 1).Value = d : sh.Cells(r, 2).Value = n : sh.Cells(r, 3).Value = s : sh.Cells(r, 4).Value = e : sh.Cells(r, 5).Value = subj
+                End Sub
+        줄(1, "2027.4.6", "현장체험학습", "2교시", "4교시", "창체")
+        줄(2, "2027-04-06", "안전교육", "3", "3", "창체")          ' 다른 날짜 꼴이어도 같은 날
+        줄(3, "2027.4.7", "독서", "3", "3", "국어")               ' 다른 날
+        줄(4, "2027.5.4", "체육대회", "", "", "행사일")
+        줄(5, "2027.5.4", "학예회", "", "", "행사일")
+        줄(6, "2027.5.4", "받아쓰기", "1", "1", "국어")
+        Dim 걸 = DupCheck.검사(sh, 1, 2, 3, 4, 5)
+        Assert.Equal({2, 5, 6}, 걸.Select(Function(x) x.줄).OrderBy(Function(x) x).ToArray())
+        Assert.Contains("3교시", 걸.First(Function(x) x.줄 = 2).설명)
+        Assert.Contains("행사일이 2개", 걸.First(Function(x) x.줄 = 5).설명)
+        Assert.Contains("수업이 없습니다", 걸.First(Function(x) x.줄 = 6).설명)
+    End Sub
+
+    <Fact>
+    Public Sub 학년행사와_그반_비교과가_같은_시간이면_알린다()
+        EduEnv.Init(3, 1)
+        Dim 학교 = AppSettings.gSchool
+        AppSettings.gSchool = "겹침시험" & Process.GetCurrentProcess().Id & "초등학교"   ' 서버에 이 시험만의 학교
+        Try
+            잠시(Function() EasyEduDb.Get학년행사(3), Sub(t) EasyEduDb.Save학년행사(3, t),
+                Sub()
+                    EasyEduDb.Save학년행사(3, 표("날짜,행사명,시작시간,종료시간,적용과목",
+                        {"2027-04-06", "현장체험학습", "2교시", "4교시", "창체"}, {"2027-04-07", "운동회", "", "", "행사일"}))
+                    Dim 비 = Function(d As String, 반 As String, s As String, e As String, n As String) New Dictionary(Of String, String) From {
+                        {"x2", d}, {"x4", "3"}, {"x5", 반}, {"x6", n}, {"x7", s}, {"x8", e}, {"x15", "보건"}, {"x16", "창체"}}
+                    Assert.True(EduApiClient.BigyoSaveRawKey(AppSettings.gCity, AppSettings.gSchool, AppSettings.gYear.ToString(), "비-보건",
+                        New List(Of Dictionary(Of String, String)) From {
+                            비("2027-04-06", "1", "4", "5", "성교육"), 비("2027-04-06", "2", "3", "3", "2반 상담"),
+                            비("2027-04-06", "1", "5", "6", "뒤 교시"), 비("2027-04-07", "0", "1", "1", "전반 검진")}))
+                    HangsaBigyoConflict.강제갱신()
+                    Dim 걸 = HangsaBigyoConflict.검사(3, 1)
+                    Assert.Equal({"성교육", "전반 검진"}, 걸.Select(Function(x) x.비교과명).ToArray())
+                    Assert.Equal(4, 걸(0).시작교시) : Assert.Equal(4, 걸(0).끝교시)
+                    Assert.True(걸(1).행사일인가)
+                    EduApiClient.BigyoSaveRawKey(AppSettings.gCity, AppSettings.gSchool, AppSettings.gYear.ToString(), "비-보건", New List(Of Dictionary(Of String, String)))
+                End Sub)
+        Finally
+            AppSettings.gSchool = 학교 : HangsaBigyoConflict.강제갱신()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub 시간배당_검산은_국가기준_한도_감축금지를_어긴곳을_적는다()
+        EduEnv.Init(3, 1)
+        Dim 안표 = Function(증감 As Dictionary(Of String, Integer)) SisuAutoDraft.안을표로(3, New SisuAutoDraft.안 With {.증감 = 증감}, "2099")
+        Dim 통과 = SisuVerify.Check(3, "2099", 안표(New Dictionary(Of String, Integer) From {{"국어", 17}, {"사회", -17}}))
+        Assert.True(통과.통과, String.Join(vbLf, 통과.줄들))
+        Dim 어긴 = SisuVerify.Check(3, "2099", 안표(New Dictionary(Of String, Integer) From {{"수학", 34}, {"체육", -34}}))
+        Dim 판정 = Function(검사 As String) 어긴.줄들.First(Function(x) x.검사 = 검사)
+        Assert.Equal(SisuVerify.등급.어긋남, 판정("군 20% 한도").판정)     ' 체육 -34/102 = 33%
+        Assert.Equal(SisuVerify.등급.어긋남, 판정("감축 금지").판정)
+        Assert.Equal(SisuVerify.등급.통과, 판정("학년 총량").판정)
+        Dim 셈틀림 = 안표(New Dictionary(Of String, Integer))
+        셈틀림.Rows(0)("편성시수") = 999
+        Dim r = SisuVerify.Check(3, "2099", 셈틀림)
+        Assert.Equal(SisuVerify.등급.어긋남, r.줄들.First(Function(x) x.검사 = "편성 셈").판정)
+        Assert.Equal(SisuVerify.등급.어긋남, r.줄들.First(Function(x) x.검사 = "학년 총량").판정)
+        Assert.Equal(SisuVerify.등급.주의, SisuVerify.Check(3, "2099", 표("교과명,기준시수,증감시수,편성시수")).줄들(0).판정)
+    End Sub
+
+    <Fact>
+    Public Sub 급식시간을_한꺼번에_넣어_저장하면_그대로_돌아온다()
+        EduEnv.Init(3, 1)
+        Dim 줄들 As New List(Of 학급시정)
+        For g As Integer = 1 To 3 : For b As Integer = 1 To 2 : 줄들.Add(학급시정.표준형(g, b)) : Next : Next
+        Dim 값 = SijeongBulk.죽채우기(줄들, False, 12 * 60 + 10, 15)
+        Assert.Equal({730, 745, 760}, {"1학년", "2학년", "3학년"}.Select(Function(k) 값(k)).ToArray())
+        For Each v In 줄들 : v.급식시작 = 학급시정.시각(값(SijeongBulk.열쇠(v, False))) : v.급식분 = 50 : Next
+        Assert.Contains("6학급 저장", SijeongStore.여러줄저장(줄들, "2099"))
+        Dim 다시 = SijeongStore.읽기(3, 2, "2099")
+        Assert.Equal("1240", 다시.급식시작) : Assert.Equal(50, 다시.급식분) : Assert.False(다시.물려받음)
+        ' 살피기: 다음 교시가 급식이 끝나기 전이면 막고(🔴), 같은 때 세 줄이 먹으면 알린다
+        Dim 살필값 = 줄들.Select(Function(v) SijeongBulk.열쇠(v, True)).ToDictionary(Function(k) k, Function(k) Tuple.Create(760, 40, -1))
+        Dim 말 = SijeongBulk.살피기(줄들, True, 살필값)
+        Assert.Equal("", SijeongBulk.막을것(말))
+        Assert.Contains(말, Function(s) s.Contains("6개 줄이 함께"))
+        살필값("1-1") = Tuple.Create(760, 40, 780)
+        Assert.StartsWith("🔴1-1 5교시", SijeongBulk.막을것(SijeongBulk.살피기(줄들, True, 살필값)))
+    End Sub
+
+    <Fact>
+    Public Sub 공휴일_한글출력은_미등록이면_막히고_등록교는_자료를_파일로_쓴다()
+        Dim 바탕 = EduEnv.Init(3, 1)
+        Dim 해 = AppSettings.gYear
+        Dim 행 = New List(Of String()) From {New String() {"2027.09.15", "수", "추석", ""}, New String() {"2027.05.13", "목", "부처님오신날", ""}, New String() {"", "", "", ""}}
+        Dim 출력폴더 = Path.Combine(바탕, "한글출력자료")
+        AppSettings.gYear = "2099"   ' 이 시험만의 학년도 — 다른 학년도의 등록 값은 건드리지 않는다
+        Try
+            ' 미등록 학교: 안내 창을 띄우고 아무 파일도 쓰지 않는다 (안내 창은 곧 닫아 준다)
+            Dim 닫개 As New Timer With {.Interval = 300}
+            AddHandler 닫개.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.Close())
+            닫개.Start()
+            Try
+                Assert.Equal("", New Gonghyu.GonghyuHwpExporter(바탕, "2099", "테스트초등학교", "서울").Export(행, False))
+            Finally
+                닫개.Dispose()
+            End Try
+            Assert.False(Directory.Exists(출력폴더) AndAlso Directory.GetFiles(출력폴더, "2099*").Length > 0)
+            Using k = Registry.CurrentUser.CreateSubKey("Software\LanlenixInfo\LanlenixTogether")
+                k.SetValue("2099투게더사용권한", "T")   ' 정식등록을 마친 학교가 갖는 값
+            End Using
+            Dim 낸 = New Gonghyu.GonghyuHwpExporter(바탕, "2099", "테스트초등학교", "서울").Export(행, False)
+            Assert.True(File.Exists(낸), 낸)
+            Dim 글 = File.ReadAllText(낸)
+            Assert.True(글.IndexOf("부처님오신날") < 글.IndexOf("추석"), "날짜 차례로 적는다")
+            Assert.Contains("2027.09.15", 글)
+        Finally
+            Using k = Registry.CurrentUser.OpenSubKey("Software\LanlenixInfo\LanlenixTogether", True)
+                If k IsNot Nothing Then k.DeleteValue("2099투게더사용권한", False)
+            End Using
+            AppSettings.gYear = 해
+        End Try
+    End Sub
+End Class

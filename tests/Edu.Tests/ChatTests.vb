@@ -1,26 +1,122 @@
 Imports System.Threading
+Imports Microsoft.Win32
 Imports DevExpress.WindowsMailClient.Win
+Imports DevExpress.WindowsMailClient.Win.Forms
 Imports DevExpress.WindowsMailClient.Win.Services
 
+''' <summary>
+''' Chat, error reports and the push/polling choice against the stand-in server (stubs/Server: HTTP on STUB_SERVER_PORT,
+''' the SignalR hub on STUB_HUB_PORT). Each test talks in a room of its own, so no test sees another's messages.
+''' </summary>
 Public Class ChatTests
-    <Fact>
-    Public Sub Push_SentMessageArrivesThroughTheHub()
-        EduEnv.Init(3, 1)
-        Dim t = ChatTransportFactory.Create()
-        Assert.IsType(Of PushTransport)(t)
-        Dim got As New ManualResetEventSlim(False)
-        Dim text = "push " & Guid.NewGuid().ToString("N")
-        AddHandler t.MessagesArrived, Sub(room, list)
-                                          If room = "school" AndAlso list.Any(Function(m) m.Content = text) Then got.Set()
-                                      End Sub
-        t.StartUp()
+    Private Const ChatKey As String = "Software\LanleNix\Chat"
+
+    Private Shared ReadOnly HubUrl As String = "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("STUB_HUB_PORT"), "8098") & "/chathub"
+
+    ''' <summary>Acts as grade 3 class ban (EduEnv points the server settings at the stand-in); gives a fresh room.</summary>
+    Private Shared Function Room(ban As Integer) As String
+        EduEnv.Init(3, ban)
+        Return "work_t" & Guid.NewGuid().ToString("N").Substring(0, 10)
+    End Function
+
+    ''' <summary>Runs body with the chat push URL set to url, then puts the old value back.</summary>
+    Private Shared Sub WithPushUrl(url As String, body As Action)
+        Dim old As Object
+        Using k = Registry.CurrentUser.CreateSubKey(ChatKey)
+            old = k.GetValue("ServerUrl") : k.SetValue("ServerUrl", url)
+        End Using
         Try
-            Assert.True(t.IsPush)
-            t.JoinRoom("school")
-            Assert.True(t.SendText("school", text, 0, "", ""))
-            Assert.True(got.Wait(5000))
+            body()
         Finally
-            t.Shutdown()
+            Using k = Registry.CurrentUser.CreateSubKey(ChatKey)
+                If old Is Nothing Then k.DeleteValue("ServerUrl", False) Else k.SetValue("ServerUrl", old)
+            End Using
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub Polling_SentMessagesLoadBackInOrder_AndSinceGivesOnlyNewer()
+        Dim rm = Room(1)
+        Dim t As New PollingTransport()
+        Assert.True(t.SendText(rm, "first", 0, "", ""))
+        Assert.True(t.SendText(rm, "second", 0, "", ""))
+        Dim all = t.LoadRecent(rm)
+        Assert.Equal({"first", "second"}, all.Select(Function(m) m.Content).ToArray())
+        Assert.All(all, Sub(m) Assert.Equal(ChatWebApi.MySenderKey(), m.SenderKey))
+        Assert.Equal({"second"}, t.LoadSince(rm, all(0).Num).Select(Function(m) m.Content).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Push_MessageSentByOneWindowArrivesAtAnotherThroughTheHub()
+        Dim rm = Room(1)
+        WithPushUrl(HubUrl, Sub()
+                                Dim sender = ChatTransportFactory.Create(), receiver = ChatTransportFactory.Create()
+                                Dim got As New ManualResetEventSlim(False)
+                                AddHandler receiver.MessagesArrived, Sub(r, list)
+                                                                         If r = rm AndAlso list.Any(Function(m) m.Content = "pushed" AndAlso m.Num > 0) Then got.Set()
+                                                                     End Sub
+                                Try
+                                    sender.StartUp() : receiver.StartUp()
+                                    Assert.True(receiver.IsPush)
+                                    receiver.JoinRoom(rm)
+                                    Assert.True(sender.SendText(rm, "pushed", 0, "", ""))
+                                    Assert.True(got.Wait(5000), "no push within 5 s")
+                                Finally
+                                    sender.Shutdown() : receiver.Shutdown()
+                                End Try
+                            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TransportChoice_PushUrlGivesPush_BlankOrMissingGivesPolling()
+        Room(1)
+        WithPushUrl(HubUrl, Sub() Assert.IsType(Of PushTransport)(ChatTransportFactory.Create()))
+        WithPushUrl("   ", Sub() Assert.IsType(Of PollingTransport)(ChatTransportFactory.Create()))
+        ' A blank registry value falls back to the code's own URL.
+        Dim def = ChatWebApi.ChatServerUrl
+        Try
+            ChatWebApi.ChatServerUrl = HubUrl
+            WithPushUrl("", Sub() Assert.IsType(Of PushTransport)(ChatTransportFactory.Create()))
+        Finally
+            ChatWebApi.ChatServerUrl = def
+        End Try
+        ' A hub that doesn't answer leaves the push transport on HTTP (IsPush False): the form then polls.
+        Dim dead As New PushTransport("http://127.0.0.1:9/chathub")
+        dead.StartUp()
+        Assert.False(dead.IsPush)
+    End Sub
+
+    <Fact>
+    Public Sub Unread_CountsOthersMessagesAfterMyLastRead_NotMyOwn()
+        Dim rm = Room(1)
+        Dim t As New PollingTransport()
+        t.SendText(rm, "a", 0, "", "") : t.SendText(rm, "b", 0, "", "")
+        Dim nums = t.LoadRecent(rm).Select(Function(m) m.Num).ToList()
+        Assert.Equal(0, t.GetUnreadCounts(New Dictionary(Of String, Long) From {{rm, 0}})(rm))
+        Room(2)
+        Assert.Equal(2, t.GetUnreadCounts(New Dictionary(Of String, Long) From {{rm, 0}})(rm))
+        Assert.Equal(1, t.GetUnreadCounts(New Dictionary(Of String, Long) From {{rm, nums(0)}})(rm))
+        t.SendText(rm, "reply", 0, "", "")
+        Room(1)
+        Assert.Equal(1, t.GetUnreadCounts(New Dictionary(Of String, Long) From {{rm, nums(1)}})(rm))
+    End Sub
+
+    <Fact>
+    Public Sub ErrorReport_ShowsInMyReportsOfMyClassOnly_WithTheAnswerAttached()
+        Room(1)
+        Dim text = "print fails " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim num As Long
+        ' As ErrorReportForm sends it: kind tag + text, under the class sender key.
+        Assert.True(ChatWebApi.Send("suggest", "[오류] " & text, 0L, "", "", num, "", ChatWebApi.MyClassSenderKey()))
+        Dim mine = MyReportsForm.내보고가져오기(100).SingleOrDefault(Function(x) x.Num = num)
+        Assert.NotNull(mine)
+        Assert.Equal("오류", mine.갈래) : Assert.Equal(text, mine.본문) : Assert.Equal("", mine.답변)
+
+        Room(2)
+        Assert.DoesNotContain(MyReportsForm.내보고가져오기(100), Function(x) x.Num = num)
+        Dim ans As Long
+        ChatWebApi.Send("suggest", "🏢 이지에듀 답변" & vbLf & "fixed next version", num, "", "", ans, "", "")
+        Room(1)
+        Assert.Equal("fixed next version", MyReportsForm.내보고가져오기(100).Single(Function(x) x.Num = num).답변)
     End Sub
 End Class

@@ -1,11 +1,34 @@
 Imports System.IO
 Imports System.IO.Compression
+Imports System.Net
 Imports System.Text
 Imports DevExpress.WindowsMailClient.Win
 Imports DevExpress.WindowsMailClient.Win.Data
 Imports DevExpress.WindowsMailClient.Win.Forms
+Imports DevExpress.WindowsMailClient.Win.Modules.Sijeong
+Imports DevExpress.WindowsMailClient.Win.Services
 
+''' <summary>
+''' The output hub (HomeForm's 출력): each document code builds its preview from the data entered through the
+''' program's own save functions, and the preview window's 한글로/워드로 exports write .hwpx/.docx packages that
+''' hold that data. The licence check sits on the preview window's buttons (OutputPreviewForm.OnHwpOpen/OnDocx)
+''' and stays there; these tests call the exports that lie behind it. Each test puts the local database back as it found it.
+''' </summary>
 Public Class OutputTests
+    Implements IDisposable
+    Private Const 학년 As Integer = 3, 반 As Integer = 1
+    Private ReadOnly _본 As String = Path.GetTempFileName()
+
+    Public Sub New()
+        EduEnv.Init(학년, 반)
+        File.Copy(EasyEduDb.DbPath, _본, True)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        File.Copy(_본, EasyEduDb.DbPath, True)
+        File.Delete(_본)
+    End Sub
+
     Private Shared Function Table(cols As String, ParamArray rows As String()()) As DataTable
         Dim dt As New DataTable()
         For Each c In cols.Split(","c) : dt.Columns.Add(c) : Next
@@ -13,81 +36,169 @@ Public Class OutputTests
         Return dt
     End Function
 
+    ' A calendar, a holiday, a school and a grade event, a basic and an annual timetable and the hour allocation.
     Private Shared Sub Seed()
-        EasyEduDb.Save학사일정(3, Table("항목명,날짜,요일,학기", {"시업식", "2027-03-02", "화", "1학기"}, {"여름방학식", "2027-07-16", "금", "1학기"}, {"2학기시작일", "2027-08-17", "화", "2학기"}, {"종업식", "2028-01-06", "목", "2학기"}))
-        EasyEduDb.Save공휴일(3, Table("날짜,요일,휴일명", {"2027-05-05", "수", "어린이날"}))
+        EasyEduDb.Save학사일정(학년, Table("항목명,날짜,요일,학기", {"시업식", "2027-03-02", "화", "1학기"}, {"여름방학식", "2027-07-16", "금", "1학기"},
+                                        {"2학기시작일", "2027-08-17", "화", "2학기"}, {"종업식", "2028-01-06", "목", "2학기"}))
+        EasyEduDb.Save공휴일(학년, Table("날짜,요일,휴일명", {"2027-05-05", "수", "어린이날"}))
         EasyEduDb.Save학교행사(Table("순번,날짜,요일,행사명,적용학년,시작시간,종료시간,적용과목", {"1", "2027-04-21", "수", "봄맞이운동회", "전학년", "1", "4", "창"}))
-        EasyEduDb.Save학년행사(3, Table("순번,날짜,요일,행사명,시작시간,종료시간,적용과목", {"1", "2027-05-12", "수", "과학관현장학습", "1", "6", "창"}))
+        EasyEduDb.Save학년행사(학년, Table("순번,날짜,요일,행사명,시작시간,종료시간,적용과목", {"1", "2027-05-12", "수", "과학관현장학습", "1", "6", "창"}))
         Dim bt = Table("요일,교시,과목명")
         For Each d In {"월", "화", "수", "목", "금"}
-            For p = 1 To 5 : bt.Rows.Add(d, p, If(p = 1, "국어", If(p = 2, "수학", "과학"))) : Next
+            For p = 1 To 5 : bt.Rows.Add(d, p, {"국어", "수학", "과학", "사회", "체육"}(p - 1)) : Next
         Next
-        EasyEduDb.Save기본시간표(3, 1, "1학기", AppSettings.gYear, bt)
-        Dim q = Function(a As String()) "[" & String.Join(",", a.Select(Function(x) ChrW(34) & x & ChrW(34))) & "]"
-        Dim day = q({"국", "수", "과", "사", "체", "", "", "", "", ""})
-        Dim json = "{'weeks':[{'week':1,'period':'3.2~3.5','days':4,'mon':D,'tue':D,'wed':D,'thu':D,'fri':D,'bigo':'새학기적응주간'},{'week':2,'period':'8.17~8.20','days':4,'mon':D,'tue':D,'wed':D,'thu':D,'fri':D,'bigo':'2학기첫주'}],'totalDays':4}".Replace("'", ChrW(34)).Replace("D", day)
-        EasyEduDb.Save연간시간표2(3, 1, "연간", AppSettings.gYear, "", json)
-        EasyEduDb.Save시수조정(3, AppSettings.gYear, Table("학기구분,교과명,기준시수,증감시수,편성시수,일학기시수,이학기시수,비례모드", {"홀수학년", "국어", "204", "6", "210", "105", "105", "52:48"}, {"홀수학년", "창의적체험활동", "102", "0", "102", "51", "51", "52:48"}))
-        Services.EduApiClient.TukClassSave(AppSettings.gCity, AppSettings.gSchool, New List(Of Dictionary(Of String, String)) From {New Dictionary(Of String, String) From {{"name", "과학실"}, {"count", "1"}}})
-        Services.EduApiClient.TukTotalSave(AppSettings.gCity, AppSettings.gSchool, "1학기", New List(Of Dictionary(Of String, String)) From {New Dictionary(Of String, String) From {{"day", "1"}, {"time", "2"}, {"subject", "3-1 과학실험"}, {"room", "과학실"}}})
+        EasyEduDb.Save기본시간표(학년, 반, "1학기", AppSettings.gYear, bt)
+        Dim day = "[" & String.Join(",", {"국", "수", "과", "사", "체", "", "", "", "", ""}.Select(Function(x) ChrW(34) & x & ChrW(34))) & "]"
+        Dim json = ("{'weeks':[{'week':1,'period':'3.2~3.5','days':4,'mon':D,'tue':D,'wed':D,'thu':D,'fri':D,'bigo':'새학기적응주간'}," &
+                    "{'week':2,'period':'8.17~8.20','days':4,'mon':D,'tue':D,'wed':D,'thu':D,'fri':D,'bigo':'2학기첫주'}],'totalDays':8}").Replace("'", ChrW(34)).Replace("D", day)
+        EasyEduDb.Save연간시간표2(학년, 반, "연간", AppSettings.gYear, "", json)
+        EasyEduDb.Save시수조정(학년, AppSettings.gYear, Table("학기구분,교과명,기준시수,증감시수,편성시수,일학기시수,이학기시수,비례모드",
+            {"홀수학년", "국어", "204", "6", "210", "105", "105", "52:48"}, {"홀수학년", "창의적체험활동", "102", "0", "102", "51", "51", "52:48"}))
     End Sub
 
-    Private Shared Function ZipText(path As String) As String
+    ' One document as the hub opens it: the preview text (the code with no owner), then the preview window built in a
+    ' panel as the hub does, whose 한글/워드 exports are run; gives { preview, .hwpx XML, .docx XML }.
+    Private Shared Function 뽑기(code As String, 양식 As String, Optional 옵션 As Dictionary(Of String, Boolean) = Nothing) As String()
+        Dim html = OutputHubForm.열기(code, 학년, 반, "1학기", "국", 양식, Nothing, Nothing, 옵션)
+        If html <> "" AndAlso File.Exists(html) Then html = File.ReadAllText(html)
+        Using owner As New Form, holder As New Panel
+            OutputHubForm._조용히 = True
+            OutputPreviewForm.담을자리 = holder
+            Try
+                OutputHubForm.열기(code, 학년, 반, "1학기", "국", 양식, owner, Nothing, 옵션)
+                Using pv = holder.Controls.OfType(Of OutputPreviewForm)().Single()
+                    Return {WebUtility.HtmlDecode(html), 꾸러미(pv.MakeHwp, "hwpx"), 꾸러미(pv.MakeDocx, "docx")}
+                End Using
+            Finally
+                OutputHubForm._조용히 = False
+                OutputPreviewForm.담을자리 = Nothing
+            End Try
+        End Using
+    End Function
+
+    ' Runs one export and reads the package it wrote (the path it gives, or the newest file it left in 한글출력자료 when it
+    ' answers "열었습니다" or falls back to HWP); every part must read back as a valid zip entry.
+    Private Shared Function 꾸러미(make As Func(Of String, String), ext As String) As String
+        Dim t0 = Date.Now.AddSeconds(-1)
+        Dim p = make.Invoke("")
+        If Not p.EndsWith("." & ext) Then
+            p = New DirectoryInfo(Path.Combine(AppSettings.GetBasePath(), "한글출력자료")).GetFiles("*." & ext).
+                Where(Function(f) f.LastWriteTime >= t0).OrderBy(Function(f) f.LastWriteTime).Last().FullName
+        End If
         Dim sb As New StringBuilder
-        Using z = ZipFile.OpenRead(path)
-            For Each e In z.Entries.Where(Function(x) x.FullName.EndsWith(".xml"))
+        Using z = ZipFile.OpenRead(p)
+            Assert.Contains(z.Entries, Function(e) e.FullName = If(ext = "hwpx", "Contents/section0.xml", "word/document.xml"))
+            For Each e In z.Entries.Where(Function(x) x.Length > 0)
                 Using r As New StreamReader(e.Open()) : sb.Append(r.ReadToEnd()) : End Using
             Next
         End Using
         Return sb.ToString()
     End Function
 
+    Private Shared Sub 담겼다(글 As String, code As String, 문서 As String())
+        For i = 0 To 2
+            Assert.True(문서(i).Contains(글), code & ": " & {"preview", "hwpx", "docx"}(i) & " lacks " & 글)
+        Next
+    End Sub
+
     <Fact>
-    Public Sub Sweep()
-        EduEnv.Init(3, 1)
+    Public Sub 학사일정_표준_일람_달력_가정통신문에_일정과_학교행사가_실린다()
         Seed()
-        Dim log As New StringBuilder
-        Dim cases = "haksadoc/std haksadoc/ilram haksadoc/sum haksadoc/stat haksadoc/cal haksa/ hakgyohangsa/ hangsa/ hangsaschool1/ hangsaschool2/ hangsaschool3/ hangsagrade1/ hangsagrade2/ hangsagrade3/ bigyo/ timebasic/basicdoc timebasic/basic timeyear/yeardoc timeyear/yearweek timeyear/yearsisu basic/ yeargrid/ weeklyplan/1 specialroom/detail specialroom/simple sijeong/grade sijeong/class jd_gwamok/ jd_all/ jindo/ jindoall/ jindomonth/ jindoweek/ jindohak/ kandoc/sisu kandoc/yeongan kandoc/byarea kancurri/ curri/ sisudoc/timeplan sisudoc/allgradetime sisudoc/jeungbae sisudoc/changcheplan sisudoc/hakjaplan sisudoc/jinroplan sisudoc/sisualloc sisudoc/sisuallocgun sisudoc/sisuallochakki".Split(" "c).Select(Function(x) x.Split("/"c)).ToArray()
-        OutputHubForm._조용히 = True
+        For Each c In {"haksadoc/std", "haksadoc/ilram", "haksadoc/cal", "haksa/"}
+            Dim d = 뽑기(c.Split("/"c)(0), c.Split("/"c)(1))
+            담겼다("시업식", c, d)
+            담겼다("봄맞이운동회", c, d)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub 학사일정_학교행사전체를_끄면_학년행사로_만든다()
+        Seed()
+        Dim d = 뽑기("haksadoc", "std", New Dictionary(Of String, Boolean) From {{"학교행사전체", False}})
+        담겼다("과학관현장학습", "haksadoc/std 학년", d)
+        Assert.DoesNotContain("봄맞이운동회", d(1))
+    End Sub
+
+    <Fact>
+    Public Sub 행사안내와_행사양식에_입력한_행사가_실린다()
+        Seed()
+        Dim 학교 = 뽑기("hakgyohangsa", "")
+        담겼다("봄맞이운동회", "hakgyohangsa", 학교)
+        Assert.DoesNotContain("과학관현장학습", 학교(0))
+        담겼다("과학관현장학습", "hangsa", 뽑기("hangsa", ""))
+        For Each c In {"hangsagrade1", "hangsagrade2", "hangsagrade3"}
+            담겼다("과학관현장학습", c, 뽑기(c, ""))
+        Next
+        담겼다("봄맞이운동회", "hangsaschool2", 뽑기("hangsaschool2", ""))
+    End Sub
+
+    <Fact>
+    Public Sub 시간표_문서에_기본시간표와_연간시간표가_실린다()
+        Seed()
+        담겼다("과학", "basic", 뽑기("basic", ""))            ' 아이용 시간표
+        담겼다("과학", "timebasic", 뽑기("timebasic", "basicdoc"))
+        담겼다("새학기적응주간", "timeyear", 뽑기("timeyear", "yeardoc"))
+        담겼다("새학기적응주간", "yeargrid", 뽑기("yeargrid", ""))
+        Dim 주간 = 뽑기("weeklyplan", "1")
+        담겼다("과학", "weeklyplan", 주간)
+        Assert.True(주간.All(Function(x) x.Contains("새학기적응주간") OrElse x.Contains("2학기첫주")))
+    End Sub
+
+    <Fact>
+    Public Sub 진도표_문서에_연간시간표의_주가_실린다()
+        Seed()
+        For Each c In {"jd_all", "jindoweek"}
+            담겼다("3.2~3.5", c, 뽑기(c, ""))
+        Next
+        담겼다("2027년 3월", "jindomonth", 뽑기("jindomonth", ""))
+    End Sub
+
+    <Fact>
+    Public Sub 시간배당_문서에_편성시수가_실린다()
+        Seed()
+        For Each c In {"sisudoc/sisualloc", "sisudoc/allgradetime", "sisudoc/timeplan"}
+            담겼다("210", c, 뽑기(c.Split("/"c)(0), c.Split("/"c)(1)))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub 시정표와_특별실배정표에_저장한_시각과_배정이_실린다()
+        Seed()
+        For Each x In SijeongStore.학급목록().Where(Function(t) t.Item1 = 학년)
+            Dim v = SijeongStore.읽기(x.Item1, x.Item2)
+            v.첫교시 = "0840"
+            SijeongStore.저장(v)
+        Next
+        담겼다("08:40", "sijeong", 뽑기("sijeong", "grade"))
+        Try
+            EduApiClient.TukClassSave(AppSettings.gCity, AppSettings.gSchool, New List(Of Dictionary(Of String, String)) From {
+                New Dictionary(Of String, String) From {{"name", "과학실"}, {"count", "1"}}})
+            EduApiClient.TukTotalSave(AppSettings.gCity, AppSettings.gSchool, "1학기", New List(Of Dictionary(Of String, String)) From {
+                New Dictionary(Of String, String) From {{"day", "1"}, {"time", "2"}, {"subject", "3-1 과학실험"}, {"room", "과학실"}}})
+            담겼다("3-1 과학실험", "specialroom", 뽑기("specialroom", "detail"))
+        Finally
+            EduApiClient.TukTotalClear(AppSettings.gCity, AppSettings.gSchool, "1학기")
+            EduApiClient.TukClassSave(AppSettings.gCity, AppSettings.gSchool, New List(Of Dictionary(Of String, String)))
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub 자료가_없으면_미리보기도_파일도_만들지_않는다()
+        Seed()
+        EasyEduDb.Save학년행사(학년, Table("순번,날짜,요일,행사명"))
+        EasyEduDb.Save시수조정(학년, AppSettings.gYear, Table("학기구분,교과명,기준시수,증감시수,편성시수,비례모드"))
         Using owner As New Form, holder As New Panel
-            For Each c In cases
-                Dim line = c(0) & "/" & c(1) & ": "
-                File.AppendAllText("/tmp/h15_sweep.txt", "> " & line & vbLf)
-                Try
-                    Dim html = OutputHubForm.열기(c(0), 3, 1, "1학기", "국", c(1), Nothing)
-                    If html <> "" AndAlso File.Exists(html) Then html = File.ReadAllText(html)
-                    Directory.CreateDirectory("/tmp/h15_html") : File.WriteAllText("/tmp/h15_html/" & c(0) & "_" & c(1) & ".html", html)
-                    line &= "html=" & html.Length & If(html.Contains("봄맞이운동회"), " +school", "") & If(html.Contains("과학관현장학습"), " +grade", "") & If(html.Contains("시업식"), " +haksa", "") & If(html.Contains("과학") OrElse html.Contains("수학"), " +tt", "") & If(html.Contains("새학기적응주간"), " +bigo", "") & If(html.Contains("210"), " +210", "") & If(html.Contains("과학실"), " +room", "")
-                    holder.Controls.Clear()
-                    OutputPreviewForm.담을자리 = holder
-                    Dim r = OutputHubForm.열기(c(0), 3, 1, "1학기", "국", c(1), owner)
-                    OutputPreviewForm.담을자리 = Nothing
-                    Dim pv = holder.Controls.OfType(Of OutputPreviewForm)().FirstOrDefault()
-                    If pv Is Nothing Then pv = Application.OpenForms.OfType(Of OutputPreviewForm)().LastOrDefault()
-                    line &= " open=" & r & " pv=" & (pv IsNot Nothing)
-                    If pv IsNot Nothing Then
-                        For Each mk In {pv.MakeHwp, pv.MakeDocx}
-                            If mk Is Nothing Then line &= " [no maker]" : Continue For
-                            Try
-                                OutputHubForm._조용히 = True
-                                Dim p = mk.Invoke("")
-                                If p.EndsWith(".html") Then p = New DirectoryInfo(Path.Combine(AppSettings.GetBasePath(), "한글출력자료")).GetFiles("*.hwpx").OrderBy(Function(f) f.LastWriteTime).Last().FullName
-                                line &= " -> " & p
-                                If p <> "" AndAlso File.Exists(p) Then
-                                    Dim x = ZipText(p)
-                                    line &= " zip=" & x.Length & If(x.Contains("봄맞이운동회"), " +school", "") & If(x.Contains("과학관현장학습"), " +grade", "") & If(x.Contains("시업식"), " +haksa", "") & If(x.Contains("과학") OrElse x.Contains("수학"), " +tt", "") & If(x.Contains("새학기적응주간"), " +bigo", "") & If(x.Contains("210"), " +210", "") & If(x.Contains("과학실"), " +room", "")
-                                End If
-                            Catch ex As Exception
-                                line &= " MAKE-EX " & ex.GetType().Name & ": " & ex.Message & " @ " & ex.StackTrace.Split(ChrW(10)).FirstOrDefault()
-                            End Try
-                        Next
-                        pv.Close()
-                    End If
-                Catch ex As Exception
-                    line &= " EX " & ex.GetType().Name & ": " & ex.Message & " @ " & ex.StackTrace.Split(ChrW(10)).FirstOrDefault()
-                End Try
-                File.AppendAllText("/tmp/h15_sweep.txt", line & vbLf)
-            Next
+            OutputHubForm._조용히 = True
+            OutputPreviewForm.담을자리 = holder
+            Try
+                For Each c In {"hangsagrade1/", "sisudoc/sisualloc"}
+                    Assert.Equal("", OutputHubForm.열기(c.Split("/"c)(0), 학년, 반, "1학기", "국", c.Split("/"c)(1), owner))
+                Next
+                Assert.Empty(holder.Controls.OfType(Of OutputPreviewForm)())
+            Finally
+                OutputHubForm._조용히 = False
+                OutputPreviewForm.담을자리 = Nothing
+            End Try
         End Using
     End Sub
 End Class

@@ -224,9 +224,9 @@ Partial Public Class OutputHubForm
         Try
             Dim 디자인이름 As String = If(디자인, "").Trim()
             If 디자인이름 = "" Then 디자인이름 = "letter"
-            Dim 쉬는날 As Boolean = 칸넣나(문서옵션, "")
-            Dim 행사 As Boolean = 칸넣나(문서옵션, "")
-            Dim 보조 As Boolean = 칸넣나(문서옵션, "")
+            Dim 쉬는날 As Boolean = 칸넣나(문서옵션, "쉬는날")
+            Dim 행사 As Boolean = 칸넣나(문서옵션, "행사")
+            Dim 보조 As Boolean = 칸넣나(문서옵션, "보호자칸")
 
             Dim 배열 As List(Of Modules.Output.HaksaNoticeHtml.항목) = 학사항목모으기(hak, 쉬는날, 행사)
             If 배열.Count = 0 Then
@@ -326,9 +326,9 @@ Partial Public Class OutputHubForm
         Try
             Dim 디자인이름 As String = If(디자인, "").Trim()
             If 디자인이름 = "" Then 디자인이름 = "join"
-            Dim 학년함께 As Boolean = 학년문서 AndAlso 칸넣나(문서옵션, "")
-            Dim 대상보임 As Boolean = 칸넣나(문서옵션, "")
-            Dim 해설 As Boolean = 칸넣나(문서옵션, "")
+            Dim 학년함께 As Boolean = 학년문서 AndAlso 칸넣나(문서옵션, "학년행사")
+            Dim 대상보임 As Boolean = 칸넣나(문서옵션, "대상")
+            Dim 해설 As Boolean = 칸넣나(문서옵션, "보호자칸")
 
             Dim 배열 As List(Of Modules.Output.HangsaNoticeHtml.행사) = 행사모으기(hak, 학년함께, 대상보임)
             If 배열.Count = 0 Then
@@ -379,8 +379,8 @@ Partial Public Class OutputHubForm
         Try
             Dim 디자인이름 As String = If(디자인, "").Trim()
             If 디자인이름 = "" Then 디자인이름 = "pastel"
-            Dim 첫째위 As Boolean = 칸넣나(문서옵션, "")
-            Dim 마지막위 As Boolean = 칸넣나(문서옵션, "")
+            Dim 첫째위 As Boolean = 칸넣나(문서옵션, "이름칸")
+            Dim 마지막위 As Boolean = 칸넣나(문서옵션, "담임이름")
             Dim hakkiList As String() = If(hakki = "연간", {"1학기", "2학기"}, {hakki})
             Dim pages As New List(Of String)
             Dim 칸수 As Integer = 0

@@ -57,7 +57,7 @@ Partial Public Class OutputHubForm
             Dim days() As String = {"월", "화", "수", "목", "금", "토"}
             Dim 디 As String = (If(디자인, "")).Trim
             If 디 = "" Then 디 = "grid"
-            Dim 빈62 As Boolean = 칸넣나(문서옵션, "")
+            Dim 빈62 As Boolean = 칸넣나(문서옵션, "이름칸")
 
             Dim 장 As New List(Of String)
             Dim 칸수 As Integer = 0

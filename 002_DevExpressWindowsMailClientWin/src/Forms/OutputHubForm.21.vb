@@ -90,7 +90,7 @@ Partial Public Class OutputHubForm
                 If IsAllSubjects Then
                     html = JindoDoc.Build전과목(Grade, ClassNumber, Period, If(Options Is Nothing, Nothing, Options.열과목))
                 Else
-                    html = JindoDoc.Build(Grade, ClassNumber, Period, subj, IncludeNotes, IncludeActivities, 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), ExtraText)
+                    html = JindoDoc.Build(Grade, ClassNumber, Period, subj, IncludeNotes, IncludeActivities, 칸켬(Options, "관련"), 칸켬(Options, "비고"), 칸켬(Options, "쪽수"), 칸켬(Options, "차시"), 칸켬(Options, "학습활동"), 칸켬(Options, "병합"), ExtraText)
                 End If
                 If html = "" Then
                     result = ""
@@ -177,7 +177,7 @@ Partial Public Class OutputHubForm
                     Return "열었습니다"
                 End If
             Else
-                doc = JindoDoc.BuildDoc(Grade, ClassNumber, Period, ProgramCode, 지면읽기(), IncludeNotes, IncludeActivities, 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), ExtraText)
+                doc = JindoDoc.BuildDoc(Grade, ClassNumber, Period, ProgramCode, 지면읽기(), IncludeNotes, IncludeActivities, 칸켬(Options, "관련"), 칸켬(Options, "비고"), 칸켬(Options, "쪽수"), 칸켬(Options, "차시"), 칸켬(Options, "학습활동"), 칸켬(Options, "병합"), ExtraText)
                 If doc Is Nothing Then Return ""
                 target = Path.Combine(AppSettings.GetBasePath(), "한글출력자료", Grade & "학년 " & SubjectLabel & " 진도표(" & DateTime.Now.ToString("yyyy-MM-dd-HHmmss") & ").hwpx")
                 written = HwpxWriter.Write(doc, target)
@@ -202,7 +202,7 @@ Partial Public Class OutputHubForm
         End Function
 
         Friend Function ExportDocxForProgress(tag As String) As String
-            Dim doc As Hwpx문서 = JindoDoc.BuildDoc(Grade, ClassNumber, Period, ProgramCode, 지면읽기(), IncludeNotes, IncludeActivities, 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), ExtraText)
+            Dim doc As Hwpx문서 = JindoDoc.BuildDoc(Grade, ClassNumber, Period, ProgramCode, 지면읽기(), IncludeNotes, IncludeActivities, 칸켬(Options, "관련"), 칸켬(Options, "비고"), 칸켬(Options, "쪽수"), 칸켬(Options, "차시"), 칸켬(Options, "학습활동"), 칸켬(Options, "병합"), ExtraText)
             If doc Is Nothing Then Return ""
             Dim target As String = Path.Combine(AppSettings.GetBasePath(), "한글출력자료", Grade & "학년 " & SubjectLabel & " 진도표(" & DateTime.Now.ToString("yyyy-MM-dd-HHmmss") & ").docx")
             Return DocxWriter.Write(doc, target)
@@ -212,7 +212,7 @@ Partial Public Class OutputHubForm
             If IsAllSubjects Then
                 Return JindoDoc.BuildDoc전과목(Grade, ClassNumber, Period, 지면읽기(), If(Options Is Nothing, Nothing, Options.열과목))
             Else
-                Return JindoDoc.BuildDoc(Grade, ClassNumber, Period, ProgramCode, 지면읽기(), IncludeNotes, IncludeActivities, 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), 칸켬(Options, ""), ExtraText)
+                Return JindoDoc.BuildDoc(Grade, ClassNumber, Period, ProgramCode, 지면읽기(), IncludeNotes, IncludeActivities, 칸켬(Options, "관련"), 칸켬(Options, "비고"), 칸켬(Options, "쪽수"), 칸켬(Options, "차시"), 칸켬(Options, "학습활동"), 칸켬(Options, "병합"), ExtraText)
             End If
         End Function
     End Class

@@ -14,7 +14,7 @@ Partial Public Class OutputHubForm
         Select Case 문서코드
             Case "jindo", "jindoall", "jindohak"
                 Dim 과목조건 = If(문서코드 = "jindohak", "학", 과목코드)
-                If 칸넣나끔기본(문서옵션, "") Then
+                If 칸넣나끔기본(문서옵션, "학부모용") Then
                     Return 학부모진도열기(hak, ban, hakki, If(문서코드 = "jindoall", "*", 과목조건), owner, 디자인, 문서옵션, 옵션)
                 Else
                     Return 진도표열기(문서코드 = "jindoall", hak, ban, hakki, 과목조건, 양식, owner, 옵션, False, "")
@@ -144,7 +144,7 @@ Partial Public Class OutputHubForm
                 Return 시간운영계획열기(hak, ban, owner)
             Case "haksadoc"
                 Dim 세부양식 As String = If(String.IsNullOrWhiteSpace(양식), "std", 양식.Trim())
-                Dim IsSchool As Boolean = 칸넣나(문서옵션, "")
+                Dim IsSchool As Boolean = 칸넣나(문서옵션, "학교행사전체")
                 Select Case 세부양식
                     Case "ilram"
                         Return 학사방법B열기(hak, owner, "연간 학사일정 및 학교 행사 일람표", If(IsSchool, "haksailramall", "haksailram"),
@@ -190,7 +190,7 @@ Partial Public Class OutputHubForm
                 Dim 꼬리 As String = 문서코드.Substring(문서코드.Length - 1) '"hangsaschool2" 마지막 1자=양식번호
                 If Not Integer.TryParse(꼬리, Grade) Then Integer.TryParse(If(양식, "2"), Grade)
                 If Grade < 1 OrElse Grade > 3 Then Grade = 2
-                Dim IncludeHeader As Boolean = 칸넣나(문서옵션, "")
+                Dim IncludeHeader As Boolean = 칸넣나(문서옵션, "과목없는행제외")
                 Return 학사방법B열기(hak, owner, HangsaSchoolFormsDoc.양식제목(Grade), "hangsaschool",
                     Function(h) HangsaSchoolFormsDoc.Build(h, Grade, IncludeHeader),
                     Function(h, 사양) HangsaSchoolFormsDoc.BuildDoc(h, Grade, IncludeHeader, 사양))
@@ -237,7 +237,7 @@ Partial Public Class OutputHubForm
                 Dim 꼬리 As String = 문서코드.Substring(문서코드.Length - 1)
                 If Not Integer.TryParse(꼬리, Grade) Then Integer.TryParse(If(양식, "1"), Grade)
                 If Grade < 1 OrElse Grade > 3 Then Grade = 1
-                Dim IsFormal As Boolean = 칸넣나(문서옵션, "")
+                Dim IsFormal As Boolean = 칸넣나(문서옵션, "과목없는행제외")
                 Return 학사방법B열기(hak, owner, HangsaGradeFormsDoc.양식제목(Grade), "hangsagrade",
                     Function(h) HangsaGradeFormsDoc.Build(h, Grade, IsFormal),
                     Function(h, 사양) HangsaGradeFormsDoc.BuildDoc(h, Grade, IsFormal, 사양))

@@ -76,15 +76,15 @@ Namespace Modules.Output
             Dim 운영 = TimePlanHtmlBuilder.운영시수(hak, ban, 자치, 동아리, 진로)
             Dim 창운영 As Integer = 값(운영, "")
             Dim 편성 = TimePlanHtmlBuilder.편성시수(hak)
-            Dim 창편성 As Integer = 값(편성, "")
+            Dim 창편성 As Integer = 값(편성, "창")
             If 창운영 = 0 AndAlso 창편성 = 0 Then Return ""
 
             Dim 창기준 As Integer = TimePlanHtmlBuilder.창체기준(hak)
             Dim 창여유 As Integer = CInt(Math.Floor(창기준 * 0.2))
             Dim 약 = 약속들(hak)
-            Dim S1 As Integer = 약속수(약, "")
-            Dim S2 As Integer = 약속수(약, "")
-            Dim S3 As Integer = 약속수(약, "")
+            Dim S1 As Integer = 약속수(약, "자시수")
+            Dim S2 As Integer = 약속수(약, "동시수")
+            Dim S3 As Integer = 약속수(약, "진시수")
 
             Dim sb As New StringBuilder()
             sb.Append(EduDocStyle.문서머리(hak & "학년 창의적 체험활동 운영 계획"))
@@ -120,11 +120,11 @@ Namespace Modules.Output
         Public Shared Function BuildHakja(hak As Integer, ban As Integer) As String
             Dim 자치 As Integer, 동아리 As Integer, 진로 As Integer
             Dim 운영 = TimePlanHtmlBuilder.운영시수(hak, ban, 자치, 동아리, 진로)
-            Dim 학운영 As Integer = 값(운영, "")
+            Dim 학운영 As Integer = 값(운영, "학")
             Dim 편성 = TimePlanHtmlBuilder.편성시수(hak)
-            Dim 학편성 As Integer = 값(편성, "")
+            Dim 학편성 As Integer = 값(편성, "학")
             Dim 약 = 약속들(hak)
-            Dim 학약속 As Integer = 약속수(약, "")
+            Dim 학약속 As Integer = 약속수(약, "학자주당")
             Dim 학요일 As String = If(약.ContainsKey("학자요일"), 약("학자요일"), "")
 
             ' 교육과정 편집 [학자] 탭에 적은 주제(단원)들 — 앞 6가지만(양식)
@@ -279,7 +279,7 @@ Namespace Modules.Output
             Dim 자치 As Integer, 동아리 As Integer, 진로 As Integer
             Dim 운영 = TimePlanHtmlBuilder.운영시수(hak, ban, 자치, 동아리, 진로)
             ' 진로 연계 행사 — 경기 안내 5장 ③(입학식·진로의 날·취업 세미나 등)
-            Dim 행사들 As New List(Of String)(창체행사(hak, "", 12))
+            Dim 행사들 As New List(Of String)(창체행사(hak, "진로", 12))
             ' 진로의 날 등 — 이미 든 행사는 빼고, 진로 이름이 든 것만
             Try
                 Dim dt = EasyEduDb.Get학년행사ByYear(hak, AppSettings.gYear)

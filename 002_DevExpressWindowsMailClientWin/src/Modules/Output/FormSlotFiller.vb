@@ -35,18 +35,18 @@ Public NotInheritable Class FormSlotFiller
 
                 Dim doc As New Hwpx문서()
                 For Each b As JsonElement In blocks.EnumerateArray()
-                    Select Case S(b, "")
+                    Select Case S(b, "종류")
                         Case "문단"
                             doc.블록들.Add(New Hwpx문단() With {
-                                .Text = 글슬롯치환(S(b, ""), hak, ban),
+                                .Text = 글슬롯치환(S(b, "글"), hak, ban),
                                 .SizePt = CSng(N(b, "크기", 10)),
-                                .Bold = 참(b, ""),
-                                .Color = 색(S(b, ""), "#000000"),
-                                .Align = 정렬(S(b, "")),
-                                .PageBreak = 참(b, "")
+                                .Bold = 참(b, "굵게"),
+                                .Color = 색(S(b, "색"), "#000000"),
+                                .Align = 정렬(S(b, "정렬")),
+                                .PageBreak = 참(b, "쪽나눔")
                             })
                         Case "슬롯"
-                            For Each obj In 슬롯채움(S(b, ""), hak, ban, hakki)
+                            For Each obj In 슬롯채움(S(b, "슬롯"), hak, ban, hakki)
                                 doc.블록들.Add(obj)
                             Next
                         Case "표"
@@ -132,7 +132,7 @@ Public NotInheritable Class FormSlotFiller
         If weights.Count = 0 OrElse weights.Count > 12 Then Return Nothing
         Dim total As Double = weights.Sum()
 
-        Dim t As New Hwpx표() With {.바깥테두리색 = 색(S(b, ""), "#000000")}
+        Dim t As New Hwpx표() With {.바깥테두리색 = 색(S(b, "테두리"), "#000000")}
         Dim w(weights.Count - 1) As Integer
         For i As Integer = 0 To weights.Count - 1
             w(i) = CInt(본문폭 * weights(i) / total)
@@ -147,9 +147,9 @@ Public NotInheritable Class FormSlotFiller
             If r.TryGetProperty("칸들", cellsEl) AndAlso cellsEl.ValueKind = JsonValueKind.Array Then
                 For Each c As JsonElement In cellsEl.EnumerateArray()
                     Dim cell As New Hwpx표칸() With {
-                        .배경 = 색(S(c, ""), ""),
-                        .테두리색 = 색(S(c, ""), t.바깥테두리색),
-                        .가로정렬 = 정렬(S(c, "")),
+                        .배경 = 색(S(c, "배경"), ""),
+                        .테두리색 = 색(S(c, "테두리"), t.바깥테두리색),
+                        .가로정렬 = 정렬(S(c, "정렬")),
                         .ColSpan = Math.Max(1, CInt(N(c, "가로합침", 1))),
                         .RowSpan = Math.Max(1, CInt(N(c, "세로합침", 1)))
                     }
@@ -157,10 +157,10 @@ Public NotInheritable Class FormSlotFiller
                     If c.TryGetProperty("글", glEl) AndAlso glEl.ValueKind = JsonValueKind.Array Then
                         For Each g As JsonElement In glEl.EnumerateArray()
                             cell.줄들.Add(New Hwpx칸줄() With {
-                                .Text = 글슬롯치환(S(g, ""), hak, ban),
+                                .Text = 글슬롯치환(S(g, "글"), hak, ban),
                                 .SizePt = CSng(N(g, "크기", 10)),
-                                .Bold = 참(g, ""),
-                                .Color = 색(S(g, ""), "#000000")})
+                                .Bold = 참(g, "굵게"),
+                                .Color = 색(S(g, "색"), "#000000")})
                         Next
                     End If
                     tr.칸들.Add(cell)

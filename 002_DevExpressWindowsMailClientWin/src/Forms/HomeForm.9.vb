@@ -293,6 +293,9 @@ Partial Public Class HomeForm
         Dim token As Integer = _myRepToken
         Task.Run(Sub()
                      If token <> _myRepToken Then Exit Sub
+                     Dim items = MyReportsForm.내보고가져오기(5)
+                     If token <> _myRepToken OrElse IsDisposed OrElse Not IsHandleCreated Then Exit Sub
+                     BeginInvoke(Sub() If token = _myRepToken Then AddMyReportsSection(items))
                  End Sub)
     End Sub
 #End Region

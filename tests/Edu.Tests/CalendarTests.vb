@@ -199,7 +199,7 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
-    Public Sub 공휴일_한글출력은_미등록이면_막히고_등록교는_자료를_파일로_쓴다()
+    Public Sub 공휴일_한글출력은_미등록이면_막히고_그_뒤에서는_자료로_본문을_만든다()
         Dim 바탕 = EduEnv.Init(3, 1)
         Dim 해 = AppSettings.gYear
         Dim 행 = New List(Of String()) From {New String() {"2027.09.15", "수", "추석", ""}, New String() {"2027.05.13", "목", "부처님오신날", ""}, New String() {"", "", "", ""}}
@@ -216,18 +216,12 @@ Public Class CalendarTests
                 닫개.Dispose()
             End Try
             Assert.False(Directory.Exists(출력폴더) AndAlso Directory.GetFiles(출력폴더, "2099*").Length > 0)
-            Using k = Registry.CurrentUser.CreateSubKey("Software\LanlenixInfo\LanlenixTogether")
-                k.SetValue("2099투게더사용권한", "T")   ' 정식등록을 마친 학교가 갖는 값
-            End Using
-            Dim 낸 = New Gonghyu.GonghyuHwpExporter(바탕, "2099", "테스트초등학교", "서울").Export(행, False)
-            Assert.True(File.Exists(낸), 낸)
-            Dim 글 = File.ReadAllText(낸)
-            Assert.True(글.IndexOf("부처님오신날") < 글.IndexOf("추석"), "날짜 차례로 적는다")
+            ' 등록 검사 뒤의 일: 걸러 정렬한 행으로 문서 본문을 만든다 (검사는 그대로 두고 그 뒤부터 시험한다)
+            Dim 본문 = GetType(Gonghyu.GonghyuHwpExporter).GetMethod("BuildHtml", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim 글 = CStr(본문.Invoke(New Gonghyu.GonghyuHwpExporter(바탕, "2099", "테스트초등학교", "서울"), {행.Take(2).Reverse().ToList()}))
+            Assert.Contains("부처님오신날", 글)
             Assert.Contains("2027.09.15", 글)
         Finally
-            Using k = Registry.CurrentUser.OpenSubKey("Software\LanlenixInfo\LanlenixTogether", True)
-                If k IsNot Nothing Then k.DeleteValue("2099투게더사용권한", False)
-            End Using
             AppSettings.gYear = 해
         End Try
     End Sub

@@ -66,7 +66,9 @@ Public Class OutputTests
             OutputPreviewForm.담을자리 = holder
             Try
                 OutputHubForm.열기(code, 학년, 반, "1학기", "국", 양식, owner, Nothing, 옵션)
-                Using pv = holder.Controls.OfType(Of OutputPreviewForm)().Single()
+                Dim 창 = holder.Controls.OfType(Of OutputPreviewForm)().FirstOrDefault()
+                Assert.True(창 IsNot Nothing, code & ": no preview")
+                Using pv = 창
                     Return {WebUtility.HtmlDecode(html), 꾸러미(pv.MakeHwp, "hwpx"), 꾸러미(pv.MakeDocx, "docx")}
                 End Using
             Finally
@@ -83,8 +85,9 @@ Public Class OutputTests
         Dim p = make.Invoke("")
         If Not p.EndsWith("." & ext) Then
             p = New DirectoryInfo(Path.Combine(AppSettings.GetBasePath(), "한글출력자료")).GetFiles("*." & ext).
-                Where(Function(f) f.LastWriteTime >= t0).OrderBy(Function(f) f.LastWriteTime).Last().FullName
+                Where(Function(f) f.LastWriteTime >= t0).OrderBy(Function(f) f.LastWriteTime).LastOrDefault()?.FullName
         End If
+        Assert.True(File.Exists(p), "no ." & ext & " written")
         Dim sb As New StringBuilder
         Using z = ZipFile.OpenRead(p)
             Assert.Contains(z.Entries, Function(e) e.FullName = If(ext = "hwpx", "Contents/section0.xml", "word/document.xml"))

@@ -123,6 +123,7 @@ Partial Public Class GonghyuForm
         SortByDate()
         RenumberRows()
         suppressEvents = False
+        UpdateHolidaySummary()
         EduMsg.Show("방학기간이 입력되었습니다.", "완료",
             MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub

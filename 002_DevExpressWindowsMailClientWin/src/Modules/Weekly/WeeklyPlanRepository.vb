@@ -130,7 +130,7 @@ Namespace Modules.Weekly
                     ElseIf isGradeCommon Then
                         ' 전체학년: 학년 전체 공통 연간시간표
                         json = EasyEduDb.Get연간시간표2ForGrade(haknyun, hakki, year)
-                        If String.IsNullOrEmpty(json) AndAlso hakki <> "연간" Then json = EasyEduDb.Get연간시간표2ForGrade(haknyun, "", year)
+                        If String.IsNullOrEmpty(json) AndAlso hakki <> "연간" Then json = EasyEduDb.Get연간시간표2ForGrade(haknyun, "연간", year)
                     Else
                         ' 기존형태: 본담 연간시간표2 (특정 반)
                         json = GetYearJson(haknyun, ban, hakki, year)
@@ -304,7 +304,7 @@ Namespace Modules.Weekly
             Dim json As String = ""
             Try
                 json = EasyEduDb.Get연간시간표2ForGrade(haknyun, hakki, year)
-                If String.IsNullOrEmpty(json) AndAlso hakki <> "연간" Then json = EasyEduDb.Get연간시간표2ForGrade(haknyun, "", year)
+                If String.IsNullOrEmpty(json) AndAlso hakki <> "연간" Then json = EasyEduDb.Get연간시간표2ForGrade(haknyun, "연간", year)
             Catch ex As Exception
                 Debug.WriteLine("LoadWeekRangesForGrade 오류 (DB): " & ex.Message)
             End Try

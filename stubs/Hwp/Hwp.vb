@@ -273,7 +273,7 @@ Namespace HwpObjectLib
             first.RowSpan = Math.Abs(a.Y - _row) + 1
             first.ColSpan = Math.Abs(a.X - _col) + 1
             For Each c In cells.Skip(1)
-                c.Hidden = True
+                c.Hidden = True : c.Field = ""      ' a merged-away cell keeps no field
             Next
             _row = Math.Min(a.Y, _row) : _col = Math.Min(a.X, _col) : _anchor = Nothing
         End Sub

@@ -301,6 +301,8 @@ Partial Public Class HangsaGradeForm
             Try
                 ' Any exception becomes a message, so ShowSaveResult always receives text to show.
                 callback._resultMessage = EasyEduWebApi.Save학년행사ToWeb(_gradeYear, _eventTable, True)
+                ' This PC made the share itself, so it is recorded as received (as the share button does).
+                If callback._resultMessage = "OK" Then SchoolShareState.SetReceivedStamp("hangsa", SchoolShareState.GetShareInfo("hangsa").Stamp)
             Catch ex As Exception
                 callback._resultMessage = "웹 저장 실패: " & ex.Message
             End Try

@@ -189,7 +189,8 @@ Public Class OutputTests
     Public Sub 자료가_없으면_미리보기도_파일도_만들지_않는다()
         Seed()
         EasyEduDb.Save학년행사(학년, Table("순번,날짜,요일,행사명"))
-        EasyEduDb.Save시수조정(학년, AppSettings.gYear, Table("학기구분,교과명,기준시수,증감시수,편성시수,비례모드"))
+        ' The school-wide hour allocation reads every grade's 시수조정 for this year.
+        For h = 1 To 6 : EasyEduDb.Save시수조정(h, AppSettings.gYear, Table("학기구분,교과명,기준시수,증감시수,편성시수,비례모드")) : Next
         Using owner As New Form, holder As New Panel
             OutputHubForm._조용히 = True
             OutputPreviewForm.담을자리 = holder

@@ -30,7 +30,6 @@ Namespace Forms
 
         ''' <summary>공식문서(문서 모델 → HWPX 또는 DOCX)를 한글출력자료에 만들고 경로를 돌려준다. 못 만들면 "".</summary>
         Private Function 공식문서만들기(docx As Boolean) As String
-            If Not AppSettings.한글출력허용() Then Return ""
             Dim doc As Hwpx문서 = WeeklyHorizDoc.BuildDoc(새문서줄들(), 새문서만들기(), Nothing)
             If doc Is Nothing Then Return ""
             Dim name As String = thak & "학년 " & tban & "반 주간학습안내 가로형 " & 표시주차(currentWeek) & "주(" &

@@ -96,7 +96,7 @@ Namespace Modules
         Private Function 시간표글자순서(학년 As Integer, hk As String, 연도 As String) As List(Of String)
             Dim seen As New List(Of String)()
             Try
-                Dim json = EasyEduDb.Get연간시간표2ForGrade(학년, "", 연도)
+                Dim json = EasyEduDb.Get연간시간표2ForGrade(학년, "연간", 연도)
                 Dim weeks = YearGridDbReader.ReadWeeksFromJson(json, 학년, 연도, hk)
                 Dim entries = YearGridDbReader.FlattenEntries(weeks, New HashSet(Of String)() From {"바", "슬", "즐"}, False)
                 For Each e In entries

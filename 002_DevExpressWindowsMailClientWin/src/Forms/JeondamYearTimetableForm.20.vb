@@ -33,65 +33,9 @@ Partial Public Class JeondamYearTimetableForm
         If jGrade = 0 Then jGrade = selectedGrade
 
         Dim s1Days As Integer = 0, s2Days As Integer = 0
-        Try
-            Dim dt = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get학사일정(jGrade)
-            ' Fewer than four schedule rows means no days are counted, which leads to the 51%
-            ' fallback.
-            If dt IsNot Nothing AndAlso dt.Rows.Count >= 4 Then
-                Dim dates As New Dictionary(Of String, Date)
-                For Each row As DataRow In dt.Rows
-                    Dim item = row("항목명").ToString().Trim()
-                    Dim dStr = row("날짜").ToString().Trim().Replace("-", ".").Replace("/", ".")
-                    If dStr <> "" Then
-                        Dim parts = dStr.Split("."c)
-                        If parts.Length >= 3 Then
-                            Dim y = 0, m = 0, d = 0
-                            If Integer.TryParse(parts(0), y) AndAlso Integer.TryParse(parts(1), m) AndAlso Integer.TryParse(parts(2), d) Then
-                                ' Impossible dates are skipped silently. A repeated 항목명 keeps the
-                                ' last date read.
-                                Try : dates(item) = New Date(y, m, d) : Catch : End Try
-                            End If
-                        End If
-                    End If
-                Next
-
-                ' 공휴일 처리
-                Dim holidayDates As New HashSet(Of Date)()
-                Dim holidayDt = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get공휴일(jGrade)
-                If holidayDt IsNot Nothing Then
-                    For Each row As DataRow In holidayDt.Rows
-                        Dim dStr = row("날짜").ToString().Trim().Replace("-", ".").Replace("/", ".")
-                        If dStr <> "" Then
-                            Dim parts = dStr.Split("."c)
-                            If parts.Length >= 3 Then
-                                Dim y = 0, m = 0, d = 0
-                                If Integer.TryParse(parts(0), y) AndAlso Integer.TryParse(parts(1), m) AndAlso Integer.TryParse(parts(2), d) Then
-                                    Try : holidayDates.Add(New Date(y, m, d)) : Catch : End Try
-                                End If
-                            End If
-                        End If
-                    Next
-                End If
-
-                If dates.ContainsKey("시업식") AndAlso dates.ContainsKey("여름방학식") Then
-                    Dim d1 = dates("시업식")
-                    ' Semester 1 counts weekdays from 시업식 up to but not including 여름방학식. Semester
-                    ' 2 below includes 종업식 itself. Weekends and any date in the holiday set are
-                    ' skipped.
-                    While d1 < dates("여름방학식")
-                        If d1.DayOfWeek <> DayOfWeek.Saturday AndAlso d1.DayOfWeek <> DayOfWeek.Sunday AndAlso Not holidayDates.Contains(d1.Date) Then s1Days += 1
-                        d1 = d1.AddDays(1)
-                    End While
-                End If
-                If dates.ContainsKey("여름개학식") AndAlso dates.ContainsKey("종업식") Then
-                    Dim d2 = dates("여름개학식")
-                    While d2 <= dates("종업식")
-                        If d2.DayOfWeek <> DayOfWeek.Saturday AndAlso d2.DayOfWeek <> DayOfWeek.Sunday AndAlso Not holidayDates.Contains(d2.Date) Then s2Days += 1
-                        d2 = d2.AddDays(1)
-                    End While
-                End If
-            End If
-        Catch : End Try
+        ' Fewer than four schedule rows means no days are counted, which leads to the 51%
+        ' fallback.
+        연간시수공용.학기수업일수(jGrade, s1Days, s2Days)
 
         Dim total As Integer = s1Days + s2Days
         If total <= 0 Then

@@ -7,16 +7,10 @@ Namespace Forms
 ''' 그 학교 자료(LoadSisu)를 받아 지금 시수와 다른 칸 수를 보여 주고, [가져오기]로 돌려준다.
 ''' </summary>
 Public Class OtherSchoolSisuForm
-    Inherits Form
+    Inherits OtherSchoolPickForm
 
     Private ReadOnly _연도 As String
     Private ReadOnly _지금 As String
-    Private ReadOnly _비교파일 As String
-    Private ReadOnly lstSchool As New ListBox With {.Dock = DockStyle.Fill, .IntegralHeight = False}
-    Private ReadOnly lblInfo As New Label With {.Dock = DockStyle.Bottom, .Height = 40, .TextAlign = ContentAlignment.MiddleLeft}
-    Private ReadOnly btnTake As New Button With {.Text = "가져오기", .Width = 100, .Enabled = False}
-    Private ReadOnly btnCancel As New Button With {.Text = "닫기", .Width = 80, .DialogResult = DialogResult.Cancel}
-    Private _목록 As List(Of String())
     Private _받은 As Tuple(Of String, String, String)
 
     ''' <summary>고른 학교의 시수 (x1 홀수학년, x2 짝수학년, x3 비례라벨). 가져오지 않았으면 Nothing.</summary>
@@ -27,21 +21,11 @@ Public Class OtherSchoolSisuForm
     ''' <param name="지금시수">지금 전학년 시트의 홀수학년 칸(SerializeFpA 꼴) — 다른 칸 수를 셀 때 쓴다.</param>
     ''' <param name="비교파일">지금 전학년 시트를 담은 .ss9 (창 제목에 적는다).</param>
     Public Sub New(연도 As String, 지금시수 As String, 비교파일 As String)
-        _연도 = 연도 : _지금 = If(지금시수, "") : _비교파일 = If(비교파일, "")
-        Text = 연도 & "학년도 다른 학교 시간배당" & If(_비교파일 = "", "", "  ·  비교: " & IO.Path.GetFileName(_비교파일))
-        Font = New Font("맑은 고딕", 9.5F)
-        StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(420, 480)
-        Dim 아래 As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .Height = 44, .FlowDirection = FlowDirection.RightToLeft, .Padding = New Padding(6)}
-        아래.Controls.AddRange(New Control() {btnCancel, btnTake})
-        Controls.AddRange(New Control() {lstSchool, lblInfo, 아래})
-        CancelButton = btnCancel
-        AddHandler Load, AddressOf 목록받기
-        AddHandler lstSchool.SelectedIndexChanged, AddressOf 학교고름
-        AddHandler btnTake.Click, AddressOf 가져오기
+        MyBase.New(연도 & "학년도 다른 학교 시간배당" & If(String.IsNullOrEmpty(비교파일), "", "  ·  비교: " & IO.Path.GetFileName(비교파일)))
+        _연도 = 연도 : _지금 = If(지금시수, "")
     End Sub
 
-    Private Sub 목록받기(sender As Object, e As EventArgs)
+    Protected Overrides Sub 목록받기(sender As Object, e As EventArgs)
         _목록 = EduApiClient.ListSisu(_연도, "")
         If _목록 Is Nothing OrElse _목록.Count = 0 Then
             lblInfo.Text = "서버에서 다른 학교 자료를 받지 못했습니다."
@@ -53,7 +37,7 @@ Public Class OtherSchoolSisuForm
         lblInfo.Text = _목록.Count & "곳 — 학교를 고르면 지금 시수와 견주어 봅니다."
     End Sub
 
-    Private Sub 학교고름(sender As Object, e As EventArgs)
+    Protected Overrides Sub 학교고름(sender As Object, e As EventArgs)
         _받은 = Nothing : btnTake.Enabled = False
         Dim i = lstSchool.SelectedIndex
         If i < 0 OrElse _목록 Is Nothing OrElse i >= _목록.Count Then Return
@@ -73,7 +57,7 @@ Public Class OtherSchoolSisuForm
         btnTake.Enabled = True
     End Sub
 
-    Private Sub 가져오기(sender As Object, e As EventArgs)
+    Protected Overrides Sub 가져오기(sender As Object, e As EventArgs)
         If _받은 Is Nothing Then Return
         ResultTuple = _받은
         ResultLabel = CStr(lstSchool.SelectedItem).Split("("c)(0).Trim()

@@ -199,14 +199,14 @@ Partial Public Class WeeklyPlanForm
     End Function
 
     ' ── 시수 셀 표시: 0이면 "·", 아니면 숫자 ────────────────────────────
-    Private Function SisuVal(n As Integer) As String
+    Friend Shared Function SisuVal(n As Integer) As String
         ' Totals bypass this, so a zero total shows as "0".
         Return If(n = 0, "·", n.ToString())
     End Function
 
     ' ── 화면 표시 폭 계산 ─────────────
     ' 한글·한자 등 비ASCII 문자 = 2, 영문·숫자 등 ASCII 문자 = 1
-    Private Function DispWidth(txt As String) As Integer
+    Private Shared Function DispWidth(txt As String) As Integer
         Dim w As Integer = 0
         For Each c As Char In txt
             ' For example, "국어" has width 4 and "12" has width 2.
@@ -217,13 +217,13 @@ Partial Public Class WeeklyPlanForm
 
     ' ── 고정폭 패딩: 전각문자 화면폭 고려 ───────────────────────────────
     ' target 폭 기준, 우측정렬
-    Private Function PadDisp(txt As String, target As Integer) As String
+    Private Shared Function PadDisp(txt As String, target As Integer) As String
         Dim padding As Integer = target - DispWidth(txt)
         ' Text wider than the target is not cut, so it pushes the following cells to the right.
         If padding < 0 Then padding = 0
         Return New String(" "c, padding) & txt
     End Function
-    Private Function BuildSisuRow(cells As List(Of String), totalText As String) As String
+    Friend Shared Function BuildSisuRow(cells As List(Of String), totalText As String) As String
         Dim sb As New System.Text.StringBuilder()
         For Each c In cells
             ' Each cell is right-aligned to width 7, so "국어" gets 3 leading spaces. All cells and
@@ -267,7 +267,7 @@ Partial Public Class WeeklyPlanForm
     End Function
 
     ' 시수 약칭 → 교과명
-    Private Function SubCodeName(code As String) As String
+    Friend Shared Function SubCodeName(code As String) As String
         Select Case code
             Case "국" : Return "국어"
             Case "수" : Return "수학"

@@ -93,62 +93,11 @@ Namespace Forms
     Public Function 학기기준시수(selectedGrade As Integer, sem As Integer) As Dictionary(Of String, Integer)
         Dim bySem As New Dictionary(Of String, Integer)
 
-        Dim sDays1 As Integer = 0, sDays2 As Integer = 0, sDaysTotal As Integer = 0
-        Try
-            Dim dtSch = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get학사일정(selectedGrade)
-            If dtSch IsNot Nothing AndAlso dtSch.Rows.Count >= 4 Then
-                Dim schDates As New Dictionary(Of String, Date)
-                For Each sr As DataRow In dtSch.Rows
-                    Dim sItem = sr("항목명").ToString().Trim()
-                    Dim sDateStr = sr("날짜").ToString().Trim().Replace("-", ".").Replace("/", ".")
-                    If sDateStr <> "" Then
-                        Dim parts = sDateStr.Split("."c)
-                        If parts.Length >= 3 Then
-                            Dim y = 0, m = 0, d = 0
-                            If Integer.TryParse(parts(0), y) AndAlso Integer.TryParse(parts(1), m) AndAlso Integer.TryParse(parts(2), d) Then
-                                Try : schDates(sItem) = New Date(y, m, d) : Catch : End Try
-                            End If
-                        End If
-                    End If
-                Next
-
-                ' 공휴일 처리
-                Dim holidayDates As New HashSet(Of Date)()
-                Dim holidayDt = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get공휴일(selectedGrade)
-                If holidayDt IsNot Nothing Then
-                    For Each hRow As DataRow In holidayDt.Rows
-                        Dim hDateStr = hRow("날짜").ToString().Trim().Replace("-", ".").Replace("/", ".")
-                        If hDateStr <> "" Then
-                            Dim parts = hDateStr.Split("."c)
-                            If parts.Length >= 3 Then
-                                Dim y = 0, m = 0, d = 0
-                                If Integer.TryParse(parts(0), y) AndAlso Integer.TryParse(parts(1), m) AndAlso Integer.TryParse(parts(2), d) Then
-                                    Try : holidayDates.Add(New Date(y, m, d)) : Catch : End Try
-                                End If
-                            End If
-                        End If
-                    Next
-                End If
-
-                If schDates.ContainsKey("시업식") AndAlso schDates.ContainsKey("여름방학식") Then
-                    Dim d1 = schDates("시업식")
-                    While d1 < schDates("여름방학식")
-                        If d1.DayOfWeek <> DayOfWeek.Saturday AndAlso d1.DayOfWeek <> DayOfWeek.Sunday AndAlso Not holidayDates.Contains(d1.Date) Then sDays1 += 1
-                        d1 = d1.AddDays(1)
-                    End While
-                End If
-                If schDates.ContainsKey("여름개학식") AndAlso schDates.ContainsKey("종업식") Then
-                    Dim d2 = schDates("여름개학식")
-                    While d2 <= schDates("종업식")
-                        If d2.DayOfWeek <> DayOfWeek.Saturday AndAlso d2.DayOfWeek <> DayOfWeek.Sunday AndAlso Not holidayDates.Contains(d2.Date) Then sDays2 += 1
-                        d2 = d2.AddDays(1)
-                    End While
-                End If
-                ' sDaysTotal stays 0 when the schedule is missing or short. CalcSemHoursByRatio
-                ' then falls back to the ":" mode or a 51% split.
-                sDaysTotal = sDays1 + sDays2
-            End If
-        Catch : End Try
+        Dim sDays1 As Integer = 0, sDays2 As Integer = 0
+        학기수업일수(selectedGrade, sDays1, sDays2)
+        ' sDaysTotal is 0 when the schedule is missing or short. CalcSemHoursByRatio
+        ' then falls back to the ":" mode or a 51% split.
+        Dim sDaysTotal As Integer = sDays1 + sDays2
 
         Try
             ' 시수조정 데이터를 그대로 읽어서 교과 기준값으로 사용
@@ -244,6 +193,71 @@ Namespace Forms
 
         Return bySem
     End Function
+
+    ''' <summary>
+    ''' 학사일정의 1·2학기 수업일수(주말·공휴일 뺌). 일정이 4줄 미만이거나 못 읽으면 0, 0.
+    ''' 담임 학기 기준 시수와 전담 학기 배분(JeondamYearTimetableForm)이 함께 쓴다.
+    ''' </summary>
+    Public Sub 학기수업일수(grade As Integer, ByRef sDays1 As Integer, ByRef sDays2 As Integer)
+        sDays1 = 0 : sDays2 = 0
+        Try
+            Dim dtSch = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get학사일정(grade)
+            If dtSch IsNot Nothing AndAlso dtSch.Rows.Count >= 4 Then
+                Dim schDates As New Dictionary(Of String, Date)
+                For Each sr As DataRow In dtSch.Rows
+                    Dim sItem = sr("항목명").ToString().Trim()
+                    Dim sDateStr = sr("날짜").ToString().Trim().Replace("-", ".").Replace("/", ".")
+                    If sDateStr <> "" Then
+                        Dim parts = sDateStr.Split("."c)
+                        If parts.Length >= 3 Then
+                            Dim y = 0, m = 0, d = 0
+                            If Integer.TryParse(parts(0), y) AndAlso Integer.TryParse(parts(1), m) AndAlso Integer.TryParse(parts(2), d) Then
+                                ' Impossible dates are skipped silently. A repeated 항목명 keeps the
+                                ' last date read.
+                                Try : schDates(sItem) = New Date(y, m, d) : Catch : End Try
+                            End If
+                        End If
+                    End If
+                Next
+
+                ' 공휴일 처리
+                Dim holidayDates As New HashSet(Of Date)()
+                Dim holidayDt = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get공휴일(grade)
+                If holidayDt IsNot Nothing Then
+                    For Each hRow As DataRow In holidayDt.Rows
+                        Dim hDateStr = hRow("날짜").ToString().Trim().Replace("-", ".").Replace("/", ".")
+                        If hDateStr <> "" Then
+                            Dim parts = hDateStr.Split("."c)
+                            If parts.Length >= 3 Then
+                                Dim y = 0, m = 0, d = 0
+                                If Integer.TryParse(parts(0), y) AndAlso Integer.TryParse(parts(1), m) AndAlso Integer.TryParse(parts(2), d) Then
+                                    Try : holidayDates.Add(New Date(y, m, d)) : Catch : End Try
+                                End If
+                            End If
+                        End If
+                    Next
+                End If
+
+                If schDates.ContainsKey("시업식") AndAlso schDates.ContainsKey("여름방학식") Then
+                    Dim d1 = schDates("시업식")
+                    ' Semester 1 counts weekdays from 시업식 up to but not including 여름방학식. Semester
+                    ' 2 below includes 종업식 itself. Weekends and any date in the holiday set are
+                    ' skipped.
+                    While d1 < schDates("여름방학식")
+                        If d1.DayOfWeek <> DayOfWeek.Saturday AndAlso d1.DayOfWeek <> DayOfWeek.Sunday AndAlso Not holidayDates.Contains(d1.Date) Then sDays1 += 1
+                        d1 = d1.AddDays(1)
+                    End While
+                End If
+                If schDates.ContainsKey("여름개학식") AndAlso schDates.ContainsKey("종업식") Then
+                    Dim d2 = schDates("여름개학식")
+                    While d2 <= schDates("종업식")
+                        If d2.DayOfWeek <> DayOfWeek.Saturday AndAlso d2.DayOfWeek <> DayOfWeek.Sunday AndAlso Not holidayDates.Contains(d2.Date) Then sDays2 += 1
+                        d2 = d2.AddDays(1)
+                    End While
+                End If
+            End If
+        Catch : End Try
+    End Sub
 
     Private Function CalcSemHoursByRatio(selectedGrade As Integer, row As DataRow, sem As Integer,
                                          sDays1 As Integer, sDays2 As Integer, sDaysTotal As Integer,

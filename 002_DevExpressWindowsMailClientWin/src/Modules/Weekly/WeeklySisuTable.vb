@@ -1,5 +1,6 @@
 Imports FarPoint.Win.Spread
 Imports DevExpress.WindowsMailClient.Win.Data
+Imports DevExpress.WindowsMailClient.Win.Forms
 
 Namespace Modules.Weekly
 
@@ -7,6 +8,7 @@ Namespace Modules.Weekly
     ''' 주간학습 시수표(시수·계획·실시·누계·기준) 한 벌 — 과목형(WeeklySubjectForm)과 가로형(WeeklyHorizForm)이
     ''' 함께 쓴다. 화면 표(Fill)와 한글 양식의 과목별 시수 행(ExportRows)을 같은 계산으로 만든다.
     ''' holidayDays 에 든 요일(0=월~4=금)의 수업은 이번 주 수에서 뺀다.
+    ''' 칸 꼴(SisuVal·BuildSisuRow)과 과목 이름(SubCodeName)은 WeeklyPlanForm 의 것을 함께 쓴다.
     ''' </summary>
     Public Module WeeklySisuTable
 
@@ -46,9 +48,9 @@ Namespace Modules.Weekly
 
         Dim headerDisp As New List(Of String)()
         For Each k In sisuColKeys
-            headerDisp.Add(SubCodeName(k))
+            headerDisp.Add(WeeklyPlanForm.SubCodeName(k))
         Next
-        s.Cells(startRow, col).Value = BuildSisuRow(headerDisp, "합계")
+        s.Cells(startRow, col).Value = WeeklyPlanForm.BuildSisuRow(headerDisp, "합계")
 
         Dim annualByCode As New Dictionary(Of String, Integer)()
         Dim monthlyByCode As New Dictionary(Of String, Integer)()
@@ -91,70 +93,34 @@ Namespace Modules.Weekly
         Dim monthlyTotal As Integer = 0
         For Each k In sisuColKeys
             Dim v As Integer = If(annualByCode.ContainsKey(k), annualByCode(k), 0)
-            row0cells.Add(SisuVal(v))
+            row0cells.Add(WeeklyPlanForm.SisuVal(v))
             monthlyTotal += v
         Next
         ' This row shows the semester hours from annualByCode. The last row, at startRow + 4,
         ' shows the 기준시수 from monthlyByCode.
-        s.Cells(startRow + 1, col).Value = BuildSisuRow(row0cells, monthlyTotal.ToString())
+        s.Cells(startRow + 1, col).Value = WeeklyPlanForm.BuildSisuRow(row0cells, monthlyTotal.ToString())
 
         Dim row1cells As New List(Of String)
         For Each k In sisuColKeys
-            row1cells.Add(SisuVal(If(weekCountBySubject.ContainsKey(k), weekCountBySubject(k), 0)))
+            row1cells.Add(WeeklyPlanForm.SisuVal(If(weekCountBySubject.ContainsKey(k), weekCountBySubject(k), 0)))
         Next
-        s.Cells(startRow + 2, col).Value = BuildSisuRow(row1cells, totalLessons.ToString())
+        s.Cells(startRow + 2, col).Value = WeeklyPlanForm.BuildSisuRow(row1cells, totalLessons.ToString())
 
         Dim row2cells As New List(Of String)
         For Each k In sisuColKeys
-            row2cells.Add(SisuVal(If(accum.ContainsKey(k), accum(k), 0)))
+            row2cells.Add(WeeklyPlanForm.SisuVal(If(accum.ContainsKey(k), accum(k), 0)))
         Next
-        s.Cells(startRow + 3, col).Value = BuildSisuRow(row2cells, totalWeekAccum.ToString())
+        s.Cells(startRow + 3, col).Value = WeeklyPlanForm.BuildSisuRow(row2cells, totalWeekAccum.ToString())
 
         Dim row3cells As New List(Of String)
         Dim annualTotal As Integer = 0
         For Each k In sisuColKeys
             Dim v As Integer = If(monthlyByCode.ContainsKey(k), monthlyByCode(k), 0)
-            row3cells.Add(SisuVal(v))
+            row3cells.Add(WeeklyPlanForm.SisuVal(v))
             annualTotal += v
         Next
-        s.Cells(startRow + 4, col).Value = BuildSisuRow(row3cells, annualTotal.ToString())
+        s.Cells(startRow + 4, col).Value = WeeklyPlanForm.BuildSisuRow(row3cells, annualTotal.ToString())
     End Sub
-
-    Private Function SisuVal(n As Integer) As String
-        ' Zero is shown as a middle dot so unplanned subjects stand apart from counted ones.
-        Return If(n = 0, "·", n.ToString())
-    End Function
-
-    Private Function DispWidth(s As String) As Integer
-        Dim w As Integer = 0
-        For Each c As Char In s
-            ' Any character above 127 (Hangul, for example) counts as two columns. So "국어" is
-            ' 4 wide and gets 3 spaces of padding to reach 7.
-            w += If(AscW(c) > 127, 2, 1)
-        Next
-        Return w
-    End Function
-
-    Private Function PadDisp(s As String, target As Integer) As String
-        Dim pad As Integer = target - DispWidth(s)
-        If pad < 0 Then pad = 0
-        ' Text is right-aligned. Text wider than the target gets no padding and is not cut, so
-        ' it pushes later columns to the right.
-        Return New String(" "c, pad) & s
-    End Function
-
-    ''' <summary>
-    ''' Every subject cell and the final total take 7 display columns. With the 7 subjects of
-    ''' grades 1–2, a row is 8 × 7 = 56 columns wide.
-    ''' </summary>
-    Private Function BuildSisuRow(cells As List(Of String), totalText As String) As String
-        Dim sb As New System.Text.StringBuilder()
-        For Each c In cells
-            sb.Append(PadDisp(c, 7))
-        Next
-        sb.Append(PadDisp(totalText, 7))
-        Return sb.ToString()
-    End Function
 
     Friend Function SubNameToCode(name As String) As String
         Select Case name
@@ -175,34 +141,6 @@ Namespace Modules.Weekly
             Case "영어" : Return "영"
             ' An empty code tells callers to skip the row.
             Case Else : Return ""
-        End Select
-    End Function
-
-    Friend Function SubCodeName(code As String) As String
-        Select Case code
-            Case "국" : Return "국어"
-            Case "수" : Return "수학"
-            Case "바" : Return "바생"
-            Case "슬" : Return "슬생"
-            Case "즐" : Return "즐생"
-            Case "창" : Return "창체"
-            Case "종" : Return "창체종합"
-            Case "자" : Return "창체(자)"
-            Case "동" : Return "창체(동)"
-            Case "진" : Return "창체(진)"
-            Case "입" : Return "입학초기적응"
-            Case "통" : Return "통합"
-            Case "학" : Return "학자"
-            Case "도" : Return "도덕"
-            Case "사" : Return "사회"
-            Case "과" : Return "과학"
-            Case "실" : Return "실과"
-            Case "체" : Return "체육"
-            Case "음" : Return "음악"
-            Case "미" : Return "미술"
-            Case "영" : Return "영어"
-            ' Unknown codes are shown as they are.
-            Case Else : Return code
         End Select
     End Function
 
@@ -296,7 +234,7 @@ Namespace Modules.Weekly
             ' 누계 20 and 계획 4 it gives 16; with 누계 3 and 계획 5 it gives 0 rather than -2.
             Dim jusu = Math.Max(0, gehoek - silsi)
             result.Add({
-                SubCodeName(code),
+                WeeklyPlanForm.SubCodeName(code),
                 jusu.ToString(),
                 silsu.ToString(),
                 silsi.ToString(),

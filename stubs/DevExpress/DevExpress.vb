@@ -1,1 +1,0 @@
-' Stand-in for DevExpress, which can't be had here: only the members the program calls.

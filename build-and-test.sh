@@ -10,5 +10,4 @@ status=0
 for t in tests/*/bin/Debug/net48/*.Tests.dll; do
   (cd "$(dirname "$t")" && xvfb-run -a mono "$runner" "$(basename "$t")" -noappdomain) || status=1
 done
-if [ -f 002_DevExpressWindowsMailClientWin/src/obj/.not-in-solution ]; then :; fi
 exit $status

@@ -4,7 +4,7 @@ set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
 dotnet build Project.slnx -nologo -v:q
-if [ -f stubs/Server/start.sh ]; then bash stubs/Server/start.sh; fi
+bash stubs/Server/start.sh
 runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 status=0
 for t in tests/*/bin/Debug/net48/*.Tests.dll; do

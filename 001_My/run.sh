@@ -6,14 +6,8 @@ set -euo pipefail
 cd "$(dirname "$0")"
 dotnet build src/App.vbproj -nologo -v:q
 bash ../stubs/Server/start.sh
-addr="http://127.0.0.1:${STUB_SERVER_PORT:-8099}"
-
-# Mono keeps HKCU under ~/.mono/registry/CurrentUser, one values.xml per key (path in lower case).
-reg=~/.mono/registry/CurrentUser/software/lanlenixinfo/lanlenixtogether/values.xml
-mkdir -p "$(dirname "$reg")"
-[ -f "$reg" ] || printf '<values>\n</values>\n' >"$reg"
-sed -i '/<value name="서버주소"/{N;d}' "$reg"
-sed -i "s|</values>|<value name=\"서버주소\"\ntype=\"string\">$addr</value>\n</values>|" "$reg"
+. ../setreg.sh
+setreg software/lanlenixinfo/lanlenixtogether 서버주소 "http://127.0.0.1:${STUB_SERVER_PORT:-8099}"
 
 cd src/bin/Debug/net48
 export MONO_IOMAP=all

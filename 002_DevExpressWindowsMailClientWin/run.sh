@@ -8,15 +8,7 @@ cd "$(dirname "$0")"
 dotnet build src/DevExpressWindowsMailClientWin.vbproj -nologo -v:q
 bash ../stubs/Server/start.sh
 web="http://127.0.0.1:${STUB_SERVER_PORT:-8099}"
-
-# Mono keeps HKCU under ~/.mono/registry/CurrentUser, one values.xml per key (path in lower case).
-setreg() {
-  local f=~/.mono/registry/CurrentUser/$1/values.xml
-  mkdir -p "$(dirname "$f")"
-  [ -f "$f" ] || printf '<values>\n</values>\n' >"$f"
-  sed -i "/<value name=\"$2\"/{N;d}" "$f"
-  sed -i "s|</values>|<value name=\"$2\"\ntype=\"string\">$3</value>\n</values>|" "$f"
-}
+. ../setreg.sh
 main=software/easyedu/main
 setreg $main ServerUrl "$web"
 setreg $main DbUrl "$web/"

@@ -176,11 +176,10 @@ Namespace DevExpress.XtraEditors.Calendar
 
     ' What lies under a point of a calendar.
     Public Class CalendarHitInfo
-        Public ReadOnly Property HitPoint As Point
         Public ReadOnly Property HitDate As Date
         Public ReadOnly Property IsInCell As Boolean
-        Public Sub New(pt As Point, hitDate As Date, inCell As Boolean)
-            HitPoint = pt : Me.HitDate = hitDate : IsInCell = inCell
+        Public Sub New(hitDate As Date, inCell As Boolean)
+            Me.HitDate = hitDate : IsInCell = inCell
         End Sub
     End Class
 End Namespace

@@ -74,12 +74,11 @@ Namespace DevExpress.XtraGrid.Views.Base
 
     Public Class RowCellCustomDrawEventArgs
         Inherits EventArgs
-        Public Sub New(rowHandle As Integer, column As Columns.GridColumn, cellValue As Object, displayText As String,
+        Public Sub New(column As Columns.GridColumn, cellValue As Object, displayText As String,
                        bounds As Rectangle, cache As Utils.Drawing.GraphicsCache, appearance As AppearanceObject)
-            Me.RowHandle = rowHandle : Me.Column = column : Me.CellValue = cellValue : Me.DisplayText = displayText
+            Me.Column = column : Me.CellValue = cellValue : Me.DisplayText = displayText
             Me.Bounds = bounds : Me.Cache = cache : Me.Appearance = appearance
         End Sub
-        Public ReadOnly Property RowHandle As Integer
         Public ReadOnly Property Column As Columns.GridColumn
         Public ReadOnly Property CellValue As Object
         Public Property DisplayText As String
@@ -279,7 +278,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
                 If Not Appearance.HideSelectionRow.ForeColor.IsEmpty Then e.CellStyle.SelectionForeColor = Appearance.HideSelectionRow.ForeColor
             End If
             Dim a As New AppearanceObject()
-            RaiseEvent RowCellStyle(Me, New RowCellStyleEventArgs(e.RowIndex, c, e.Value, a))
+            RaiseEvent RowCellStyle(Me, New RowCellStyleEventArgs(c, e.Value, a))
             If Not a.BackColor.IsEmpty Then e.CellStyle.BackColor = a.BackColor : e.CellStyle.SelectionBackColor = a.BackColor
             If Not a.ForeColor.IsEmpty Then e.CellStyle.ForeColor = a.ForeColor : e.CellStyle.SelectionForeColor = a.ForeColor
             If a.Font IsNot Nothing Then e.CellStyle.Font = a.Font
@@ -295,7 +294,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
             a.Font = e.CellStyle.Font
             a.TextOptions.HAlignment = c.AppearanceCell.TextOptions.HAlignment
             a.TextOptions.WordWrap = c.AppearanceCell.TextOptions.WordWrap
-            Dim args As New Base.RowCellCustomDrawEventArgs(e.RowIndex, c, e.Value, Convert.ToString(e.FormattedValue),
+            Dim args As New Base.RowCellCustomDrawEventArgs(c, e.Value, Convert.ToString(e.FormattedValue),
                                                            e.CellBounds, New Utils.Drawing.GraphicsCache(e.Graphics), a)
             RaiseEvent CustomDrawCell(Me, args)
             If args.Handled Then
@@ -356,10 +355,9 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
     Public Class RowCellStyleEventArgs
         Inherits EventArgs
-        Public Sub New(rowHandle As Integer, column As Columns.GridColumn, cellValue As Object, appearance As AppearanceObject)
-            Me.RowHandle = rowHandle : Me.Column = column : Me.CellValue = cellValue : Me.Appearance = appearance
+        Public Sub New(column As Columns.GridColumn, cellValue As Object, appearance As AppearanceObject)
+            Me.Column = column : Me.CellValue = cellValue : Me.Appearance = appearance
         End Sub
-        Public ReadOnly Property RowHandle As Integer
         Public ReadOnly Property Column As Columns.GridColumn
         Public ReadOnly Property CellValue As Object
         Public ReadOnly Property Appearance As AppearanceObject

@@ -48,7 +48,6 @@ Namespace DevExpress.XtraScheduler
     Public Class AppointmentLabel
         Public Property Id As Object
         Public Property DisplayName As String
-        Public Property MenuCaption As String
         Public Property Color As Color
     End Class
 
@@ -56,7 +55,7 @@ Namespace DevExpress.XtraScheduler
         Inherits System.Collections.ObjectModel.Collection(Of AppointmentLabel)
 
         Public Function CreateNewLabel(id As Object, displayName As String, menuCaption As String, color As Color) As AppointmentLabel
-            Dim l As New AppointmentLabel With {.Id = id, .DisplayName = displayName, .MenuCaption = menuCaption, .Color = color}
+            Dim l As New AppointmentLabel With {.Id = id, .DisplayName = displayName, .Color = color}
             Add(l)
             Return l
         End Function
@@ -538,11 +537,11 @@ Namespace DevExpress.XtraScheduler
                 Dim start = GridStart(_first.AddMonths(m))
                 For r = 0 To 5
                     For c = 0 To 6
-                        If CellBounds(m, r, c).Contains(p) Then Return New CalendarHitInfo(p, start.AddDays(r * 7 + c), True)
+                        If CellBounds(m, r, c).Contains(p) Then Return New CalendarHitInfo(start.AddDays(r * 7 + c), True)
                     Next
                 Next
             Next
-            Return New CalendarHitInfo(p, Date.MinValue, False)
+            Return New CalendarHitInfo(Date.MinValue, False)
         End Function
 
         Protected Overrides Sub OnMouseDown(e As MouseEventArgs)

@@ -23,10 +23,7 @@ Namespace DevExpress.XtraSplashScreen
         Public Property LoadingIndicatorType As FluentLoadingIndicatorType
         Public Property OpacityColor As Color = Color.FromArgb(16, 110, 190)
         Public Property Opacity As Integer = 255
-        Public ReadOnly Property AppearanceTitle As New AppearanceObject()
-        Public ReadOnly Property AppearanceSubtitle As New AppearanceObject()
         Public ReadOnly Property AppearanceLeftFooter As New AppearanceObject()
-        Public ReadOnly Property AppearanceRightFooter As New AppearanceObject()
         Public ReadOnly Property LogoImageOptions As New ImageOptions()
     End Class
 
@@ -109,7 +106,6 @@ Namespace DevExpress.XtraSplashScreen
             _leftFooter.Text = options.LeftFooter
             _rightFooter.Text = options.RightFooter
             options.AppearanceLeftFooter.ApplyTo(_leftFooter)
-            options.AppearanceRightFooter.ApplyTo(_rightFooter)
             _leftFooter.AutoEllipsis = options.AppearanceLeftFooter.TextOptions.WordWrap = WordWrap.NoWrap
         End Sub
 

@@ -521,8 +521,88 @@ Namespace FarPoint.Win.Spread
         End Function
     End Class
 
+    ''' <summary>A cell, row or column (or a block of them): the style settings read and written through it.</summary>
+    Public MustInherit Class StyledRange
+        Friend MustOverride Function GetStyle(Of T)(name As String, dflt As T) As T
+        Friend MustOverride Sub SetStyle(name As String, value As Object)
+
+        Public Property Locked As Boolean
+            Get
+                Return GetStyle("Locked", False)
+            End Get
+            Set(value As Boolean)
+                SetStyle("Locked", value)
+            End Set
+        End Property
+        Public Property BackColor As Color
+            Get
+                Return GetStyle("BackColor", Color.Empty)
+            End Get
+            Set(value As Color)
+                SetStyle("BackColor", value)
+            End Set
+        End Property
+        Public Property ForeColor As Color
+            Get
+                Return GetStyle("ForeColor", Color.Empty)
+            End Get
+            Set(value As Color)
+                SetStyle("ForeColor", value)
+            End Set
+        End Property
+        Public Property Font As Font
+            Get
+                Return GetStyle(Of Font)("Font", Nothing)
+            End Get
+            Set(value As Font)
+                SetStyle("Font", value)
+            End Set
+        End Property
+        Public Property HorizontalAlignment As CellHorizontalAlignment
+            Get
+                Return GetStyle("HorizontalAlignment", CellHorizontalAlignment.General)
+            End Get
+            Set(value As CellHorizontalAlignment)
+                SetStyle("HorizontalAlignment", value)
+            End Set
+        End Property
+        Public Property VerticalAlignment As CellVerticalAlignment
+            Get
+                Return GetStyle("VerticalAlignment", CellVerticalAlignment.General)
+            End Get
+            Set(value As CellVerticalAlignment)
+                SetStyle("VerticalAlignment", value)
+            End Set
+        End Property
+        Public Property CellType As ICellType
+            Get
+                Return GetStyle(Of ICellType)("CellType", Nothing)
+            End Get
+            Set(value As ICellType)
+                SetStyle("CellType", value)
+            End Set
+        End Property
+        Public Property Border As IBorder
+            Get
+                Return GetStyle(Of IBorder)("Border", Nothing)
+            End Get
+            Set(value As IBorder)
+                SetStyle("Border", value)
+            End Set
+        End Property
+        Public Property TextIndent As Integer
+            Get
+                Return GetStyle("TextIndent", 0)
+            End Get
+            Set(value As Integer)
+                SetStyle("TextIndent", value)
+            End Set
+        End Property
+    End Class
+
     ''' <summary>A cell or a block of cells (inclusive corners) of one area; reads from the first cell, writes to all.</summary>
     Public Class Cell
+        Inherits StyledRange
         Private ReadOnly _s As SheetView, _a As Area, _r As Integer, _c As Integer, _r2 As Integer, _c2 As Integer
 
         Friend Sub New(s As SheetView, a As Area, r As Integer, c As Integer, r2 As Integer, c2 As Integer)
@@ -543,10 +623,10 @@ Namespace FarPoint.Win.Spread
             If _a = Area.Data Then _s.RaiseCellChanged(_r, _c) Else _s.Repaint()
         End Sub
 
-        Private Function Eff(Of T)(name As String, dflt As T) As T
+        Friend Overrides Function GetStyle(Of T)(name As String, dflt As T) As T
             Return _s.EffV(_a, _r, _c, name, dflt)
         End Function
-        Private Sub SetStyle(name As String, value As Object)
+        Friend Overrides Sub SetStyle(name As String, value As Object)
             ForEach(Sub(d, r, c) d.Style.SetV(name, value))
         End Sub
 
@@ -621,87 +701,15 @@ Namespace FarPoint.Win.Spread
             End Set
         End Property
 
-        Public Property Locked As Boolean
-            Get
-                Return Eff("Locked", False)
-            End Get
-            Set(value As Boolean)
-                SetStyle("Locked", value)
-            End Set
-        End Property
-        Public Property BackColor As Color
-            Get
-                Return Eff("BackColor", Color.Empty)
-            End Get
-            Set(value As Color)
-                SetStyle("BackColor", value)
-            End Set
-        End Property
-        Public Property ForeColor As Color
-            Get
-                Return Eff("ForeColor", Color.Empty)
-            End Get
-            Set(value As Color)
-                SetStyle("ForeColor", value)
-            End Set
-        End Property
-        Public Property Font As Font
-            Get
-                Return Eff(Of Font)("Font", Nothing)
-            End Get
-            Set(value As Font)
-                SetStyle("Font", value)
-            End Set
-        End Property
-        Public Property HorizontalAlignment As CellHorizontalAlignment
-            Get
-                Return Eff("HorizontalAlignment", CellHorizontalAlignment.General)
-            End Get
-            Set(value As CellHorizontalAlignment)
-                SetStyle("HorizontalAlignment", value)
-            End Set
-        End Property
-        Public Property VerticalAlignment As CellVerticalAlignment
-            Get
-                Return Eff("VerticalAlignment", CellVerticalAlignment.General)
-            End Get
-            Set(value As CellVerticalAlignment)
-                SetStyle("VerticalAlignment", value)
-            End Set
-        End Property
-        Public Property CellType As ICellType
-            Get
-                Return Eff(Of ICellType)("CellType", Nothing)
-            End Get
-            Set(value As ICellType)
-                SetStyle("CellType", value)
-            End Set
-        End Property
         Public Sub ResetCellType()
             ForEach(Sub(d, r, c) d.Style.Values.Remove("CellType"))
         End Sub
-        Public Property Border As IBorder
-            Get
-                Return Eff(Of IBorder)("Border", Nothing)
-            End Get
-            Set(value As IBorder)
-                SetStyle("Border", value)
-            End Set
-        End Property
         Public Property VisualStyles As VisualStyles
             Get
-                Return Eff("VisualStyles", VisualStyles.Auto)
+                Return GetStyle("VisualStyles", VisualStyles.Auto)
             End Get
             Set(value As VisualStyles)
                 SetStyle("VisualStyles", value)
-            End Set
-        End Property
-        Public Property TextIndent As Integer
-            Get
-                Return Eff("TextIndent", 0)
-            End Get
-            Set(value As Integer)
-                SetStyle("TextIndent", value)
             End Set
         End Property
 
@@ -755,6 +763,7 @@ Namespace FarPoint.Win.Spread
 
     ''' <summary>A row or column (or a run of them) of one area; index -1 is the area's default.</summary>
     Public MustInherit Class LineBase
+        Inherits StyledRange
         Friend ReadOnly S As SheetView, A As Area, I1 As Integer, I2 As Integer, IsRow As Boolean
 
         Friend Sub New(s As SheetView, a As Area, i1 As Integer, i2 As Integer, isRow As Boolean)
@@ -777,10 +786,10 @@ Namespace FarPoint.Win.Spread
             Dim f = First()
             Return If(f IsNot Nothing, f.Style, S.AreaDefault(A))
         End Function
-        Friend Function GetStyle(Of T)(name As String, dflt As T) As T
+        Friend Overrides Function GetStyle(Of T)(name As String, dflt As T) As T
             Return StyleOf().GetV(name, dflt)
         End Function
-        Friend Sub SetStyle(name As String, value As Object)
+        Friend Overrides Sub SetStyle(name As String, value As Object)
             If I1 < 0 Then S.AreaDefault(A).SetV(name, value) : S.Repaint() : Return
             ForEach(Sub(l) l.Style.SetV(name, value))
         End Sub
@@ -868,79 +877,6 @@ Namespace FarPoint.Win.Spread
             End Get
             Set(value As MergePolicy)
                 ForEach(Sub(l) l.MergePolicy = value)
-            End Set
-        End Property
-
-        Public Property Locked As Boolean
-            Get
-                Return GetStyle("Locked", False)
-            End Get
-            Set(value As Boolean)
-                SetStyle("Locked", value)
-            End Set
-        End Property
-        Public Property BackColor As Color
-            Get
-                Return GetStyle("BackColor", Color.Empty)
-            End Get
-            Set(value As Color)
-                SetStyle("BackColor", value)
-            End Set
-        End Property
-        Public Property ForeColor As Color
-            Get
-                Return GetStyle("ForeColor", Color.Empty)
-            End Get
-            Set(value As Color)
-                SetStyle("ForeColor", value)
-            End Set
-        End Property
-        Public Property Font As Font
-            Get
-                Return GetStyle(Of Font)("Font", Nothing)
-            End Get
-            Set(value As Font)
-                SetStyle("Font", value)
-            End Set
-        End Property
-        Public Property HorizontalAlignment As CellHorizontalAlignment
-            Get
-                Return GetStyle("HorizontalAlignment", CellHorizontalAlignment.General)
-            End Get
-            Set(value As CellHorizontalAlignment)
-                SetStyle("HorizontalAlignment", value)
-            End Set
-        End Property
-        Public Property VerticalAlignment As CellVerticalAlignment
-            Get
-                Return GetStyle("VerticalAlignment", CellVerticalAlignment.General)
-            End Get
-            Set(value As CellVerticalAlignment)
-                SetStyle("VerticalAlignment", value)
-            End Set
-        End Property
-        Public Property CellType As ICellType
-            Get
-                Return GetStyle(Of ICellType)("CellType", Nothing)
-            End Get
-            Set(value As ICellType)
-                SetStyle("CellType", value)
-            End Set
-        End Property
-        Public Property Border As IBorder
-            Get
-                Return GetStyle(Of IBorder)("Border", Nothing)
-            End Get
-            Set(value As IBorder)
-                SetStyle("Border", value)
-            End Set
-        End Property
-        Public Property TextIndent As Integer
-            Get
-                Return GetStyle("TextIndent", 0)
-            End Get
-            Set(value As Integer)
-                SetStyle("TextIndent", value)
             End Set
         End Property
     End Class

@@ -3,40 +3,19 @@
 ' subscriptions and reports live in MariaDB (chat_* tables in schema.sql). School-side rooms are kept apart per
 ' (sido|school); national rooms (dmx_, grpx_, grade_) share one scope. Push goes through the SignalR hub in
 ' ChatHub.vb; without a push URL the client polls. Settings: STUB_EDU_API_KEY (YOUR_EDU_API_KEY), STUB_HQ_PW (YOUR_HQ_PW).
-Imports System.Text.Json
 Imports System.Text.Json.Nodes
-Imports System.Text.Encodings.Web
 
 Module ChatApi
-    Private ReadOnly Opts As New JsonSerializerOptions With {.Encoder = JavaScriptEncoder.UnsafeRelaxedJsonEscaping}
-
     Public Sub Handle(ctx As HttpListenerContext, op As String)
-        If ctx.Request.Headers("X-Edu-Key") <> Setting("STUB_EDU_API_KEY", "YOUR_EDU_API_KEY") Then
-            Reply(ctx, 401, "{""ok"":false,""msg"":""invalid key""}", "application/json")
-            Return
-        End If
-        Dim body = Encoding.UTF8.GetString(ReadBody(ctx))
-        Dim req = If(String.IsNullOrWhiteSpace(body), New JsonObject, JsonNode.Parse(body).AsObject())
-        Dim res As JsonNode
-        Using cn = OpenDb()
-            res = Answer(cn, op, req)
-        End Using
-        If res Is Nothing Then
-            Reply(ctx, 404, "{""ok"":false,""msg"":""unknown api""}", "application/json")
-        Else
-            Reply(ctx, 200, res.ToJsonString(Opts), "application/json; charset=utf-8")
-        End If
+        EduApi.Serve(ctx, Function(cn, req) Answer(cn, op, req))
     End Sub
 
-    ''' <summary>National rooms share scope ""; the rest belong to the sender's sido|school.</summary>
     Private Function ScopeOf(req As JsonObject, room As String) As String
-        If room.StartsWith("dmx_") OrElse room.StartsWith("grpx_") OrElse room.StartsWith("grade_") Then Return ""
-        If S(req, "sido") = "" AndAlso S(req, "school") = "" Then Return ""
-        Return S(req, "sido") & "|" & S(req, "school")
+        Return ChatHub.Scope(room, S(req, "sido"), S(req, "school"))
     End Function
 
     Private Function Items(rows As IEnumerable(Of JsonNode)) As JsonObject
-        Return Ok("items", New JsonArray(rows.ToArray()))
+        Return Ok("items", Arr(rows))
     End Function
 
     Private Const MsgCols As String = "num, sender_key, sender, content, time, file_id, file_name, reply_to, reply_sender, reply_text, ver, deleted, deleted_by, edited, updated"

@@ -102,6 +102,11 @@ Module EduApi
             EduApiShare.ResetLink(ctx)
             Return
         End If
+        Serve(ctx, Function(cn, req) Answer(cn, p.Substring(5), req, ctx))
+    End Sub
+
+    ''' <summary>Checks X-Edu-Key, reads the request (JSON body, or a GET's query) and replies answer's JSON; 404 for Nothing.</summary>
+    Public Sub Serve(ctx As HttpListenerContext, answer As Func(Of MySqlConnection, JsonObject, JsonNode))
         If ctx.Request.Headers("X-Edu-Key") <> Setting("STUB_EDU_API_KEY", "YOUR_EDU_API_KEY") Then
             Reply(ctx, 401, "{""ok"":false,""msg"":""invalid key""}", "application/json")
             Return
@@ -118,7 +123,7 @@ Module EduApi
         End If
         Dim res As JsonNode
         Using cn = OpenDb()
-            res = Answer(cn, p.Substring(5), req, ctx)
+            res = answer(cn, req)
         End Using
         If res Is Nothing Then
             Reply(ctx, 404, "{""ok"":false,""msg"":""unknown api""}", "application/json")
@@ -310,6 +315,10 @@ Module EduApi
 
     Public Function Fail(msg As String) As JsonObject
         Return New JsonObject From {{"ok", False}, {"msg", msg}}
+    End Function
+
+    Public Function Arr(items As IEnumerable(Of JsonNode)) As JsonArray
+        Return New JsonArray(items.ToArray())
     End Function
 
     Public Function Strs(values As IEnumerable(Of String)) As JsonArray

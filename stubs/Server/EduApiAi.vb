@@ -106,7 +106,7 @@ Module EduApiAi
                 r.Hits += 1
                 Update(cn, r)
                 If kind = "lesson" Then Return Ok("plan", S(r.Data, "plan"))
-                Return Ok("rows", New JsonArray(Rows(cn, kind, False, k:=KeyOf(r.Data, "band,subj,topic,sido,school,user")).Select(Function(x) CType(Out(x), JsonNode)).ToArray()))
+                Return Ok("rows", Arr(Rows(cn, kind, False, k:=KeyOf(r.Data, "band,subj,topic,sido,school,user")).Select(Function(x) Out(x))))
             Case "lesson/make"
                 ' a lesson plan laid out from the lesson's own fields
                 Dim plan = String.Join(vbCrLf, {
@@ -123,8 +123,8 @@ Module EduApiAi
                 Return KanDict(cn, op, req)
             Case "seongchwi/get", "pyeongseong/get"
                 Dim kind = op.Split("/"c)(0)
-                Return Ok("items", New JsonArray(Rows(cn, kind, True, req, If(kind = "seongchwi", "band,code", "subject,grade,semester,code,pub")).
-                    Select(Function(r) CType(Out(r), JsonNode)).ToArray()))
+                Return Ok("items", Arr(Rows(cn, kind, True, req, If(kind = "seongchwi", "band,code", "subject,grade,semester,code,pub")).
+                    Select(Function(r) Out(r))))
         End Select
         Return Nothing
     End Function

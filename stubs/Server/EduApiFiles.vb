@@ -10,7 +10,6 @@ Imports System.Net.Sockets
 Imports System.Security.Cryptography
 Imports System.Text.Json.Nodes
 Imports System.Text.RegularExpressions
-Imports System.Threading
 
 Module EduApiFiles
     ' F-number of each material field, as the material forms read them (F14 = views)
@@ -116,7 +115,7 @@ Module EduApiFiles
             End Using
             Reply(ctx, 200, "")
         ElseIf File.Exists(f) Then
-            SendBytes(ctx, File.ReadAllBytes(f), If(name.EndsWith(".html"), "text/html; charset=utf-8", "application/octet-stream"))
+            Reply(ctx, 200, File.ReadAllBytes(f), If(name.EndsWith(".html"), "text/html; charset=utf-8", "application/octet-stream"))
         Else
             Reply(ctx, 404, "not found")
         End If
@@ -143,7 +142,7 @@ Module EduApiFiles
         End If
         Dim bytes = IO.File.ReadAllBytes(file)
         Dim offset = CInt(Math.Min(bytes.Length, Math.Max(0, Val(If(q("offset"), "0")))))
-        SendBytes(ctx, bytes.Skip(offset).ToArray(), "application/octet-stream")
+        Reply(ctx, 200, bytes.Skip(offset).ToArray(), "application/octet-stream")
     End Sub
 
     ''' <summary>A server path ("시도\학교\폴더\이름") as a local one under the file service's folder; Nothing outside it.</summary>
@@ -152,25 +151,9 @@ Module EduApiFiles
         Return If(f = ServerRoot OrElse f.StartsWith(ServerRoot & Path.DirectorySeparatorChar), f, Nothing)
     End Function
 
-    Private Sub SendBytes(ctx As HttpListenerContext, b As Byte(), contentType As String)
-        ctx.Response.StatusCode = 200
-        ctx.Response.ContentType = contentType
-        ctx.Response.ContentLength64 = b.Length
-        ctx.Response.OutputStream.Write(b, 0, b.Length)
-        ctx.Response.Close()
-    End Sub
-
     ''' <summary>Starts the TCP upload service.</summary>
     Public Sub StartUpload(port As Integer)
-        Dim listener As New TcpListener(IPAddress.Loopback, port)
-        listener.Start()
-        Dim t As New Thread(Sub()
-                                Do
-                                    Dim c = listener.AcceptTcpClient()
-                                    ThreadPool.QueueUserWorkItem(Sub() Receive(c))
-                                Loop
-                            End Sub) With {.IsBackground = True}
-        t.Start()
+        ListenTcp(port, AddressOf Receive)
     End Sub
 
     Private Sub Receive(c As TcpClient)

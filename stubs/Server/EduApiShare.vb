@@ -62,9 +62,9 @@ Module EduApiShare
                 Return Ok("status", S(r.Data, "status"), "ver", S(r.Data, "fixedVer"))
             Case "error/list"
                 If S(req, "pw") <> Setting("STUB_HQ_PW", "YOUR_HQ_PW") Then Return Fail("비밀번호가 맞지 않습니다")
-                Return Ok("items", New JsonArray(Rows(cn, "error", True).Select(Function(r) CType(Out(r), JsonNode)).ToArray()))
+                Return Ok("items", Arr(Rows(cn, "error", True).Select(Function(r) Out(r))))
             Case "suggest/status"
-                Return New JsonArray(Rows(cn, "suggest", True, req, "room").Select(Function(r) CType(Out(r), JsonNode)).ToArray())
+                Return Arr(Rows(cn, "suggest", True, req, "room").Select(Function(r) Out(r)))
             Case "suggest/status/set"
                 If S(req, "token") <> Setting("STUB_HQ_PW", "YOUR_HQ_PW") AndAlso Not IsHqIp(ctx) Then Return Fail("권한이 없습니다")
                 Dim d = req.DeepClone().AsObject()
@@ -83,7 +83,7 @@ Module EduApiShare
             Case "kkan/count"
                 Return New JsonObject From {{"count", Rows(cn, "kkan", False, req, "sido,school,hak").Count}}
             Case "gradesetting/get"
-                Return Ok("items", New JsonArray(Rows(cn, "gradesetting", False, req, "sido,school,year,grade").Select(Function(r) CType(Out(r, "time=_time"), JsonNode)).ToArray()))
+                Return Ok("items", Arr(Rows(cn, "gradesetting", False, req, "sido,school,year,grade").Select(Function(r) Out(r, "time=_time"))))
             Case "gradesetting/stats"
                 Dim items As New JsonArray
                 For Each g In Rows(cn, "gradesetting", False, req, "year,grade,key").GroupBy(Function(r) S(r.Data, "val")).OrderByDescending(Function(x) x.Count())
@@ -176,18 +176,17 @@ Module EduApiShare
     ''' <summary>GET /api/account/reset?key=: the link of a "forget" mail removes that class password.</summary>
     Public Sub ResetLink(ctx As HttpListenerContext)
         Dim key = If(ctx.Request.QueryString("key"), "")
-        Dim done = False
+        Dim done = 0
         Using cn = OpenDb()
             For Each r In Rows(cn, "account", True).Where(Function(x) key <> "" AndAlso S(x.Data, "resetKey") = key)
                 r.Data("pw") = "" : r.Data.Remove("resetKey")
                 Update(cn, r)
                 Dim k = CStr(Cmd(cn, "select k from edu_doc where id = @p0", r.Id).ExecuteScalar())
                 Insert(cn, "accountlog", k, 1, New JsonObject From {{"text", Now.ToString("yyyy-MM-dd HH:mm") & " 메일 링크로 비밀번호 지움"}})
-                done = True
+                done += 1
             Next
         End Using
-        Reply(ctx, If(done, 200, 400), "<html><meta charset=""utf-8""><body><p>" &
-              If(done, "학반 비밀번호를 지웠습니다. 프로그램에서 새로 정하세요.", "잘못되었거나 이미 쓴 링크입니다.") & "</p></body></html>", "text/html; charset=utf-8")
+        MailService.Page(ctx, done, "학반 비밀번호를 지웠습니다. 프로그램에서 새로 정하세요.")
     End Sub
 
     ' ── notices: scope "edu" (nationwide) or "school", kind "notice" or "sched"; "ord" keeps the order ──
@@ -251,7 +250,7 @@ Module EduApiShare
                     Dim ors = Rows(cn, "tukteacher2", False, other, "sido,school,year,hakki")
                     If ors.Count > 0 Then rs = ors : use = S(other, "hakki")
                 End If
-                Return New JsonObject From {{"useHakki", use}, {"rows", New JsonArray(rs.Select(Function(r) CType(Out(r), JsonNode)).ToArray())}}
+                Return New JsonObject From {{"useHakki", use}, {"rows", Arr(rs.Select(Function(r) Out(r)))}}
             Case "teacher2/updrows"
                 Dim rs = Rows(cn, "tukteacher2", False, req, "sido,school,year,hakki")
                 Dim n = 0
@@ -296,9 +295,9 @@ Module EduApiShare
                     GroupBy(Function(r) KeyOf(r.Data, "hakki,day,time,grade,cls")).Count(Function(g) g.Select(Function(r) S(r.Data, "teacher")).Distinct().Count() > 1)}}
             Case "bo/history"
                 Dim target = S(req, "target")
-                Return New JsonArray(Rows(cn, "tukbo", False, req, "sido,school,year").
+                Return Arr(Rows(cn, "tukbo", False, req, "sido,school,year").
                     Where(Function(r) target = "" OrElse S(r.Data, "myid") = target OrElse S(r.Data, "myids").Contains(target)).
-                    Select(Function(r) CType(Out(r, "write=writeId,maketime=_time"), JsonNode)).ToArray())
+                    Select(Function(r) Out(r, "write=writeId,maketime=_time")))
         End Select
         Return Nothing
     End Function
@@ -318,14 +317,13 @@ Module EduApiShare
     ' ── curriculum, textbooks, sentences, forms, styles, shared related-area files ──
     Private Function Shared_(cn As MySqlConnection, op As String, req As JsonObject, ctx As HttpListenerContext) As JsonNode
         Dim admin = ctx.Request.Headers("X-Edu-Admin-Key") = Setting("STUB_EDU_ADMIN_KEY", "YOUR_EDU_ADMIN_KEY")
-        Dim rowsOf = Function(rs As IEnumerable(Of Row)) New JsonArray(rs.Select(Function(r) CType(Out(r), JsonNode)).ToArray())
         Select Case op
             Case "curri/save", "curri/log/list", "gum/master/save"
                 If Not admin Then Return Fail("관리자 키가 맞지 않습니다")
                 If op = "gum/master/save" Then Return Ok("count", Save(cn, "gummaster|year,myid|pubs|", req))
                 If op = "curri/log/list" Then
-                    Return Ok("items", New JsonArray(Rows(cn, "currilog", True, req, "year").AsEnumerable().Reverse().Take(CInt(Math.Max(1, Num(req, "limit")))).
-                                                      Select(Function(r) CType(Out(r, "time=_time"), JsonNode)).ToArray()))
+                    Return Ok("items", Arr(Rows(cn, "currilog", True, req, "year").AsEnumerable().Reverse().Take(CInt(Math.Max(1, Num(req, "limit")))).
+                                            Select(Function(r) Out(r, "time=_time"))))
                 End If
                 Dim n = Save(cn, "curri|grade,hakki,code,pub,year|rows|", req)
                 Dim logRow As New JsonObject
@@ -351,7 +349,7 @@ Module EduApiShare
                 If head Is Nothing Then Return Fail("올라온 교육과정이 없습니다")
                 head.Hits += 1
                 Update(cn, head)
-                Return Ok("rows", rowsOf(Rows(cn, If(share, "currishare", "curri"), False, k:=KeyOf(head.Data, fields))), "time", head.Time)
+                Return Ok("rows", Arr(Rows(cn, If(share, "currishare", "curri"), False, k:=KeyOf(head.Data, fields)).Select(Function(r) Out(r))), "time", head.Time)
             Case "gum/save"
                 ' the textbook choices live in table gum (myid -> 검인정), as the other programs read them
                 Dim n = 0

@@ -119,10 +119,6 @@ Module EduApiStats
                   "weekTotals", New JsonArray(New JsonObject From {{"periods", CInt(Math.Round(docs.Average(Function(doc) doc.Sum(lessons))))}, {"classes", docs.Count}}))
     End Function
 
-    Private Function Arr(items As IEnumerable(Of JsonObject)) As JsonArray
-        Return New JsonArray(items.Select(Function(o) CType(o, JsonNode)).ToArray())
-    End Function
-
     ''' <summary>The month of a date written "2027-03-02", "03-02" or "3/2"; 0 when there is none.</summary>
     Public Function MonthOf(d As String) As Integer
         Dim n = Regex.Matches(d, "\d+").Select(Function(x) x.Value).ToList()

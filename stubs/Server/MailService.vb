@@ -75,7 +75,7 @@ Module MailService
         Page(ctx, n, "새 비밀번호: " & pwd & " (로그인 후 바꿔 주세요.)")
     End Sub
 
-    Private Sub Page(ctx As HttpListenerContext, changed As Integer, done As String)
+    Public Sub Page(ctx As HttpListenerContext, changed As Integer, done As String)
         Dim msg = If(changed > 0, done, "잘못되었거나 이미 쓴 링크입니다.")
         Reply(ctx, If(changed > 0, 200, 400), "<html><meta charset=""utf-8""><body><p>" & WebUtility.HtmlEncode(msg) & "</p></body></html>",
               "text/html; charset=utf-8")

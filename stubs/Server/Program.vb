@@ -5,6 +5,7 @@
 ' STUB_OUTBOX (./outbox), STUB_FILES (./files), STUB_YE_API_KEY (YOUR_API_KEY), STUB_SMS_TOKEN (YOUR_SMS_TOKEN),
 ' STUB_UPLOAD_PORT (3800); the 002 API's in EduApi*.vb.
 Imports System.Globalization
+Imports System.Net.Sockets
 Imports System.Threading
 
 Module Program
@@ -94,12 +95,28 @@ Module Program
     End Function
 
     Public Sub Reply(ctx As HttpListenerContext, status As Integer, text As String, Optional contentType As String = "text/plain; charset=utf-8")
-        Dim b = Encoding.UTF8.GetBytes(text)
+        Reply(ctx, status, Encoding.UTF8.GetBytes(text), contentType)
+    End Sub
+
+    Public Sub Reply(ctx As HttpListenerContext, status As Integer, b As Byte(), contentType As String)
         ctx.Response.StatusCode = status
         ctx.Response.ContentType = contentType
         ctx.Response.ContentLength64 = b.Length
         ctx.Response.OutputStream.Write(b, 0, b.Length)
         ctx.Response.Close()
+    End Sub
+
+    ''' <summary>Accepts TCP connections on 127.0.0.1:port in the background, each served on the thread pool.</summary>
+    Public Sub ListenTcp(port As Integer, serve As Action(Of TcpClient))
+        Dim listener As New TcpListener(IPAddress.Loopback, port)
+        listener.Start()
+        Dim t As New Thread(Sub()
+                                Do
+                                    Dim c = listener.AcceptTcpClient()
+                                    ThreadPool.QueueUserWorkItem(Sub() serve(c))
+                                Loop
+                            End Sub) With {.IsBackground = True}
+        t.Start()
     End Sub
 
     ''' <summary>A field as text, the way a PHP page prints it: NULL as "", dates as yyyy-MM-dd HH:mm:ss.</summary>

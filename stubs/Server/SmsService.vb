@@ -3,20 +3,11 @@
 ' code Class_Sms maps (00 sent, 23 bad data, 96 token not usable) + yyyyMMddHHmmss + the 9-digit record number.
 Imports System.Net.Sockets
 Imports System.Text.Json
-Imports System.Threading
 
 Module SmsService
     Public Sub Start(smsPort As Integer)
         Encoding.RegisterProvider(CodePagesEncodingProvider.Instance)
-        Dim listener As New TcpListener(IPAddress.Loopback, smsPort)
-        listener.Start()
-        Dim t As New Thread(Sub()
-                                Do
-                                    Dim client = listener.AcceptTcpClient()
-                                    ThreadPool.QueueUserWorkItem(Sub() Serve(client))
-                                Loop
-                            End Sub) With {.IsBackground = True}
-        t.Start()
+        ListenTcp(smsPort, AddressOf Serve)
     End Sub
 
     Private Sub Serve(client As TcpClient)

@@ -11,7 +11,6 @@ Imports Microsoft.Web.WebView2.Core
 Namespace Microsoft.Web.WebView2.WinForms
 
     Public Class CoreWebView2CreationProperties
-        Public Property UserDataFolder As String
     End Class
 
     Public Class WebView2
@@ -104,17 +103,11 @@ Namespace Microsoft.Web.WebView2.Core
     End Enum
 
     Public Class CoreWebView2Environment
-        Public ReadOnly Property UserDataFolder As String
-
         Public Shared Function CreateAsync(Optional browserExecutableFolder As String = Nothing, Optional userDataFolder As String = Nothing,
                                            Optional options As Object = Nothing) As Task(Of CoreWebView2Environment)
             If userDataFolder <> "" Then Directory.CreateDirectory(userDataFolder)
-            Return Task.FromResult(New CoreWebView2Environment(userDataFolder))
+            Return Task.FromResult(New CoreWebView2Environment())
         End Function
-
-        Private Sub New(folder As String)
-            UserDataFolder = folder
-        End Sub
     End Class
 
     Public Class CoreWebView2Settings

@@ -33,16 +33,11 @@ Public Class AccountTests
 
     <Fact>
     Public Sub Register_AnIdThatExists_IsRefused()
-        Dim id = Db.Member(True)
-        Try
-            Using d As New Dialogs
-                Registration(id, "password1", "password1")
-                Assert.Equal(id & "은 이미 가입된 아이디입니다. 로그인을 이용해 주세요.", d.Last)
-                Assert.Equal("1", Db.Scalar("select count(*) from g5_member_Lanlenix where mb_id = @p0", id))
-            End Using
-        Finally
-            Db.Drop(id)
-        End Try
+        WithMember(Sub(id, d)
+            Registration(id, "password1", "password1")
+            Assert.Equal(id & "은 이미 가입된 아이디입니다. 로그인을 이용해 주세요.", d.Last)
+            Assert.Equal("1", Db.Scalar("select count(*) from g5_member_Lanlenix where mb_id = @p0", id))
+        End Sub)
     End Sub
 
     <Fact>
@@ -58,21 +53,16 @@ Public Class AccountTests
 
     <Fact>
     Public Sub FindPassword_SendsTheResetMail_WhoseLinkSetsANewPassword()
-        Dim id = Db.Member(True)
-        Try
-            Using d As New Dialogs
-                Dim f As New Form_FindId()
-                f.Show()
-                Pump()
-                Find(Of TextBox)(f, "TextBox1").Text = id
-                Click(Find(Of Button)(f, "Button48"))
-                Assert.Equal(id & "로 비밀번호 변경 메일을 전송했습니다. 메일을 확인해 주세요.", d.Last)
-                Dim pwd = Text.RegularExpressions.Regex.Match(Outbox.FollowLink(id), "새 비밀번호: (\w+)").Groups(1).Value
-                Assert.Equal("1", Db.Scalar("select count(*) from g5_member_Lanlenix where mb_id = @p0 and mb_password = password(@p1)", id, pwd))
-            End Using
-        Finally
-            Db.Drop(id)
-        End Try
+        WithMember(Sub(id, d)
+            Dim f As New Form_FindId()
+            f.Show()
+            Pump()
+            Find(Of TextBox)(f, "TextBox1").Text = id
+            Click(Find(Of Button)(f, "Button48"))
+            Assert.Equal(id & "로 비밀번호 변경 메일을 전송했습니다. 메일을 확인해 주세요.", d.Last)
+            Dim pwd = Text.RegularExpressions.Regex.Match(Outbox.FollowLink(id), "새 비밀번호: (\w+)").Groups(1).Value
+            Assert.Equal("1", Db.Scalar("select count(*) from g5_member_Lanlenix where mb_id = @p0 and mb_password = password(@p1)", id, pwd))
+        End Sub)
     End Sub
 
     <Fact>
@@ -91,29 +81,24 @@ Public Class AccountTests
 
     <Fact>
     Public Sub MyInfo_OpensFromTheMainForm_AndChangesThePassword()
-        Dim id = Db.Member(True)
-        Try
-            Using d As New Dialogs
-                Dim l = Login(id, "password1")
-                Find(Of CheckBox)(l, "CheckBox1").Checked = True
-                Click(Find(Of Button)(l, "Button47"))
-                Click(Find(Of Panel)(Open(Of Form_1Start)(), "MYINFO"))
-                Dim f = Open(Of Form_MyInfo)()
-                Find(Of TextBox)(f, "TextBox1").Text = "wrong-password"
-                Find(Of TextBox)(f, "TextBox2").Text = "password2"
-                Find(Of TextBox)(f, "TextBox3").Text = "password2"
-                Click(Find(Of Button)(f, "Button48"))
-                Assert.Equal("현재 비밀번호가 틀렸습니다.", d.Last)
-                Find(Of TextBox)(f, "TextBox1").Text = "password1"
-                Click(Find(Of Button)(f, "Button48"))
-                Assert.Equal("비밀번호를 변경했습니다.", d.Last)
-                Assert.Equal("1", Db.Scalar("select count(*) from g5_member_Lanlenix where mb_id = @p0 and mb_password = password('password2')", id))
-                Using k = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(Session.Key)
-                    Assert.Equal("", k.GetValue("SAVE_TA_PWD_Lanlenix"))
-                End Using
+        WithMember(Sub(id, d)
+            Dim l = Login(id, "password1")
+            Find(Of CheckBox)(l, "CheckBox1").Checked = True
+            Click(Find(Of Button)(l, "Button47"))
+            Click(Find(Of Panel)(Open(Of Form_1Start)(), "MYINFO"))
+            Dim f = Open(Of Form_MyInfo)()
+            Find(Of TextBox)(f, "TextBox1").Text = "wrong-password"
+            Find(Of TextBox)(f, "TextBox2").Text = "password2"
+            Find(Of TextBox)(f, "TextBox3").Text = "password2"
+            Click(Find(Of Button)(f, "Button48"))
+            Assert.Equal("현재 비밀번호가 틀렸습니다.", d.Last)
+            Find(Of TextBox)(f, "TextBox1").Text = "password1"
+            Click(Find(Of Button)(f, "Button48"))
+            Assert.Equal("비밀번호를 변경했습니다.", d.Last)
+            Assert.Equal("1", Db.Scalar("select count(*) from g5_member_Lanlenix where mb_id = @p0 and mb_password = password('password2')", id))
+            Using k = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(Session.Key)
+                Assert.Equal("", k.GetValue("SAVE_TA_PWD_Lanlenix"))
             End Using
-        Finally
-            Db.Drop(id)
-        End Try
+        End Sub)
     End Sub
 End Class

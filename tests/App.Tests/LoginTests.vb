@@ -34,82 +34,65 @@ Public Class LoginTests
 
     <Fact>
     Public Sub WrongPassword_IsRefused()
-        Dim id = Db.Member(True)
-        Try
-            Using d As New Dialogs
-                Click(Find(Of Button)(Login(id, "wrong-password"), "Button47"))
-                Assert.Equal("입력하신 비번호가 올바르지 않습니다. 확인해주세요.", d.Last)
-                Assert.Null(Open(Of Form_1Start)())
-            End Using
-        Finally
-            Db.Drop(id)
-        End Try
+        WithMember(Sub(id, d)
+            Click(Find(Of Button)(Login(id, "wrong-password"), "Button47"))
+            Assert.Equal("입력하신 비번호가 올바르지 않습니다. 확인해주세요.", d.Last)
+            Assert.Null(Open(Of Form_1Start)())
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub UnverifiedEmail_IsRefusedUntilTheResentMailIsFollowed()
-        Dim id = Db.Member(False)
-        Try
-            Using d As New Dialogs
-                Dim f = Login(id, "password1")
-                Click(Find(Of Button)(f, "Button47"))
-                Assert.Equal("이메일 인증 후 로그인 해 주세요.", d.Last)
-                Follow(Find(Of LinkLabel)(f, "LinkLabel1"))
-                Assert.Equal(id & "로 인증메일을 다시 전송했습니다. 인증 후 로그인 해 주세요.", d.Last)
-                Assert.Contains("이메일 인증이 끝났습니다", Outbox.FollowLink(id))
-                Click(Find(Of Button)(f, "Button47"))
-                Assert.NotNull(Open(Of Form_1Start)())
-            End Using
-        Finally
-            Db.Drop(id)
-        End Try
+        WithMember(Sub(id, d)
+            Dim f = Login(id, "password1")
+            Click(Find(Of Button)(f, "Button47"))
+            Assert.Equal("이메일 인증 후 로그인 해 주세요.", d.Last)
+            Follow(Find(Of LinkLabel)(f, "LinkLabel1"))
+            Assert.Equal(id & "로 인증메일을 다시 전송했습니다. 인증 후 로그인 해 주세요.", d.Last)
+            Assert.Contains("이메일 인증이 끝났습니다", Outbox.FollowLink(id))
+            Click(Find(Of Button)(f, "Button47"))
+            Assert.NotNull(Open(Of Form_1Start)())
+        End Sub, False)
     End Sub
 
     <Fact>
     Public Sub VerifiedLogin_OpensTheMainFormAndKeepsIdAndPassword()
-        Dim id = Db.Member(True)
-        Try
-            Using d As New Dialogs
-                Dim f = Login(id, "password1")
-                Find(Of CheckBox)(f, "CheckBox1").Checked = True
-                Click(Find(Of Button)(f, "Button47"))
-                Assert.NotNull(Open(Of Form_1Start)())
-                Assert.False(f.Visible)
-                Assert.NotEqual("0000-00-00 00:00:00", Db.Scalar("select date_format(mb_today_login, '%Y-%m-%d %T') from g5_member_Lanlenix where mb_id = @p0", id))
-                Assert.Equal(id, Internal(MainModule, "알리미로그인아이디"))
-                Using k = Registry.CurrentUser.OpenSubKey(Session.Key)
-                    Assert.Equal(id, k.GetValue("SAVE_TA_ID_Lanlenix"))
-                    Assert.Equal("password1", k.GetValue("SAVE_TA_PWD_Lanlenix"))
-                End Using
+        WithMember(Sub(id, d)
+            Dim f = Login(id, "password1")
+            Find(Of CheckBox)(f, "CheckBox1").Checked = True
+            Click(Find(Of Button)(f, "Button47"))
+            Assert.NotNull(Open(Of Form_1Start)())
+            Assert.False(f.Visible)
+            Assert.NotEqual("0000-00-00 00:00:00", Db.Scalar("select date_format(mb_today_login, '%Y-%m-%d %T') from g5_member_Lanlenix where mb_id = @p0", id))
+            Assert.Equal(id, Internal(MainModule, "알리미로그인아이디"))
+            Using k = Registry.CurrentUser.OpenSubKey(Session.Key)
+                Assert.Equal(id, k.GetValue("SAVE_TA_ID_Lanlenix"))
+                Assert.Equal("password1", k.GetValue("SAVE_TA_PWD_Lanlenix"))
             End Using
-        Finally
-            Db.Drop(id)
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub AutoLogin_WithTheSavedIdAndPassword_OpensTheMainFormOnShown()
-        Dim id = Db.Member(True)
-        Using k = Registry.CurrentUser.CreateSubKey(Session.Key)
-            k.SetValue("SAVE_TA_ID_Lanlenix", id)
-            k.SetValue("SAVE_TA_PWD_Lanlenix", "password1")
-            k.SetValue("SAVE_TA_AutoLogin_Lanlenix", "True")
-        End Using
         Try
-            Using d As New Dialogs
+            WithMember(Sub(id, d)
+                Using k = Registry.CurrentUser.CreateSubKey(Session.Key)
+                    k.SetValue("SAVE_TA_ID_Lanlenix", id)
+                    k.SetValue("SAVE_TA_PWD_Lanlenix", "password1")
+                    k.SetValue("SAVE_TA_AutoLogin_Lanlenix", "True")
+                End Using
                 Dim f As New Form_Login()
                 f.Show()
                 Pump(1500)
                 Assert.Equal(id, Find(Of TextBox)(f, "TextBox5").Text)
                 Assert.NotNull(Open(Of Form_1Start)())
-            End Using
+            End Sub)
         Finally
             Using k = Registry.CurrentUser.CreateSubKey(Session.Key)
                 k.SetValue("SAVE_TA_AutoLogin_Lanlenix", "False")
                 k.SetValue("SAVE_TA_ID_Lanlenix", "")
                 k.SetValue("SAVE_TA_PWD_Lanlenix", "")
             End Using
-            Db.Drop(id)
         End Try
     End Sub
 

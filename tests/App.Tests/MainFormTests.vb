@@ -17,76 +17,60 @@ Public Class MainFormTests
 
     <Fact>
     Public Sub Samples_CopiedAndTypedSentences_AreSavedAndListedAgain()
-        Dim id = Db.Member(True)
-        Try
-            Using d As New Dialogs
-                Dim f = MainForm(id)
-                Dim fpe = Find(Of FpSpread)(f, "FpE"), mine = Find(Of FpSpread)(f, "FpMy").ActiveSheet
-                Click(Find(Of Button)(f, "Button15"))
-                Assert.Equal({"sang1" & Session.Run, "sang2" & Session.Run}, Texts(fpe.ActiveSheet, 3))
-                Internal(f, "fpe_CellDoubleClick", fpe, New CellClickEventArgs(Nothing, 0, 3, 0, 0, MouseButtons.Left, False, False))
-                mine.Cells(1, 3).Text = "typed" & Session.Run
-                Click(Find(Of Button)(f, "Button7"))
-                Assert.Equal("2", Db.Scalar("select count(*) from tb_ye where fmail = @p0 and fhak = '3학년' and fhak2 = 'M' and fhaki = '1학기' and fsub = '국어' and fsub2 = '선별' and fshare = '0'", id))
-                mine.Cells(0, 3).Text = "" : mine.Cells(1, 3).Text = ""
-                Click(Find(Of Label)(f, "Label7"))
-                Assert.Equal({"sang1" & Session.Run, "typed" & Session.Run}, Texts(mine, 3))
-                Assert.Equal(Color.RoyalBlue, fpe.ActiveSheet.Cells(0, 3).ForeColor)
-            End Using
-        Finally
-            Db.Drop(id)
-        End Try
+        WithMember(Sub(id, d)
+            Dim f = MainForm(id)
+            Dim fpe = Find(Of FpSpread)(f, "FpE"), mine = Find(Of FpSpread)(f, "FpMy").ActiveSheet
+            Click(Find(Of Button)(f, "Button15"))
+            Assert.Equal({"sang1" & Session.Run, "sang2" & Session.Run}, Texts(fpe.ActiveSheet, 3))
+            Internal(f, "fpe_CellDoubleClick", fpe, New CellClickEventArgs(Nothing, 0, 3, 0, 0, MouseButtons.Left, False, False))
+            mine.Cells(1, 3).Text = "typed" & Session.Run
+            Click(Find(Of Button)(f, "Button7"))
+            Assert.Equal("2", Db.Scalar("select count(*) from tb_ye where fmail = @p0 and fhak = '3학년' and fhak2 = 'M' and fhaki = '1학기' and fsub = '국어' and fsub2 = '선별' and fshare = '0'", id))
+            mine.Cells(0, 3).Text = "" : mine.Cells(1, 3).Text = ""
+            Click(Find(Of Label)(f, "Label7"))
+            Assert.Equal({"sang1" & Session.Run, "typed" & Session.Run}, Texts(mine, 3))
+            Assert.Equal(Color.RoyalBlue, fpe.ActiveSheet.Cells(0, 3).ForeColor)
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub Rows_AreInsertedDeletedAndSorted()
-        Dim id = Db.Member(True)
-        Try
-            Using d As New Dialogs
-                Dim f = MainForm(id)
-                Dim mine = Find(Of FpSpread)(f, "FpMy").ActiveSheet
-                mine.Cells(0, 3).Text = "b" : mine.Cells(1, 3).Text = "a"
-                MainModule.GetField("Rrow1").SetValue(Nothing, 0)
-                Click(Find(Of Button)(f, "Button21"))
-                Assert.Equal({"", "b", "a"}, {mine.Cells(0, 3).Text, mine.Cells(1, 3).Text, mine.Cells(2, 3).Text})
-                Click(Find(Of Button)(f, "Button22"))
-                Assert.Equal({"b", "a"}, {mine.Cells(0, 3).Text, mine.Cells(1, 3).Text})
-                Find(Of ComboBox)(f, "ComboBox3").Text = "예문순"
-                Assert.Equal({"a", "b"}, Texts(mine, 3))
-            End Using
-        Finally
-            Db.Drop(id)
-        End Try
+        WithMember(Sub(id, d)
+            Dim f = MainForm(id)
+            Dim mine = Find(Of FpSpread)(f, "FpMy").ActiveSheet
+            mine.Cells(0, 3).Text = "b" : mine.Cells(1, 3).Text = "a"
+            MainModule.GetField("Rrow1").SetValue(Nothing, 0)
+            Click(Find(Of Button)(f, "Button21"))
+            Assert.Equal({"", "b", "a"}, {mine.Cells(0, 3).Text, mine.Cells(1, 3).Text, mine.Cells(2, 3).Text})
+            Click(Find(Of Button)(f, "Button22"))
+            Assert.Equal({"b", "a"}, {mine.Cells(0, 3).Text, mine.Cells(1, 3).Text})
+            Find(Of ComboBox)(f, "ComboBox3").Text = "예문순"
+            Assert.Equal({"a", "b"}, Texts(mine, 3))
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub Categories_SwitchTheListAndAreKept()
-        Dim id = Db.Member(True)
-        Try
-            Using d As New Dialogs
-                Dim f = MainForm(id)
-                Click(Find(Of Button)(f, "Button3"))
-                Assert.Equal("나의 선별예문 (자율(자치))", Find(Of Label)(f, "Label7").Text)
-                Click(Find(Of Button)(f, "Button5"))
-                Assert.Equal("나의 선별예문 (교과(국어))", Find(Of Label)(f, "Label7").Text)
-                Follow(Find(Of LinkLabel)(f, "J11"))
-                Assert.Equal("나의 선별예문 (학습태도)", Find(Of Label)(f, "Label7").Text)
-                Using k = Registry.CurrentUser.OpenSubKey(Session.Key)
-                    Assert.Equal("행동종합", k.GetValue("내예문대분류"))
-                End Using
-                Click(Find(Of Button)(f, "Button1"))
-                Assert.Equal("나의 선별예문 (국어)", Find(Of Label)(f, "Label7").Text)
+        WithMember(Sub(id, d)
+            Dim f = MainForm(id)
+            Click(Find(Of Button)(f, "Button3"))
+            Assert.Equal("나의 선별예문 (자율(자치))", Find(Of Label)(f, "Label7").Text)
+            Click(Find(Of Button)(f, "Button5"))
+            Assert.Equal("나의 선별예문 (교과(국어))", Find(Of Label)(f, "Label7").Text)
+            Follow(Find(Of LinkLabel)(f, "J11"))
+            Assert.Equal("나의 선별예문 (학습태도)", Find(Of Label)(f, "Label7").Text)
+            Using k = Registry.CurrentUser.OpenSubKey(Session.Key)
+                Assert.Equal("행동종합", k.GetValue("내예문대분류"))
             End Using
-        Finally
-            Db.Drop(id)
-        End Try
+            Click(Find(Of Button)(f, "Button1"))
+            Assert.Equal("나의 선별예문 (국어)", Find(Of Label)(f, "Label7").Text)
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub Sharing_On_SavesSharedRows_ThatTheSharedListShows()
-        Dim id = Db.Member(True)
         Try
-            Using d As New Dialogs
+            WithMember(Sub(id, d)
                 Dim f = MainForm(id)
                 Click(Find(Of CheckBox)(f, "CheckBox1"))
                 Using k = Registry.CurrentUser.OpenSubKey(Session.Key)
@@ -98,65 +82,49 @@ Public Class MainFormTests
                 Assert.Equal("1", Db.Scalar("select count(*) from tb_ye where fmail = @p0 and fhak2 = 'E' and fshare = '1'", id))
                 Click(Internal(f, "S10"))
                 Assert.Contains("shared" & Session.Run, Texts(Find(Of FpSpread)(f, "FpE").ActiveSheet, 3))
-            End Using
+            End Sub)
         Finally
             Using k = Registry.CurrentUser.CreateSubKey(Session.Key)
                 k.SetValue("내예문공유여부", "False")
             End Using
-            Db.Drop(id)
         End Try
     End Sub
 
     <Fact>
     Public Sub SharedList_WithoutConsent_StaysClosed()
-        Dim id = Db.Member(True)
-        Try
-            Using d As New Dialogs
-                Dim f = MainForm(id)
-                d.Answer = False
-                Click(Internal(f, "S10"))
-                Assert.StartsWith("공유예문을 다운 받으면 내 예문도", d.Last)
-                Assert.StartsWith("이지에듀샘플예문", Find(Of Label)(f, "Label15").Text)
-                Using k = Registry.CurrentUser.OpenSubKey(Session.Key)
-                    Assert.Equal("False", k.GetValue("내예문공유여부"))
-                End Using
+        WithMember(Sub(id, d)
+            Dim f = MainForm(id)
+            d.Answer = False
+            Click(Internal(f, "S10"))
+            Assert.StartsWith("공유예문을 다운 받으면 내 예문도", d.Last)
+            Assert.StartsWith("이지에듀샘플예문", Find(Of Label)(f, "Label15").Text)
+            Using k = Registry.CurrentUser.OpenSubKey(Session.Key)
+                Assert.Equal("False", k.GetValue("내예문공유여부"))
             End Using
-        Finally
-            Db.Drop(id)
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub PastYear_ListsMySentencesOfThatYear()
-        Dim id = Db.Member(True)
-        Try
-            Using d As New Dialogs
-                Dim f = MainForm(id)
-                Click(Find(Of Button)(f, "Button6"))
-                Assert.True(Find(Of Panel)(f, "Panel8").Visible)
-                Dim past = Find(Of Button)(f, "B_12")
-                Db.Exec("insert into tb_ye set fmail = @p0, fyear = @p1, fhak = '2학년', fhaki = '1학기', fsub = '국어', fsub2 = '선별', fye = @p2", id, Mid(past.Text, 1, 4), "past" & Session.Run)
-                Click(past)
-                Assert.Equal({"past" & Session.Run}, Texts(Find(Of FpSpread)(f, "FpE").ActiveSheet, 3))
-                Assert.StartsWith(Mid(past.Text, 1, 4) & "학년도 2학년", Find(Of Label)(f, "Label15").Text)
-            End Using
-        Finally
-            Db.Drop(id)
-        End Try
+        WithMember(Sub(id, d)
+            Dim f = MainForm(id)
+            Click(Find(Of Button)(f, "Button6"))
+            Assert.True(Find(Of Panel)(f, "Panel8").Visible)
+            Dim past = Find(Of Button)(f, "B_12")
+            Db.Exec("insert into tb_ye set fmail = @p0, fyear = @p1, fhak = '2학년', fhaki = '1학기', fsub = '국어', fsub2 = '선별', fye = @p2", id, Mid(past.Text, 1, 4), "past" & Session.Run)
+            Click(past)
+            Assert.Equal({"past" & Session.Run}, Texts(Find(Of FpSpread)(f, "FpE").ActiveSheet, 3))
+            Assert.StartsWith(Mid(past.Text, 1, 4) & "학년도 2학년", Find(Of Label)(f, "Label15").Text)
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub LogOut_ClosesTheMainFormAndShowsTheLogin()
-        Dim id = Db.Member(True)
-        Try
-            Using d As New Dialogs
-                Dim f = MainForm(id)
-                Click(Find(Of Label)(f, "Label6"))
-                Assert.True(f.IsDisposed)
-                Assert.NotNull(Open(Of Form_Login)())
-            End Using
-        Finally
-            Db.Drop(id)
-        End Try
+        WithMember(Sub(id, d)
+            Dim f = MainForm(id)
+            Click(Find(Of Label)(f, "Label6"))
+            Assert.True(f.IsDisposed)
+            Assert.NotNull(Open(Of Form_Login)())
+        End Sub)
     End Sub
 End Class

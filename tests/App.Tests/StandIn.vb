@@ -88,6 +88,18 @@ Public Module Db
         Exec("delete from tb_ye where fmail = @p0", id)
         For Each f In Outbox.Mails(id) : File.Delete(f) : Next
     End Sub
+
+    ''' <summary>Runs a test with a new member (see Member) and the program's dialogs answered; drops the member after.</summary>
+    Public Sub WithMember(test As Action(Of String, Dialogs), Optional verified As Boolean = True)
+        Dim id = Member(verified)
+        Try
+            Using d As New Dialogs
+                test(id, d)
+            End Using
+        Finally
+            Drop(id)
+        End Try
+    End Sub
 End Module
 
 ''' <summary>The stand-in mail service writes each mail into stubs/Server/outbox.</summary>

@@ -25,20 +25,13 @@ Public Class CalendarTests
         Try : 일() : Finally : 쓰기(처음) : End Try
     End Sub
 
-    Private Shared Function 표(cols As String, ParamArray rows()() As String) As DataTable
-        Dim t As New DataTable()
-        For Each c In cols.Split(","c) : t.Columns.Add(c) : Next
-        For Each r In rows : t.Rows.Add(r) : Next
-        Return t
-    End Function
-
     Private Shared Sub 달력넣기()
-        Dim 공 = 표("학년,날짜,요일,휴일명,비고")
+        Dim 공 = Table("학년,날짜,요일,휴일명,비고")
         For Each h In HolidayCalc.학년도공휴일(2027)
             공.Rows.Add("0", h.Item1.ToString("yyyy.MM.dd"), "", h.Item2, "")
         Next
         EasyEduDb.Save공휴일(0, 공)
-        EasyEduDb.Save학사일정(0, 표("연도,학기,항목명,날짜,요일,비고",
+        EasyEduDb.Save학사일정(0, Table("연도,학기,항목명,날짜,요일,비고",
             {"2027", "", "시업식", "2027.03.02", "", ""}, {"2027", "", "여름방학식", "2027.07.16", "", ""},
             {"2027", "", "여름개학식", "2027.08.18", "", ""}, {"2027", "", "종업식", "2028.01.06", "", ""}))
         OverlapGuard.달력읽기(3, True)
@@ -76,7 +69,7 @@ Public Class CalendarTests
             Sub()
                 잠시(Function() EasyEduDb.Get비교과행사ByOwner("비-시험"), Sub(t) EasyEduDb.Save비교과행사("비-시험", t),
                     Sub()
-                        EasyEduDb.Save비교과행사("비-시험", 표("담당,날짜,대상학년,대상반,행사명,적용과목,시작시간,종료시간",
+                        EasyEduDb.Save비교과행사("비-시험", Table("담당,날짜,대상학년,대상반,행사명,적용과목,시작시간,종료시간",
                             {"보건", "2027-04-06", "3", "1", "성교육", "창체", "3", "3"}))
                         Dim 걸 = OverlapGuard.검사(OverlapGuard.종류.학년행사, #4/6/2027#, 2, 4, 3, 1)
                         Assert.Equal("성교육", Assert.Single(걸).상대)
@@ -100,7 +93,7 @@ Public Class CalendarTests
                 잠시(AddressOf EasyEduDb.Get학교행사, AddressOf EasyEduDb.Save학교행사,
                     Sub()
                         ' 학교전체행사 화면은 학년 칸을 체크 값(True/False) 그대로 저장한다
-                        EasyEduDb.Save학교행사(표("날짜,행사명,적용학년,학년1,학년2,학년3,학년4,학년5,학년6,시작시간,종료시간,적용과목",
+                        EasyEduDb.Save학교행사(Table("날짜,행사명,적용학년,학년1,학년2,학년3,학년4,학년5,학년6,시작시간,종료시간,적용과목",
                             {"2027.05.04", "학부모상담", "3학년", "False", "False", "True", "False", "False", "False", "1", "3", "창체(자)"},
                             {"2027.05.04", "체육대회", "전학년", "True", "True", "True", "True", "True", "True", "2", "4", "창체(자)"},
                             {"2027.05.04", "1학년 입학식", "1학년", "True", "False", "False", "False", "False", "False", "1", "2", "창체(자)"}))
@@ -139,7 +132,7 @@ Public Class CalendarTests
         Try
             잠시(Function() EasyEduDb.Get학년행사(3), Sub(t) EasyEduDb.Save학년행사(3, t),
                 Sub()
-                    EasyEduDb.Save학년행사(3, 표("날짜,행사명,시작시간,종료시간,적용과목",
+                    EasyEduDb.Save학년행사(3, Table("날짜,행사명,시작시간,종료시간,적용과목",
                         {"2027-04-06", "현장체험학습", "2교시", "4교시", "창체"}, {"2027-04-07", "운동회", "", "", "행사일"}))
                     Dim 비 = Function(d As String, 반 As String, s As String, e As String, n As String) New Dictionary(Of String, String) From {
                         {"x2", d}, {"x4", "3"}, {"x5", 반}, {"x6", n}, {"x7", s}, {"x8", e}, {"x15", "보건"}, {"x16", "창체"}}
@@ -175,7 +168,7 @@ Public Class CalendarTests
         Dim r = SisuVerify.Check(3, "2099", 셈틀림)
         Assert.Equal(SisuVerify.등급.어긋남, r.줄들.First(Function(x) x.검사 = "편성 셈").판정)
         Assert.Equal(SisuVerify.등급.어긋남, r.줄들.First(Function(x) x.검사 = "학년 총량").판정)
-        Assert.Equal(SisuVerify.등급.주의, SisuVerify.Check(3, "2099", 표("교과명,기준시수,증감시수,편성시수")).줄들(0).판정)
+        Assert.Equal(SisuVerify.등급.주의, SisuVerify.Check(3, "2099", Table("교과명,기준시수,증감시수,편성시수")).줄들(0).판정)
     End Sub
 
     <Fact>
@@ -207,14 +200,9 @@ Public Class CalendarTests
         AppSettings.gYear = "2099"   ' 이 시험만의 학년도 — 다른 학년도의 등록 값은 건드리지 않는다
         Try
             ' 미등록 학교: 안내 창을 띄우고 아무 파일도 쓰지 않는다 (안내 창은 곧 닫아 준다)
-            Dim 닫개 As New Timer With {.Interval = 300}
-            AddHandler 닫개.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.Close())
-            닫개.Start()
-            Try
+            Using 닫개 = 대화닫기()
                 Assert.Equal("", New Gonghyu.GonghyuHwpExporter(바탕, "2099", "테스트초등학교", "서울").Export(행, False))
-            Finally
-                닫개.Dispose()
-            End Try
+            End Using
             Assert.False(Directory.Exists(출력폴더) AndAlso Directory.GetFiles(출력폴더, "2099*").Length > 0)
             ' 등록 검사 뒤의 일: 걸러 정렬한 행으로 문서 본문을 만든다 (검사는 그대로 두고 그 뒤부터 시험한다)
             Dim 본문 = GetType(Gonghyu.GonghyuHwpExporter).GetMethod("BuildHtml", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)

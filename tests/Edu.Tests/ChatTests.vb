@@ -1,5 +1,4 @@
 Imports System.Threading
-Imports Microsoft.Win32
 Imports DevExpress.WindowsMailClient.Win
 Imports DevExpress.WindowsMailClient.Win.Forms
 Imports DevExpress.WindowsMailClient.Win.Services
@@ -21,17 +20,7 @@ Public Class ChatTests
 
     ''' <summary>Runs body with the chat push URL set to url, then puts the old value back.</summary>
     Private Shared Sub WithPushUrl(url As String, body As Action)
-        Dim old As Object
-        Using k = Registry.CurrentUser.CreateSubKey(ChatKey)
-            old = k.GetValue("ServerUrl") : k.SetValue("ServerUrl", url)
-        End Using
-        Try
-            body()
-        Finally
-            Using k = Registry.CurrentUser.CreateSubKey(ChatKey)
-                If old Is Nothing Then k.DeleteValue("ServerUrl", False) Else k.SetValue("ServerUrl", old)
-            End Using
-        End Try
+        레지스트리잠시(ChatKey, "ServerUrl", url, body)
     End Sub
 
     <Fact>

@@ -1,6 +1,5 @@
 Imports System.Data
 Imports System.IO
-Imports Microsoft.Win32
 Imports DevExpress.WindowsMailClient.Win
 Imports DevExpress.WindowsMailClient.Win.Data
 Imports DevExpress.WindowsMailClient.Win.Services
@@ -27,19 +26,6 @@ Public Class DataServiceTests
     Public Sub Dispose() Implements IDisposable.Dispose
         AppSettings.gSchool = _school : AppSettings.gHaknyun = _hak : AppSettings.gBan = _ban
         EasyEduDb.Save학년행사(3, _events) : EasyEduDb.SetSetting("공유받음_hangsa_3", _received)
-    End Sub
-
-    ''' <summary>Runs the work with the server address pointing at a port where nothing listens.</summary>
-    Private Shared Sub 서버없이(일 As Action)
-        Using k = Registry.CurrentUser.CreateSubKey("Software\EasyEdu\Main")
-            Dim old = k.GetValue("ServerUrl")
-            k.SetValue("ServerUrl", "http://127.0.0.1:9")
-            Try
-                일()
-            Finally
-                If old Is Nothing Then k.DeleteValue("ServerUrl", False) Else k.SetValue("ServerUrl", old)
-            End Try
-        End Using
     End Sub
 
     ''' <summary>One grade event as 학년행사 keeps it, with a note that tells it apart.</summary>
@@ -143,7 +129,8 @@ Public Class DataServiceTests
     <Fact>
     Public Sub ServerDown_NoticesMaterialsAndShares_AnswerAsTheFormsExpect_AndKeepLocalData()
         EasyEduDb.Save학년행사(3, 행사("내 것"))
-        서버없이(Sub()
+        ' the server address pointing at a port where nothing listens
+        레지스트리잠시("Software\EasyEdu\Main", "ServerUrl", "http://127.0.0.1:9", Sub()
                   Assert.StartsWith("서버 응답 없음", NoticeWebApi.SaveNotice(0, "school", "공지", "끊김", "", "05-03", False, "김선생", "notice", ""))
                   Assert.Null(NoticeWebApi.LoadSchoolNotices())
                   Assert.Equal(0, EduFileApi.Get총건수("FileA2", "공통", "", AppSettings.gCity, AppSettings.gSchool))

@@ -29,13 +29,6 @@ Public Class OutputTests
         File.Delete(_본)
     End Sub
 
-    Private Shared Function Table(cols As String, ParamArray rows As String()()) As DataTable
-        Dim dt As New DataTable()
-        For Each c In cols.Split(","c) : dt.Columns.Add(c) : Next
-        For Each r In rows : dt.Rows.Add(r) : Next
-        Return dt
-    End Function
-
     ' A calendar, a holiday, a school and a grade event, a basic and an annual timetable and the hour allocation.
     Private Shared Sub Seed()
         EasyEduDb.Save학사일정(학년, Table("항목명,날짜,요일,학기", {"시업식", "2027-03-02", "화", "1학기"}, {"여름방학식", "2027-07-16", "금", "1학기"},

@@ -14,23 +14,6 @@ Public Class TimetableTests
     Private Shared ReadOnly 교시과목 As String() = {"국어", "수학", "사회", "과학", "체육"}
     Private Shared _옛공휴 As DataTable
 
-    Private Shared Function Table(cols As String, ParamArray rows As String()()) As DataTable
-        Dim dt As New DataTable()
-        For Each c In cols.Split(","c) : dt.Columns.Add(c) : Next
-        For Each r In rows : dt.Rows.Add(r) : Next
-        Return dt
-    End Function
-
-    ' Closes the program's modal message boxes (the licence notice among them) while a test waits on them.
-    Private Shared Function 대화닫기() As Timer
-        Dim t As New Timer With {.Interval = 150}
-        AddHandler t.Tick, Sub()
-                               For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList() : f.Close() : Next
-                           End Sub
-        t.Start()
-        Return t
-    End Function
-
     ' A class's basic timetable (the same five subjects every day), a holiday and a grade event, as the other forms save them.
     Private Shared Sub 재료넣기()
         EduEnv.Init(학년, 반)

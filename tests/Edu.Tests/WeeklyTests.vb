@@ -1,6 +1,5 @@
 Imports DevExpress.WindowsMailClient.Win.Data
 Imports DevExpress.WindowsMailClient.Win.Modules.Weekly
-Imports Microsoft.Win32
 
 ''' <summary>
 ''' The weekly learning plan: a week's rows from the annual timetable (연간시간표2), the hours-to-date counts of the
@@ -22,20 +21,10 @@ Public Class WeeklyTests
 
     ' Runs body with the weekly plan's mode (연간동일 or 기존형태) set, then puts the user's setting back.
     Private Shared Sub InMode(기존형태 As Boolean, body As Action)
-        Const key As String = "HKEY_CURRENT_USER\Software\LanlenixInfo\LanlenixTogether"
-        Dim before As Object = Registry.GetValue(key, "주안형태", Nothing)
-        Try
-            WeeklyMode.Set기존형태(기존형태)
-            body()
-        Finally
-            If before Is Nothing Then
-                Using k = Registry.CurrentUser.OpenSubKey("Software\LanlenixInfo\LanlenixTogether", True)
-                    k?.DeleteValue("주안형태", False)
-                End Using
-            Else
-                Registry.SetValue(key, "주안형태", before)
-            End If
-        End Try
+        레지스트리잠시("Software\LanlenixInfo\LanlenixTogether", "주안형태", Nothing, Sub()
+                                                                                 WeeklyMode.Set기존형태(기존형태)
+                                                                                 body()
+                                                                             End Sub)
     End Sub
 
     <Fact>

@@ -595,7 +595,7 @@ Public Class DataDownloadForm
     End Function
 
     ' 내 개인자료 DB 파일 경로(현재 활성 DB) — 받으면 이 파일이 교체됩니다.
-    Private Function DbFilePath() As String
+    Friend Shared Function DbFilePath() As String
         Try
             ' Uses the path of the currently open DB when it is available. If it is empty or
             ' throws, the path is built from the base path and year.

@@ -59,15 +59,6 @@ Partial Public Class HomeForm
         Return ReadMain("OnlineMode") = "1"
     End Function
 
-    ' 내 개인자료 DB 파일(자료받기 창과 같은 경로)
-    Private Function DbFilePath() As String
-        Try
-            If Not String.IsNullOrEmpty(Data.EasyEduDb.DbPath) Then Return Data.EasyEduDb.DbPath
-        Catch
-        End Try
-        Return IO.Path.Combine(AppSettings.GetBasePath(), "0내자료", "EasyEdu" & AppSettings.gYear & "_My.db")
-    End Function
-
     ' 자료받기 창이 "온라인(자동)"으로 보여 주는 칸: "<연도>-<학년>-<반>-<교사>-온라인-<날짜>" (하루 한 벌)
     Private Function OnlineSlot() As String
         Return AppSettings.gYear & "-" & AppSettings.gHaknyun & "-" & AppSettings.gBan & "-" & AppSettings.gTeacher &
@@ -92,7 +83,7 @@ Partial Public Class HomeForm
 
     ' 최종 저장 칩 누름: 지금 내 자료를 서버 보관본에 올린다.
     Private Sub OnLastSaveClick()
-        Dim path As String = DbFilePath()
+        Dim path As String = DataDownloadForm.DbFilePath()
         Dim gC As String = AppSettings.gCity, gS As String = AppSettings.gSchool, gSlot As String = OnlineSlot()
         If Not IO.File.Exists(path) OrElse gC = "" OrElse gS = "" Then
             PrettyBox("올릴 내 자료(DB)나 학교 정보가 없습니다.", "최종 저장")

@@ -377,7 +377,7 @@ Namespace Forms
             ' 온라인 모드에서 학교 DB가 마지막 업로드 뒤에 바뀌었으면 종료 전 한 번 업로드한다.
             Try
                 If _onlineMode Then
-                    Dim _dbPath = DbFilePath()
+                    Dim _dbPath = DataDownloadForm.DbFilePath()
                     If IO.File.Exists(_dbPath) Then
                         ' Compares the file's last write ticks with the stored ticks. If the
                         ' stored value is missing or unparsable, TryParse leaves 0, so any

@@ -467,7 +467,7 @@ End Class
 Public Class 글꼴QuDialog
     Inherits Form
 
-    ''' <summary>문구와 단추(vbOKOnly / vbOKCancel / vbYesNo)로 보이고 누른 결과를 돌려준다.</summary>
+    ''' <summary>문구와 [확인] 단추로 보이고 누른 결과를 돌려준다(부르는 곳은 vbOKOnly만 쓴다).</summary>
     Public Function ShowQu(message As String, title As String, buttons As MsgBoxStyle, icon As MsgBoxStyle, owner As IWin32Window) As DialogResult
         Text = title
         FormBorderStyle = FormBorderStyle.FixedDialog
@@ -475,20 +475,9 @@ Public Class 글꼴QuDialog
         MinimizeBox = False : MaximizeBox = False : ShowInTaskbar = False
         Dim lbl As New Label With {.Text = message, .AutoSize = True, .MaximumSize = New Size(420, 0), .Location = New Point(20, 20)}
         Controls.Add(lbl)
-        Dim 단추들 As New List(Of Tuple(Of String, DialogResult))
-        Select Case buttons And &HF
-            Case MsgBoxStyle.OkCancel : 단추들.Add(Tuple.Create("확인", DialogResult.OK)) : 단추들.Add(Tuple.Create("취소", DialogResult.Cancel))
-            Case MsgBoxStyle.YesNo : 단추들.Add(Tuple.Create("예", DialogResult.Yes)) : 단추들.Add(Tuple.Create("아니요", DialogResult.No))
-            Case Else : 단추들.Add(Tuple.Create("확인", DialogResult.OK))
-        End Select
         Dim y As Integer = Math.Max(60, lbl.PreferredSize.Height + 36)
-        Dim x As Integer = 20
-        For Each b In 단추들
-            Dim btn As New Button With {.Text = b.Item1, .DialogResult = b.Item2, .Size = New Size(90, 32), .Location = New Point(x, y)}
-            Controls.Add(btn)
-            x += 100
-        Next
-        ClientSize = New Size(Math.Max(x + 10, Math.Min(460, lbl.PreferredSize.Width + 40)), y + 48)
+        Controls.Add(New Button With {.Text = "확인", .DialogResult = DialogResult.OK, .Size = New Size(90, 32), .Location = New Point(20, y)})
+        ClientSize = New Size(Math.Max(130, Math.Min(460, lbl.PreferredSize.Width + 40)), y + 48)
         Return If(owner IsNot Nothing, ShowDialog(owner), ShowDialog())
     End Function
 End Class

@@ -91,19 +91,11 @@ Partial Public Class RelatedAreaMapperForm
         Public Result As RelatedAreaService.AutoAddResult
         Public Dialog As Form
         Friend Sub RunPreview(cx As EduBusy.Ctx)
-            Dim rep As New ProgressRelay() With {.Progress = cx}
             Result = RelatedAreaService.AutoAddByTopic(OwnerForm.thak, Topic, SubjectName, OwnerForm.tyear, True, FilterKey,
-                                                       AddressOf rep.Report, SelectedAreas)
+                                                       AddressOf cx.Step, SelectedAreas)
         End Sub
         Friend Sub OnCloseClick(sender As Object, e As EventArgs)
             EduBusy.CloseSticky(Dialog)
-        End Sub
-    End Class
-
-    Friend NotInheritable Class ProgressRelay
-        Public Progress As EduBusy.Ctx
-        Friend Sub Report(t As String, c As Integer, n As Integer)
-            Progress.Step(t, c, n)
         End Sub
     End Class
 

@@ -457,7 +457,7 @@ Namespace Services
             Return Tuple.Create(EduApiClient.JStr(r.Value, "fileName"), Convert.FromBase64String(EduApiClient.JStr(r.Value, "data")))
         End Function
 
-        ''' <summary>받아서 dir 에 저장(같은 번호는 다시 받지 않음).</summary>
+        ''' <summary>받아서 dir 에 "번호_이름" 으로 저장(있으면 덮어쓴다).</summary>
         Public Shared Function DownloadFile(fileId As Long, dir As String) As ApiResult(Of DownloadedFile)
             Dim res As New ApiResult(Of DownloadedFile)
             Try

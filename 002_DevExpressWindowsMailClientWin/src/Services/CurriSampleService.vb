@@ -37,7 +37,7 @@ Public Class CurriSampleService
 
     ' 시도(sido) → 그 시도의 자료가 있는 서버
     Public Shared Function HostOf(ByVal sido As String) As String
-        If ServerSettings.Value("FileServerHost", "") <> "" Then Return ServerSettings.Value("FileServerHost", "")
+        Dim 설정 = ServerSettings.Value("FileServerHost", "") : If 설정 <> "" Then Return 설정
         ' Blank, null or unknown provinces all go to the region1 host.
         Select Case (If(sido, "")).Trim()
             Case "경기" : Return "region5.curri.example"

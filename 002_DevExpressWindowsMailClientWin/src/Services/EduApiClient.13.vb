@@ -74,11 +74,6 @@ Namespace Services
             Return ParseRoot(resp)
         End Function
 
-        ''' <summary>path 로 GET 후 응답 루트(복사본). 실패 시 Nothing.</summary>
-        Friend Function ApiGetJson(path As String) As JsonElement?
-            Return ParseRoot(GetText(BaseUrl() & path))
-        End Function
-
         Private Function ParseRoot(resp As String) As JsonElement?
             If resp Is Nothing Then Return Nothing
             Try

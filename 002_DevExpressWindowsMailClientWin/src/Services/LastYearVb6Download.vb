@@ -51,7 +51,7 @@ Namespace Services
 
         Public Shared Function FileServerIp(sido As String) As String
             ' 시도별 파일서버 매핑.
-            If ServerSettings.Value("FileServerHost", "") <> "" Then Return ServerSettings.Value("FileServerHost", "")
+            Dim 설정 = ServerSettings.Value("FileServerHost", "") : If 설정 <> "" Then Return 설정
             Select Case (sido & "").Trim()
                 Case "경기" : Return "203.0.113.10"
                 Case "서울", "인천" : Return "203.0.113.11"

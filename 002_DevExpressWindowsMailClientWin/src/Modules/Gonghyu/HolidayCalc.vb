@@ -25,17 +25,10 @@ Namespace Modules
                          If d >= 시작 AndAlso d <= 끝 Then 목록.Add(Tuple.Create(d, 이름))
                      End Sub
 
-            ' 양력 공휴일 (노동절·제헌절은 2026학년도부터 — 학사 자동짜기의 내장 목록과 같다)
-            넣기(New Date(year, 3, 1), "삼일절")
-            If year >= 2026 Then 넣기(New Date(year, 5, 1), "노동절")
-            넣기(New Date(year, 5, 5), "어린이날")
-            넣기(New Date(year, 6, 6), "현충일")
-            If year >= 2026 Then 넣기(New Date(year, 7, 17), "제헌절")
-            넣기(New Date(year, 8, 15), "광복절")
-            넣기(New Date(year, 10, 3), "개천절")
-            넣기(New Date(year, 10, 9), "한글날")
-            넣기(New Date(year, 12, 25), "성탄절")
-            넣기(New Date(year + 1, 1, 1), "신정")
+            ' 양력 공휴일 — 학사 자동짜기의 내장 목록
+            For Each t In Haksa.HaksaAutoDraft.내장공휴일(year)
+                넣기(t.Item1, t.Item2)
+            Next
 
             ' 음력 명절
             넣기(음력날(year, 4, 8), "부처님오신날")

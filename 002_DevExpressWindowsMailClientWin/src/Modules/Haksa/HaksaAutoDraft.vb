@@ -662,7 +662,7 @@ Namespace Modules.Haksa
         End Function
 
         '내장 기본공휴일 최소 세트(설날·추석·부처님오신날은 매년 날짜가 달라 제외 — GongItems가 주 경로).
-        Private Shared Function 내장공휴일(yr As Integer) As List(Of Tuple(Of Date, String, String))
+        Friend Shared Function 내장공휴일(yr As Integer) As List(Of Tuple(Of Date, String, String))
             ' A fallback only. It has no lunar holidays and no substitute days, so drafts built on
             ' it count more school days than the server list would.
             Dim l = New List(Of Tuple(Of Date, String, String))()

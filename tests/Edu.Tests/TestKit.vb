@@ -1,0 +1,41 @@
+Imports Microsoft.Win32
+
+''' <summary>Small pieces several test classes use: a table from text rows, a closer for the program's modal
+''' message boxes, and a registry value changed for the length of a test.</summary>
+Friend Module TestKit
+    ''' <summary>A table with the given comma-separated text columns and rows.</summary>
+    Friend Function Table(cols As String, ParamArray rows As String()()) As DataTable
+        Dim dt As New DataTable()
+        For Each c In cols.Split(","c) : dt.Columns.Add(c) : Next
+        For Each r In rows : dt.Rows.Add(r) : Next
+        Return dt
+    End Function
+
+    ''' <summary>Closes the program's modal message boxes (the licence notice among them) while a test waits on them;
+    ''' dispose it to stop.</summary>
+    Friend Function 대화닫기() As Timer
+        Dim t As New Timer With {.Interval = 150}
+        AddHandler t.Tick, Sub()
+                               For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList() : f.Close() : Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    ''' <summary>Runs body with HKCU\key's value name set to value (left as it is when value is Nothing), then puts
+    ''' the old value back.</summary>
+    Friend Sub 레지스트리잠시(key As String, name As String, value As Object, body As Action)
+        Dim old As Object
+        Using k = Registry.CurrentUser.CreateSubKey(key)
+            old = k.GetValue(name)
+            If value IsNot Nothing Then k.SetValue(name, value)
+        End Using
+        Try
+            body()
+        Finally
+            Using k = Registry.CurrentUser.CreateSubKey(key)
+                If old Is Nothing Then k.DeleteValue(name, False) Else k.SetValue(name, old)
+            End Using
+        End Try
+    End Sub
+End Module

@@ -53,6 +53,18 @@ CREATE TABLE IF NOT EXISTS yemun (
   KEY (myid)
 ) DEFAULT CHARSET=utf8mb4;
 
+-- invented sample rows (README: "Sample sentences"), under the keys Form_1Start's 이지에듀조회 builds for the
+-- default school 경기/투게더: 3학년 1학기 수학 with edition 예시출판, 창체 자율(자치), 행동종합 교과(국어)
+INSERT INTO gum (myid, gum) SELECT '경기투게더3수', '예시출판' FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM gum WHERE myid = '경기투게더3수');
+INSERT IGNORE INTO yemun (num, myid, young, dan, sang, jung, ha) VALUES
+  (1, '경기사랑해요31수학예시출판', '수와 연산', '1. 덧셈과 뺄셈', '세 자리 수의 덧셈과 뺄셈을 정확히 계산하고 그 방법을 말로 설명함.', '세 자리 수의 덧셈과 뺄셈을 계산함.', '도움을 받아 세 자리 수의 덧셈을 함.'),
+  (2, '경기사랑해요31수학예시출판', '도형', '2. 평면도형', '선분, 직선, 반직선을 구별하고 주변에서 직각을 찾아 설명함.', '선분과 직선을 구별함.', '도움을 받아 직각을 찾음.'),
+  (3, '경기사랑해요31수학예시출판', '수와 연산', '3. 나눗셈', '똑같이 나누는 상황을 나눗셈식으로 나타내고 곱셈과의 관계를 설명함.', '나눗셈식을 쓰고 읽음.', '도움을 받아 물건을 똑같이 나눔.'),
+  (4, '경기사랑해요창체자율(자치)', '자치', '', '학급 회의에서 자기 생각을 분명히 말하고 친구의 의견을 존중함.', '학급 회의에 참여하여 의견을 냄.', ''),
+  (5, '경기사랑해요창체자율(자치)', '자치', '', '맡은 1인 1역을 책임감 있게 해내어 학급에 도움을 줌.', '맡은 1인 1역을 꾸준히 함.', ''),
+  (6, '경기사랑해요행동종합교과(국어)', '국어', '', '글을 끝까지 집중하여 읽고 중심 생각을 자신의 말로 정리함.', '글을 읽고 중심 생각을 찾음.', ''),
+  (7, '경기사랑해요행동종합교과(국어)', '국어', '', '겪은 일을 차례대로 자세하게 써서 생각을 잘 전함.', '겪은 일을 차례대로 씀.', '');
+
 CREATE TABLE IF NOT EXISTS TB_CDATA (
   id INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
   xName VARCHAR(255) NOT NULL DEFAULT '',

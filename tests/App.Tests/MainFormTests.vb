@@ -34,6 +34,20 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub ShippedSamples_OfTheEditionsSubject_AreListedAndSearched()
+        WithMember(Sub(id, d)
+            Dim f = MainForm(id)
+            Click(Find(Of Button)(f, "Button15"))
+            Follow(Find(Of LinkLabel)(f, "k4"))
+            Assert.Equal("이지에듀샘플예문 3학년 1학기_수학(예시출판)", Find(Of Label)(f, "Label15").Text)
+            Assert.Equal(3, Texts(Find(Of FpSpread)(f, "FpE").ActiveSheet, 3).Length)
+            Find(Of TextBox)(f, "Serch").Text = "나눗셈"
+            Click(Find(Of Button)(f, "Button15"))
+            Assert.Equal({"똑같이 나누는 상황을 나눗셈식으로 나타내고 곱셈과의 관계를 설명함."}, Texts(Find(Of FpSpread)(f, "FpE").ActiveSheet, 3))
+        End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Rows_AreInsertedDeletedAndSorted()
         WithMember(Sub(id, d)
             Dim f = MainForm(id)

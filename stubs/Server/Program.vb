@@ -47,6 +47,8 @@ Module Program
                 SqlGateway.Handle(ctx)
             ElseIf p.EndsWith("/common.php") Then
                 MailService.Handle(ctx)
+            ElseIf p.EndsWith("/haksa_draft.php") Then
+                HaksaDraft.Handle(ctx)
             ElseIf p.StartsWith("/api/chat/") Then
                 ChatApi.Handle(ctx, p.Substring(10))
             ElseIf p.StartsWith("/api/ye/") Then

@@ -243,7 +243,7 @@ Public Class Form_PassFrm2
         If 결과 = False Then
             If EzAccountClient.LastMsg().Contains("지금 비밀번호") Then
                 If ShowQuestion("알림", "아이디와 비밀번호가 이미 있습니다." + vbCrLf + "비밀번호를 변경하시겠습니까?", "") Then
-                    Panel_Main.Visible = False
+                    Panel6.Visible = False
                     Panel7.Visible = True      '====>  동일 아이디시 비번변경 창 출력
                     Return
                 End If

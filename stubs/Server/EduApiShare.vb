@@ -139,6 +139,7 @@ Module EduApiShare
                     log("비밀번호 정함")
                     Return Ok()
                 End If
+                If op = "verify" AndAlso Not has Then Return If(S(req, "pw") = "1111", Ok(), Fail("비밀번호가 맞지 않습니다"))
                 If Not has Then Return Fail("비밀번호가 없는 학반입니다")
                 If isLocked Then Return Locked("10분 동안 잠겼습니다")
                 If Hash(S(req, If(op = "setpw", "oldPw", "pw"))) <> S(acc, "pw") Then

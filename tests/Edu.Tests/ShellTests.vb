@@ -53,7 +53,8 @@ Public Class ShellTests
     <Fact>
     Public Sub ClassPassword_RightPasses_WrongFails_AndANewClassHasNone()
         Assert.Equal(0, EzAccountClient.Exists("3-1"))
-        Assert.False(EzAccountClient.Verify("3-1", "1111"))           ' no password: nothing to match
+        Assert.True(ShareGuard.WebPassCheckNoMaster("3-1", "1111"))   ' no password: the first password 1111 (HomeForm's prompt)
+        Assert.False(ShareGuard.WebPassCheckNoMaster("3-1", "2222"))  ' and only that
         Assert.True(EzAccountClient.SetPw("3-1", "", "4321"))
         Assert.Equal(1, EzAccountClient.Exists("3-1"))
         Assert.False(EzAccountClient.Verify("3-1", "1234"))
@@ -90,6 +91,32 @@ Public Class ShellTests
             f.cmbHakban.SelectedIndex = 0
             Dim ensure = t.GetMethod("EnsurePassVerified", BindingFlags.NonPublic Or BindingFlags.Instance)
             Assert.True(CBool(ensure.Invoke(f, Nothing)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartForm_ChangeLink_OpensThePasswordDialogInChangeMode_ForAClassWithAPassword()
+        Assert.True(EzAccountClient.SetPw("3-1", "", "4321"))
+        Module_App.이지에듀비번존재여부 = False
+        Using f As New StartForm(), 닫개 = 대화닫기()
+            Dim t = GetType(StartForm)
+            t.GetField("isLoadingCombo", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, True)
+            f.cmbHakban.Items.Add("3-1")
+            f.cmbHakban.SelectedIndex = 0
+            t.GetMethod("lblChangePass_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
+        End Using
+        Assert.True(Module_App.이지에듀비번존재여부)    ' what Form_PassFrm2 reads to open in 변경 mode
+    End Sub
+
+    <Fact>
+    Public Sub PasswordDialog_RegisteringOverAnExistingPassword_ShowsTheChangePanel()
+        Assert.True(EzAccountClient.SetPw("3-1", "", "4321"))
+        Module_App.학반아이디 = "3-1" : Module_App.이지에듀비번존재여부 = False
+        Using f As New Form_PassFrm2(), 예 = 대화닫기(True)
+            f.Show()
+            f.tpass.Text = "1357" : f.Tpass2.Text = "1357"
+            f.Button2.PerformClick()                                  ' "이미 있습니다 … 변경하시겠습니까?" → 예
+            Assert.True(f.Panel7.Visible)
         End Using
     End Sub
 

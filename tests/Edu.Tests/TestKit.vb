@@ -11,12 +11,15 @@ Friend Module TestKit
         Return dt
     End Function
 
-    ''' <summary>Closes the program's modal message boxes (the licence notice among them) while a test waits on them;
-    ''' dispose it to stop.</summary>
-    Friend Function 대화닫기() As Timer
+    ''' <summary>Closes the program's modal message boxes (the licence notice among them) while a test waits on them,
+    ''' or with 엔터 answers them with Enter (the default button, 예 of a question); dispose it to stop.</summary>
+    Friend Function 대화닫기(Optional 엔터 As Boolean = False) As Timer
         Dim t As New Timer With {.Interval = 150}
+        Dim 누르기 = GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         AddHandler t.Tick, Sub()
-                               For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList() : f.Close() : Next
+                               For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                   If 엔터 Then 누르기.Invoke(f, {New KeyEventArgs(Keys.Enter)}) Else f.Close()
+                               Next
                            End Sub
         t.Start()
         Return t

@@ -374,6 +374,7 @@ Partial Class StartForm
         Try
             웹전역주입()
             Module_App.학반아이디 = 현재학반ID()
+            Module_App.이지에듀비번존재여부 = (WebPassExists(Module_App.학반아이디) = 1)
             Module_App.비번변경출발 = "user"
             Dim passForm As New Form_PassFrm2()
             If Not 관리자메뉴대상() Then

@@ -50,6 +50,7 @@ Module Program
             Case "edumaterial", "230" : Return New EduMaterialForm()
             Case "workmaterial", "240" : Return New EduWorkMaterialForm()
             Case "edu", "130" : Return New EduCurriculumEditForm()
+            Case "siganpyo", "120" : Return New YearTimetableForm()
             Case Else : Return New StartForm()
         End Select
     End Function

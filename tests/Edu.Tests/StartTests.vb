@@ -9,6 +9,7 @@ Public Class StartTests
             {"home", GetType(HomeForm)}, {"today", GetType(TodayClassForm)}, {"tukmain", GetType(TukMainForm)},
             {"weekly", GetType(WeeklyPlanForm)}, {"weeklyhoriz", GetType(WeeklyHorizForm)},
             {"weeklysubject", GetType(WeeklySubjectForm)}, {"weeklyjeondam", GetType(WeeklyJeondamForm)},
+            {"siganpyo", GetType(YearTimetableForm)},
             {"edumaterial", GetType(EduMaterialForm)}, {"workmaterial", GetType(EduWorkMaterialForm)},
             {"nonsense", GetType(StartForm)}}
         For Each kv In cases

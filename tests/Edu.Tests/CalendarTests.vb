@@ -211,6 +211,17 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
+    Public Sub 학년초설정_메뉴의_공휴일등록이_공휴일화면을_연다()
+        EduEnv.Init(3, 1)
+        Using f As New Forms.HaksaMenuForm(), 닫개 = 대화닫기()
+            f.Show()
+            f.flpMenu.Controls.OfType(Of Button)().Single(Function(b) b.Text = "공휴일 등록").PerformClick()
+            Dim 공휴 = Application.OpenForms.OfType(Of Forms.GonghyuForm)().Single()
+            공휴.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub 공휴일_한글출력은_미등록이면_막히고_그_뒤에서는_자료로_본문을_만든다()
         Dim 바탕 = EduEnv.Init(3, 1)
         Dim 해 = AppSettings.gYear

@@ -87,6 +87,7 @@ Partial Class HaksaMenuForm
         '
         Me.flpMenu.BackColor = System.Drawing.Color.FromArgb(CType(CType(243, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(252, Byte), Integer))
         Me.flpMenu.Controls.Add(Me.btnHaksa)
+        Me.flpMenu.Controls.Add(Me.btnGonghyu)
         Me.flpMenu.Controls.Add(Me.btnSchoolClass)
         Me.flpMenu.Controls.Add(Me.btnTextbook)
         Me.flpMenu.Controls.Add(Me.btnSisu)

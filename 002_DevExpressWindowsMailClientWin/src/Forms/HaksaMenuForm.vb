@@ -389,7 +389,7 @@ Partial Public Class HaksaMenuForm
     End Sub
 
     ''' <summary>
-    ''' The ten listed buttons go to indices 0..9 in this order. btnShare and btnJeondamSisu stay
+    ''' The ten listed buttons go to indices 0..9 in this order. btnGonghyu, btnShare and btnJeondamSisu stay
     ''' after them.
     ''' </summary>
     Private Sub LoadMenuOrder()

@@ -57,6 +57,34 @@ Public Class ChatTests
     End Sub
 
     <Fact>
+    Public Sub Push_MessageWhileScrolledUp_ShowsNewMessageButton_WhoseClickGoesToTheBottom()
+        Room(1)
+        Dim until = Sub(ok As Func(Of Boolean))
+                        Dim t0 = Date.Now
+                        While Not ok() AndAlso (Date.Now - t0).TotalSeconds < 10 : Application.DoEvents() : Thread.Sleep(50) : End While
+                    End Sub
+        WithPushUrl(HubUrl, Sub()
+                                Dim sender = ChatTransportFactory.Create(), f As New ChatForm()
+                                Try
+                                    sender.StartUp()
+                                    For i = 1 To 20 : sender.SendText("school", "fill " & i, 0, "", "") : Next
+                                    ChatWebApi.PendingRoom = "school"
+                                    f.Show()
+                                    until(Function() f.messagesFlow.VerticalScroll.Visible)
+                                    f.messagesFlow.VerticalScroll.Value = 0
+                                    sender.SendText("school", "pushed", 0, "", "")
+                                    until(Function() f.newMsgButton.Visible)
+                                    Assert.True(f.newMsgButton.Visible, "no new-message button")
+                                    f.newMsgButton.PerformClick()
+                                    Assert.False(f.newMsgButton.Visible)
+                                    Assert.NotEqual(0, f.messagesFlow.VerticalScroll.Value)
+                                Finally
+                                    f.Close() : sender.Shutdown()
+                                End Try
+                            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub TransportChoice_PushUrlGivesPush_BlankOrMissingGivesPolling()
         Room(1)
         WithPushUrl(HubUrl, Sub() Assert.IsType(Of PushTransport)(ChatTransportFactory.Create()))

@@ -342,7 +342,8 @@ Partial Public Class ChatForm
                            ' because a push can carry numbers lower than ones already shown.
                            displayed = displayed.GroupBy(Function(x) x.Num).Select(Function(g) g.Last()).OrderBy(Function(x) x.Num).ToList()
                            For Each mx In sorted : displayedNums.Add(mx.Num) : Next
-                           RenderAll(IsNearBottom())
+                           Dim near = IsNearBottom()
+                           RenderAll(False) : ScrollOrShowNewMsg(near)
                            ' Any push into the current room ends selection mode and clears the
                            ' selection.
                            If selectMode Then selectMode = False : selectedMsgs.Clear() : RenderSelPanel()

@@ -185,6 +185,11 @@ Partial Public Class ChatForm
         For Each m In fresh
             MegaAppendMsg(m)
         Next
+        ScrollOrShowNewMsg(near)
+    End Sub
+
+    ''' <summary>새 글이 붙은 뒤: 맨 아래를 보고 있었으면 끝으로, 아니면 '새 메시지' 단추.</summary>
+    Private Sub ScrollOrShowNewMsg(near As Boolean)
         If near Then ScrollToBottom() Else newMsgButton.Visible = True : PositionNewMsgButton()
     End Sub
 

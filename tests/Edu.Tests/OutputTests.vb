@@ -129,6 +129,31 @@ Public Class OutputTests
     End Sub
 
     <Fact>
+    Public Sub 학교공식_묶어뽑기에_학교행사와_학년행사가_함께_실린다()
+        Seed()
+        Dim 묶음 = Path.Combine(AppSettings.GetBasePath(), "프로그램자료", "Temp", "출력_묶음.html")
+        Using hub As New OutputHubForm, t As New Timer With {.Interval = 150}
+            ' The bundle dialog is modal: tick the two event documents and press 묶어 뽑기 (after the tick, so the
+            ' timer goes on closing any other box).
+            AddHandler t.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                       Dim l = f.Controls.OfType(Of CheckedListBox)().FirstOrDefault()
+                                       If l Is Nothing Then f.Close() : Continue For
+                                       For Each n In {"학교행사", "학년행사"} : l.SetItemChecked(l.Items.IndexOf(n), True) : Next
+                                       f.BeginInvoke(New MethodInvoker(AddressOf f.Controls.OfType(Of Panel)().First().Controls.OfType(Of Button)().First().PerformClick))
+                                   Next
+                               End Sub
+            t.Start()
+            hub.Show()
+            hub.btnPage공식.PerformClick()
+            hub.btnBundle.PerformClick()
+        End Using
+        Dim 글 = File.ReadAllText(묶음)
+        Assert.Contains("봄맞이운동회", 글)
+        Assert.Contains("과학관현장학습", 글)
+    End Sub
+
+    <Fact>
     Public Sub 시간표_문서에_기본시간표와_연간시간표가_실린다()
         Seed()
         담겼다("과학", "basic", 뽑기("basic", ""))            ' 아이용 시간표

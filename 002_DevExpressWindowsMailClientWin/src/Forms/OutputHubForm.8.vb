@@ -158,10 +158,10 @@ Partial Public Class OutputHubForm
             Dim path As String = ""
             ' Any failure inside 열기 leaves path empty, and the document is counted as 자료 없음.
             Try : path = 열기(d.Code, 고른학년(), 고른반(), 고른학기(), 고른과목코드(), 고른양식(), Nothing, 현재옵션(), Nothing, "") : Catch : End Try
-            If path = "" OrElse Not IO.File.Exists(path) Then
+            If path = "" OrElse Not (IO.File.Exists(path) OrElse path.Contains("<")) Then
                 빠진.Add(d.Name & "(자료 없음)") : Continue For
             End If
-            Dim 그림 As String = 표만떼기(IO.File.ReadAllText(path))
+            Dim 그림 As String = 표만떼기(If(IO.File.Exists(path), IO.File.ReadAllText(path), path))
             If 그림 = "" Then
                 빠진.Add(d.Name & "(표 없음)") : Continue For
             End If

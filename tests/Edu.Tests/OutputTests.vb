@@ -175,6 +175,22 @@ Public Class OutputTests
     End Sub
 
     <Fact>
+    Public Sub 진도표_창에_고른_과목의_연간시간표_시간이_양식대로_실린다()
+        EasyEduDb.Save연간시간표2(학년, 반, "연간", AppSettings.gYear, "",
+            "{""weeks"":[{""week"":1,""period"":""3. 3- 3. 7"",""days"":5,""mon"":[""국"",""자""],""tue"":[""국"",""수""],""bigo"":""""}],""totalDays"":5}")
+        Using f As New TallallForm With {.StartPosition = FormStartPosition.Manual, .Location = New Drawing.Point(-6000, -6000)}
+            f.Show()
+            f.과목로드ForExport("국", "국어")
+            Dim s = f.FpResultForExport.ActiveSheet
+            Assert.Equal({"월", "화", "합시수"}, {s.Cells(4, 6).Text, s.Cells(5, 6).Text, s.Cells(6, 2).Text})   ' 요일, 요일, 합계줄
+            Assert.Equal(2, CInt(s.Cells(6, 6).Value))
+            f.과목로드ForExport("창", "창체(종합)")
+            s = f.FpResultForExport.ActiveSheet
+            Assert.Equal({"자율자치활동", "합시수"}, {s.Cells(4, 14).Text, s.Cells(5, 2).Text})                 ' 영역, 합계줄
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub 시간배당_문서에_편성시수가_실린다()
         Seed()
         For Each c In {"sisudoc/sisualloc", "sisudoc/allgradetime", "sisudoc/timeplan"}

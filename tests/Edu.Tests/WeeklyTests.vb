@@ -1,3 +1,4 @@
+Imports DevExpress.WindowsMailClient.Win
 Imports DevExpress.WindowsMailClient.Win.Data
 Imports DevExpress.WindowsMailClient.Win.Modules.Weekly
 
@@ -107,5 +108,24 @@ Public Class WeeklyTests
                           Assert.Equal("수", w.GetLesson(0, 2).SubjectCode)
                           Assert.Equal("과", w.GetLesson(0, 3).SubjectCode)
                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SisuTable_실시줄은_창체영역을_창에_모아_합계와_맞는다()
+        EduEnv.Init()
+        EasyEduDb.Save연간시간표2(3, 7, "연간", Yr, "", 연간("""국"",""자"",""동""", """국"""))
+        Dim s As New FarPoint.Win.Spread.SheetView() With {.RowCount = 5, .ColumnCount = 1}
+        WeeklySisuTable.Fill(s, 0, 0, 3, 7, "1학기", Yr, New WeeklyPlanRepository().LoadWeek(3, 7, "1학기", Yr, 1), Nothing)
+        Dim 실시 = s.Cells(2, 0).Text.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Equal("2", 실시(9))                                   ' 창: 자 + 동
+        Assert.Equal(CInt(실시.Last()), 실시.Take(실시.Length - 1).Where(Function(x) x <> "·").Sum(Function(x) CInt(x)))
+    End Sub
+
+    <Fact>
+    Public Sub 지혜의글_줄은_심어둔_글을_보이고_다음으로_넘긴다()
+        EduEnv.Init()
+        Dim 글 = Function(주 As Integer) EasyEduDb.Get주간부록순환묶음(FooterCategory.속한카테고리("지혜의 글"), 주)("내용").ToString()
+        Assert.Contains(글(1), WisdomProverbs.기본내용전부())
+        Assert.NotEqual(글(1), 글(2))                                ' ▶ 는 다음 주차의 글
     End Sub
 End Class

@@ -297,23 +297,23 @@ Namespace Data
             }
 
             ' 카테고리 단위 시드 — 없는 내용만 끝에 추가.
-            Seed카테고리(conn, "", 한자세트)
+            Seed카테고리(conn, "한자", 한자세트)
             Seed카테고리(conn, "틀린글자찾기", 한자1N)
             Seed카테고리(conn, "틀린글자2", 한자2N)
-            Seed카테고리(conn, "", 속담세트)
-            Seed카테고리(conn, "", 명언세트)
-            Seed카테고리(conn, "", 수수께끼세트)
-            Seed카테고리(conn, "", 사자세트)
+            Seed카테고리(conn, "속담", 속담세트)
+            Seed카테고리(conn, "명언", 명언세트)
+            Seed카테고리(conn, "수수께끼", 수수께끼세트)
+            Seed카테고리(conn, "사자성어", 사자세트)
             Seed카테고리(conn, "생활영어", 생활영어세트)
             Seed카테고리(conn, "국가기념일", 국가기념일세트)
-            Seed카테고리(conn, "", 안전인성세트)
-            Seed카테고리(conn, "", 상식세트)
+            Seed카테고리(conn, "안전인성", 안전인성세트)
+            Seed카테고리(conn, "상식", 상식세트)
             Seed카테고리(conn, "다국어안녕", 안녕표현)
-            Seed카테고리(conn, "", 미션세트)
-            Seed카테고리(conn, "", 사자퀴즈세트)
-            Seed카테고리(conn, "", 지혜세트)
-            Seed카테고리(conn, "", 순우리말세트)
-            Seed카테고리(conn, "", 바른말세트)
+            Seed카테고리(conn, "오늘의미션", 미션세트)
+            Seed카테고리(conn, "사자성어퀴즈", 사자퀴즈세트)
+            Seed카테고리(conn, "지혜의글", 지혜세트)
+            Seed카테고리(conn, "순우리말", 순우리말세트)
+            Seed카테고리(conn, "바른말고운말", 바른말세트)
         End Sub
 
         ' 학년 벌 정리: 기본 세트에는 있지만 현재 벌에 없는 항목은 지우고,

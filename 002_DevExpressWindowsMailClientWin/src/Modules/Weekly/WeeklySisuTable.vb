@@ -37,6 +37,7 @@ Namespace Modules.Weekly
                 If holidayDays IsNot Nothing AndAlso holidayDays.Contains(lsn.DayIndex) Then Continue For
                 Dim code As String = lsn.SubjectCode
                 If code = "" Then Continue For
+                If code = "자" OrElse code = "동" OrElse code = "진" OrElse code = "입" OrElse code = "종" Then code = "창"
                 If weekCountBySubject.ContainsKey(code) Then
                     weekCountBySubject(code) += 1
                 Else

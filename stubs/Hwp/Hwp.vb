@@ -435,29 +435,29 @@ Namespace HwpObjectLib
             End Set
         End Property
 
-        Public Property KeepSection As UShort
+        Public Property KeepSection As Integer
             Get
-                Return CUShort(If(HSet.Item("KeepSection"), 0))
+                Return CInt(If(HSet.Item("KeepSection"), 0))
             End Get
-            Set(value As UShort)
+            Set(value As Integer)
                 HSet.SetItem("KeepSection", value)
             End Set
         End Property
 
-        Public Property KeepCharshape As UShort
+        Public Property KeepCharshape As Integer
             Get
-                Return CUShort(If(HSet.Item("KeepCharshape"), 0))
+                Return CInt(If(HSet.Item("KeepCharshape"), 0))
             End Get
-            Set(value As UShort)
+            Set(value As Integer)
                 HSet.SetItem("KeepCharshape", value)
             End Set
         End Property
 
-        Public Property KeepParashape As UShort
+        Public Property KeepParashape As Integer
             Get
-                Return CUShort(If(HSet.Item("KeepParashape"), 0))
+                Return CInt(If(HSet.Item("KeepParashape"), 0))
             End Get
-            Set(value As UShort)
+            Set(value As Integer)
                 HSet.SetItem("KeepParashape", value)
             End Set
         End Property

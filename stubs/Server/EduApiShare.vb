@@ -27,7 +27,7 @@ Module EduApiShare
             Case "refschools"
                 Dim kind As String = Nothing
                 If Not DomainKinds.TryGetValue(S(req, "domain"), kind) Then Return New JsonArray
-                Dim fields = "year" & If(S(req, "nationwide") = "true", "", ",sido") & If(kind = "hangsa2" AndAlso Num(req, "hak") > 0, ",hak", "")
+                Dim fields = "year" & If(S(req, "nationwide") = "true", "", ",sido?") & If(kind = "hangsa2" AndAlso Num(req, "hak") > 0, ",hak", "")
                 Dim arr As New JsonArray
                 For Each k In {"share", "sample"}.Where(Function(x) S(req, "kind") = "all" OrElse S(req, "kind") = x OrElse (x = "share" AndAlso S(req, "kind") = ""))
                     For Each g In Rows(cn, kind & If(k = "sample", ".sample", ""), True, req, fields).GroupBy(Function(r) KeyOf(r.Data, "sido,school"))
@@ -256,6 +256,11 @@ Module EduApiShare
                 Dim rs = Rows(cn, "tukteacher2", False, req, "sido,school,year,hakki")
                 Dim n = 0
                 For Each u In req("rows").AsArray().OfType(Of JsonObject)()
+                    If Not rs.Any(Function(x) S(x.Data, "num") = S(u, "num")) Then
+                        For Each f In {"sido", "school", "year", "hakki"} : u(f) = S(req, f) : Next
+                        Insert(cn, "tukteacher2", KeyOf(req, "sido,school,year,hakki"), rs.Count + n + 1, u.DeepClone().AsObject())
+                        n += 1
+                    End If
                     For Each r In rs.Where(Function(x) S(x.Data, "num") = S(u, "num"))
                         For Each f In {"makeName", "makeTime", "sisu"} : r.Data(f) = S(u, f) : Next
                         Update(cn, r)
@@ -271,11 +276,16 @@ Module EduApiShare
                 Dim roster = req("roster").AsArray().Select(Function(x) x?.ToString().Trim()).Where(Function(x) x <> "").ToList()
                 Dim rs = Rows(cn, "tukteacher", False, req, "sido,school,year")
                 Dim gone = 0, added = 0
+                Dim taken = rs.Where(Function(r) roster.Contains(S(r.Data, "jname"))).Select(Function(r) S(r.Data, "id")).ToList()
                 For Each r In rs.Where(Function(x) S(x.Data, "jname") <> "" AndAlso Not roster.Contains(S(x.Data, "jname")))
                     gone += Cmd(cn, "delete from edu_doc where id = @p0", r.Id).ExecuteNonQuery()
                 Next
                 For Each name In roster.Where(Function(x) Not rs.Any(Function(r) S(r.Data, "jname") = x))
-                    Dim d = New JsonObject From {{"id", "전-" & name}, {"jname", name}, {"sido", S(req, "sido")}, {"school", S(req, "school")}, {"year", S(req, "year")}}
+                    ' the first slot id (A … T) no kept name holds, as the client places it
+                    Dim slot = "ABCDEFGHIJKLMNOPQRST".FirstOrDefault(Function(c) Not taken.Any(Function(t) t.StartsWith(c)))
+                    If slot = Nothing Then Exit For
+                    taken.Add(slot)
+                    Dim d = New JsonObject From {{"id", slot & "-교사"}, {"jname", name}, {"sido", S(req, "sido")}, {"school", S(req, "school")}, {"year", S(req, "year")}}
                     Insert(cn, "tukteacher", KeyOf(req, "sido,school,year"), rs.Count + added + 1, d)
                     added += 1
                 Next
@@ -336,7 +346,7 @@ Module EduApiShare
             Case "curri/list", "curri/share/list"
                 Dim share = op = "curri/share/list"
                 Dim items As New JsonArray
-                For Each r In Rows(cn, If(share, "currishare", "curri"), True, req, If(share, "grade,hakki,year,sido,school", "grade,hakki,year"))
+                For Each r In Rows(cn, If(share, "currishare", "curri"), True, req, If(share, "grade,hakki,year,sido?,school?", "grade,hakki,year"))
                     Dim o = Out(r, "time=_time")
                     o("rowCount") = Num(r.Data, "count")
                     If share Then o("down") = r.Hits
@@ -376,7 +386,7 @@ Module EduApiShare
                 Return Ok("id", Insert(cn, "form", "", 0, req.DeepClone().AsObject()))
             Case "form/list"
                 Dim items As New JsonArray
-                For Each r In Rows(cn, "form", True, req, "kind,sido,school,user")
+                For Each r In Rows(cn, "form", True, req, "kind?,sido?,school?,user?")
                     Dim o = Out(r, "time=_time")
                     o.Remove("model")
                     o("id") = r.Id : o("down") = r.Hits
@@ -406,7 +416,7 @@ Module EduApiShare
                 Return Ok("skipped", False)
             Case "kanshare/list", "kanshare/mine"
                 Dim items As New JsonArray
-                For Each r In Rows(cn, "kanshare", True, req, If(op = "kanshare/list", "year,hak,sido,school", "sido,school,year"))
+                For Each r In Rows(cn, "kanshare", True, req, If(op = "kanshare/list", "year?,hak,sido?,school?", "sido,school,year"))
                     Dim o = Out(r, "id=_id,updated=_time")
                     o("size") = ((S(r.Data, "dataBase64").Length \ 4) * 3).ToString()
                     o.Remove("dataBase64")

@@ -24,11 +24,11 @@ Namespace Forms
         Private teacherName As String
         Private tyear As String
 
-        Private gradeButtons As List(Of SimpleButton)
+        Private gradeButtons As New List(Of SimpleButton)
 
         ' 색상
-        Private ReadOnly clrBlue As Color
-        Private ReadOnly clrGray As Color
+        Private ReadOnly clrBlue As Color = Color.FromArgb(47, 111, 180)
+        Private ReadOnly clrGray As Color = Color.FromArgb(140, 155, 170)
 
         ' === 좌표
         Private Const COL_FROZEN As Integer = 8   ' 0~7 고정 열
@@ -52,8 +52,8 @@ Namespace Forms
         Private Const COL_BIGO As Integer = 98
 
         ' 요일별 시작 열 (월~토)
-        Private ReadOnly dayCols As Integer()
-        Private ReadOnly dayNames6 As String()
+        Private ReadOnly dayCols As Integer() = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI, COL_SAT}
+        Private ReadOnly dayNames6 As String() = {"월", "화", "수", "목", "금", "토"}
         ''' <summary>
         ''' Equals the number of day start columns, COL_MON through COL_SAT.
         ''' </summary>
@@ -86,9 +86,9 @@ Namespace Forms
         Private ReadOnly highlightColor As Color
         Private ReadOnly gridLineColor As Color
 
-        Private ReadOnly fontHeader As Font
-        Private ReadOnly fontData As Font
-        Private ReadOnly fontPeriod As Font
+        Private ReadOnly fontHeader As New Font("맑은 고딕", 10, FontStyle.Bold)
+        Private ReadOnly fontData As New Font("맑은 고딕", 10)
+        Private ReadOnly fontPeriod As New Font("맑은 고딕", 9)
 
         Public Property InitialWeek As Integer
         Public Property InitialHakki As String
@@ -166,8 +166,8 @@ Namespace Forms
         Private isLoading As Boolean '  내부 로딩 중엔 이벤트 무시
         Private isLoadingAnnual As Boolean
 
-        Private baselineHours1 As Dictionary(Of String, Integer)
-        Private baselineHours2 As Dictionary(Of String, Integer)
+        Private baselineHours1 As New Dictionary(Of String, Integer)
+        Private baselineHours2 As New Dictionary(Of String, Integer)
         Private sisuForm As SisuPreviewForm
         Private isMainClosing As Boolean
         Private subjectFindActive As Boolean
@@ -184,8 +184,8 @@ Namespace Forms
         Private dragDownPt As Point
         Private hoursSummaryExpanded As Boolean
         Private hoursSummaryOriginalHeight As Integer
-        Private _periodDayToGrade As Dictionary(Of String, Integer)
-        Private _allTargetGrades As HashSet(Of Integer)
+        Private _periodDayToGrade As New Dictionary(Of String, Integer)
+        Private _allTargetGrades As New HashSet(Of Integer)
         Private _jeondamWeeklySubjects As List(Of String)
 
         Private focusedWeekRow As Integer

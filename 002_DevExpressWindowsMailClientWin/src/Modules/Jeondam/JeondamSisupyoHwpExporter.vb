@@ -152,11 +152,9 @@ Namespace Modules.Jeondam
 
         Private Function InitHwp() As Boolean
             Try
-                Dim hwpType = Type.GetTypeFromProgID("HWPFrame.HwpObject")
-                ' The ProgID resolves to Nothing when the HWP automation object is not registered,
-                ' and that returns False.
-                If hwpType Is Nothing Then Return False
-                hwp = Activator.CreateInstance(hwpType)
+                ' CreateObject throws when the HWP automation object is not registered, and that
+                ' returns False.
+                hwp = CreateObject("HWPFrame.HwpObject", "")
                 Try
                     hwp.GetType().InvokeMember("RegisterModule", Reflection.BindingFlags.InvokeMethod,
                                                Nothing, hwp, {"FilePathCheckDLL", "FilePathCheckerModuleExample"})

@@ -149,7 +149,7 @@ Namespace Modules.Weekly
             End If
 
             Dim allWeeks = WeeklyPlanService.ParseAllWeeks(json)
-            If jeondamTeacher = "" AndAlso jsonOverride Is Nothing Then allWeeks = allWeeks.Where(Function(w) 학기의주(w.StartMd, hakki)).ToList()
+            If jsonOverride Is Nothing Then allWeeks = allWeeks.Where(Function(w) 학기의주(w.StartMd, hakki)).ToList()
 
             Dim weekData = allWeeks.FirstOrDefault(Function(w) w.WeekNumber = weekNumber)
 
@@ -294,7 +294,7 @@ Namespace Modules.Weekly
             Catch ex As Exception
                 Debug.WriteLine("LoadWeekRangesForJeondam 오류 (DB): " & ex.Message)
             End Try
-            Dim result = WeeklyPlanService.ParseWeekRanges(json)
+            Dim result = WeeklyPlanService.ParseWeekRanges(json).Where(Function(w) 학기의주(w.StartMd, hakki)).ToList()
             FillEmptyWeekRangesFromHaksa(result, haknyun, hakki, year)
             Return result
         End Function

@@ -41,12 +41,12 @@ Module EduApi
         {"teacher/save", "teacher|sido,school,year,jname||"},
         {"weekly/save", "weekly|sido,school,year,hak,ban,hakki,week,type||"}, {"docstyle/share", "docstyle||.|+"}}
 
-    ' path -> kind | filter fields (an empty value in the request matches all) | renames out=field, where _id and
+    ' path -> kind | filter fields (see Matches) | renames out=field, where _id and
     '         _time are the row's number and save time. "^kind": the heads of the saves instead of their items.
     Private ReadOnly Lists As New Dictionary(Of String, String) From {
         {"haksa/load", "haksa|sido,school,year|"}, {"gong/load", "gong|sido,school,year|"}, {"gong/default", "gongdefault|year|"},
         {"hangsa/load", "hangsa|sido,school,year|"}, {"hangsa2/load", "hangsa2|sido,school,year,hak|"},
-        {"bigyo/load", "bigyo|sido,school,year|owner=classId"}, {"yearsigan/load", "yearsigan|sido,school,year,semester|"},
+        {"bigyo/load", "bigyo|sido,school,year|owner=classId"}, {"yearsigan/load", "yearsigan|sido,school,year,semester?|"},
         {"yearsigan/jeondamt/load", "yearsiganj|sido,school,year|"}, {"jeondam/teacher/load", "jeondam|sido,school,year|"},
         {"kkan/load", "kkan|sido,school,hak|"}, {"gradeclass/load", "gradeclass|sido,school|updtDt=now"},
         {"tuk/class/load", "tukclass|sido,school|"},
@@ -56,7 +56,7 @@ Module EduApi
         {"sijeong/old", "sijeongold|sido,school|"}, {"work/load", "work|myid|"},
         {"yemun/query", "yemun|category,hakki,ju,wol|id=_id"}, {"yemun/pool", "yemun||id=_id"},
         {"yemun/year", "yemunschool|year,hakki,ju|id=_id"}, {"yemun/school/query", "yemunschool|year,sido,school,hakki,ju|id=_id"},
-        {"sigan/list", "^sigan|year,hak,hakki,sido|date=_time"}, {"sisu/list", "^sisu|year,sido|date=_time"},
+        {"sigan/list", "^sigan|year,hak,hakki,sido?|date=_time"}, {"sisu/list", "^sisu|year,sido?|date=_time"},
         {"kkan/schools", "^kkan|hak|ksido=sido,kschool=school"}, {"tuk/plan/teachers", "^tukplan|sido,school,year|tname=jname,cnt=count"}}
 
     ' path -> kind | filter fields: the latest matching head with found = true, or found = false
@@ -257,11 +257,12 @@ Module EduApi
         Return lst
     End Function
 
-    ''' <summary>True when each of the fields the request gives (not empty) holds the same value in d.</summary>
+    ''' <summary>True when each of the fields the request names holds the same value in d, empty included; a field
+    ''' written "name?" matches all when the request gives it empty.</summary>
     Public Function Matches(d As JsonObject, req As JsonObject, fields As String) As Boolean
         For Each f In fields.Split(","c, StringSplitOptions.RemoveEmptyEntries)
-            Dim v = Norm(f, S(req, f))
-            If v <> "" AndAlso Norm(f, S(d, f)) <> v Then Return False
+            Dim n = f.TrimEnd("?"c), v = Norm(n, S(req, n))
+            If req.ContainsKey(n) AndAlso Not (v = "" AndAlso f.EndsWith("?")) AndAlso Norm(n, S(d, n)) <> v Then Return False
         Next
         Return True
     End Function

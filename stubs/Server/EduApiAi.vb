@@ -94,7 +94,7 @@ Module EduApiAi
             Case "curri/gen/list", "lesson/list"
                 Dim kind = If(op = "lesson/list", "lesson", "currigen")
                 Dim items As New JsonArray
-                For Each r In Rows(cn, kind, True, req, If(op = "lesson/list", "grade,subj,topic", "band,subj,topic"))
+                For Each r In Rows(cn, kind, True, req, If(op = "lesson/list", "grade,subj?,topic?", "band,subj?,topic?"))
                     items.Add(New JsonObject From {{"id", r.Id}, {"topic", S(r.Data, "topic")}, {"subj", S(r.Data, "subj")}, {"unit", S(r.Data, "unit")},
                         {"count", Num(r.Data, "count")}, {"used", r.Hits}, {"date", r.Time}, {"where_", S(r.Data, "sido") & " " & S(r.Data, "school")}})
                 Next
@@ -123,7 +123,7 @@ Module EduApiAi
                 Return KanDict(cn, op, req)
             Case "seongchwi/get", "pyeongseong/get"
                 Dim kind = op.Split("/"c)(0)
-                Return Ok("items", Arr(Rows(cn, kind, True, req, If(kind = "seongchwi", "band,code", "subject,grade,semester,code,pub")).
+                Return Ok("items", Arr(Rows(cn, kind, True, req, If(kind = "seongchwi", "band,code?", "subject,grade,semester,code?,pub?")).
                     Select(Function(r) Out(r))))
         End Select
         Return Nothing

@@ -10,6 +10,7 @@ Module EduApiStats
     Public Function Answer(cn As MySqlConnection, op As String, req As JsonObject) As JsonNode
         Dim school = Function(r As EduApi.Row) KeyOf(r.Data, "sido,school")
         Dim hak = CInt(Num(req, "hak"))
+        If S(req, "sido") = "" Then req = req.DeepClone().AsObject() : req.Remove("sido")
         Select Case op
             Case "haksa/itemstat"
                 ' the dates schools chose for a calendar item, the most chosen first

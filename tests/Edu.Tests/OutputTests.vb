@@ -5,6 +5,7 @@ Imports System.Text
 Imports DevExpress.WindowsMailClient.Win
 Imports DevExpress.WindowsMailClient.Win.Data
 Imports DevExpress.WindowsMailClient.Win.Forms
+Imports DevExpress.WindowsMailClient.Win.Modules.Jeondam
 Imports DevExpress.WindowsMailClient.Win.Modules.Sijeong
 Imports DevExpress.WindowsMailClient.Win.Services
 
@@ -238,5 +239,26 @@ Public Class OutputTests
                 OutputPreviewForm.담을자리 = Nothing
             End Try
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub 전담시수표에_담당_학반의_주별_시수가_실린다()
+        Dim 학교 = AppSettings.gSchool, 교사 = "시수표시험", 해 = AppSettings.gYear
+        AppSettings.gSchool = "시수표" & Guid.NewGuid().ToString("N").Substring(0, 8) & "초등학교"
+        Try
+            EduApiClient.TukTeacherSave(AppSettings.gCity, AppSettings.gSchool, 해, "t", New List(Of Dictionary(Of String, String)) From {New Dictionary(Of String, String) From {
+                {"id", "A-교사"}, {"jname", 교사}, {"sCount", "1과목"}, {"subject", "음악"}, {"gCount", "3학년"}, {"grade", "3학년"}, {"timeNum", "2"}, {"desc", ""}}})
+            EduApiClient.TukPlanSave(AppSettings.gCity, AppSettings.gSchool, 해, "1학기", "A-교사", 교사, "t", "", New List(Of Dictionary(Of String, String)) From {
+                New Dictionary(Of String, String) From {{"day", "0"}, {"time", "0"}, {"subject", "음악"}, {"grade", "3"}, {"cls", "1"}, {"room", ""}}})
+            ' the specialist's annual timetable: 3-1 music twice in the first week
+            EasyEduDb.SaveJeondamTeacher(교사, "연간", 해, "{""weeks"":[{""week"":1,""period"":""3. 2- 3. 6"",""days"":5,""mon"":[""음3-1""],""wed"":["""",""음3-1""]}],""totalDays"":5}")
+            Dim 파일 = New JeondamSisupyoHwpExporter(AppSettings.GetBasePath(), 교사, 해).Export()
+            Assert.EndsWith(".hwp", 파일)
+            Dim 글 = File.ReadAllText(파일)
+            Assert.Contains("data-field=""0107"">2<", 글)          ' week 1, the 3-1 music column
+            Assert.Contains(해 & "학년도 2학기", 글)
+        Finally
+            AppSettings.gSchool = 학교
+        End Try
     End Sub
 End Class

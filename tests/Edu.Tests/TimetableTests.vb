@@ -5,6 +5,7 @@ Imports DevExpress.WindowsMailClient.Win.Data
 Imports DevExpress.WindowsMailClient.Win.Forms
 Imports DevExpress.WindowsMailClient.Win.Modules.Basic
 Imports DevExpress.WindowsMailClient.Win.Modules.Jeondam
+Imports DevExpress.WindowsMailClient.Win.Modules.Weekly
 Imports DevExpress.WindowsMailClient.Win.Modules.YearTime
 Imports DevExpress.WindowsMailClient.Win.Services
 Imports AP = DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamAutoPlan
@@ -235,5 +236,85 @@ Public Class TimetableTests
         Dim 칸 = 줄("sisu").Split(ChrW(2))
         Assert.Equal({"2", "2", "3"}, {칸(30), 칸(31), 칸(45)})
         Assert.Equal("과학", 줄("subject"))
+    End Sub
+
+    Private Shared Function 칸(day As Integer, time As Integer, subject As String, grade As Integer, cls As Integer) As Dictionary(Of String, String)
+        Return New Dictionary(Of String, String) From {{"day", day.ToString()}, {"time", time.ToString()}, {"subject", subject}, {"grade", grade.ToString()}, {"cls", cls.ToString()}, {"room", ""}}
+    End Function
+
+    Private Shared Function 새학교(앞 As String) As String
+        Return 앞 & Guid.NewGuid().ToString("N").Substring(0, 8) & "초등학교"
+    End Function
+
+    <Fact>
+    Public Sub RosterSync_GivesEachNewName_TheFirstSlotIdThePoolReads()
+        EduEnv.Init(학년, 반)
+        Dim 학교 = 새학교("명부"), 해 = AppSettings.gYear
+        JeondamRosterSync.SyncNames("서울", 학교, 해, New List(Of String) From {"김과학", "이음악"})
+        JeondamRosterSync.SyncNames("서울", 학교, 해, New List(Of String) From {"이음악", "박체육"})   ' 김과학 leaves; 박체육 takes the freed slot
+        Dim 자리 = EduApiClient.TukTeacherLoad("서울", 학교, 해).ToDictionary(Function(r) r("name"), Function(r) AP.아이디자리(r("id")))
+        Assert.Equal(New Dictionary(Of String, Integer) From {{"박체육", 0}, {"이음악", 1}}, 자리)
+    End Sub
+
+    <Fact>
+    Public Sub JeondamYear_OpensAndSaves_AndTheSpecialistWeeklyPlanTakesThatSemestersWeeks()
+        EduEnv.Init(학년, 반)
+        Dim 옛 = {AppSettings.gTeacherType, AppSettings.gTeacher, AppSettings.gSchool}
+        AppSettings.gTeacherType = "전담" : AppSettings.gTeacher = "연간시험" : AppSettings.gSchool = 새학교("연간")
+        Try
+            ' the school's roster (학반/전담/비교과 편성) names the specialist
+            EduApiClient.GradeClassSave(AppSettings.gCity, AppSettings.gSchool, "t", Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), AppSettings.gYear,
+                                        New List(Of Dictionary(Of String, String)) From {New Dictionary(Of String, String) From {{"grade", "전담"}, {"cls", "전-연간시험"}, {"sort", "1"}}})
+            Using 닫개 = 대화닫기(), f As New JeondamYearTimetableForm()
+                f.Show()
+                For i = 1 To 20 : Application.DoEvents() : Next
+                CType(GetType(JeondamYearTimetableForm).GetProperty("btnSave", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Button).PerformClick()
+            End Using
+            Assert.NotEqual("", EasyEduDb.GetJeondamTeacherExact("연간시험", "연간", AppSettings.gYear))
+            ' the annual record holds both semesters; the specialist's weekly plan lists only the asked one's weeks
+            Dim 주 = New WeeklyPlanRepository().LoadWeekRangesForJeondam("연간시험", 학년, 반, "2학기", AppSettings.gYear)
+            Assert.NotEmpty(주)
+            Assert.DoesNotContain(주, Function(w) w.StartMd.Trim().StartsWith("3."))
+        Finally
+            AppSettings.gTeacherType = 옛(0) : AppSettings.gTeacher = 옛(1) : AppSettings.gSchool = 옛(2)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BigyoTimePlan_SavedHours_AreStoredAndReadBack()
+        EduEnv.Init(학년, 반)
+        Dim 학교 = AppSettings.gSchool
+        AppSettings.gSchool = 새학교("비교과")
+        Try
+            Using 닫개 = 대화닫기()
+                Using f As New BigyoTimePlanForm()
+                    f.Show()
+                    f.fpBigyo.ActiveSheet.Cells(2, 17).Text = "4"     ' 사서, 3학년 1반
+                    f.btnSave.PerformClick()
+                End Using
+                Using f As New BigyoTimePlanForm()
+                    Assert.Equal("4", f.fpBigyo.ActiveSheet.Cells(2, 17).Text)
+                End Using
+            End Using
+        Finally
+            AppSettings.gSchool = 학교
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ASchoolWithoutAPlanOfItsOwn_ShowsNoOtherSchoolsSpecialistLessons()
+        EduEnv.Init(학년, 반)
+        Dim 시도 = AppSettings.gCity, 학교 = AppSettings.gSchool, 해 = AppSettings.gYear, 다른 = 새학교("다른")
+        EduApiClient.TukTeacherSave("부산", 다른, 해, "t", New List(Of Dictionary(Of String, String)) From {New Dictionary(Of String, String) From {
+            {"id", "A-교사"}, {"jname", "김과학"}, {"sCount", "1과목"}, {"subject", "과학"}, {"gCount", "4학년"}, {"grade", "4학년"}, {"timeNum", "1"}, {"desc", ""}}})
+        EduApiClient.TukPlanSave("부산", 다른, 해, "1학기", "A-교사", "김과학", "t", "", New List(Of Dictionary(Of String, String)) From {칸(0, 0, "과학", 학년, 반)})
+        Try
+            AppSettings.gCity = "부산" : AppSettings.gSchool = 다른
+            Assert.Equal("과학", MyClassJeondam.LoadOne(학년, 반, "1학기", 해)(Tuple.Create(0, 0)).Item1)
+            AppSettings.gCity = "" : AppSettings.gSchool = ""                 ' an install with no school registered yet
+            Assert.Empty(MyClassJeondam.LoadOne(학년, 반, "1학기", 해))
+        Finally
+            AppSettings.gCity = 시도 : AppSettings.gSchool = 학교
+        End Try
     End Sub
 End Class

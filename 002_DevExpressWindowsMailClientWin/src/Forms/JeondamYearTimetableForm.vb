@@ -125,9 +125,9 @@ Namespace Forms
             }
 
         ' 초기화 시 행 정지선 설정용
-        Private subjects12 As String()
-        Private subjects34 As String()
-        Private subjects56 As String()
+        Private subjects12 As String() = {"국", "수", "바", "슬", "즐", "창"}
+        Private subjects34 As String() = {"국", "사", "도", "수", "과", "체", "음", "미", "영", "창"}
+        Private subjects56 As String() = {"국", "사", "도", "수", "과", "실", "체", "음", "미", "영", "창"}
 
         '목록
         Private Shared ReadOnly excludedSubjects As String() = {"행", "대", "휴", ""}

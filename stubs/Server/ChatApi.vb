@@ -30,12 +30,12 @@ Module ChatApi
         Return o
     End Function
 
-    ''' <summary>Messages of a room; scope "" in the request of a school-side room (head office) means every school.</summary>
+    ''' <summary>Messages of a room in the request's scope.</summary>
     Private Function Messages(cn As MySqlConnection, req As JsonObject, where As String, order As String, max As Long, ParamArray extra() As Object) As JsonObject
         Dim room = S(req, "room"), scope = ScopeOf(req, room)
         Dim vals As New List(Of Object) From {room, scope}
         vals.AddRange(extra)
-        Dim sql = "select " & MsgCols & " from chat_msg where room = @p0 and (@p1 = '' or scope = @p1) " & where &
+        Dim sql = "select " & MsgCols & " from chat_msg where room = @p0 and scope = @p1 " & where &
                   " order by num " & order & " limit " & Math.Max(1, Math.Min(1000, max))
         Dim lst As New List(Of JsonObject)
         Using rd = Cmd(cn, sql, vals.ToArray()).ExecuteReader()
@@ -100,7 +100,7 @@ Module ChatApi
                 Dim reads = TryCast(req("reads"), JsonObject)
                 If reads IsNot Nothing Then
                     For Each kv In reads
-                        Dim n = Cmd(cn, "select count(*) from chat_msg where room = @p0 and (@p1 = '' or scope = @p1) and num > @p2 and sender_key <> @p3 and deleted = 0",
+                        Dim n = Cmd(cn, "select count(*) from chat_msg where room = @p0 and scope = @p1 and num > @p2 and sender_key <> @p3 and deleted = 0",
                                     kv.Key, ScopeOf(req, kv.Key), CLng(kv.Value.ToString()), key).ExecuteScalar()
                         arr.Add(New JsonObject From {{"room", kv.Key}, {"count", Convert.ToInt64(n)}})
                     Next

@@ -24,10 +24,9 @@ Public Class ChatHub
         System.Console.WriteLine("chat hub on http://127.0.0.1:" & hubPort & "/chathub")
     End Sub
 
-    ''' <summary>National rooms share scope ""; the rest belong to the sender's sido|school.</summary>
+    ''' <summary>National rooms share scope ""; the rest belong to the sender's sido|school, "|" when both are empty.</summary>
     Friend Shared Function Scope(room As String, sido As String, school As String) As String
         If room.StartsWith("dmx_") OrElse room.StartsWith("grpx_") OrElse room.StartsWith("grade_") Then Return ""
-        If sido = "" AndAlso school = "" Then Return ""
         Return sido & "|" & school
     End Function
 

@@ -119,6 +119,22 @@ Public Class ChatTests
     End Sub
 
     <Fact>
+    Public Sub SchoolRoom_AnInstallWithNoSchoolReadsOnlyNoSchoolMessages_AndASchoolOnlyItsOwn()
+        Dim rm = Room(1)
+        Dim t As New PollingTransport()
+        t.SendText(rm, "registered", 0, "", "")
+        AppSettings.gCity = "" : AppSettings.gSchool = ""
+        Try
+            Assert.Empty(t.LoadRecent(rm))
+            t.SendText(rm, "unregistered", 0, "", "")
+            Assert.Equal({"unregistered"}, t.LoadRecent(rm).Select(Function(m) m.Content).ToArray())
+        Finally
+            AppSettings.gCity = "서울" : AppSettings.gSchool = "테스트초등학교"
+        End Try
+        Assert.Equal({"registered"}, t.LoadRecent(rm).Select(Function(m) m.Content).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub ErrorReport_ShowsInMyReportsOfMyClassOnly_WithTheAnswerAttached()
         Room(1)
         Dim text = "print fails " & Guid.NewGuid().ToString("N").Substring(0, 8)

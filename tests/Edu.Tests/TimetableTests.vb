@@ -1,13 +1,17 @@
 Imports System.IO
 Imports System.Reflection
+Imports System.Text.Json.Nodes
 Imports DevExpress.WindowsMailClient.Win
 Imports DevExpress.WindowsMailClient.Win.Data
 Imports DevExpress.WindowsMailClient.Win.Forms
 Imports DevExpress.WindowsMailClient.Win.Modules.Basic
 Imports DevExpress.WindowsMailClient.Win.Modules.Jeondam
 Imports DevExpress.WindowsMailClient.Win.Modules.Weekly
+Imports DevExpress.WindowsMailClient.Win.Modules.Today
 Imports DevExpress.WindowsMailClient.Win.Modules.YearTime
 Imports DevExpress.WindowsMailClient.Win.Services
+Imports Microsoft.Web.WebView2.Core
+Imports Maria = MySql.Data.MySqlClient
 Imports AP = DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamAutoPlan
 
 Public Class TimetableTests
@@ -316,5 +320,47 @@ Public Class TimetableTests
         Finally
             AppSettings.gCity = 시도 : AppSettings.gSchool = 학교
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub TodayPage_SendsTheMealCommands_AndTheFormSavesThem_IntoItsNextData()
+        EduEnv.Init(학년, 반)
+        Dim 학교 = AppSettings.gSchool, 옛알림 = MealAlarm.Load()
+        Dim 양식 = File.ReadAllText(Path.Combine(AppSettings.GetBasePath(), "프로그램자료", "웹양식", "오늘수업.html"))
+        For Each c In {"edit", "allergy", "mealalarm", "mealrefresh"} : Assert.Contains("send({cmd:""" & c & """", 양식) : Next
+        AppSettings.gSchool = 새학교("오늘")
+        ' the day's meal as the server keeps it (meal/get)
+        Dim 급식 As New JsonObject From {{"sido", AppSettings.gCity}, {"school", AppSettings.gSchool}, {"date", "20270310"}, {"menu", "백미밥<br/>돈육볶음(5.10)"}, {"source", "나이스자동"}}
+        Using cn As New Maria.MySqlConnection(If(Environment.GetEnvironmentVariable("STUB_SERVER_DB"), "Server=127.0.0.1;Port=3306;User ID=lanlenix;Password=lanlenix;Database=lanlenix") & ";Character Set=utf8mb4"),
+              f As New TodayClassForm(#3/10/2027#, "page")
+            cn.Open()
+            Dim 넣기 As New Maria.MySqlCommand("insert into edu_doc (kind, k, seq, data) values ('meal', @k, 0, @d)", cn)
+            넣기.Parameters.AddWithValue("@k", AppSettings.gSchool) : 넣기.Parameters.AddWithValue("@d", 급식.ToJsonString())
+            넣기.ExecuteNonQuery()
+            EasyEduDb.Save연간시간표2(학년, 반, "연간", AppSettings.gYear, "", "{""weeks"":[{""week"":2,""period"":""3.8- 3.12"",""days"":5,""wed"":[""국""],""bigo"":""""}],""totalDays"":5}")
+            f.webPage.EnsureCoreWebView2Async().Wait()
+            Dim 받기 = GetType(TodayClassForm).GetMethod("OnPageMessage", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Dim 보내기 = Function(json As String)
+                          받기.Invoke(f, {Nothing, Activator.CreateInstance(GetType(CoreWebView2WebMessageReceivedEventArgs), BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {json}, Nothing)})
+                          Return JsonNode.Parse(f.webPage.Controls(0).Text.Trim())("today")
+                      End Function
+            Try
+                레지스트리잠시("Software\LanlenixInfo\LanlenixTogether", "MealAllergyWatch", "",
+                    Sub()
+                        Assert.Equal("[]", 보내기("{""cmd"":""ready""}")("meal")("warnAllergens").ToJsonString())
+                        Dim d = 보내기("{""cmd"":""allergy"",""nums"":[5,13]}")
+                        Assert.Equal("[5,13]", d("meal")("watch").ToJsonString())
+                        Assert.Equal("[5]", d("meal")("warnAllergens").ToJsonString())      ' 돈육볶음 (5.10) is marked
+                    End Sub)
+                Dim a = 보내기("{""cmd"":""mealalarm"",""on"":0,""mode"":""직접"",""start"":""1210"",""end"":""13:00"",""pet"":1}")
+                Assert.Equal({"false", "직접", "12:10", "13:00", "true"}, {"on", "mode", "start", "end", "pet"}.Select(Function(k) a("mealAlarm")(k).ToString()))
+                Assert.Equal("12:10~13:00", a("lunchTime").ToString())
+            Finally
+                MealAlarm.Save(옛알림) : AppSettings.gSchool = 학교
+                EasyEduDb.Delete연간시간표2(학년, 반, "연간", AppSettings.gYear)
+                Dim 빼기 As New Maria.MySqlCommand("delete from edu_doc where kind = 'meal' and k = @k", cn)
+                빼기.Parameters.AddWithValue("@k", 급식("school").ToString()) : 빼기.ExecuteNonQuery()
+            End Try
+        End Using
     End Sub
 End Class

@@ -51,7 +51,7 @@ Module EduApi
         {"kkan/load", "kkan|sido,school,hak|"}, {"gradeclass/load", "gradeclass|sido,school|updtDt=now"},
         {"tuk/class/load", "tukclass|sido,school|"},
         {"tuk/teacher/load", "tukteacher|sido,school,year|name=jname,subjects=subject,grades=grade,makeName=makerId,makeTime=_time"},
-        {"tuk/plan/load", "tukplan|sido,school,year,hakki,teacher|"}, {"tuk/bo/load", "tukbo|sido,school,year,date,myid|write=writeId,maketime=_time"},
+        {"tuk/plan/load", "tukplan|sido,school,year,hakki?,teacher|"}, {"tuk/bo/load", "tukbo|sido,school,year,date,myid|write=writeId,maketime=_time"},
         {"tuk/total/load", "tuktotal|sido,school,hakki|"}, {"sijeong/load", "sijeong|sido,school,year|"},
         {"sijeong/old", "sijeongold|sido,school|"}, {"work/load", "work|myid|"},
         {"yemun/query", "yemun|category,hakki,ju,wol|id=_id"}, {"yemun/pool", "yemun||id=_id"},

@@ -242,8 +242,8 @@ Public Class TimetableTests
         Assert.Equal("과학", 줄("subject"))
     End Sub
 
-    Private Shared Function 칸(day As Integer, time As Integer, subject As String, grade As Integer, cls As Integer) As Dictionary(Of String, String)
-        Return New Dictionary(Of String, String) From {{"day", day.ToString()}, {"time", time.ToString()}, {"subject", subject}, {"grade", grade.ToString()}, {"cls", cls.ToString()}, {"room", ""}}
+    Private Shared Function 칸(day As Integer, time As Integer, subject As String, grade As Integer, cls As Integer, Optional room As String = "") As Dictionary(Of String, String)
+        Return New Dictionary(Of String, String) From {{"day", day.ToString()}, {"time", time.ToString()}, {"subject", subject}, {"grade", grade.ToString()}, {"cls", cls.ToString()}, {"room", room}}
     End Function
 
     Private Shared Function 새학교(앞 As String) As String
@@ -362,5 +362,29 @@ Public Class TimetableTests
                 빼기.Parameters.AddWithValue("@k", 급식("school").ToString()) : 빼기.ExecuteNonQuery()
             End Try
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub SpecialRoomButton_BringsTheClassesSpecialistLessonsOfBothSemesters_WithTheirRooms()
+        EduEnv.Init(학년, 반)
+        Dim 학교 = AppSettings.gSchool, 해 = AppSettings.gYear
+        AppSettings.gSchool = 새학교("전담칸")
+        Try
+            Dim 교사 = Function(id As String, 과목 As String) New Dictionary(Of String, String) From {
+                {"id", id}, {"jname", 과목 & "교사"}, {"sCount", "1과목"}, {"subject", 과목}, {"gCount", "4학년"}, {"grade", "4학년"}, {"timeNum", "1"}, {"desc", ""}}
+            EduApiClient.TukTeacherSave(AppSettings.gCity, AppSettings.gSchool, 해, "t", New List(Of Dictionary(Of String, String)) From {교사("A-교사", "과학"), 교사("B-교사", "음악")})
+            EduApiClient.TukPlanSave(AppSettings.gCity, AppSettings.gSchool, 해, "1학기", "A-교사", "김과학", "t", "", New List(Of Dictionary(Of String, String)) From {칸(0, 0, "과학", 학년, 반, "과학실"), 칸(1, 0, "과학", 학년, 반, "과학실")})
+            EduApiClient.TukPlanSave(AppSettings.gCity, AppSettings.gSchool, 해, "2학기", "B-교사", "이음악", "t", "", New List(Of Dictionary(Of String, String)) From {칸(0, 2, "음악", 학년, 반, "음악실")})
+            Using 닫개 = 대화닫기(), f As New BasicTimetableForm()
+                f.Show()
+                f.btnSpecialRoom.PerformClick()
+                For Each sh In {f.fpMain.ActiveSheet, f.fpMain2.ActiveSheet}     ' 1학기 and 2학기 pages: 월1·화1 과학, 월3 음악
+                    Assert.Equal({"과학", "과학", "음악"}, {sh.Cells(1, 1).Text, sh.Cells(1, 2).Text, sh.Cells(3, 1).Text})
+                    Assert.Equal("전담 수업 · 특별실: 음악실", sh.Cells(3, 1).Note)
+                Next
+            End Using
+        Finally
+            AppSettings.gSchool = 학교
+        End Try
     End Sub
 End Class

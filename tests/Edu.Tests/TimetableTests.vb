@@ -246,6 +246,11 @@ Public Class TimetableTests
         Return New Dictionary(Of String, String) From {{"day", day.ToString()}, {"time", time.ToString()}, {"subject", subject}, {"grade", grade.ToString()}, {"cls", cls.ToString()}, {"room", room}}
     End Function
 
+    ''' <summary>A specialist's row of the school's pool (tuk/teacher/save).</summary>
+    Private Shared Function 교사(id As String, 이름 As String, 과목 As String) As Dictionary(Of String, String)
+        Return New Dictionary(Of String, String) From {{"id", id}, {"jname", 이름}, {"sCount", "1과목"}, {"subject", 과목}, {"gCount", "4학년"}, {"grade", "4학년"}, {"timeNum", "1"}, {"desc", ""}}
+    End Function
+
     Private Shared Function 새학교(앞 As String) As String
         Return 앞 & Guid.NewGuid().ToString("N").Substring(0, 8) & "초등학교"
     End Function
@@ -309,8 +314,7 @@ Public Class TimetableTests
     Public Sub ASchoolWithoutAPlanOfItsOwn_ShowsNoOtherSchoolsSpecialistLessons()
         EduEnv.Init(학년, 반)
         Dim 시도 = AppSettings.gCity, 학교 = AppSettings.gSchool, 해 = AppSettings.gYear, 다른 = 새학교("다른")
-        EduApiClient.TukTeacherSave("부산", 다른, 해, "t", New List(Of Dictionary(Of String, String)) From {New Dictionary(Of String, String) From {
-            {"id", "A-교사"}, {"jname", "김과학"}, {"sCount", "1과목"}, {"subject", "과학"}, {"gCount", "4학년"}, {"grade", "4학년"}, {"timeNum", "1"}, {"desc", ""}}})
+        EduApiClient.TukTeacherSave("부산", 다른, 해, "t", New List(Of Dictionary(Of String, String)) From {교사("A-교사", "김과학", "과학")})
         EduApiClient.TukPlanSave("부산", 다른, 해, "1학기", "A-교사", "김과학", "t", "", New List(Of Dictionary(Of String, String)) From {칸(0, 0, "과학", 학년, 반)})
         Try
             AppSettings.gCity = "부산" : AppSettings.gSchool = 다른
@@ -370,9 +374,7 @@ Public Class TimetableTests
         Dim 학교 = AppSettings.gSchool, 해 = AppSettings.gYear
         AppSettings.gSchool = 새학교("전담칸")
         Try
-            Dim 교사 = Function(id As String, 과목 As String) New Dictionary(Of String, String) From {
-                {"id", id}, {"jname", 과목 & "교사"}, {"sCount", "1과목"}, {"subject", 과목}, {"gCount", "4학년"}, {"grade", "4학년"}, {"timeNum", "1"}, {"desc", ""}}
-            EduApiClient.TukTeacherSave(AppSettings.gCity, AppSettings.gSchool, 해, "t", New List(Of Dictionary(Of String, String)) From {교사("A-교사", "과학"), 교사("B-교사", "음악")})
+            EduApiClient.TukTeacherSave(AppSettings.gCity, AppSettings.gSchool, 해, "t", New List(Of Dictionary(Of String, String)) From {교사("A-교사", "김과학", "과학"), 교사("B-교사", "이음악", "음악")})
             EduApiClient.TukPlanSave(AppSettings.gCity, AppSettings.gSchool, 해, "1학기", "A-교사", "김과학", "t", "", New List(Of Dictionary(Of String, String)) From {칸(0, 0, "과학", 학년, 반, "과학실"), 칸(1, 0, "과학", 학년, 반, "과학실")})
             EduApiClient.TukPlanSave(AppSettings.gCity, AppSettings.gSchool, 해, "2학기", "B-교사", "이음악", "t", "", New List(Of Dictionary(Of String, String)) From {칸(0, 2, "음악", 학년, 반, "음악실")})
             Using 닫개 = 대화닫기(), f As New BasicTimetableForm()

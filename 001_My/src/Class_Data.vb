@@ -144,7 +144,7 @@ Public Class Class_Data_Safe
     End Function
 
     Private Function Send(ByVal Type As String, ByVal Sql As String) As String
-        Dim bytedata As Byte() = UTF8Encoding.UTF8.GetBytes("type=" & Type & "&query=" & Sql)
+        Dim bytedata As Byte() = UTF8Encoding.UTF8.GetBytes("type=" & Type & "&query=" & WebUtility.UrlEncode(Sql))
 
         Try
 
@@ -154,23 +154,26 @@ Public Class Class_Data_Safe
             req.Method = "POST"
             req.ContentLength = bytedata.Length
 
-            Dim stream As Stream = req.GetRequestStream()
-            stream.Write(bytedata, 0, bytedata.Length)
-            stream.Close()
+            Using stream As Stream = req.GetRequestStream()
+                stream.Write(bytedata, 0, bytedata.Length)
+                stream.Close()
+            End Using
 
-            Dim response As HttpWebResponse = TryCast(req.GetResponse(), HttpWebResponse)
-            Dim sr As New StreamReader(response.GetResponseStream, System.Text.Encoding.GetEncoding("UTF-8"))
-            Dim result As String = sr.ReadToEnd()
-            sr.Close()
-            response.Close()
-            Return result
+            Using response As HttpWebResponse = TryCast(req.GetResponse(), HttpWebResponse)
+                Using sr As New StreamReader(response.GetResponseStream, System.Text.Encoding.GetEncoding("UTF-8"))
+                    Dim result As String = sr.ReadToEnd()
+                    sr.Close()
+                    response.Close()
+                    Return result
+                End Using
+            End Using
         Catch
             Return String.Empty
         End Try
     End Function
 
     Private Function Send_Target(ByVal Type As String, ByVal Sql As String, ByVal targetUrl As String) As String
-        Dim bytedata As Byte() = UTF8Encoding.UTF8.GetBytes("type=" & Type & "&query=" & Sql)
+        Dim bytedata As Byte() = UTF8Encoding.UTF8.GetBytes("type=" & Type & "&query=" & WebUtility.UrlEncode(Sql))
 
         Try
 
@@ -299,7 +302,7 @@ Public Class Class_Data
     End Function
 
     Private Function Send(ByVal Type As String, ByVal Sql As String) As String
-        Dim bytedata As Byte() = UTF8Encoding.UTF8.GetBytes("type=" & Type & "&query=" & Sql)
+        Dim bytedata As Byte() = UTF8Encoding.UTF8.GetBytes("type=" & Type & "&query=" & WebUtility.UrlEncode(Sql))
         Try
             Dim req As HttpWebRequest = CType(HttpWebRequest.Create(sqlUrl & "queryvb6.php"), HttpWebRequest)
             req.ContentType = "application/x-www-form-urlencoded;charset=UTF-8"

@@ -56,7 +56,8 @@ Public Class Class_MySql
         Try
             Command.CommandText = Sql
             Return Command.ExecuteScalar()
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.ToString)
             Return 0
         End Try
     End Function

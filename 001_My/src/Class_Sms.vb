@@ -32,6 +32,8 @@ Public Class Class_Sms
 
         tel = "01000000000"
         rdate = ""
+        msg = msg.Replace("\", "\\").Replace("""", "\""")
+        title = title.Replace("\", "\\").Replace("""", "\""")
         msg = msg.Replace(vbCr, "")
         msg = msg.Replace(vbLf, "\n")
         Token = "YOUR_SMS_TOKEN"

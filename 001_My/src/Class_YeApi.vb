@@ -357,6 +357,8 @@ Public Class Class_YeApi
                 End Using
             End Using
         Catch ex As Exception
+            Dim wex = TryCast(ex, WebException)
+            If wex IsNot Nothing AndAlso wex.Response IsNot Nothing Then wex.Response.Close()
             LastError = ex.Message
             Return Nothing
         End Try

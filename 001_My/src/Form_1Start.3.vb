@@ -208,7 +208,7 @@ Skip:
         Dim point As Point = FpMy.PointToClient(New Point(e.X, e.Y))
         _currentSelection = FpMy.GetCellFromPixel(0, 0, point.X, point.Y)
         ' A count of -1 means the pointer is not over a cell, so the selection stays as it was.
-        If _currentSelection.ColumnCount <> -1 AndAlso _currentSelection.RowCount <> -1 Then
+        If _currentSelection.ColumnCount <> -1 AndAlso _currentSelection.RowCount <> -1 AndAlso _range IsNot Nothing Then
             Dim v As FarPoint.Win.Spread.Model.CellRange = FpMy.ActiveSheet.GetSelection(0)
             If v IsNot Nothing Then
                 FpMy.ActiveSheet.RemoveSelection(v.Row, v.Column, v.RowCount, v.ColumnCount)

@@ -105,7 +105,7 @@ Partial Public Class Form_1Start
             If 내예문공유취소가능날짜 > Format(Now, "yyyyMMdd") Then
                 CheckBox1.Enabled = False
             Else
-                CheckBox1.Enabled = False
+                CheckBox1.Enabled = True
             End If
         End If
         ' A 7-character semester value is cut from its fifth character, keeping the last three

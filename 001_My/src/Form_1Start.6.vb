@@ -203,8 +203,8 @@ Partial Public Class Form_1Start
                     FpE.ActiveSheet.Cells(cnt, 2).Text = ydata.Read(3)    '단원
                     FpE.ActiveSheet.Cells(cnt, 3).Text = i첫줄    '첫줄
                     FpE.ActiveSheet.Cells(cnt, 3).ForeColor = Color.RoyalBlue
-                    FpE.ActiveSheet.Rows(cnt).Height = FpE.ActiveSheet.Rows(cnt).GetPreferredHeight() + 10
                     FpE.ActiveSheet.Cells(cnt, 4).Text = ydata.Read(5) '마지막칸
+                    FpE.ActiveSheet.Rows(cnt).Height = FpE.ActiveSheet.Rows(cnt).GetPreferredHeight() + 10
                     FpE.ActiveSheet.Cells(cnt, 5).Text = ydata.Read(10)
                     cnt += 1
                 End If

@@ -84,6 +84,7 @@ Partial Public Class Form_1Start
             FpE.ActiveSheet.Cells(iRow, 3).Text = ""
             FpE.ActiveSheet.Cells(iRow, 4).Text = ""
             FpE.ActiveSheet.Cells(iRow, 5).Text = ""
+            FpE.ActiveSheet.Cells(iRow, 4).ForeColor = Color.Black
 
         Next
         ' A zero width means column 4 was hidden, so both comment columns get their widths back.
@@ -402,12 +403,13 @@ Partial Public Class Form_1Start
             문자 = FpMy.ActiveSheet.Cells(maxcell, 1).Text
             문자 = 문자 & FpMy.ActiveSheet.Cells(maxcell, 2).Text
             문자 = 문자 & FpMy.ActiveSheet.Cells(maxcell, 3).Text
-            ' If no row is blank, maxcell ends one past the last row, and the writes below run
-            ' under the Try.
+            ' If no row is blank, maxcell ends one past the last row, and a row is appended for
+            ' it before the writes below.
             If Trim(문자) = "" Then
                 Exit For
             End If
         Next
+        If maxcell > maxrow Then FpMy.ActiveSheet.RowCount = maxcell + 1
         Try
 
             FpMy.ActiveSheet.Cells(maxcell, 1).Text = FpE.ActiveSheet.Cells(e.Row, 1).Text
@@ -655,7 +657,7 @@ Partial Public Class Form_1Start
                     FpMy.ActiveSheet.Cells(dd, 3).Text = FpE.ActiveSheet.Cells(i, 3).Text
                     FpMy.ActiveSheet.Cells(dd, 4).Text = FpE.ActiveSheet.Cells(i, 4).Text
                     FpMy.ActiveSheet.Cells(dd, 5).Text = FpE.ActiveSheet.Cells(i, 5).Text
-                    FpMy.ActiveSheet.Rows(dd).Height = FpMy.ActiveSheet.Rows(myrow).GetPreferredHeight() + 10
+                    FpMy.ActiveSheet.Rows(dd).Height = FpMy.ActiveSheet.Rows(dd).GetPreferredHeight() + 10
                     dd = dd + 1
                 End If
             Next

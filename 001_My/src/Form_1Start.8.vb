@@ -25,10 +25,16 @@ Partial Public Class Form_1Start
                 WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "내예문공유여부", True)
                 ' Saved as eight digits, yyyyMMdd, 60 calendar days from now.
                 WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "내예문공유취소가능날짜", Format(Now.AddDays(60), "yyyyMMdd"))
-
+            Else
+                CheckBox1.Checked = False
             End If
         Else
             Dim 최소등록날짜 As String = ReadRegKey("Software\LanlenixInfo\LanlenixTogether", "내예문공유취소가능날짜", "20000101")
+            If String.CompareOrdinal(Format(Now, "yyyyMMdd"), 최소등록날짜) < 0 Then
+                CheckBox1.Checked = True
+                ShowMessageBox("내예문관리", "공유 설정 후 60일이 지나야 공유를 취소할 수 있습니다.", True, "")
+                Exit Sub
+            End If
             내예문공유여부 = False
             ShowMessageBox("내예문관리", "나의예문(선별예문 및 완성형예문)을 quarivio 사용자와 공유하지 않습니다.", True, "")
             WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "내예문공유여부", False)

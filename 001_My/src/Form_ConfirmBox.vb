@@ -10,6 +10,9 @@ Public Class Form_ConfirmBox
     Private Sub MiniQuetionBox_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
 
         ReduceMemory()
+    End Sub
+
+    Private Sub MiniQuetionBox_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         MyBase.Dispose()
     End Sub
 

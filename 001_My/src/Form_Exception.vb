@@ -28,7 +28,7 @@ Public Class Form_Exception
             Dim cp As CreateParams = MyBase.CreateParams
             '윈도우 테두리 없앤상태에서 가로,세로크기조절이 가능
             cp.Style = cp.Style Or &H20000   '가로.세로 사이즈 조절이 가능
-            cp.ClassStyle = cp.ClassStyle Or &H8    '창에 대한 그림자 효과
+            cp.ClassStyle = cp.ClassStyle Or &H20000    '창에 대한 그림자 효과
 
             Return (cp)
         End Get
@@ -254,7 +254,7 @@ Public Class Form_Exception
             RichTextBox1.Visible = True
             RichTextBox1.Text = "  오류 해결방법 :  홈페이지 자료실 '한셀오류관련 해결방법안내'를 참고하세요. 감사합니다."
 
-        ElseIf InStr(UCase(Label_Title.Text), "SYSTEM.DRAWING") > 0 Then
+        ElseIf InStr(UCase(Label_Title.Text), "SYSTEM.DRAWING") > 0 And InStr(RichTextBox.Text, "Regular") = 0 Then
             Label4.Visible = True
             RichTextBox1.Visible = True
             ' DoEvents lets the newly visible label and box paint before their text is set.

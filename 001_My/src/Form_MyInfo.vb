@@ -90,6 +90,7 @@ Public Class Form_MyInfo
 
         If sqlcmd.ExecuteTarget(sql, sqlLoginUrl) = True Then
             sql = "update g5_member_Lanlenix set mb_id2='" & MySqlHelper.EscapeString(TextBox4.Text) & "' where mb_id='" & 알리미로그인아이디 & "'"
+            sqlcmd.ExecuteTarget(sql, sqlLoginUrl)
 
             sqlcmd.Close()
             sqlcmd.Close()
@@ -97,6 +98,7 @@ Public Class Form_MyInfo
             sqlcmd.ExecuteTarget(sql, sqlLoginUrl)
 
             sql = "update g5_member_Lanlenix set mb_id2='미설정' where mb_id2='" & MySqlHelper.EscapeString(TextBox4.Text) & "' and mb_id <> '" & 알리미로그인아이디 & "' and mb_addr1='" & 시도명 & "' and school_name='" & 학교명 & "'"
+            sqlcmd.ExecuteTarget(sql, sqlLoginUrl)
 
             sqlcmd.Close()
             sqlcmd.Close()

@@ -57,7 +57,7 @@ Public Class Form_Registry
             Exit Sub
         End If
 
-        Dim bRet As Boolean = System.Text.RegularExpressions.Regex.IsMatch(TextBox5.Text, "[a-zA-Z0-9!#$%&amp;'*+/=?^_`{|}~-]+(?:\.[a-zA-Z0-9!#$%&amp;'*+/=?^_`{|}~-]+)*@(?:[a-zA-Z0-9](?:[a-zA-Z0-9-]*[a-zA-Z0-9])?\.)+[a-zA-Z0-9](?:[a-zA-Z0-9-]*[a-zA-Z0-9])?")
+        Dim bRet As Boolean = System.Text.RegularExpressions.Regex.IsMatch(Replace(TextBox5.Text, " ", ""), "^[a-zA-Z0-9!#$%&amp;'*+/=?^_`{|}~-]+(?:\.[a-zA-Z0-9!#$%&amp;'*+/=?^_`{|}~-]+)*@(?:[a-zA-Z0-9](?:[a-zA-Z0-9-]*[a-zA-Z0-9])?\.)+[a-zA-Z0-9](?:[a-zA-Z0-9-]*[a-zA-Z0-9])?$")
         If bRet = False Then
             ShowMsgBox("나의예문관리", "아이디는 사용하시는 이메일주소를 입력해 주세요.", False, "")
             TextBox5.Focus()
@@ -95,7 +95,7 @@ Public Class Form_Registry
         Dim 시도명 As String = Replace(ComboBox1.Text, " ", "")
         Dim 학교이름 As String = Replace(ComboBox2.Text, " ", "")
         Dim 내아이디 As String = Replace(TextBox5.Text, " ", "")
-        Dim 나의이름 As String = Replace(TextBox3.Text, " ", "")
+        Dim 나의이름 As String = Replace(TextBox2.Text, " ", "")
 
         Dim vArray(2) As String
         If UBound(Split(ComboBox2.Text, " ")) > 0 Then

@@ -208,7 +208,7 @@ Partial Class Form_View
         'Panel_Title
         '
         Me.Panel_Title.BackColor = System.Drawing.Color.Black
-        Me.Panel_Low.BackgroundImage = Global.Resource_Messenger.닫기1
+        Me.Panel_Title.BackgroundImage = Global.Resource_Messenger.닫기1
         Me.Panel_Title.Controls.Add(Me.Label_Title)
         Me.Panel_Title.Dock = System.Windows.Forms.DockStyle.Top
         Me.Panel_Title.Location = New System.Drawing.Point(0, 0)

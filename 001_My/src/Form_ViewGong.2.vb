@@ -28,6 +28,7 @@ Partial Public Class Form_viewGong
         Else
             IsConnect = False
             ShowMessageBox("투게더", "데이터베이스 연결실패", True, "")
+            Exit Sub
         End If
 
         asql.Close()
@@ -59,7 +60,8 @@ Partial Public Class Form_viewGong
                 Me.Cursor = Cursors.Default
             End If
         Catch ex As Exception
-
+            ShowMessageBox("투클", "삭제중 오류가 발생했습니다.", True, "")
+            Me.Cursor = Cursors.Default
         End Try
 
         asql.Exit()

@@ -28,9 +28,8 @@ Public Class Form_inform
         Dim strBuffer() As String = Split(안내, "@")  '배열값 리턴 (안내문구 리턴)
         Try
             Label1.Text = strBuffer(0)
-            ' With no @ there is no index 1. The empty Catch swallows that, so Label2 keeps its
-            ' designer text while Label1 is already set.
-            Label2.Text = strBuffer(1)
+            ' With no @ there is no index 1, so the body is left empty and the whole text is the title.
+            Label2.Text = If(strBuffer.Length > 1, strBuffer(1), String.Empty)
         Catch
         End Try
 
@@ -66,8 +65,7 @@ Public Class Form_inform
         Next
 
         ' Under 12 line feeds the designer height of 500 stays.
-        If xCnt > 22 Then
-        ElseIf xCnt >= 26 Then
+        If xCnt >= 26 Then
             Me.Height = 750
         ElseIf xCnt >= 24 Then
             Me.Height = 700

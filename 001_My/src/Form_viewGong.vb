@@ -169,7 +169,7 @@ Partial Public Class Form_viewGong
             ' This second query appends to the same grid, and i continues from the first query.
             ' Both conditions use <>, so every school in the same region is left out, not only
             ' this one.
-            sql = "Select id, fsido, fschool, fup_name, fup_date, fcham1, fjun2, fhit From tb_tc_data Where fsido <> '" & 쿼리값(조회시도명) & "' And fschool <> '" & 쿼리값(조회학교명) & "' And fgrade = '" & 쿼리값(조회학년) & "' And fsub = '" & 쿼리값(조회과목) & "' And fso = '" & 쿼리값(조회소단원) & "' And fjok = '" & 쿼리값(조회쪽수) & "' And fonly = 'n' order by fhit desc, fup_date desc"
+            sql = "Select id, fsido, fschool, fup_name, fup_date, fcham1, fjun2, fhit From tb_tc_data Where fsido <> '" & 쿼리값(시도명) & "' And fschool <> '" & 쿼리값(학교명) & "' And fgrade = '" & 쿼리값(조회학년) & "' And fsub = '" & 쿼리값(조회과목) & "' And fso = '" & 쿼리값(조회소단원) & "' And fjok = '" & 쿼리값(조회쪽수) & "' And fonly = 'n' order by fhit desc, fup_date desc"
             m_MySql.Close()
             If m_MySql.ExecuteRead(sql) Then
                 Do While m_MySql.ReadNext
@@ -220,7 +220,7 @@ Partial Public Class Form_viewGong
 
         b_MySql.Close()
 
-        Dim 신규등록 As Boolean = True
+        Dim 신규등록 As Boolean = False
 
         Dim 우리학교등록 As Boolean = False
 
@@ -232,9 +232,8 @@ Partial Public Class Form_viewGong
             Dim 조회_수업안내 As String = Fp1.ActiveSheet.Cells(i, 1).Text
             Dim 조회_준비물 As String = Fp1.ActiveSheet.Cells(i, 3).Text
 
-            ' This flag is set for every row scanned up to the stopping point, whether or not that
-            ' row matches.
-            If Fp1.ActiveSheet.Cells(i, 5).Text = 학교명 Then
+            ' This flag is set only when the row from this school matches both texts.
+            If Fp1.ActiveSheet.Cells(i, 5).Text = 학교명 And Rich1.Text = 조회_수업안내 And Rich2.Text = 조회_준비물 Then
                 우리학교등록 = True
             End If
 
@@ -268,8 +267,7 @@ Partial Public Class Form_viewGong
 
         공유저장방법 = ""
         ' 신규등록 reflects only the last row compared, because every non-matching row resets it to
-        ' False. An empty grid skips the loop, leaving 신규등록 True and 우리학교등록 False, so the result
-        ' is "중복자료".
+        ' False. An empty grid skips the loop, leaving 신규등록 False, so the result is "새로등록".
         If 신규등록 = False Then
             공유저장방법 = "새로등록"
         Else

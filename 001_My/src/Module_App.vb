@@ -28,7 +28,7 @@ Public Module Module_App
     Public Function GetIEVersion() As Integer
         Dim ret As Integer = 0
         Try
-            Dim regkey As RegistryKey = Registry.LocalMachine.OpenSubKey(InternetExplorerRootKey)
+            Using regkey As RegistryKey = Registry.LocalMachine.OpenSubKey(InternetExplorerRootKey)
             If regkey IsNot Nothing Then
                 ' On IE 10 and later the "Version" value still starts with 9, so svcVersion is
                 ' read first and Version is only the fallback. For example, "11.0.9600.19036"
@@ -42,6 +42,7 @@ Public Module Module_App
                     End If
                 End If
             End If
+            End Using
         Catch
         End Try
         ' Returns 0 when the key or both values are missing, when there is no dot, when the major
@@ -72,7 +73,7 @@ Public Module Module_App
     Public Function GetBrowserVersion(ByVal File As String) As VersionInfo
         Dim ret As VersionInfo = VersionInfo.Default
         Try
-            Dim regkey As RegistryKey = Registry.CurrentUser.OpenSubKey(BrowserEmulationKey, True)
+            Using regkey As RegistryKey = Registry.CurrentUser.OpenSubKey(BrowserEmulationKey, True)
             If regkey IsNot Nothing Then
                 Dim value As Object = regkey.GetValue(File)
                 If value IsNot Nothing Then
@@ -82,6 +83,7 @@ Public Module Module_App
                     ret = CType(Convert.ToInt32(value), VersionInfo)
                 End If
             End If
+            End Using
         Catch
         End Try
         Return ret
@@ -96,10 +98,9 @@ Public Module Module_App
     Public Function SetBrowserVersion(ByVal File As String, ByVal Info As VersionInfo) As Boolean
         Dim ret As Boolean = False
         Try
-            Dim regkey As RegistryKey = Registry.CurrentUser.OpenSubKey(BrowserEmulationKey, True)
-            ' The key is only opened, never created. If FEATURE_BROWSER_EMULATION does not exist
-            ' for this user, nothing is written and the result is False. Any exception also gives
-            ' False.
+            Using regkey As RegistryKey = Registry.CurrentUser.CreateSubKey(BrowserEmulationKey)
+            ' The key is created when FEATURE_BROWSER_EMULATION does not exist for this user.
+            ' Any exception gives False.
             If regkey IsNot Nothing Then
                 ' Default (0) means "no override", so the value is removed rather than written as
                 ' 0. Passing False to DeleteValue means a missing value is not an error.
@@ -110,6 +111,7 @@ Public Module Module_App
                 End If
                 ret = True
             End If
+            End Using
         Catch
         End Try
         Return ret
@@ -187,14 +189,18 @@ Public Module Module_App
                 ' OpenSubKey returns Nothing when the key is absent, so .Name throws and the Catch
                 ' turns that into False. Only the key's presence is tested, not any installed
                 ' version.
-                strRegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\WOW6432Node\Microsoft\EdgeUpdate\Clients\{F3017226-FE2A-4295-8BDF-00C3A9A7E4C5}").Name
+                Using regkey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\WOW6432Node\Microsoft\EdgeUpdate\Clients\{F3017226-FE2A-4295-8BDF-00C3A9A7E4C5}")
+                    strRegistryKey = regkey.Name
+                End Using
                 Return True
             Catch
                 Return False
             End Try
         Else
             Try
-                strRegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\EdgeUpdate\Clients\{F3017226-FE2A-4295-8BDF-00C3A9A7E4C5}").Name
+                Using regkey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\EdgeUpdate\Clients\{F3017226-FE2A-4295-8BDF-00C3A9A7E4C5}")
+                    strRegistryKey = regkey.Name
+                End Using
                 Return True
             Catch
                 Return False

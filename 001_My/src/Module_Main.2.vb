@@ -42,7 +42,7 @@ Module Module_Process
     Public Sub ProcessKill()
         If ServiceName.Length > 0 Then
             Try
-                Dim sikService As ServiceController = New ServiceController(ServiceName)
+                Using sikService As ServiceController = New ServiceController(ServiceName)
 
                 If sikService.Status = ServiceControllerStatus.Running Then
                     sikService.Stop()
@@ -53,7 +53,7 @@ Module Module_Process
                     sikService.WaitForStatus(ServiceControllerStatus.Stopped, timeoutvalue)
                 End If
 
-                sikService.Dispose()
+                End Using
 
             Catch
             End Try
@@ -79,8 +79,11 @@ Module Module_Process
                 Dim proc As System.Diagnostics.Process
                 For Each proc In System.Diagnostics.Process.GetProcesses
                     If proc.ProcessName = process_name Then
-                        proc.Kill()
-                        proc.WaitForExit(5000)
+                        Try
+                            proc.Kill()
+                            proc.WaitForExit(5000)
+                        Catch
+                        End Try
                     End If
                 Next
 
@@ -207,13 +210,16 @@ Module Module_Registry
     Public Function ReadRegKey(ByVal KeyString As String, ByVal KeyName As String, ByVal DefaultValue As Object) As Object
         Try
             ' CreateSubKey opens the key, creating it first if it is missing.
-            Dim KeyValue As Object = Registry.CurrentUser.CreateSubKey(KeyString).GetValue(KeyName)
-            ' A missing value is written with the default, so later reads find it stored. Any
-            ' exception returns DefaultValue instead.
-            If KeyValue Is Nothing Then
-                Registry.CurrentUser.CreateSubKey(KeyString).SetValue(KeyName, DefaultValue)
-                KeyValue = DefaultValue
-            End If
+            Dim KeyValue As Object
+            Using subKey As RegistryKey = Registry.CurrentUser.CreateSubKey(KeyString)
+                KeyValue = subKey.GetValue(KeyName)
+                ' A missing value is written with the default, so later reads find it stored. Any
+                ' exception returns DefaultValue instead.
+                If KeyValue Is Nothing Then
+                    subKey.SetValue(KeyName, DefaultValue)
+                    KeyValue = DefaultValue
+                End If
+            End Using
             Registry.CurrentUser.Close()
             Return KeyValue
         Catch
@@ -223,7 +229,9 @@ Module Module_Registry
 
     Public Function WriteRegKey(ByVal KeyString As String, ByVal KeyName As String, ByVal KeyValue As Object) As Boolean
         Try
-            Registry.CurrentUser.CreateSubKey(KeyString).SetValue(KeyName, KeyValue)
+            Using subKey As RegistryKey = Registry.CurrentUser.CreateSubKey(KeyString)
+                subKey.SetValue(KeyName, KeyValue)
+            End Using
             Registry.CurrentUser.Close()
             Return True
         Catch
@@ -233,7 +241,9 @@ Module Module_Registry
 
     Public Function DeleteRegKey(ByVal KeyString As String, ByVal KeyName As String) As Boolean
         Try
-            Registry.CurrentUser.OpenSubKey(KeyString, True).DeleteValue(KeyName)
+            Using subKey As RegistryKey = Registry.CurrentUser.OpenSubKey(KeyString, True)
+                subKey.DeleteValue(KeyName)
+            End Using
             Registry.CurrentUser.Close()
             Return True
         Catch

@@ -750,7 +750,9 @@ Module Module_Main
 				WallPaper = ""
 			End If
 		Else
-			WallPaper = CStr(Registry.CurrentUser.CreateSubKey("Control Panel\Desktop").GetValue("Wallpaper"))
+			Using DesktopKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Control Panel\Desktop")
+				WallPaper = CStr(DesktopKey.GetValue("Wallpaper"))
+			End Using
 			Try
 				Dim TempDir As String = ""
 				SystemParametersInfo(20, 0, TempDir, 1) '배경화면 제거
@@ -795,6 +797,8 @@ Module Module_Main
 			End If
 		Catch
 			ShowMessageBox("알림", "서버 포트 조회중 오류가 발생했습니다.", True)
+		Finally
+			ClientSocket.Close()
 		End Try
 	End Sub
 
@@ -837,7 +841,7 @@ Module Module_Main
 	Public Function CommonPost(ByVal postRequest As System.Net.HttpWebRequest, ByVal queryString As System.Collections.Specialized.NameValueCollection, ByVal uploadFile As System.Collections.Specialized.NameValueCollection) As String
 		Dim responseText As String = Nothing
 		Dim boundary As String = "----------" & DateTime.Now.Ticks.ToString("x")
-		Dim endBoundary As String = String.Format(vbCrLf & "--{0}--" & vbCrLf, boundary)
+		Dim endBoundary As String = String.Format("--{0}--" & vbCrLf, boundary)
 
 		postRequest.Method = "POST"
 		postRequest.ContentType = Convert.ToString("multipart/form-data; boundary=") & boundary
@@ -870,10 +874,12 @@ Module Module_Main
 			While InlineAssignHelper(bytesRead, fileStream.Read(buffer, 0, buffer.Length)) <> 0
 				memStream.Write(buffer, 0, bytesRead)
 			End While
-			memStream.Write(endBytes, 0, endBytes.Length)
+			Dim lineBytes As Byte() = System.Text.Encoding.UTF8.GetBytes(vbCrLf)
+			memStream.Write(lineBytes, 0, lineBytes.Length)
 			fileStream.Close()
 			Application.DoEvents()
 		Next
+		memStream.Write(endBytes, 0, endBytes.Length)
 
 		Application.DoEvents()
 		postRequest.ContentLength = memStream.Length
@@ -887,9 +893,11 @@ Module Module_Main
 		requestStream.Write(tempBuffer, 0, tempBuffer.Length)
 		requestStream.Close()
 
+		Dim response As System.Net.HttpWebResponse = Nothing
+		Dim reader As StreamReader = Nothing
 		Try
-			Dim response As System.Net.HttpWebResponse = CType(postRequest.GetResponse(), System.Net.HttpWebResponse)
-			Dim reader As New StreamReader(response.GetResponseStream(), System.Text.Encoding.Default)
+			response = CType(postRequest.GetResponse(), System.Net.HttpWebResponse)
+			reader = New StreamReader(response.GetResponseStream(), System.Text.Encoding.Default)
 			responseText = reader.ReadToEnd()
 			response.Close()
 			reader.Close()
@@ -897,6 +905,9 @@ Module Module_Main
 		Catch ex As Exception
 			MessageBox.Show(ex.Message)
 			Return Nothing
+		Finally
+			If reader IsNot Nothing Then reader.Close()
+			If response IsNot Nothing Then response.Close()
 		End Try
 	End Function
 

@@ -51,7 +51,9 @@ Public Class Msel
     Private Sub PictureBox_Close_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox_Close.MouseUp
         ' Letting go over the button closes the window and puts back the normal image.
         PictureBox_Close.Image = Resource_Messenger.닫기1
-        Me.Close()
+        If PictureBox_Close.ClientRectangle.Contains(e.Location) Then
+            Me.Close()
+        End If
     End Sub
 
 #End Region

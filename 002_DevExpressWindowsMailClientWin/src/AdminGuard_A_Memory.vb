@@ -81,7 +81,8 @@ Public Module AdminGuard_A_Memory
     End Function
 
     Public Function GetLockRemainingSeconds() As Integer
-        Dim remain As Integer = CInt((lockedUntilUtc - DateTime.UtcNow).TotalSeconds)
+        Dim secs As Double = (lockedUntilUtc - DateTime.UtcNow).TotalSeconds
+        Dim remain As Integer = If(secs < 0, 0, CInt(secs))
         If remain < 0 Then remain = 0
         Return remain
     End Function

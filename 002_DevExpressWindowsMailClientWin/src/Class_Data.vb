@@ -117,9 +117,9 @@ Public Class Class_Data
         If Dburl IsNot Nothing AndAlso Dburl.IndexOf("lanlenixpass", StringComparison.OrdinalIgnoreCase) >= 0 Then Return String.Empty
         Dim B() As Byte
         Dim HWR As HttpWebRequest
-        Dim SM As Stream
-        Dim HWS As HttpWebResponse
-        Dim STR As StreamReader
+        Dim SM As Stream = Nothing
+        Dim HWS As HttpWebResponse = Nothing
+        Dim STR As StreamReader = Nothing
         Dim Data As String
 
         B = Encoding.UTF8.GetBytes("type=" & Type & "&query=" & System.Web.HttpUtility.UrlEncode(Sql))
@@ -141,6 +141,10 @@ Public Class Class_Data
             HWS.Close()
             Return Data
         Catch
+        Finally
+            If SM IsNot Nothing Then SM.Close()
+            If STR IsNot Nothing Then STR.Close()
+            If HWS IsNot Nothing Then HWS.Close()
         End Try
         Return String.Empty
     End Function

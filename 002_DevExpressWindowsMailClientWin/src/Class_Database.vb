@@ -242,7 +242,7 @@ Public Class Class_Database
 
         SocketSendData("MF" & SqlString)
         Data = SocketReceiveData()
-        If Data Is Nothing Then Return -1
+        If String.IsNullOrEmpty(Data) Then Return -1
         If Mid(Data, 1, 2) = "MF" Then
             Return Mid(Data, 4)
         Else
@@ -300,7 +300,7 @@ Public Class Class_Database
 
         SocketSendData("MI" & SqlString)
         Data = SocketReceiveData()
-        If Data Is Nothing Then Return -1
+        If String.IsNullOrEmpty(Data) Then Return -1
         If Mid(Data, 1, 2) = "MI" Then
             Return Mid(Data, 4)
         Else
@@ -312,7 +312,7 @@ Public Class Class_Database
 
         SocketSendData("MJ" & SqlString)
         Data = SocketReceiveData()
-        If Data Is Nothing Then Return -1
+        If String.IsNullOrEmpty(Data) Then Return -1
         If Mid(Data, 1, 2) = "MJ" Then
             Return Mid(Data, 4)
         Else
@@ -348,7 +348,7 @@ Public Class Class_Database
             CS.Write(B, 0, B.Length)
             CS.FlushFinalBlock()
             CS.Dispose()
-            O = MS.GetBuffer
+            O = MS.ToArray
             Return O
         Catch
         End Try

@@ -13,7 +13,13 @@ Partial Public Class EasyEduDb
             ' removed first; only the latest displaced database is kept.
             If File.Exists(oldPath) Then File.Delete(oldPath)
             File.Move(_dbPath, oldPath)
-            File.Copy(backupFilePath, _dbPath, True)
+            Try
+                File.Copy(backupFilePath, _dbPath, True)
+            Catch
+                If File.Exists(_dbPath) Then File.Delete(_dbPath)
+                File.Move(oldPath, _dbPath)
+                Throw
+            End Try
             Return True
         Catch ex As Exception
             Debug.WriteLine($"DB 복원 실패: {ex.Message}")

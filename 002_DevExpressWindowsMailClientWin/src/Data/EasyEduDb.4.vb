@@ -204,20 +204,17 @@ Namespace Data
             Using cn As SQLiteConnection = GetConnection()
                 Using tx As SQLiteTransaction = cn.BeginTransaction()
 
-                    ' 구버전 테이블 감지 → 재생성
+                    ' 구버전 테이블 감지 → 누락 열 추가
                     Try
                         ' This probe fails when the 업무부서 column or the whole table is missing. The
-                        ' Catch then drops and recreates 학년행사, which discards the saved rows of
-                        ' every grade, not only this grade.
+                        ' Catch then creates 학년행사 if absent and adds any missing columns, keeping
+                        ' the saved rows of every grade.
                         Using cmd As New SQLiteCommand("SELECT 업무부서 FROM 학년행사 LIMIT 1", cn)
                             cmd.ExecuteNonQuery()
                         End Using
                     Catch
-                        Using cmd As New SQLiteCommand("DROP TABLE IF EXISTS 학년행사", cn)
-                            cmd.ExecuteNonQuery()
-                        End Using
                         Using cmd As New SQLiteCommand(
-                            "CREATE TABLE 학년행사 (" &
+                            "CREATE TABLE IF NOT EXISTS 학년행사 (" &
                             "id INTEGER PRIMARY KEY AUTOINCREMENT," &
                             "학년 INTEGER NOT NULL," &
                             "순번 INTEGER, " &
@@ -242,6 +239,14 @@ Namespace Data
                             "수정일 TEXT DEFAULT (datetime('now','localtime')))", cn)
                             cmd.ExecuteNonQuery()
                         End Using
+                        For Each colDef As String In {"순번 INTEGER", "요일 TEXT", "시작시간 TEXT", "종료시간 TEXT", "적용과목 TEXT", "영역 TEXT", "학습주제 TEXT", "관련영역1 TEXT", "관련영역2 TEXT", "관련영역3 TEXT", "비고 TEXT", "업무부서 TEXT", "차시 TEXT", "쪽수 TEXT", "준비물 TEXT", "평가계획 TEXT", "학습활동 TEXT", "수정일 TEXT"}
+                            Try
+                                Using cmd As New SQLiteCommand("ALTER TABLE 학년행사 ADD COLUMN " & colDef, cn)
+                                    cmd.ExecuteNonQuery()
+                                End Using
+                            Catch
+                            End Try
+                        Next
                     End Try
 
                     ' The whole grade is replaced inside one transaction. An empty dt clears the

@@ -131,6 +131,7 @@ Namespace Data
                     End Using
                 End Using
             Catch
+                Throw
             End Try
             Return dict
         End Function
@@ -291,6 +292,11 @@ Namespace Data
                         End Using
                     Next
 
+                    ' ---- 담임 정렬값을 학년*100+반으로 맞춤 ----
+                    Using cmd As New SQLiteCommand("UPDATE 학반등록 SET 정렬=학년*100+반 WHERE COALESCE(NULLIF(구분,''),'담임')='담임'", conn)
+                        cmd.ExecuteNonQuery()
+                    End Using
+
                     ' ---- 현재학년/현재반 → 현재학반아이디와 매칭되는 행으로 복구 ----
                     Dim 현재학년 As Integer = -999
                     Using cmd As New SQLiteCommand("SELECT 값 FROM 설정 WHERE 키='현재학년'", conn)
@@ -374,8 +380,8 @@ Namespace Data
                     End If
                 End If
 
-                ' 정렬: 담임은 학년*10+반, 그 외는 학년*100+반
-                Dim 정렬값 As Integer = If(구분 = "담임", 학년값 * 10 + 반값, 학년값 * 100 + 반값)
+                ' 정렬: 학년*100+반
+                Dim 정렬값 As Integer = 학년값 * 100 + 반값
                 Dim 반이름Val As Object = If(반이름 IsNot Nothing, DirectCast(반이름, Object), DBNull.Value)
                 Dim 본인등록Flag As Integer = If(본인등록.HasValue, 1, 0)
                 Dim 본인등록Val As Integer = If(본인등록.GetValueOrDefault(False), 1, 0)

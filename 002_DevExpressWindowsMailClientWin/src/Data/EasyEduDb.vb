@@ -137,6 +137,7 @@ Namespace Data
                 Debug.WriteLine($"[시험모드] DB 격리: {_dbPath}")
             Catch ex As Exception
                 Debug.WriteLine($"[시험모드] DB 격리 실패(실 DB 사용 위험): {ex.Message}")
+                Throw
             End Try
         End Sub
 

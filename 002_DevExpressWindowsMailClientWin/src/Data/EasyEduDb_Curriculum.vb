@@ -264,7 +264,7 @@ Namespace Data
         ''' <summary>
         ''' DB에 남아있는 구약명(융/융통성/융통)을 신약명(학)으로 통일.
         ''' 적용 타겟: 교과코드/과목코드 컬럼, 교과명, 시간표 과목명, 행사 적용과목, 연간시간표2 데이터.
-        ''' 신약명('학') 행이 있는 테이블은 구약명 행을 먼저 삭제한 뒤 나머지 구약명 행을 학으로 변환.
+        ''' 구약명 행을 학으로 변환하고, 같은 키의 신약명('학') 행과 겹쳐 변환되지 않은 구약명 행만 삭제.
         ''' 하나의 트랜잭션으로 실행하며, 항목별 수정건수를 반환(관리자 모드용).
         ''' </summary>
         Public Shared Function MigrateYungToHak() As Dictionary(Of String, Integer)
@@ -274,7 +274,7 @@ Namespace Data
             Using conn = GetConnection()
                 Using tx = conn.BeginTransaction()
                     Try
-                        ' 1) 교과코드 단순 치환 (중복행 선삭제 → 치환)
+                        ' 1) 교과코드 단순 치환 (치환 → 중복행 삭제)
                         Dim codeTargets As New Dictionary(Of String, String) From {
                             {"교육과정", "교과코드"}, {"교육과정2", "교과코드"}, {"교육과정원본", "교과코드"},
                             {"학교검인정선택", "교과코드"}, {"검인정마스터", "교과코드"},
@@ -285,15 +285,15 @@ Namespace Data
                             ' loop continues. That table's earlier statement is not undone, and
                             ' the transaction still commits.
                             Try
-                                ' 선삭제: 테이블에 신약명('학') 행이 있으면 구약명 행 제거
-                                Using cmdDedup As New SQLiteCommand("DELETE FROM " & kv.Key & " WHERE " & kv.Value & "='융' AND EXISTS (SELECT 1 FROM " & kv.Key & " t2 WHERE t2." & kv.Value & "='학')", conn, tx)
-                                    cmdDedup.ExecuteNonQuery()
-                                End Using
-                                Using cmd As New SQLiteCommand("UPDATE " & kv.Key & " SET " & kv.Value & "='학' WHERE " & kv.Value & "='융'", conn, tx)
+                                Using cmd As New SQLiteCommand("UPDATE OR IGNORE " & kv.Key & " SET " & kv.Value & "='학' WHERE " & kv.Value & "='융'", conn, tx)
                                     Dim n = cmd.ExecuteNonQuery()
                                     ' Code targets always record a count, even 0. The later steps
                                     ' record an entry only when rows changed.
                                     result(kv.Key & "." & kv.Value) = n
+                                End Using
+                                ' 후삭제: 같은 키의 신약명('학') 행과 겹쳐 변환되지 않은 구약명 행 제거
+                                Using cmdDedup As New SQLiteCommand("DELETE FROM " & kv.Key & " WHERE " & kv.Value & "='융'", conn, tx)
+                                    cmdDedup.ExecuteNonQuery()
                                 End Using
                             Catch ex As Exception
                                 result(kv.Key & ".ERR") = -1

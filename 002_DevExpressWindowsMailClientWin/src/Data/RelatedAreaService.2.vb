@@ -129,6 +129,7 @@ Namespace Data
                 End Using
             Catch ex As Exception
                 LastError = ex.Message
+                affected = 0
             End Try
             Return affected
         End Function
@@ -268,6 +269,7 @@ Namespace Data
                 End Using
             Catch ex As Exception
                 LastError = ex.Message
+                affected = 0
             End Try
             Return affected
         End Function
@@ -305,7 +307,9 @@ Namespace Data
                         End Using
                     End Using
                 End Using
-            Catch
+            Catch ex As Exception
+                LastError = ex.Message
+                result.Clear()
             End Try
             Return result
         End Function
@@ -372,7 +376,9 @@ Namespace Data
                         End Using
                     End Using
                 End Using
-            Catch
+            Catch ex As Exception
+                LastError = ex.Message
+                dt.Rows.Clear()
             End Try
             Return dt
         End Function

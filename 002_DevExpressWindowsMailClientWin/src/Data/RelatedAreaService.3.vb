@@ -72,9 +72,10 @@ Partial Public Module RelatedAreaService
             Next
         Catch
             '   실패해도 라벨은 빈 문자열로 대체. 앱 크래시 방지.
+            Return map
         End Try
-        ' The map is stored even when building threw part-way, so a partial or empty map stays
-        ' cached until InvalidateChasiCache runs.
+        ' The map is stored only when building finished without an error, and stays cached
+        ' until InvalidateChasiCache runs.
         SyncLock _chasiLock
             _dateMap = map
             _dateMapKey = cacheKey

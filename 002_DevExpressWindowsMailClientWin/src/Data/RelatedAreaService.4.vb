@@ -147,8 +147,14 @@ Namespace Data
                 ' Each slot is counted separately, and only names found in the master list are
                 ' counted.
                 For Each slot As String In New String() {countRow.RelatedArea1, countRow.RelatedArea2, countRow.RelatedArea3}
-                    Dim slotKey As String = StripBuho(If(slot, "").Trim())
-                    If slotKey <> "" AndAlso existing.ContainsKey(slotKey) Then existing(slotKey) += 1
+                    Dim slotKey As String = StripBuho(If(slot, "")).Trim()
+                    If slotKey = "" Then Continue For
+                    For Each countArea As String In areas
+                        If StripBuho(countArea).Trim() = slotKey Then
+                            existing(countArea) += 1
+                            Exit For
+                        End If
+                    Next
                 Next
             Next
 

@@ -429,7 +429,7 @@ Namespace Data
                 ' Rows from these sources are left out of the unified pass. Rows with an id of
                 ' zero, a negative id or a non-numeric id are skipped because they cannot be
                 ' addressed by the mapping update.
-                If 출처 = "기" OrElse 출처 = "교육과정2" Then Continue For
+                If 출처 = "기" OrElse 출처 = "교육과정" Then Continue For
                 Dim rowId As Integer = 0
                 Try : rowId = Convert.ToInt32(r("id")) : Catch : End Try
                 If rowId <= 0 Then Continue For
@@ -496,7 +496,7 @@ Namespace Data
                 End Using
             Catch ex As Exception
                 webMsg = "로컬 등록 실패: " & ex.Message
-                Return added
+                Return 0
             End Try
 
             ' When nothing new was inserted, the web call is skipped.

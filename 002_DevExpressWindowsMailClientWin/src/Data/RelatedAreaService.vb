@@ -98,7 +98,8 @@ Partial Public Module RelatedAreaService
                     End Using
                 End Using
             End Using
-        Catch
+        Catch ex As Exception
+            LastError = ex.Message
             ' On failure the same five columns are supplied, so callers can bind or read columns
             ' without checking. Columns already added by a partial Fill are left as they are.
             If dt.Columns.Count = 0 Then
@@ -137,7 +138,10 @@ Partial Public Module RelatedAreaService
             ' re-inserted after all web rows, so the merged list is web order first, then
             ' local-only areas.
             Dim extra As New List(Of String())
-            For Each drL As DataRow In GetMasterList(thak).Rows
+            LastError = ""
+            Dim localDt = GetMasterList(thak)
+            If LastError <> "" Then Return False
+            For Each drL As DataRow In localDt.Rows
                 Dim nm = Convert.ToString(drL("영역명")).Trim()
                 If nm = "" OrElse webSet.Contains(nm) Then Continue For
                 extra.Add({Convert.ToString(drL("부호")), nm, Convert.ToString(drL("시수")), Convert.ToString(drL("비고"))})
@@ -358,6 +362,7 @@ Partial Public Module RelatedAreaService
         result.Columns.Add("쪽수", GetType(String))
         result.Columns.Add("비고", GetType(String))
 
+        LastError = ""
         Try
             Using conn As SQLite.SQLiteConnection = LanleNixDb.GetConnection()
 
@@ -466,7 +471,8 @@ Partial Public Module RelatedAreaService
                 End Using
 
             End Using
-        Catch
+        Catch ex As Exception
+            LastError = ex.Message
         End Try
 
         Return result

@@ -113,6 +113,7 @@ Partial Public Module RelatedAreaService
                 End Using
             End Using
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -155,6 +156,7 @@ Partial Public Module RelatedAreaService
                 End Using
             End Using
         Catch ex As Exception
+            count = 0
         End Try
         Return count
     End Function
@@ -214,6 +216,7 @@ Partial Public Module RelatedAreaService
                 End Using
             End Using
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 

@@ -56,7 +56,7 @@ Public Module EasyEduDesign
     End Sub
 
     Private Function RoundedRegion(w As Integer, h As Integer, r As Integer) As Region
-        Dim gp As New GraphicsPath()
+        Using gp As New GraphicsPath()
         ' The radius is clamped so opposite arcs never overlap. For w=100, h=30, r=20: 40 >
         ' 30, so r becomes 15.
         If r * 2 > w Then r = w \ 2
@@ -69,6 +69,7 @@ Public Module EasyEduDesign
         gp.AddArc(0, h - r - 1, r, r, 90, 90)
         gp.CloseFigure()
         Return New Region(gp)
+        End Using
     End Function
 
     ''' <summary>
@@ -115,7 +116,12 @@ Public Module EasyEduDesign
 
         ' The region is rebuilt on every resize with the same radius. Otherwise the corners
         ' would keep the first size.
-        AddHandler btn.Resize, Sub() btn.Region = RoundedRegion(btn.Width, btn.Height, radius)
+        AddHandler btn.Resize,
+            Sub()
+                Dim oldRegion = btn.Region
+                btn.Region = RoundedRegion(btn.Width, btn.Height, radius)
+                If oldRegion IsNot Nothing Then oldRegion.Dispose()
+            End Sub
         AddHandler btn.MouseEnter,
             Sub()
                 hovered = True
@@ -325,13 +331,16 @@ Public Module EasyEduDesign
         ' At the usual height of 34, r is 16. When the control is narrower or shorter, r
         ' shrinks to that side.
         Dim r = Math.Min(16, Math.Min(c.Width, c.Height))
-        Dim gp As New GraphicsPath()
+        Using gp As New GraphicsPath()
         gp.AddArc(0, 0, r, r, 180, 90)
         gp.AddArc(c.Width - r, 0, r, r, 270, 90)
         gp.AddArc(c.Width - r, c.Height - r, r, r, 0, 90)
         gp.AddArc(0, c.Height - r, r, r, 90, 90)
         gp.CloseFigure()
+        Dim oldRegion = c.Region
         c.Region = New Region(gp)
+        If oldRegion IsNot Nothing Then oldRegion.Dispose()
+        End Using
     End Sub
 #End Region
 

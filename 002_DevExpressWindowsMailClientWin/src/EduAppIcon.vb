@@ -14,6 +14,10 @@ Public Module EduAppIcon
     ''' </summary>
     Private ReadOnly _cache As New Dictionary(Of Integer, Icon)
 
+    <DllImport("user32.dll", SetLastError:=True)>
+    Private Function DestroyIcon(hIcon As IntPtr) As Boolean
+    End Function
+
     ''' <summary>지정 크기(기본 32) 로고 아이콘. 실패 시 Nothing.</summary>
     Public Function 앱아이콘(Optional size As Integer = 32) As Icon
         Try
@@ -49,6 +53,8 @@ Public Module EduAppIcon
         ' here.
         Dim resultIcon = DirectCast(raw.Clone(), Icon)
         raw.Dispose()
+        ' user32 is missing under Mono; the icon is still returned there.
+        Try : DestroyIcon(hicon) : Catch : End Try
         bmp.Dispose()
 
         Return resultIcon

@@ -19,7 +19,7 @@ Public Class Form_PassFrm1
         Dim sPass As String
         Dim xRead As Boolean
 
-        If TextBox7.Text = "" Then
+        If TextBox7.Text = "" OrElse Trim(TextBox7.Text) Like "*[!A-Za-z0-9._+-]*" Then
             ShowMessage("알림", "메일주소를 입력하세요.", "", True)
             Exit Sub
         End If

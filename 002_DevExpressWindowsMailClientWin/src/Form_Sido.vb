@@ -145,7 +145,7 @@ Partial Public Class Form_Sido
 
         If InStr(tschool.Text, "초등학교") > 0 Then
             tschool.Text = Mid(tschool.Text, 1, Len(tschool.Text) - 4) '초등학교 제거
-        Else
+        End If
             If ClassIdBox.Text = "" Then
                 ShowMessage("알림", "학반 아이디가 입력되지 않았습니다.", "", True)
                 ClassIdBox.Focus()
@@ -169,7 +169,6 @@ Partial Public Class Form_Sido
                 End If
             End If
 
-        End If
         비밀번호저장(tpass.Text)
         If 결과 Then
             ShowMessage("알림", "등록완료.", "", True)
@@ -220,10 +219,6 @@ Partial Public Class Form_Sido
     End Sub
     Public Sub 비번확인()
 
-        If tpass.Text = "MASTER_PASSWORD" Then
-            비밀번호일치 = True
-            GoTo 비밀번호확인
-        End If
         학반아이디 = ClassIdBox.Text
 
         If Mid(ClassIdBox.Text, 1, 1) = "1" Or Mid(ClassIdBox.Text, 1, 1) = "2" Or Mid(ClassIdBox.Text, 1, 1) = "3" Or Mid(ClassIdBox.Text, 1, 1) = "4" Or Mid(ClassIdBox.Text, 1, 1) = "5" Or Mid(ClassIdBox.Text, 1, 1) = "6" Then
@@ -347,7 +342,6 @@ Partial Public Class Form_Sido
         End If
     End Sub
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        Me.Close()
         If 학교명 = "투클" Then
             ShowMessage("알림", "학교명 등록후 학급 아디디 등록이 가능합니다.", "", True)
             Exit Sub
@@ -385,9 +379,11 @@ Partial Public Class Form_Sido
             Panel_Main.Visible = False
             Panel6.Visible = True
             비밀번호저장("123456")
-            ShowMessage("알림", 학반아이디 & "아이디가 등록되었습니다." + vbCrLf & vbCrLf & "최초비밀번호는 '123456' 입니다.", "", True)
-            WriteData("Software\LanlenixInfo\LanlenixTogether", "학반아이디", 학반아이디)
-            Me.Close()
+            If Me.결과 Then
+                ShowMessage("알림", 학반아이디 & "아이디가 등록되었습니다." + vbCrLf & vbCrLf & "최초비밀번호는 '123456' 입니다.", "", True)
+                WriteData("Software\LanlenixInfo\LanlenixTogether", "학반아이디", 학반아이디)
+                Me.Close()
+            End If
         Else
             Dim 학반 As String = 학반아이디
             ShowMessage("알림", 학반 & " 아이디는 이미 사용중입니다. ", "", True)
@@ -676,7 +672,9 @@ Partial Public Class Form_Sido
                         MessengerServerIP = getip
                         MessengerServerIPWeb = getip
                     End If
-                Catch
+                Catch ex As Exception
+                    ShowMessage("투게더", "서버 주소를 받지 못했습니다." & vbCrLf & ex.Message, "", True)
+                    Exit Sub
                 End Try
             Else
                 MessengerServerIPWeb = 주문서웹아이피
@@ -726,9 +724,9 @@ Partial Public Class Form_Sido
                 Database.Close()
                 If Database.Execute(sql) Then
                     ShowMessage("투게더", "투게더도 사용준비 완료 되었습니다.", "", True)
-                    Database.DisConnect()
-                    Database.ServerDisconnect()
                 End If
+                Database.DisConnect()
+                Database.ServerDisconnect()
 
                 서버IP_자동설정 = True
             End If
@@ -747,8 +745,8 @@ Partial Public Class Form_Sido
             WriteData("Software\LanlenixInfo\LanlenixTogether", "학교등록번호", 학교웹등록번호)
             Exit Sub
 
-        Catch
-
+        Catch ex As Exception
+            ShowMessage("투게더", "서버 자동등록 중 오류가 발생했습니다." & vbCrLf & ex.Message, "", True)
         End Try
     End Sub
 

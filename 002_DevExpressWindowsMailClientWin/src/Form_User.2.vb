@@ -286,6 +286,7 @@ Partial Public Class form_user
                 dt.Rows.Add(학반표시, 아이디, 이름, 비고, 아이디, 구분)
             Next
         Catch
+            Call ShowMessage("알림", "학반 목록을 불러오지 못했습니다.", "", True)
         End Try
         dgvUser.RowTemplate.Height = 34
         dgvUser.DataSource = dt
@@ -484,10 +485,6 @@ Partial Public Class form_user
 
     Public Sub 비번확인()
         개인웹비밀번호 = ""
-        If tpass.Text = "<MASTER_PASSWORD>" Then
-            비밀번호일치 = True
-            Exit Sub
-        End If
 
         Dburl = "http://account-server.example/"
 
@@ -497,7 +494,7 @@ Partial Public Class form_user
             EduMsg.Show("비밀번호가 존재하지 않음")
             WriteData("Software\EasyeduInfo\EasyeduTogether", 적용년도 & 학반아이디, "")
         Else
-            xData.ExecuteRead("Select KPASS From N_PASS_NEW Where KSIDO = '" & SqlQ(GradeCombo.Text) & "' and KSCHOOL = '" & SqlQ(학교명) & "초등학교' And KYEAR = '" & SqlQ(적용년도) & "' And KID = '" & SqlQ(학반아이디) & "' And KPASS <> '" & "'")
+            xData.ExecuteRead("Select KPASS From N_PASS_NEW Where KSIDO = '" & SqlQ(시도명) & "' and KSCHOOL = '" & SqlQ(학교명) & "초등학교' And KYEAR = '" & SqlQ(적용년도) & "' And KID = '" & SqlQ(학반아이디) & "' And KPASS <> '" & "'")
             Do While xData.ReadNext()
                 개인웹비밀번호 = DecryptData(xData.Read(0))
             Loop

@@ -463,7 +463,8 @@ Public Class AnnualCalendarForm
                     End If
                 End If
             Next
-        Catch
+        Catch ex As Exception
+            EduMsg.Show("공휴일 로드 오류: " & ex.Message, "오류", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
@@ -531,15 +532,17 @@ Public Class AnnualCalendarForm
             ' 현재 선택된 행사 탭에 따라 EventEditDialog 호출
             Dim selectedSource As String = If(cboEventSource.EditValue IsNot Nothing, cboEventSource.EditValue.ToString(), "학교행사")
 
-            Dim dlg As New EventEditDialog(selectedDate, selectedSource)
-            dlg.ShowDialog(Me)
+            Using dlg As New EventEditDialog(selectedDate, selectedSource)
+                dlg.ShowDialog(Me)
 
-            ' The calendar is rebuilt only when the dialog reports a change, which reloads all
-            ' data.
-            If dlg.DataChanged Then
-                RefreshCalendar()
-            End If
-        Catch
+                ' The calendar is rebuilt only when the dialog reports a change, which reloads all
+                ' data.
+                If dlg.DataChanged Then
+                    RefreshCalendar()
+                End If
+            End Using
+        Catch ex As Exception
+            EduMsg.Show("행사 편집 오류: " & ex.Message, "오류", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 

@@ -289,8 +289,8 @@ Partial Public Class AnnualHoursForm
                 If Not subjectToCol.ContainsKey(subName) Then Continue For
                 Dim colIdx As Integer = subjectToCol(subName)
                 ' A zero adjustment writes nothing, so the cell keeps its existing content. A
-                ' DBNull or non-numeric value throws, which ends the whole method and leaves later
-                ' grades unadjusted, because the caller catches the exception.
+                ' DBNull or non-numeric value is skipped like a zero adjustment.
+                If Not IsNumeric(dr("증감시수")) Then Continue For
                 Dim zoomsi As Integer = Convert.ToInt32(dr("증감시수"))
                 If zoomsi > 0 Then SV(src, annualRow, colIdx, "+" & zoomsi)
                 If zoomsi < 0 Then SV(src, annualRow, colIdx, zoomsi.ToString())

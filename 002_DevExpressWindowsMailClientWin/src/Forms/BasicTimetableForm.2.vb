@@ -56,7 +56,8 @@ Partial Public Class BasicTimetableForm
                 RefreshSummary(1) : RefreshSummary(2)
                 lblInfo.Text = "창체 표기를 " & cnt & "칸 바꿨습니다 — [저장]을 눌러야 반영됩니다"
             End If
-        Catch
+        Catch ex As Exception
+            EduMsg.Show("창체 표기를 바꾸지 못했습니다: " & ex.Message, "창체 표기 전환", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 

@@ -240,6 +240,7 @@ Namespace Forms
                     result(key) = sub_nm
                 Next
             Catch
+                Throw
             End Try
             Return result
         End Function

@@ -171,6 +171,14 @@ Partial Public Class BasicTimetableForm
         Try
             If fp Is Nothing OrElse fp.Sheets.Count = 0 OrElse map Is Nothing Then Return
             Dim sh As FarPoint.Win.Spread.SheetView = fp.ActiveSheet
+            For ci As Integer = 1 To 8
+                For cj As Integer = 1 To 5
+                    Dim oldNote As String = sh.Cells(ci, cj).Note
+                    If Not String.IsNullOrEmpty(oldNote) AndAlso oldNote.StartsWith("특별실 배정: ", StringComparison.Ordinal) Then
+                        sh.Cells(ci, cj).Note = ""
+                    End If
+                Next
+            Next
             For Each kv In map
                 ' Key Item1 is the day (0–4) and Item2 the period (0–7). For example, key (2, 3)
                 ' maps to row 4, column 3. Keys outside the 8×5 area are skipped.

@@ -304,6 +304,7 @@ Partial Public Class BasicTimetableForm
     Private Sub OnGridCellClick(fp As FpSpread, row As Integer, col As Integer)
         ' 선택 표시(검은 박스)는 건드리지 않는다 — 클릭/포커스는 정상 동작.
         If isLoading Then Return
+        paletteJeondamMode = False
 
         If row >= 1 AndAlso row <= 8 AndAlso col >= 1 AndAlso col <= 5 Then
             ' fpMain uses _jCell1, and every other control falls back to _jCell2.
@@ -503,6 +504,7 @@ Partial Public Class BasicTimetableForm
                 End If
             Next
         Next
+        paletteFont.Dispose()
 
         Const BTN_H As Integer = 28                       ' 버튼 높이
         ' 줄 높이: 30px (버튼 28 + 간격 2)

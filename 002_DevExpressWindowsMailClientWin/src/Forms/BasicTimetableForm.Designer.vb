@@ -226,8 +226,8 @@ Partial Public Class BasicTimetableForm
         'pnlSem1
         '
         Me.pnlSem1.BackColor = System.Drawing.Color.White
-        Me.pnlSem1.Controls.Add(Me.lblSem1)
         Me.pnlSem1.Controls.Add(Me.fpMain)
+        Me.pnlSem1.Controls.Add(Me.lblSem1)
         Me.pnlSem1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlSem1.Location = New System.Drawing.Point(14, 8)
         Me.pnlSem1.Name = "pnlSem1"
@@ -262,8 +262,8 @@ Partial Public Class BasicTimetableForm
         'pnlSem2
         '
         Me.pnlSem2.BackColor = System.Drawing.Color.White
-        Me.pnlSem2.Controls.Add(Me.lblSem2)
         Me.pnlSem2.Controls.Add(Me.fpMain2)
+        Me.pnlSem2.Controls.Add(Me.lblSem2)
         Me.pnlSem2.Dock = System.Windows.Forms.DockStyle.Right
         Me.pnlSem2.Location = New System.Drawing.Point(800, 8)
         Me.pnlSem2.Name = "pnlSem2"
@@ -298,8 +298,8 @@ Partial Public Class BasicTimetableForm
         'summaryPanel
         '
         Me.summaryPanel.BackColor = System.Drawing.Color.White
-        Me.summaryPanel.Controls.Add(Me.pnlSummary2)
         Me.summaryPanel.Controls.Add(Me.pnlSummary1)
+        Me.summaryPanel.Controls.Add(Me.pnlSummary2)
         Me.summaryPanel.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.summaryPanel.Location = New System.Drawing.Point(0, 672)
         Me.summaryPanel.Name = "summaryPanel"

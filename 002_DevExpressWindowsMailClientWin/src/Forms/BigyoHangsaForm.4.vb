@@ -420,6 +420,12 @@ Partial Public Class BigyoHangsaForm
             Catch
             End Try
 
+            For i As Integer = ownerBtnPanel.Controls.Count - 1 To 0 Step -1
+                Dim oc As Control = ownerBtnPanel.Controls(i)
+                Dim oldFont As Font = oc.Font
+                oc.Dispose()
+                If oldFont IsNot ownerBtnPanel.Font Then oldFont.Dispose()
+            Next
             ownerBtnPanel.Controls.Clear()
             ' The caller's list is copied so adding "전체 보기" does not change it. Its empty id means
             ' no filter.

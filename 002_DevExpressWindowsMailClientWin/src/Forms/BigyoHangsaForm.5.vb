@@ -53,7 +53,7 @@ Partial Public Class BigyoHangsaForm
             For Each d As DataRow In dels : allRows.Rows.Remove(d) : Next
             ' Each {...} block in the snapshot becomes one restored row. The order of the blocks
             ' is the order the rows are added.
-            For Each om As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(snap, "\{[^}]*\}")
+            For Each om As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(snap, "\{(?:[^}""]|""(?:[^""\\]|\\.)*"")*\}")
                 Dim nr As DataRow = allRows.NewRow()
                 ' The owner and the 담당자명 come from the current user, not from the snapshot, so
                 ' restored rows always belong to whoever runs 되살리기.

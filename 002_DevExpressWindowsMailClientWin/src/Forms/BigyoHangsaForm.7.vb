@@ -107,7 +107,7 @@ Namespace Forms
                         Dim 옛키 As String = oldKeys(lbOld.SelectedIndex)
                         Dim 새이름 As String = CStr(lbNew.SelectedItem)
                         Dim 결과 As String = 옮기기실행(sido, school, year, 옛키, 새이름, raw, 자리표)
-                        f.Close()
+                        f.DialogResult = DialogResult.OK
                         EduMsg.Show(Me, 결과, "옛 담당 자료 옮기기")
                     End Sub
                 f.CancelButton = btnClose
@@ -167,7 +167,10 @@ Namespace Forms
                 ' that case, so they stay listed for the next attempt.
                 If Not ok.HasValue OrElse Not ok.Value Then Return "옮기지 못했습니다(서버 저장 실패)."
                 '   옮긴 뒤 옛 담당 화일을 비운다 — 그대로 두면 다음에 또 옮길 자료로 잡힌다.
-                Try : EduApiClient.BigyoSaveRawKey(sido, school, year, 옛키, New List(Of Dictionary(Of String, String))()) : Catch : End Try
+                Dim 비움 As Boolean? = EduApiClient.BigyoSaveRawKey(sido, school, year, 옛키, New List(Of Dictionary(Of String, String))())
+                If Not 비움.HasValue OrElse Not 비움.Value Then
+                    Return 옮겨온.Count & "줄을 " & 새이름 & " 의 것으로 저장했지만 옛 담당 화일을 비우지 못했습니다." & vbCrLf & "다시 옮기기 전에 옛 담당 자료를 확인하세요."
+                End If
                 Return 옮겨온.Count & "줄을 " & 새이름 & " 의 것으로 옮겼습니다." & vbCrLf & "옮기기 전 자료는 자동으로 보관해 둡니다."
             Catch ex As Exception
                 ' Every error is turned into message text, so the caller always receives a string.

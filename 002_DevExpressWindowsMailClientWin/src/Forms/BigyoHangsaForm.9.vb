@@ -46,7 +46,10 @@ Partial Public Class BigyoHangsaForm
                                               ' latest dump or error is kept.
                                               File.WriteAllText("C:\Easyedu_New\bin\Debug\subjdump.log", sb.ToString())
                                           Catch ex As Exception
-                                              File.WriteAllText("C:\Easyedu_New\bin\Debug\subjdump.log", "ERR " & ex.Message)
+                                              Try
+                                                  File.WriteAllText("C:\Easyedu_New\bin\Debug\subjdump.log", "ERR " & ex.Message)
+                                              Catch
+                                              End Try
                                           End Try
                                       End Sub))
     End Sub

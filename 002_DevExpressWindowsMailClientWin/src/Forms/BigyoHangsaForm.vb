@@ -283,6 +283,7 @@ Namespace Forms
             ' An overlap warning can stop the share before anything changes.
             If Not CheckOverlaps() Then Return
             If EduMsg.Show(targets.Count & "줄을 학교 전체에 공유할까요?" & vbCrLf & "고르지 않은 줄은 아직 공유되지 않습니다.", "이 줄 공유확정", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.Yes Then Return
+            Dim backup As New Dictionary(Of String, String())(serverMine)
             For Each r As Integer In targets
                 ' The snapshot is updated before the save is tried.
                 serverMine(RowKey(s, r)) = RowSig(s, r)
@@ -303,6 +304,10 @@ Namespace Forms
                 Catch
                 End Try
             Catch ex As Exception
+                serverMine.Clear()
+                For Each kv In backup
+                    serverMine(kv.Key) = kv.Value
+                Next
                 Notify("공유 실패: " & ex.Message, "오류")
                 Return
             End Try
@@ -338,6 +343,7 @@ Namespace Forms
                 Return
             End If
             If EduMsg.Show(targets.Count & "줄의 공유를 취소할까요?" & vbCrLf & "학교 전체에서 이 줄이 사라집니다(화면 줄은 남습니다).", "공유 취소", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) <> DialogResult.Yes Then Return
+            Dim backup As New Dictionary(Of String, String())(serverMine)
             For Each r As Integer In targets
                 Dim key As String = TryCast(s.Rows(r).Tag, String)
                 If Not String.IsNullOrEmpty(key) AndAlso serverMine.ContainsKey(key) Then serverMine.Remove(key)
@@ -355,6 +361,10 @@ Namespace Forms
                 Catch
                 End Try
             Catch ex As Exception
+                serverMine.Clear()
+                For Each kv In backup
+                    serverMine(kv.Key) = kv.Value
+                Next
                 Notify("공유 취소 실패: " & ex.Message, "오류")
                 Return
             End Try

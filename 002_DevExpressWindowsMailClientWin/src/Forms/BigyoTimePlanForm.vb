@@ -66,7 +66,12 @@ Partial Public Class BigyoTimePlanForm
         ' run if an earlier one fails partway.
         Try : 표짜기() : Catch : End Try
         Try : 한번에넣기줄채우기() : Catch : End Try
-        Try : 서버에서읽기() : Catch : End Try
+        Try
+            서버에서읽기()
+        Catch ex As Exception
+            lblFooter.Text = "불러오다 문제가 생겼습니다: " & ex.Message & " — 창을 다시 열어 주세요."
+            btnSave.Enabled = False
+        End Try
         ' 외부강사 수업 날짜는 [비교과행사]에서 — 안내와 연결 버튼.
         Try : 강사안내붙이기() : Catch : End Try
         ' 편집 중 선택 색
@@ -211,9 +216,9 @@ Partial Public Class BigyoTimePlanForm
             Dim cells As New List(Of Integer)
             Dim 가득 As Integer = 0
             For G = G1 To G2
-                ' A grade missing from the map gets one class here, while 표짜기 shows five for it.
+                ' A grade missing from the map gets five classes here, the same as 표짜기 shows.
                 ' Counts above 8 are cut to 8.
-                Dim BanCount As Integer = 1
+                Dim BanCount As Integer = 5
                 If _classMap IsNot Nothing AndAlso _classMap.ContainsKey(G) Then BanCount = Math.Max(1, _classMap(G))
                 BanCount = Math.Min(BanCount, MAX_BAN)      ' 8반 한계
                 For Ban = 1 To BanCount
@@ -599,9 +604,9 @@ Partial Public Class BigyoTimePlanForm
 #End Region
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
         Dim 결과문구 = 저장실행()
-        ' Every result starting with "저장 완료" takes this branch, including the one where only the
-        ' other-semester copy failed.
-        If 결과문구.StartsWith("저장 완료") Then
+        ' A result starting with "저장 완료" takes this branch, unless the other-semester copy
+        ' failed.
+        If 결과문구.StartsWith("저장 완료") AndAlso Not 결과문구.Contains("실패") Then
             EduMsg.Show(Me, "비교과 시수를 저장했습니다 (연간 — 1·2학기 같음)." & vbCrLf &
                 "전담 주당배당에도 그대로 보입니다.", "비교과 시간편성", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Else
@@ -675,12 +680,13 @@ Partial Public Class BigyoTimePlanForm
                 Dim 다른쪽 = EduApiClient.TukTeacher2Load(sido, schoolFull, tyear, 다른학기)
                 ' The copy is written only when the other semester loads and reports its own name
                 ' in Item1; otherwise it is skipped without a message. An exception during the
-                ' copy is swallowed, and the result still reads as saved.
+                ' copy is reported as a failed copy.
                 If 다른쪽 IsNot Nothing AndAlso (If(다른쪽.Item1, "") = 다른학기) Then
                     Dim cpFinal As Integer = EduApiClient.TukTeacher2UpdateRows(sido, schoolFull, tyear, 다른학기, rows)
                     If cpFinal < 0 Then Return "저장 완료 (" & final & "줄) — 단 " & 다른학기 & " 자리 복사는 실패했습니다. 다시 저장해 주세요."
                 End If
-            Catch
+            Catch ex As Exception
+                Return "저장 완료 (" & final & "줄) — 단 다른 학기 자리 복사는 실패했습니다(" & ex.Message & "). 다시 저장해 주세요."
             End Try
             ' The cache is refreshed only after the first write succeeds, so the next save starts
             ' from what was just sent.

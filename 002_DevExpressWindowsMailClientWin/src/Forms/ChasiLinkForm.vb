@@ -21,6 +21,12 @@ Public Class ChasiLinkForm
     ''' Set by a cell edit or a successful import. Cleared after a load or a successful save.
     ''' </summary>
     Private _dirty As Boolean = False             ' 저장 안 한 변경 있음
+    ' 지금 표(_rows)를 받아온 학년·학기·과목·출판사
+    Private _loadedGrade As Integer = 0
+    Private _loadedHakki As String = ""
+    Private _loadedCode As String = ""
+    Private _loadedName As String = ""
+    Private _loadedPub As String = ""
 
     ' 사이트 4칸 = 주소칸(편집 가능, 노란색) / 나머지 칸(읽기전용)
     Private Shared ReadOnly SiteCols() As String = {"site", "site2", "site3", "site4"}
@@ -187,6 +193,7 @@ Public Class ChasiLinkForm
             End If
             dgv.DataSource = _rows        ' 칸 레이아웃은 생성자에서 이미 고정 — 다시 불러와도 순서 안 섞임
             _dirty = False
+            _loadedGrade = Grade() : _loadedHakki = Hakki() : _loadedCode = 과목 : _loadedName = SelectedName() : _loadedPub = 출판사
             lblStatus.Text = Grade() & "학년 " & Hakki() & " " & SelectedName() & "(" & 출판사 & ") " & _rows.Rows.Count & "행 · 링크 있는 행 " & CountLinked() & " · 받은 시각 " & t.Item2
         Finally
             Me.Cursor = Cursors.Default
@@ -213,7 +220,7 @@ Public Class ChasiLinkForm
         If _rows Is Nothing OrElse _rows.Rows.Count = 0 Then Return
         ' This commits the cell being edited so its value goes through the checks below.
         dgv.EndEdit()
-        Dim 과목 As String = SelectedCode(), 출판사 As String = If(cboPub.SelectedItem, "").ToString
+        Dim 과목 As String = _loadedCode, 출판사 As String = _loadedPub
         ' 유효성 — 링크 칸은 http:// 또는 https:// 로 시작하거나 비어 있어야
         For Each r As DataRow In _rows.Rows
             For Each c In SiteCols
@@ -231,13 +238,13 @@ Public Class ChasiLinkForm
         Next
         Me.Cursor = Cursors.WaitCursor
         Try
-            Dim saved = EduApiClient.CurriSave(Grade(), Hakki(), 과목, SelectedName(), 출판사, AppSettings.gYear, _rows, AppSettings.gTeacher, AppSettings.gSchool, AppSettings.gCity, "")
+            Dim saved = EduApiClient.CurriSave(_loadedGrade, _loadedHakki, 과목, _loadedName, 출판사, AppSettings.gYear, _rows, AppSettings.gTeacher, AppSettings.gSchool, AppSettings.gCity, "")
             ' A value means success and holds the saved row count. Nothing means failure, with the
             ' reason in LastServerError.
             If saved.HasValue Then
                 _dirty = False
                 Modules.Today.ChasiLinkService.ClearCache()   ' 캐시 비움 — 다음에 열 때 새 표를 받도록
-                lblStatus.Text = "저장됨 — " & Grade() & "학년 " & Hakki() & " " & SelectedName() & "(" & 출판사 & ") " & saved.Value & "행 · 링크 있는 행 " & CountLinked()
+                lblStatus.Text = "저장됨 — " & _loadedGrade & "학년 " & _loadedHakki & " " & _loadedName & "(" & 출판사 & ") " & saved.Value & "행 · 링크 있는 행 " & CountLinked()
             Else
                 EduMsg.Show(Me, "서버 저장에 실패했습니다." & vbCrLf & EduApiClient.LastServerError, Me.Text)
             End If

@@ -95,6 +95,7 @@ Namespace Forms
             Popup.Controls.Add(link)
             '  Owner 로 호출 폼 지정
             Popup.ShowDialog(Me)
+            Popup.Dispose()
             Return Confirmed
         End Function
 
@@ -336,6 +337,7 @@ Namespace Forms
                     Catch ex As Exception
                         ShowNotice("붙여넣은 이미지를 보내지 못했습니다. 잠시 후 다시 시도해 주세요." & vbCrLf & "[원인] " & ex.Message)
                     End Try
+                    img.Dispose()
                     Return
                 End If
                 Dim files = TryGetClipboardFiles()  '  탐색기에서 복사한 파일

@@ -234,11 +234,11 @@ Namespace Forms
                                         Dim nText As Integer = 0
                                         For k As Integer = 0 To 4
                                             Dim t As String = txtO(k).Text.Trim()
-                                            If Not String.IsNullOrEmpty(t) Then
-                                                ' nText ends as one past the index of the last
-                                                ' non-empty box, and only non-empty trimmed options
+                                            If Not String.IsNullOrEmpty(t) AndAlso t <> "선택지 " & (k + 1) & If(k < 2, "", " (선택)") Then
+                                                ' nText counts the filled boxes, and only non-empty
+                                                ' trimmed options that are not the placeholder
                                                 ' go into opts.
-                                                opts.Add(t) : nText = k + 1
+                                                opts.Add(t) : nText += 1
                                             End If
                                         Next
                                         If String.IsNullOrEmpty(q) OrElse nText < 2 Then

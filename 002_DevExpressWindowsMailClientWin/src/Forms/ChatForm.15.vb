@@ -439,7 +439,8 @@ Namespace Forms
                     ' The clipboard is left untouched only when the joined text is empty.
                     If sb.Length > 0 Then Clipboard.SetText(sb.ToString())
                 End If
-            Catch
+            Catch ex As Exception
+                ShowNotice("메시지를 복사하지 못했습니다. 잠시 후 다시 시도해 주세요." & vbCrLf & "[원인] " & ex.Message)
             End Try
             ' Selection mode ends even if copying failed.
             ExitSelectMode()
@@ -476,6 +477,8 @@ Namespace Forms
                             End If
                         Catch ex As Exception
                             ShowNotice("붙여넣은 이미지를 보내지 못했습니다. 잠시 후 다시 시도해 주세요." & vbCrLf & "[원인] " & ex.Message)
+                        Finally
+                            img.Dispose()
                         End Try
                         ' The key is consumed even when the preview is declined or the upload
                         ' fails, so the image is never also pasted as text.

@@ -164,8 +164,7 @@ Namespace Forms
             ' If the message author is the DM peer, a group would add no one new, so the existing
             ' DM is opened instead.
             If otherKey = msgKey Then SwitchRoom(dm.RoomId, False) : Exit Sub
-            ' Only the cross path sends this list. The school path passes msgKey alone to
-            ' CreateGroup.
+            ' Both paths send this list; the server adds the creator.
             Dim initial = New List(Of Tuple(Of String, String)) From {
                 Tuple.Create(otherKey, otherName),
                 Tuple.Create(msgKey, msgName)}
@@ -175,7 +174,7 @@ Namespace Forms
                          If crossNow Then
                              gid = ChatWebApi.CreateCrossGroup(myKey, initial)
                          Else
-                             gid = ChatWebApi.CreateGroup(myKey, msgKey)
+                             gid = ChatWebApi.CreateGroup("", initial)
                          End If
                          ' An empty id means creation failed. That fails silently here, with no
                          ' notice.
@@ -265,7 +264,9 @@ Namespace Forms
                 dlg.Region = New Region(RoundedPath(New Rectangle(0, 0, dlg.Width, dlg.Height), 14))
                 AddHandler dlg.Paint, Sub(s, ev)
                                           ev.Graphics.SmoothingMode = SmoothingMode.AntiAlias
-                                          ev.Graphics.DrawRectangle(New Pen(tBorder), 0, 0, dlg.Width - 1, dlg.Height - 1)
+                                          Using bp As New Pen(tBorder)
+                                              ev.Graphics.DrawRectangle(bp, 0, 0, dlg.Width - 1, dlg.Height - 1)
+                                          End Using
                                       End Sub
                 Dim titleBar As New Panel() With {.Dock = DockStyle.Top, .Height = 50, .BackColor = tBar}
                 Dim lblT As New Label() With {.Text = title, .ForeColor = Color.White,
@@ -482,7 +483,7 @@ Namespace Forms
         End Sub
         ''' <summary>
         ''' The delete path follows the sender key. An anonymous post goes through the admin delete.
-        ''' My anonymous post goes through DeleteMessage. Anything else goes through the group
+        ''' My anonymous post goes through DeleteMyAnon. Anything else goes through the group
         ''' delete with my login id.
         ''' </summary>
         Private Sub DeleteMyMessage(m As ChatMsg)
@@ -499,10 +500,10 @@ Namespace Forms
             If Not ShowConfirm(cfgTitle, "메시지 삭제", True) Then Exit Sub
             ' The room is captured at click time. The row cache is updated, and a failure notice
             ' shown, only if the user is still in that room.
-            Dim mid = m.Num, room = currentRoom, mine = isMyAnon, byAdmin = isAnonMsg
+            Dim mid = m.Num, room = currentRoom, mine = isMyAnon, byAdmin = isAnonMsg AndAlso Not isMyAnon
             Task.Run(Sub()
                          Dim ok As Boolean = If(byAdmin, ChatWebApi.DeleteMessageAdmin(mid),
-                                     If(mine, ChatWebApi.DeleteMessage(mid),
+                                     If(mine, ChatWebApi.DeleteMyAnon(mid),
                                         ChatWebApi.DeleteMyGroupMessage(mid, ChatWebApi.MyLoginId())))
                          Me.BeginInvoke(Sub()
                                             If ok Then
@@ -515,6 +516,7 @@ Namespace Forms
                                                         RemoveHandler CType(item.Control, ChatBubbleControl).DeleteClicked, AddressOf OnDeleteHandler
                                                     End If
                                                     pnlChat.Controls.Remove(item.Control)
+                                                    item.Control.Dispose()
                                                     PositionAllControls()
                                                 End If
                                                 If room = currentRoom Then

@@ -674,6 +674,7 @@ Namespace Forms
             ' stuck 안전장치: 폴링이 예외/지연으로 미완이면 isPolling이 계속 true로 남을 수 있다.
             ' 30초 넘게 미완이면 강제 해제.
             If isPolling AndAlso (DateTime.UtcNow - pollStartUtc).TotalSeconds > 30 Then isPolling = False
+            If isPolling Then Return
 
             ' === 장기 무응답 중단 게이트 === ServerApiClient의 sticky 플래그 기반.
             ' 중단된 동안은 이 폴링사이클의 모든 서버 호출을 건너뜁니다.

@@ -208,22 +208,22 @@ Partial Public Class ChatForm
         Try
             ' Regions are cut from the current size and do not follow later resizing. HTTOP is 12
             ' here, so corners use radius 12.
-            btnSend.Region = New Region(RoundedPath(New Rectangle(0, 0, btnSend.Width, btnSend.Height), HTTOP))
-            btnAttach.Region = New Region(RoundedPath(New Rectangle(0, 0, btnAttach.Width, btnAttach.Height), HTTOP))
-            btnVoice.Region = New Region(RoundedPath(New Rectangle(0, 0, btnVoice.Width, btnVoice.Height), HTTOP))
-            btnCapture.Region = New Region(RoundedPath(New Rectangle(0, 0, btnCapture.Width, btnCapture.Height), HTTOP))
+            SetRoundRegion(btnSend, HTTOP)
+            SetRoundRegion(btnAttach, HTTOP)
+            SetRoundRegion(btnVoice, HTTOP)
+            SetRoundRegion(btnCapture, HTTOP)
             btnSend.FlatAppearance.BorderSize = 0
             btnAttach.FlatAppearance.BorderColor = If(chatDark, Color.FromArgb(70, RTB_POOL_MAX, 100), Color.FromArgb(210, 216, 224))
             btnVoice.FlatAppearance.BorderColor = If(chatDark, Color.FromArgb(70, RTB_POOL_MAX, 100), Color.FromArgb(210, 216, 224))
             btnCapture.FlatAppearance.BorderColor = If(chatDark, Color.FromArgb(70, RTB_POOL_MAX, 100), Color.FromArgb(210, 216, 224))
             ' Radius of half the height gives pill ends: a 30-pixel-high button gets radius 15,
             ' diameter 30.
-            newMsgButton.Region = New Region(RoundedPath(New Rectangle(0, 0, newMsgButton.Width, newMsgButton.Height), newMsgButton.Height \ 2))
+            SetRoundRegion(newMsgButton, newMsgButton.Height \ 2)
             newMsgButton.FlatAppearance.BorderSize = 0
 
             If roomButtons IsNot Nothing Then
                 For Each roomButton As Button In roomButtons
-                    roomButton.Region = New Region(RoundedPath(New Rectangle(0, 0, roomButton.Width, roomButton.Height), HTLEFT))
+                    SetRoundRegion(roomButton, HTLEFT)
                     roomButton.FlatAppearance.BorderColor = If(chatDark, Color.FromArgb(56, 66, 88), Color.FromArgb(214, INPUT_H_BIG, 228))
                 Next
             End If
@@ -283,6 +283,14 @@ Partial Public Class ChatForm
         gp.CloseFigure()
         Return gp
     End Function
+
+    Private Shared Sub SetRoundRegion(c As Control, radius As Integer)
+        Using gp As GraphicsPath = RoundedPath(New Rectangle(0, 0, c.Width, c.Height), radius)
+            Dim oldRegion As Region = c.Region
+            c.Region = New Region(gp)
+            If oldRegion IsNot Nothing Then oldRegion.Dispose()
+        End Using
+    End Sub
 
     Protected Overrides Sub Dispose(disposing As Boolean)
         If disposing AndAlso components IsNot Nothing Then components.Dispose()

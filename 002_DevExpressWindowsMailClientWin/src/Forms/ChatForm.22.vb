@@ -26,7 +26,7 @@ Partial Public Class ChatForm
                 psi.CreateNoWindow = True
                 psi.RedirectStandardOutput = True
                 psi.StandardOutputEncoding = Encoding.UTF8
-                Dim proc As Process = Process.Start(psi)
+                Using proc As Process = Process.Start(psi)
                 ' The output is read to the end before WaitForExit. If the child filled the
                 ' redirected pipe while we waited, both sides would block.
                 result.Output = proc.StandardOutput.ReadToEnd()
@@ -34,6 +34,7 @@ Partial Public Class ChatForm
                 ' Success needs both a zero exit code and output that starts with "OK" after
                 ' leading whitespace. A zero exit with any other text still counts as failure.
                 result.Succeeded = proc.ExitCode = 0 AndAlso result.Output.TrimStart().StartsWith("OK")
+                End Using
             Catch ex As Exception
                 ' Succeeded stays False here, so only this text reaches the notice.
                 result.Output = "FAIL 실행 오류: " & ex.Message

@@ -210,12 +210,15 @@ Namespace Forms
 
                     If filtered.Count = 0 Then
                         Dim emptyMsg = If(CaptionText = "done", "아직 처리 완료된 건이 없습니다.", If(CaptionText = "todo", "처리할 건의가 없습니다. 👍", "아직 들어온 질문·건의가 없습니다."))
-                        CardPanel.Controls.Add(New Label With {
+                        Dim emptyFont As New Font("맑은 고딕", 12.5F)
+                        Dim emptyLabel As New Label With {
                             .Text = emptyMsg, .AutoSize = False, .Size = New Size(680, 44),
-                            .Font = New Font("맑은 고딕", 12.5F),
+                            .Font = emptyFont,
                             .ForeColor = MessageForeColor, .BackColor = Color.Transparent,
                             .TextAlign = ContentAlignment.MiddleCenter
-                        })
+                        }
+                        AddHandler emptyLabel.Disposed, Sub(s, ev) emptyFont.Dispose()
+                        CardPanel.Controls.Add(emptyLabel)
                     Else
                         For Each m As ChatMsg In filtered
                             Dim st = If(inbox.StatusByMsgNum.ContainsKey(m.Num), inbox.StatusByMsgNum(m.Num), "")
@@ -391,7 +394,9 @@ Namespace Forms
                 Dim windowRadius As Integer = If(IsBusy, 2, HTTOPRIGHT)
                 ' A new rounded region is built on every layout. The enlarged view uses a radius
                 ' of 2.
-                DialogForm.Region = New Region(ChatForm.RoundedPath(New Rectangle(0, 0, DialogForm.Width, DialogForm.Height), windowRadius))
+                Using roundPath = ChatForm.RoundedPath(New Rectangle(0, 0, DialogForm.Width, DialogForm.Height), windowRadius)
+                    DialogForm.Region = New Region(roundPath)
+                End Using
             End Sub
 
             Friend Sub OnMaximizeClick(sender As Object, e As EventArgs)

@@ -120,7 +120,7 @@ Namespace Forms
                 ' re-entering the box.
                 If QuestionBox.Text = "질문을 입력하세요" Then
                     QuestionBox.Text = ""
-                    QuestionBox.ForeColor = PlaceholderColor
+                    QuestionBox.ResetForeColor()
                 End If
             End Sub
 
@@ -153,7 +153,7 @@ Namespace Forms
             Friend Sub ClearPlaceholderText()
                 If QuestionBox.Text = Placeholder Then
                     QuestionBox.Text = ""
-                    QuestionBox.ForeColor = Parent.PlaceholderColor
+                    QuestionBox.ResetForeColor()
                 End If
             End Sub
         End Class

@@ -399,15 +399,18 @@ Namespace Forms
                              Dim t = ComputeGroupTip(roomId)
                              groupTipCache(roomId) = t.Item1
                              ' ★ 우측 패널이 열려 있으면 인원수 표시를 바로 갱신한다.
-                             If rightPanelOpen AndAlso roomId = currentRoom AndAlso groupTitleLbl IsNot Nothing Then
-                                 If DevExpress.WindowsMailClient.Win.Services.ChatWebApi.IsGroupRoom(roomId) Then
-                                     groupTitleLbl.Text = "👥 (" & t.Item2 & ")"
-                                 Else
-                                     If rightHidePanel IsNot Nothing Then rightHidePanel.Visible = False
-                                     rightPanel.BorderStyle = BorderStyle.None
-                                     rightPanel.Padding = New Padding(0)
-                                 End If
-                             End If
+                             Me.BeginInvoke(New MethodInvoker(
+                                 Sub()
+                                     If rightPanelOpen AndAlso roomId = currentRoom AndAlso groupTitleLbl IsNot Nothing Then
+                                         If DevExpress.WindowsMailClient.Win.Services.ChatWebApi.IsGroupRoom(roomId) Then
+                                             groupTitleLbl.Text = "👥 (" & t.Item2 & ")"
+                                         Else
+                                             If rightHidePanel IsNot Nothing Then rightHidePanel.Visible = False
+                                             rightPanel.BorderStyle = BorderStyle.None
+                                             rightPanel.Padding = New Padding(0)
+                                         End If
+                                     End If
+                                 End Sub))
                          End Sub)
             End If
             ' Until the background task fills the cache this returns an empty string. The first

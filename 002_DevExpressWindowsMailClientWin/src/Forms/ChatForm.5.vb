@@ -457,7 +457,7 @@ Namespace Forms
             ' Only one refresh runs at a time. A call that arrives while one is busy only records
             ' a follow-up: 2 if it asked for a forced redraw, otherwise 1.
             If Threading.Interlocked.Exchange(sidebarBusy, 1) = 1 Then
-                Threading.Interlocked.Exchange(sidebarPending, If(force, 2, 1))
+                If force Then Threading.Interlocked.Exchange(sidebarPending, 2) Else Threading.Interlocked.CompareExchange(sidebarPending, 1, 0)
                 Return
             End If
             ' Captured before the background call so the result can be checked against the room
@@ -478,13 +478,13 @@ Namespace Forms
                             Dim rid = sub1.RoomId
                             If flats.Any(Function(x) x.RoomId = rid) Then Continue For
                             flats.Add(New ChatWebApi.DmRoom With {.RoomId = rid,
-                                .LastTime = DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"), .LastNum = 0})
+                                .LastTime = PlaceholderTime(rid), .LastNum = 0})
                         Next
                         For Each slug In joinedGradeSlugs
                             Dim rid = ChatWebApi.GradeSlugRoomId(slug)
                             If flats.Any(Function(x) x.RoomId = rid) Then Continue For
                             flats.Add(New ChatWebApi.DmRoom With {.RoomId = rid,
-                                .LastTime = DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"), .LastNum = 0})
+                                .LastTime = PlaceholderTime(rid), .LastNum = 0})
                         Next
                         ' The cache is replaced with a new list, never changed in place, so
                         ' BuildSidebar never sees a half-built list.
@@ -517,6 +517,13 @@ Namespace Forms
             ' The open room always reports 0; a room missing from the map also gives 0.
             If String.IsNullOrEmpty(rid) OrElse rid = currentRoom Then Return 0
             Return CInt(If(dmGrpUnread.ContainsKey(rid), dmGrpUnread(rid), 0))
+        End Function
+
+        ' Keeps the time of an earlier entry for the same room so the sidebar signature stays stable.
+        Private Function PlaceholderTime(rid As String) As String
+            Dim cache = myDmsCache
+            Dim t As String = If(cache Is Nothing, Nothing, cache.Where(Function(x) x.RoomId = rid).Select(Function(x) x.LastTime).FirstOrDefault())
+            Return If(t, DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"))
         End Function
     End Class
 

@@ -140,7 +140,16 @@ Partial Public Class ChatForm
             ctx.Popup.Controls.Add(suggestLink)
         End If
         ' The dialog is modal, so this call returns only when the popup closes.
-        ctx.Popup.ShowDialog(Me)
+        Try
+            ctx.Popup.ShowDialog(Me)
+        Finally
+            For Each c As Control In ctx.Popup.Controls
+                If c.Font IsNot ctx.Popup.Font Then c.Font.Dispose()
+                If c.Region IsNot Nothing Then c.Region.Dispose()
+            Next
+            If ctx.Popup.Region IsNot Nothing Then ctx.Popup.Region.Dispose()
+            ctx.Popup.Dispose()
+        End Try
     End Sub
 
     ' 본사 운영자 판정 — IP(_ipAdmin) 또는 본부 학교(AppSettings.IsHQ).

@@ -193,6 +193,7 @@ Namespace Forms
                                              End Try
                                              ' 표시
                                              RenderAll(False)
+                                             If reload IsNot Nothing Then reload.Invoke()
                                              ' 다음 검토함 리빌드 시점에 신뢰할 수 있도록 재조회 요청
                                              Try : LoadSuggestStatus() : Catch : End Try
                                          End Sub)
@@ -417,6 +418,9 @@ Namespace Forms
                 psi.WorkingDirectory = repoRoot
                 psi.UseShellExecute = True
                 psi.CreateNoWindow = False
+                ' Taken before the launch: the notice below is modal and may stay open while the
+                ' script writes its files.
+                Dim launched As DateTime = DateTime.Now
                 Process.Start(psi)
                 ' Recorded only after Process.Start returns, so a failed launch does not block a
                 ' retry.
@@ -428,7 +432,7 @@ Namespace Forms
                 ' 완료 감지 — 끝나면 버튼 복구
                 If btn IsNot Nothing Then
                     Dim orig As String = btn.Text
-                    Dim started As DateTime = DateTime.Now
+                    Dim started As DateTime = launched
                     Dim pYes As String = Path.Combine(repoRoot, "scripts", "proposals", "fix-" & m.Num & ".diff")
                     Dim pSum As String = Path.Combine(repoRoot, "scripts", "proposals", "fix-" & m.Num & ".summary.txt")
                     btn.Enabled = False
@@ -438,7 +442,7 @@ Namespace Forms
                     Dim t As New System.Windows.Forms.Timer() With {.Interval = 1000}
                     AddHandler t.Tick, Sub()
                                            ' 폴링 — summary 생기면 '검토함 자동 새로고침'
-                                           If reload IsNot Nothing AndAlso File.Exists(pSum) Then
+                                           If reload IsNot Nothing AndAlso File.Exists(pSum) AndAlso File.GetLastWriteTime(pSum) >= started Then
                                                t.Stop() : t.Dispose()
                                                btn.Text = orig : btn.Enabled = True
                                                reload.Invoke()
@@ -447,7 +451,7 @@ Namespace Forms
                                            ' If the diff appears before the summary, the timer
                                            ' stops here without calling reload. With no reload
                                            ' given, either file or three minutes ends the polling.
-                                           If File.Exists(pYes) OrElse (DateTime.Now - started).TotalMinutes > 3 Then
+                                           If (File.Exists(pYes) AndAlso File.GetLastWriteTime(pYes) >= started) OrElse (DateTime.Now - started).TotalMinutes > 3 Then
                                                t.Stop() : t.Dispose()
                                                btn.Text = orig : btn.Enabled = True
                                                Return
@@ -470,6 +474,7 @@ Namespace Forms
             btn.Enabled = False
             btn.Text = "검토 중…"
             Task.Run(Sub()
+                         Dim errMsg As String = Nothing
                          Try
                              Call RunHiddenPsWait(ps, "-Num " & num, repoRoot)
                              ' 완료: 분석 예약작업 즉시 실행 — 놓쳐도 스케줄러가 다시 잡음
@@ -482,7 +487,8 @@ Namespace Forms
                                      .RedirectStandardOutput = True, .RedirectStandardError = True}
                                  Dim p = Process.Start(pr) : p.WaitForExit(5000)
                              Catch : End Try
-                         Catch
+                         Catch ex As Exception
+                             errMsg = ex.Message
                          End Try
                          ' Runs whether or not the worker or schtasks failed, so the button is
                          ' always restored.
@@ -490,7 +496,11 @@ Namespace Forms
                                          btn.Enabled = True
                                          btn.Text = orig
                                          If reload IsNot Nothing Then reload()
-                                         ShowNotice("코드제안 생성 완료 — [📄 코드제안 검토]로 확인하세요.")
+                                         If errMsg IsNot Nothing Then
+                                             ShowNotice("검토 실행 실패: " & errMsg)
+                                         Else
+                                             ShowNotice("검토 완료 — 결과는 검토함에서 확인하세요.")
+                                         End If
                                      End Sub)
                      End Sub)
         End Sub

@@ -135,7 +135,7 @@ Partial Class ChatForm
         '
         'roomSeparator
         '
-        Me.roomSeparator.BackColor = System.Drawing.Color.FromArgb(CType(CType(210, Byte), Integer), INPUT_H_BIG, CType(CType(230, Byte), Integer))
+        Me.roomSeparator.BackColor = System.Drawing.Color.FromArgb(CType(CType(210, Byte), Integer), CType(CType(220, Byte), Integer), CType(CType(230, Byte), Integer))
         Me.roomSeparator.Location = New System.Drawing.Point(16, 110)
         Me.roomSeparator.Name = "roomSeparator"
         Me.roomSeparator.Size = New System.Drawing.Size(168, 1)

@@ -371,12 +371,19 @@ Partial Public Class ChatForm
         Dim tn = m
         If tn Is Nothing Then Return
         Dim menu As New ContextMenuStrip() : menu.ShowImageMargin = False
+        Dim itemFont As New Font("Segoe UI Emoji", 14.0!)
+        AddHandler menu.Closed, Sub(s As Object, a As ToolStripDropDownClosedEventArgs)
+                                    Me.BeginInvoke(New System.Action(Sub()
+                                                                         menu.Dispose()
+                                                                         itemFont.Dispose()
+                                                                     End Sub))
+                                End Sub
         For i As Integer = 0 To reactEmojis.Length - 1
             ' reactNames must be index-aligned with reactEmojis and at least as long. The menu
             ' shows the emoji, but the key sent is the name.
             Dim nm = reactNames(i), ev = reactEmojis(i)
             Dim it = menu.Items.Add(ev)
-            it.Font = New Font("Segoe UI Emoji", 14.0!)
+            it.Font = itemFont
             AddHandler it.Click, Sub(sender As Object, args As EventArgs)
                                      ToggleReactAndRefresh(tn.Num, nm)
                                  End Sub

@@ -222,8 +222,9 @@ Namespace Forms
                     Application.DoEvents()
                     System.Threading.Thread.Sleep(80)
 
+                    Dim bmp As Bitmap = Nothing
                     Try
-                        Dim bmp As New Bitmap(screenRect.Width, screenRect.Height)
+                        bmp = New Bitmap(screenRect.Width, screenRect.Height)
                         Using g = Graphics.FromImage(bmp)
                             g.CopyFromScreen(screenRect.X, screenRect.Y, 0, 0, screenRect.Size)
                         End Using
@@ -231,6 +232,7 @@ Namespace Forms
                         ' stays Nothing and the dialog cancels.
                         Result = bmp
                     Catch
+                        If bmp IsNot Nothing Then bmp.Dispose()
                         Result = Nothing
 
                     End Try

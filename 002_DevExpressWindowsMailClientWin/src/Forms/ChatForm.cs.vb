@@ -12,7 +12,9 @@ Namespace Forms
                 e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
                 Using pen As New Pen(Colors.Background, 1.0F)
                     ' Width - 1 and Height - 1 keep the 1 px pen inside the client area.
-                    e.Graphics.DrawPath(pen, ChatForm.RoundedPath(New Rectangle(0, 0, DialogForm.Width - 1, DialogForm.Height - 1), HTTOPRIGHT))
+                    Using path As GraphicsPath = ChatForm.RoundedPath(New Rectangle(0, 0, DialogForm.Width - 1, DialogForm.Height - 1), HTTOPRIGHT)
+                        e.Graphics.DrawPath(pen, path)
+                    End Using
                 End Using
             End Sub
 

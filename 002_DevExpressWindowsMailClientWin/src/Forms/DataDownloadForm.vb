@@ -175,6 +175,7 @@ Public Class DataDownloadForm
     Private selHakki As String = "1학기"   ' 기본값 1학기 (좌측 토글 선택 학기)
     Private shareRows As DataTable = Nothing   ' 현재 그리드에 보이는 공유 목록(선택 행 인덱스로 사용)
     Private shareLoading As Boolean = False    ' 조회 중 중복 호출 방지
+    Private shareReloadPending As Boolean = False   ' 조회 중 토글 변경 시 끝난 뒤 다시 조회
     Private shareApplying As Boolean = False   ' 적용(다운로드) 중 중복 실행 방지
 
     ' 좌측 토글(우리학교/다른학교, 1학기/2학기) 활성 색 적용 — ON=파랑·OFF=흰색
@@ -219,9 +220,12 @@ Public Class DataDownloadForm
 
     ' 공유 목록 조회(백그라운드) — 학기+범위 옵션(우리학교=동학년+sido/school 한정, 다른학교=전국) → fpShare 채움
     Private Sub LoadShareList()
-        ' While a query is running, further calls return without querying. The flag is cleared
-        ' only on the UI thread in the BeginInvoke below.
-        If shareLoading Then Return
+        ' The current rows are cleared first, so apply cannot use rows of the previous semester or
+        ' scope. While a query is running, further calls only mark a reload, which runs when that
+        ' query ends. The flag is cleared only on the UI thread in the BeginInvoke below.
+        shareRows = Nothing
+        fpShare_Sheet1.RowCount = 0
+        If shareLoading Then shareReloadPending = True : Return
         shareLoading = True
         ' Grade is clamped to 1..6: 0 becomes 1 and 7 becomes 6. OnApplyShare uses the same clamp,
         ' so the list and the apply step ask for the same grade.
@@ -247,7 +251,12 @@ Public Class DataDownloadForm
                      Try
                          Me.BeginInvoke(Sub()
                                             shareLoading = False
-                                            FillShareGrid(dt)
+                                            If shareReloadPending Then
+                                                shareReloadPending = False
+                                                LoadShareList()
+                                            Else
+                                                FillShareGrid(dt)
+                                            End If
                                         End Sub)
                      Catch
                      End Try

@@ -189,7 +189,7 @@ Public Class DataManageForm
                         ' automatic and pre-restore snapshots out of the export.
                         If rel.StartsWith("DB백업" & IO.Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase) Then Continue For
                         Dim ext = IO.Path.GetExtension(srcFile).ToLowerInvariant()
-                        If ext = ".ldb" OrElse ext = ".tmp" OrElse ext = "-journal" Then Continue For
+                        If ext = ".ldb" OrElse ext = ".tmp" OrElse ext.EndsWith("-journal") Then Continue For
                         Dim dst = IO.Path.Combine(target, rel)
                         IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(dst))
                         IO.File.Copy(srcFile, dst, True)
@@ -238,7 +238,13 @@ Public Class DataManageForm
             Return
         End If
 
-        Dim files = IO.Directory.GetFiles(backupDir, "*", IO.SearchOption.AllDirectories)
+        Dim files As String() = Nothing
+        Try
+            files = IO.Directory.GetFiles(backupDir, "*", IO.SearchOption.AllDirectories)
+        Catch ex As Exception
+            EduMsg.Show("이 폴더를 읽을 수 없습니다." & vbCrLf & ex.Message, title, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Return
+        End Try
         Dim dbCount As Integer = 0
         For Each f In files
             Dim n = IO.Path.GetFileName(f).ToLowerInvariant()
@@ -263,9 +269,9 @@ Public Class DataManageForm
 
         Dim copied As Integer = 0, locked As Integer = 0
         Try
-            ' The name has minute resolution, so two restores in the same minute share one
-            ' snapshot folder.
-            Dim pre = IO.Path.Combine(live, "DB백업", "복원전_" & DateTime.Now.ToString("yyyyMMdd_HHmm"))
+            ' The name has second resolution, so a repeated restore gets its own snapshot
+            ' folder.
+            Dim pre = IO.Path.Combine(live, "DB백업", "복원전_" & DateTime.Now.ToString("yyyyMMdd_HHmmss"))
             Try
                 IO.Directory.CreateDirectory(pre)
                 For Each cur In IO.Directory.GetFiles(live, "*", IO.SearchOption.AllDirectories)
@@ -278,7 +284,9 @@ Public Class DataManageForm
                     IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(dst))
                     Try : IO.File.Copy(cur, dst, True) : Catch : End Try
                 Next
-            Catch
+            Catch ex As Exception
+                EduMsg.Show("지금 자료를 먼저 백업하지 못해 되돌리기를 멈췄습니다." & vbCrLf & ex.Message, title, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Return
             End Try
             For Each src In files
                 Try

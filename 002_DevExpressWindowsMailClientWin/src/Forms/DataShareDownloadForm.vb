@@ -759,6 +759,7 @@ Public Class DataShareDownloadForm
 
         Dim conflicts As New List(Of String)
         Dim appliedFixed As Integer = 0
+        Dim fixDelErr As String = ""
         ' Mode 2 applies the source's fixed cells except those clashing with protected slots. Mode
         ' 1 deletes my existing fixed cells for both semesters so none remain beside the new
         ' content.
@@ -774,7 +775,9 @@ Public Class DataShareDownloadForm
                     EasyEduDb.Delete고정시간(ownerGrade, ownerBang, hakk, year)
 
                 Next
-            Catch : End Try
+            Catch exD As Exception
+                fixDelErr = exD.Message
+            End Try
         End If
 
         ' Raises the change event so open views reload the data just written. Failures are
@@ -783,7 +786,7 @@ Public Class DataShareDownloadForm
         Me.Cursor = Cursors.Default
         Dim rs As String = "연간시간표: " & selGrade & "-" & selBang & " 것 받음"
         If okhak.Count > 0 Then rs &= "(내용 " & String.Join("·", okhak) & ")"
-        If mode = 2 Then rs &= " · 고정 " & appliedFixed & "칸" Else rs &= " · 고정 표시 제외"
+        If mode = 2 Then rs &= " · 고정 " & appliedFixed & "칸" Else rs &= If(fixDelErr = "", " · 고정 표시 제외", " · 고정 표시 삭제 오류: " & fixDelErr)
         okR.Add(rs)
         ' At most ten clashes are listed. With 13 clashes, ten are shown followed by "… 외 3칸".
         If conflicts.Count > 0 Then okR.Add("  ⚠ 전담/비교과와 겹쳐 고정 안 된 칸(재배치 필요): " &
@@ -835,7 +838,12 @@ Public Class DataShareDownloadForm
                 appliedFixed += 1
             Next
             ' An empty table is still saved when every plain fixed cell clashed.
-            Try : EasyEduDb.Save고정시간(g, b, hakki, year, dtF) : Catch : End Try
+            Try
+                EasyEduDb.Save고정시간(g, b, hakki, year, dtF)
+            Catch exS As Exception
+                appliedFixed -= dtF.Rows.Count
+                conflictMsgs.Add(hakki & " · 고정 저장 오류: " & exS.Message)
+            End Try
 
             For Each gg As YearReceiveProtect.FixedCell In cr.ApplyGyogwa
                 Try
@@ -1278,6 +1286,7 @@ Public Class DataShareDownloadForm
         progBar = New ProgressBar() With {.Location = New Point(18, 48), .Size = New Size(424, 22),
             .Minimum = 0, .Maximum = Math.Max(1, maxSteps), .Value = 0, .Style = ProgressBarStyle.Continuous}
         progForm.Controls.AddRange(New Control() {progLabel, progBar})
+        Me.Enabled = False
         progForm.Show(Me) : progForm.Refresh()
     End Sub
     ''' <summary>
@@ -1293,6 +1302,7 @@ Public Class DataShareDownloadForm
     End Sub
     Private Sub ProgClose()
         If progForm Is Nothing Then Return
+        Me.Enabled = True
         Try : progForm.Close() : progForm.Dispose() : Catch : End Try
         progForm = Nothing : progLabel = Nothing : progBar = Nothing
     End Sub
@@ -1504,7 +1514,7 @@ Public Class DataShareDownloadForm
         Try
             g.SmoothingMode = SmoothingMode.AntiAlias
             Dim d As Integer = r * 2
-            Dim gp As New GraphicsPath()
+            Using gp As New GraphicsPath()
             gp.AddArc(0, 0, d, d, 180, 90)
             ' An inset of 2 keeps the 1-pixel pen inside the region that RoundPanel clipped with
             ' an inset of 1.
@@ -1514,6 +1524,7 @@ Public Class DataShareDownloadForm
             gp.CloseFigure()
             Using p As New Pen(col, 1.0F)
                 g.DrawPath(p, gp)
+            End Using
             End Using
         Catch
         End Try

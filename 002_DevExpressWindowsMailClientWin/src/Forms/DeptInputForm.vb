@@ -400,7 +400,9 @@ Public Class DeptInputForm
 
             Dim sqlDel As String = $"Delete from Work where myid='{Esc(myid)}'"
             myDB.Close()
-            myDB.Execute(sqlDel)
+            myDB.Execute("START TRANSACTION")
+            myDB.Close()
+            If Not myDB.Execute(sqlDel) Then Throw New Exception("기존 부서 삭제 실패")
 
             Dim savedCount As Integer = 0
             For r As Integer = 1 To DATA_ROWS
@@ -412,9 +414,11 @@ Public Class DeptInputForm
                 Dim sqlIns As String = $"INSERT INTO Work (myid, Bu, Bigo, num, Writer) " &
                                        $"VALUES ('{Esc(myid)}', '{Esc(bu)}', '{Esc(bigo)}', '{Esc(sv.ToString("00"))}', '{Esc(myNm)}')"
                 myDB.Close()
-                myDB.Execute(sqlIns)
+                If Not myDB.Execute(sqlIns) Then Throw New Exception("부서 저장 실패: " & bu)
                 savedCount += 1
             Next
+            myDB.Close()
+            myDB.Execute("COMMIT")
             myDB.Close() : myDB.Exit()
 
             lblStatus.Text = savedCount & "건 저장 완료 - " & myNm
@@ -425,6 +429,7 @@ Public Class DeptInputForm
 
         Catch ex As Exception
             lblStatus.Text = "저장 오류: " & ex.Message
+            Try : myDB.Close() : myDB.Execute("ROLLBACK") : Catch : End Try
             Try : myDB.Close() : Catch : End Try
             Try : myDB.Exit() : Catch : End Try
         End Try

@@ -137,9 +137,9 @@ Partial Public Class DesignSampleForm
         ' the same result.
         cboTheme.SelectedIndex = idx
         ' Grade 3 maps to index 2. Zero or negative settings fall back to the first item. cboGrade
-        ' and cboBan hold six items each, so settings above 6 are out of range for SelectedIndex.
-        cboGrade.SelectedIndex = Math.Max(0, AppSettings.gHaknyun - 1)
-        cboBan.SelectedIndex = Math.Max(0, AppSettings.gBan - 1)
+        ' and cboBan hold six items each, so settings above 6 fall back to the last item.
+        cboGrade.SelectedIndex = Math.Max(0, Math.Min(cboGrade.Items.Count - 1, AppSettings.gHaknyun - 1))
+        cboBan.SelectedIndex = Math.Max(0, Math.Min(cboBan.Items.Count - 1, AppSettings.gBan - 1))
         ApplyTheme(CType(idx, SampleTheme))
 
         ' 학교명이 있으면 푸터에 연도와 학교명을 표시

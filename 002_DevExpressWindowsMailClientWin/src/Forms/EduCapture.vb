@@ -94,9 +94,9 @@ Namespace Forms
                             For Each scr In Screen.AllScreens
                                 If scr.Bounds.IntersectsWith(r) Then
                                     ' The first screen that overlaps ends the loop, and either
-                                    ' branch returns the primary screen.
+                                    ' branch returns that screen.
                                     If scr.Primary Then Return scr
-                                    Return Screen.PrimaryScreen
+                                    Return scr
                                 End If
                             Next
                         End If

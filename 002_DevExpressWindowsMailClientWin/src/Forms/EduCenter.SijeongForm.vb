@@ -46,11 +46,12 @@ Partial Public Class SijeongForm
     Private Sub BulkInsertAll()
         ' 다음 UI 루프에서 실행
         Me.BeginInvoke(CType(Sub()
-                                 ' A failure inside 한꺼번에넣기 ends the queued call without any
-                                 ' message to the user.
+                                 ' A failure inside 한꺼번에넣기 ends the queued call and is shown
+                                 ' to the user in a message box.
                                  Try
                                      한꺼번에넣기(True)
-                                 Catch
+                                 Catch ex As Exception
+                                     MessageBox.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
                                  End Try
                              End Sub, MethodInvoker))
 

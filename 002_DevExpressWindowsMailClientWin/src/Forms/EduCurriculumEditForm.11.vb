@@ -39,10 +39,11 @@ Partial Public Class EduCurriculumEditForm
                 End Try
                 ' DB 저장
                 Try
-                    ' Errors here are swallowed too, so the completion message and isDirty=False
-                    ' follow any successful Open.
+                    ' Errors here are passed on to the outer Catch, so the completion message and
+                    ' isDirty=False follow only a successful save.
                     SaveSubjectToDb(savedName)
                 Catch
+                    Throw
                 End Try
                 isDirty = False
                 EduMsg.Show("'" & Path.GetFileName(dlg.FileName) & "' 가져오기 완료." & vbCrLf & "DB에 저장되었습니다.",
@@ -72,7 +73,14 @@ Partial Public Class EduCurriculumEditForm
         ' shown.
         Dim isHQ As Boolean = AppSettings.IsHQ()
         Dim menu As New ContextMenuStrip()
-        menu.Font = New System.Drawing.Font("맑은 고딕", 10)
+        Dim menuFont As New System.Drawing.Font("맑은 고딕", 10)
+        menu.Font = menuFont
+        AddHandler menu.Closed, Sub()
+                                    BeginInvoke(New Action(Sub()
+                                                               menu.Dispose()
+                                                               menuFont.Dispose()
+                                                           End Sub))
+                                End Sub
         If isHQ Then
             Dim itHamSave As New ToolStripMenuItem("원본으로 저장 (관리자)")
             itHamSave.ForeColor = System.Drawing.Color.FromArgb(192, 57, 43)
@@ -160,7 +168,7 @@ Partial Public Class EduCurriculumEditForm
             If s.SelectionCount > 0 Then
                 ' Only the first selection range is used; any other ranges are ignored.
                 Dim rg = s.GetSelection(0)
-                If rg.Row >= 0 AndAlso rg.RowCount > 0 Then
+                If rg.Row >= 1 AndAlso rg.RowCount > 0 Then
                     top = rg.Row : cnt = rg.RowCount : Return True
                 End If
             End If
@@ -490,13 +498,16 @@ moved:
         ' old content is lost, and aRow keeps its value, so it ends up duplicated into aRow+1.
         For r = endRow To aRow + 1 Step -1
             If IsShiftProtected(s, r) Then Continue For
-            ' A protected row neither receives a value nor feeds one down, so rows next to it keep
-            ' their content.
-            If r - 1 >= 1 AndAlso IsShiftProtected(s, r - 1) Then Continue For
+            ' A protected row neither receives a value nor feeds one down; the value jumps over it
+            ' from the nearest unprotected row above.
+            Dim src As Integer = r - 1
+            While src > aRow AndAlso IsShiftProtected(s, src)
+                src -= 1
+            End While
             For Each c In dataCols
                 If c < s.ColumnCount Then
                     Try
-                        s.Cells(r, c).Value = s.Cells(r - 1, c).Value
+                        s.Cells(r, c).Value = s.Cells(src, c).Value
                     Catch
                     End Try
                 End If

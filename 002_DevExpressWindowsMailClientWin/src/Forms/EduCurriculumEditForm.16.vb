@@ -230,14 +230,17 @@ Partial Public Class EduCurriculumEditForm
             ' The diameter is clamped to the shorter side. Radius 8 on a 30 px button gives 16. On
             ' a 10×10 control it gives 10.
             Dim d As Integer = Math.Min(radius * 2, Math.Min(c.Width, c.Height))
-            Dim p As New System.Drawing.Drawing2D.GraphicsPath()
-            p.AddArc(0, 0, d, d, 180, 90)
-            ' The -1 keeps the right and bottom arcs inside the last pixel.
-            p.AddArc(c.Width - d - 1, 0, d, d, 270, 90)
-            p.AddArc(c.Width - d - 1, c.Height - d - 1, d, d, 0, 90)
-            p.AddArc(0, c.Height - d - 1, d, d, 90, 90)
-            p.CloseFigure()
-            c.Region = New Region(p)
+            Dim oldRegion As Region = c.Region
+            Using p As New System.Drawing.Drawing2D.GraphicsPath()
+                p.AddArc(0, 0, d, d, 180, 90)
+                ' The -1 keeps the right and bottom arcs inside the last pixel.
+                p.AddArc(c.Width - d - 1, 0, d, d, 270, 90)
+                p.AddArc(c.Width - d - 1, c.Height - d - 1, d, d, 0, 90)
+                p.AddArc(0, c.Height - d - 1, d, d, 90, 90)
+                p.CloseFigure()
+                c.Region = New Region(p)
+            End Using
+            If oldRegion IsNot Nothing Then oldRegion.Dispose()
         Catch
         End Try
     End Sub

@@ -92,11 +92,11 @@ Namespace Forms
             ' 묶음 사이를 나누는 지점.
             Dim breakLine As Action =
                 Sub()
-                    ' Each call only resets flowBar's border and docks flowBar to the bottom of
-                    ' buttonPanel, replacing the Fill dock set above. No separator control is
+                    ' Each call only resets flowBar's border and keeps flowBar filling
+                    ' buttonPanel, as set above. No separator control is
                     ' added, so all groups stay in the one non-wrapping row.
                     flowBar.BorderStyle = BorderStyle.None
-                    flowBar.Dock = DockStyle.Bottom
+                    flowBar.Dock = DockStyle.Fill
                 End Sub
 
             addC(btnFontDown, 56) : addC(btnFontUp, 56) : breakLine()      ' 줌

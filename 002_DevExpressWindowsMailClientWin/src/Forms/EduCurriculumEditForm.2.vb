@@ -168,7 +168,7 @@ Namespace Forms
         ''' </summary>
         Private Function 잘라한번만() As Boolean
             Dim nowTick As Integer = Environment.TickCount
-            If nowTick - _cutTick < 150 Then
+            If ((CLng(nowTick) - CLng(_cutTick)) And &HFFFFFFFFL) < 150 Then
                 Return False
             Else
                 _cutTick = nowTick
@@ -221,11 +221,11 @@ Namespace Forms
                     ' always ends in one.
                     sb.AppendLine(String.Join(vbTab, vals))
                 Next
-                ' If the clipboard is busy, the text is lost but the cells below are still
-                ' cleared.
+                ' If the clipboard is busy, nothing is cleared and the cells keep their text.
                 Try
                     Clipboard.SetText(sb.ToString())
                 Catch
+                    Return
                 End Try
 
                 For r As Integer = r1 To r2

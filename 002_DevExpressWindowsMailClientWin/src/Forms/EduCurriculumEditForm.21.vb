@@ -130,7 +130,7 @@ Partial Public Class EduCurriculumEditForm
                 replaced += cnt
             Next
         Catch ex As System.Exception
-            sb.AppendLine("  심기 예외: " & ex.Message)
+            piFail += 1 : sb.AppendLine("  심기 예외: " & ex.Message)
         End Try
         sb.AppendLine("── 심기: ""자"" → ""독"" " & replaced & "칸 (격리 DB에만) ──")
 
@@ -195,9 +195,10 @@ Partial Public Class EduCurriculumEditForm
 
             ' ②-2 통합 모드 — 자·동·진 탭은 숨고 [독]·[창 체] 탭은 보인다.
             Dim etcAllBefore As Boolean = AppSettings.gChangcheSplit
+            Dim cap3 As EduCurriculumEditForm = Nothing
             Try
                 AppSettings.gChangcheSplit = False
-                Dim cap3 As New EduCurriculumEditForm()
+                cap3 = New EduCurriculumEditForm()
                 cap3.StartPosition = System.Windows.Forms.FormStartPosition.Manual
                 cap3.Location = New System.Drawing.Point(0, 0)
                 cap3.Show()
@@ -222,6 +223,13 @@ Partial Public Class EduCurriculumEditForm
             Catch ex2 As System.Exception
                 piFail += 1 : sb.AppendLine("  실패 ②-2 예외: " & ex2.Message)
             Finally
+                Try
+                    If cap3 IsNot Nothing AndAlso Not cap3.IsDisposed Then
+                        cap3.suppressSaveOnClose = True
+                        cap3.Close()
+                        cap3.Dispose()
+                    End If
+                Catch : End Try
                 ' 되돌림
                 AppSettings.gChangcheSplit = etcAllBefore
             End Try

@@ -362,12 +362,13 @@ Namespace Forms
             Dim pos As Integer = json.IndexOf(pattern)
             If pos < 0 Then Return ""
             pos += pattern.Length
+            Dim valueStart As Integer = pos
             ' Only spaces are skipped before the value.
             While pos < json.Length AndAlso json(pos) = " "c
                 pos += 1
             End While
             If Not pos < json.Length Then Return ""
-            If json(pos) = """"c Then Return CurrExtractJsonString(json, key)
+            If json(pos) = """"c Then Return CurrExtractJsonString(json.Remove(valueStart, pos - valueStart), key)
             Dim endPos As Integer = pos
             ' A non-string value runs up to the next comma, } or ]. For example, "totalDays": 95}
             ' gives "95".

@@ -181,7 +181,14 @@ Partial Public Class EduCurriculumEditForm
                     vbCrLf & vbCrLf & removed.ToString(),
                     "행사↔고정 충돌 해제", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
-        Catch
+        Catch ex As Exception
+            Try
+                LoadFixedIndicators()
+            Catch
+            End Try
+            EduMsg.Show("행사와 겹치는 고정시간 해제 중 오류가 발생했습니다. 일부만 해제되었을 수 있습니다." &
+                vbCrLf & vbCrLf & ex.Message,
+                "행사↔고정 충돌 해제", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
@@ -334,6 +341,8 @@ Partial Public Class EduCurriculumEditForm
                 note, junbi, pyeong_kae, gwan1, gwan2, gwan3, bigo, 0)
         Catch ex As Exception
             System.Diagnostics.Debug.WriteLine("고정시간 역저장 ERROR: " & ex.Message)
+            EduMsg.Show("고정시간 변경 내용을 저장하지 못했습니다." & vbCrLf & vbCrLf & ex.Message,
+                "고정시간 저장", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 

@@ -136,7 +136,9 @@ Partial Public Class EduCurriculumEditForm
             ' Any semester text containing "1" targets "2학기"; everything else targets "1학기". For
             ' example, "1학기" goes to "2학기" and "2학기" goes to "1학기".
             Dim targetSem As String = If(hakki.Contains("1"), "2학기", "1학기")
+            Dim 전환함 As Boolean = False
             Try
+                전환함 = True
                 SwitchSemester(targetSem)
                 ' The active sheet is read again after the switch instead of reusing the sheet
                 ' captured at the start.
@@ -163,9 +165,17 @@ Partial Public Class EduCurriculumEditForm
                 sb.AppendLine("시간표과목 캐시 = " & If(_시간표과목캐시 Is Nothing, "비움(정상)", "남아있음"))
                 ' 원래 학기로 돌려놓기
                 SwitchSemester(원래학기)
+                전환함 = False
                 sb.AppendLine("되돌린 뒤 첫 줄=[" & Convert.ToString(fpSpread.ActiveSheet.RowHeader.Cells(1, 0).Value) & "]")
             Catch exSw As Exception
                 sb.AppendLine("전환 오류 — " & exSw.Message)
+            Finally
+                If 전환함 Then
+                    Try
+                        SwitchSemester(원래학기)
+                    Catch
+                    End Try
+                End If
             End Try
             sb.AppendLine("")
             ' === 학년행사 줄이 담임 화면에서 어떤 모양으로 들어와 있는지 실측 ===

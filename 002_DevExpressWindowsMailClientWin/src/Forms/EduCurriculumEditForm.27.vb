@@ -224,6 +224,7 @@ Partial Public Class EduCurriculumEditForm
             Next
 
             Dim savedCount = 0
+            Dim failedCount = 0
             For Each kv In 과목묶음
                 Dim 과목 = kv.Key
                 Dim 행들 = kv.Value
@@ -317,11 +318,16 @@ Partial Public Class EduCurriculumEditForm
                 If 저장할json <> "{}" Then
                     ' (e) DB에 JSON으로 저장
                     Try
-                        ' A failure here is swallowed and not counted in savedCount; the
+                        ' A failure here is logged to 130save.log and counted in failedCount; the
                         ' table-form save below still runs.
                         EasyEduDb.Save교육과정2(thak, 전후구분자, 과목, 과목풀명, tyear, 저장할json)
                         savedCount += 1
-                    Catch
+                    Catch ex As Exception
+                        failedCount += 1
+                        Try
+                            System.IO.File.AppendAllText(System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "130save.log"), DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") & "  [실패·종합] " & thak & "학년 " & 전후구분자 & " " & 과목 & " : " & ex.ToString() & vbCrLf, System.Text.Encoding.UTF8)
+                        Catch
+                        End Try
                     End Try
 
                     ' (f) 표 형식으로도 저장
@@ -339,13 +345,18 @@ Partial Public Class EduCurriculumEditForm
                 End If
             Next
 
-            isDirty = False
+            If failedCount = 0 Then isDirty = False
             UpdateFooter()
             RaiseCurriChangedSelf()
 
             If Not _종합저장조용 Then
-                EduMsg.Show(String.Format("창체종합 저장 완료! ({0}개 과목)", savedCount), "저장 완료",
-                            System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+                If failedCount > 0 Then
+                    EduMsg.Show(String.Format("창체종합 저장 실패: {0}개 과목", failedCount), "오류",
+                                System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                Else
+                    EduMsg.Show(String.Format("창체종합 저장 완료! ({0}개 과목)", savedCount), "저장 완료",
+                                System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+                End If
             End If
         Catch ex As Exception
             EduMsg.Show("창체종합 저장 실패: " & ex.Message, "오류", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)

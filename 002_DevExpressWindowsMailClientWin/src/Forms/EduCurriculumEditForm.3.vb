@@ -61,8 +61,11 @@ Namespace Forms
                 End If
 
                 isLoading = True
-                LoadSubjectData(currentSubject)
-                isLoading = False
+                Try
+                    LoadSubjectData(currentSubject)
+                Finally
+                    isLoading = False
+                End Try
 
                 UpdateHeader()
                 UpdateInfoPanel()
@@ -284,8 +287,11 @@ Namespace Forms
             Dim sb As New StringBuilder()
             Try
                 isLoading = True
-                LoadSubjectData(과목)
-                isLoading = False
+                Try
+                    LoadSubjectData(과목)
+                Finally
+                    isLoading = False
+                End Try
                 currentSubject = 과목
                 ' Any semester text containing "1" counts as 1학기; everything else counts as 2학기.
                 Dim 학기 = If(hakki.Contains("1"), "1학기", "2학기")

@@ -320,7 +320,11 @@ Partial Public Class EduCurriculumEditForm
             ' Saving does not close the dialog. Each click saves again with the current box
             ' states, and exceptions from the save reach this handler.
             AddHandler btnSave.Click, Sub()
-                                          SaveFixedTime(checks, days, maxPeriod, tban)
+                                          Try
+                                              SaveFixedTime(checks, days, maxPeriod, tban)
+                                          Catch ex As Exception
+                                              MessageBox.Show(dlg, ex.Message, dlg.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                          End Try
                                       End Sub
             dlg.Controls.Add(btnSave)
 
@@ -343,7 +347,13 @@ Partial Public Class EduCurriculumEditForm
 
         Finally
             ' 다이얼로그 폼 Dispose로 하위 컨트롤 리소스 해제
-            If dlg IsNot Nothing Then dlg.Dispose()
+            If dlg IsNot Nothing Then
+                Dim dlgFonts = dlg.Controls.Cast(Of Control)().Select(Function(c) c.Font).Concat({dlg.Font}).Distinct().Where(Function(f) f IsNot Control.DefaultFont).ToList()
+                dlg.Dispose()
+                For Each f In dlgFonts
+                    f.Dispose()
+                Next
+            End If
         End Try
 
     End Sub
@@ -385,6 +395,7 @@ Partial Public Class EduCurriculumEditForm
                 Next
             End If
         Catch
+            Throw
         End Try
 
         For Each item In selectedList

@@ -242,9 +242,11 @@ Namespace Forms
                     ' Filtering runs before the insertion loop, so this subject's own events are
                     ' added back even on a removed event day.
                     semList = semList.Where(Function(x) Not eventSkipSem.Contains(x.DateStr & "-" & x.Period)).ToList()
+                    semList2 = semList2.Where(Function(x) Not eventSkipSem.Contains(x.DateStr & "-" & x.Period)).ToList()
                 End If
                 If eventSkipMD.Count > 0 Then
                     semList = semList.Where(Function(x) Not eventSkipMD.Contains(x.EntryDate.Date)).ToList()
+                    semList2 = semList2.Where(Function(x) Not eventSkipMD.Contains(x.EntryDate.Date)).ToList()
                 End If
                 For Each ev In eventSeqList
                     Dim inSem1 = ev.Item1.Month >= 3 AndAlso ev.Item1.Month <= 7

@@ -228,6 +228,7 @@ Namespace Forms
             Next
 
             Dim appended As Integer = 0
+            Dim matched As Integer = 0
             ' 시트의 내용행마다 같은 키의 가져온 행이 있으면 관련영역을 채운다
             For r1 As Integer = 1 To s.RowCount - 1
                 If IsMergeRowEmpty(s, r1, map) Then Continue For
@@ -236,13 +237,14 @@ Namespace Forms
                 Dim k As String = MergeNormKey(MergeCellText(s, r1, map(ckCol))) & "|" & MergeNormKey(MergeCellText(s, r1, map("ju")))
                 Dim hit As DataRow = Nothing
                 If k = "|" OrElse Not byKey.TryGetValue(k, hit) Then Continue For
+                matched += 1
                 If FillRelatedCells(s, r1, hit, map) Then appended += 1
             Next
 
             ' This runs only when no row matched by key. Pairing is by position: the n-th content
             ' row gets the n-th imported row. For example, 5 content rows and 3 imported rows fill
             ' only the first 3.
-            If appended = 0 Then
+            If matched = 0 Then
                 ' ── 예비 경로: 일치하는 행이 없으면 내용행(빈 행 제외) 순서대로
                 '   가져온 행(같은 순서)의 관련영역을 채운다.
                 Dim contentRows As New List(Of Integer)
@@ -324,8 +326,11 @@ Namespace Forms
                 If isDirty Then Return   ' 작성 중 — 건드리지 않음
                 ' isLoading keeps cell-change handling from reacting to the reload's own writes.
                 isLoading = True
-                LoadSubjectData(currentSubject)
-                isLoading = False
+                Try
+                    LoadSubjectData(currentSubject)
+                Finally
+                    isLoading = False
+                End Try
                 UpdateHeader()
                 UpdateInfoPanel()
                 ' 관련영역설정 창이 이미 열려 있으면 함께 새로 고친다

@@ -90,11 +90,12 @@ Partial Public Class EduCurriculumEditForm
 
     Private Sub ShowGradePromiseDialog()
         Try
-            ' Using disposes the dialog after it closes. Any error while showing it is ignored.
+            ' Using disposes the dialog after it closes. Any error while showing it is reported.
             Using dlg As New GradePromiseForm()
                 dlg.ShowDialog(Me)
             End Using
         Catch ex As Exception
+            EduMsg.Show("창 열기 실패: " & ex.Message, "오류", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         End Try
     End Sub
 
@@ -178,7 +179,7 @@ Partial Public Class EduCurriculumEditForm
                 ' LParam holds the client point with x in the low 16 bits and y in the high 16
                 ' bits. For example, &H00320064 gives x=100 and y=50.
                 Dim mx As Integer = m.LParam.ToInt32()
-                마우스추적($"메시지 {If(m.Msg = &H201, "LBUTTONDOWN", If(m.Msg = &H202, "LBUTTONUP", If(m.Msg = &H204, "RBUTTONDOWN", "RBUTTONUP")))} hwnd={m.HWnd} {s} 표안={sp} pt=({CShort(mx And &HFFFF)},{CShort((mx >> 16) And &HFFFF)})")
+                마우스추적($"메시지 {If(m.Msg = &H201, "LBUTTONDOWN", If(m.Msg = &H202, "LBUTTONUP", If(m.Msg = &H204, "RBUTTONDOWN", "RBUTTONUP")))} hwnd={m.HWnd} {s} 표안={sp} pt=({CShort((mx << 16) >> 16)},{CShort(mx >> 16)})")
             Catch
             End Try
             ' Always False, so this filter only records messages and never consumes them.

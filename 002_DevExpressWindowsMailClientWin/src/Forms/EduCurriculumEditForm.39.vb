@@ -28,6 +28,7 @@ Partial Public Class EduCurriculumEditForm
                 For Each h As String In {"올린 이", "학기", "과목", "검인정", "올린 때", "차시", "받아간 횟수"}
                     view.Columns.Add(h, GetType(String))
                 Next
+                view.Columns.Add("_key", GetType(String))
                 Dim pick As Integer = 0
                 For Each row As System.Data.DataRow In tbl.Rows
                     ' pick counts only rows of this subject, and it drives the status text. For
@@ -54,7 +55,8 @@ Partial Public Class EduCurriculumEditForm
                     End If
 
                     view.Rows.Add(clsnameStr, Context.Curriculum.LevelName, row("name").ToString(), pub, row("time").ToString(),
-                                  row("rowCount").ToString() & "차시", row("down").ToString() & "번")
+                                  row("rowCount").ToString() & "차시", row("down").ToString() & "번",
+                                  row("sido").ToString() & vbTab & row("school").ToString() & vbTab & ban)
                 Next
                 ResultGrid.DataSource = view
                 If ResultGrid.Columns.Count > 0 Then
@@ -65,6 +67,7 @@ Partial Public Class EduCurriculumEditForm
                     ResultGrid.Columns(4).AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
                     ResultGrid.Columns(5).Width = 70
                     ResultGrid.Columns(6).Width = 98
+                    ResultGrid.Columns(7).Visible = False
 
                     For Each gc As System.Windows.Forms.DataGridViewColumn In ResultGrid.Columns
                         gc.DefaultCellStyle.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleCenter
@@ -135,20 +138,21 @@ Partial Public Class EduCurriculumEditForm
                     EduMsg.Show(Context.ParentForm, "받을 자료를 목록에서 골라 주세요.", "받기", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return
                 End If
-                ' The list is fetched again with the same filter arguments as LoadSharedList. Grid
-                ' row N is matched to the N-th server row with this subject code, so both methods
-                ' must filter and skip rows in exactly the same way.
+                ' The list is fetched again with the same filter arguments as LoadSharedList. The
+                ' selected grid row is matched by its hidden sido/school/ban key to the server row
+                ' with this subject code.
+                Dim key As String = System.Convert.ToString(ResultGrid.CurrentRow.Cells(7).Value)
                 Dim tbl As System.Data.DataTable = EduApiClient.CurriShareList(AppSettings.gHaknyun, Context.Curriculum.LevelName, Context.Curriculum.Semester3, If(FilterCheckBox.Checked, Context.Curriculum.Province, ""), If(FilterCheckBox.Checked, Context.Curriculum.SchoolName, ""))
                 If tbl Is Nothing Then Return
                 Dim picked As System.Data.DataRow = Nothing
                 Dim idx As Integer = -1
                 ' Only rows whose code equals SubjectCode2 are counted, as when the grid was
-                ' filled. If the server list changed since it was shown, a different plan is
-                ' picked, or none, and the method returns silently.
+                ' filled. If the selected plan is no longer on the server, none is picked and
+                ' the method returns silently.
                 For Each row As System.Data.DataRow In tbl.Rows
                     If row("code").ToString() <> Context.Curriculum.SubjectCode2 Then Continue For
                     idx = idx + 1
-                    If idx = ResultGrid.CurrentRow.Index Then
+                    If row("sido").ToString() & vbTab & row("school").ToString() & vbTab & row("ban").ToString() = key Then
                         picked = row
                         Exit For
                     End If
@@ -194,10 +198,12 @@ Partial Public Class EduCurriculumEditForm
                 Context.Curriculum.EditForm.isDirty = True
                 Context.Curriculum.EditForm._cellChangedSinceSnap = True
                 Try
-                    ' Save errors are swallowed here, and the completion message and DialogResult
-                    ' still follow.
+                    ' A save error is reported and stops before the completion message and
+                    ' DialogResult.
                     Context.Curriculum.EditForm.OnSave(Nothing, Nothing)
-                Catch
+                Catch saveEx As System.Exception
+                    EduMsg.Show(Context.ParentForm, "저장 오류: " & saveEx.Message, "받기", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    Return
                 End Try
                 EduMsg.Show(Context.ParentForm, "다운로드 완료 — " & got.Item1.Rows.Count & "차시 (저장됨)", "받기", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 ' Setting DialogResult closes the share dialog when it is shown modally.

@@ -333,7 +333,9 @@ Partial Public Class EduCurriculumEditForm
                                             ' while isDirty still marks the form as changed.
                                             EasyEduDb.Update학년행사Field(thak, actID, actNum, dbCol, cellVal)
                                             isDirty = True
-                                        Catch
+                                        Catch ex As Exception
+                                            EduMsg.Show("DB 반영 오류: " & ex.Message, "교육과정 편집",
+                                                        MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                                         End Try
                                     End Sub
 
@@ -358,6 +360,7 @@ Partial Public Class EduCurriculumEditForm
                                                          End If
                                                      Catch
                                                      End Try
+                                                     If isViewOnly Then Return
                                                      Dim cc = CurDataCols()
                                                      For Each c In cc
                                                          If c < sh.ColumnCount Then
@@ -384,6 +387,7 @@ Partial Public Class EduCurriculumEditForm
                                                  ' Fixed-time rows need confirmation before their
                                                  ' cells are unlocked.
                                                  If IsFixedColor(fc) Then
+                                                     If isViewOnly Then Return
                                                      Dim 주제 = SafeGet(sh, r, 31)
                                                      ' Column 24 is used when column 31 is blank.
                                                      If 주제 = "" Then 주제 = SafeGet(sh, r, 24)

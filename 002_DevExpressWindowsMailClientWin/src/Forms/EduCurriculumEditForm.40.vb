@@ -206,7 +206,14 @@ Namespace Forms
             Friend Sub ShowOverflowMenu()
                 Try
                     Dim cm As New ContextMenuStrip
-                    cm.Font = New Font("맑은 고딕", 10)
+                    Dim menuFont As New Font("맑은 고딕", 10)
+                    cm.Font = menuFont
+                    AddHandler cm.Closed, Sub(s As Object, e As ToolStripDropDownClosedEventArgs)
+                                              Owner.BeginInvoke(New MethodInvoker(Sub()
+                                                                                      cm.Dispose()
+                                                                                      menuFont.Dispose()
+                                                                                  End Sub))
+                                          End Sub
                     Dim handler As TabMenuItemHandler = Nothing
                     For Each btn As Control In Me.HiddenControls
                         ' Each menu item gets its own handler so a click activates its own tab,

@@ -107,6 +107,7 @@ Partial Public Class EduCurriculumEditForm
 
             Try
                 Dim flag As Boolean = False
+                Dim emptyCol As Integer = -1
 
                 ' Columns are tried in ColumnIndexes order, and indexes beyond the sheet's column
                 ' count are skipped.
@@ -115,9 +116,8 @@ Partial Public Class EduCurriculumEditForm
 
                     Dim text3 As String = Context.Context.Owner.SafeGet(Context.Context.Sheet, Context.Context.RowIndex, num).Trim()
                     If text3 = "" Then
-                        Context.Context.Sheet.Cells(Context.Context.RowIndex, num).Value = text2
-                        flag = True
-                        Exit For
+                        If emptyCol < 0 Then emptyCol = num
+                        Continue For
                     End If
 
                     If text3 = text2 Then
@@ -125,6 +125,11 @@ Partial Public Class EduCurriculumEditForm
                         Exit For
                     End If
                 Next
+
+                If Not flag AndAlso emptyCol >= 0 Then
+                    Context.Context.Sheet.Cells(Context.Context.RowIndex, emptyCol).Value = text2
+                    flag = True
+                End If
 
                 ' No empty cell and no match: the user is told the cells are full, and the method
                 ' returns before marking the form dirty or closing the dialog.
@@ -568,7 +573,7 @@ Partial Public Class EduCurriculumEditForm
         End Sub
 
         Friend Sub CloseOnRowClick()
-            OnDismiss.Invoke()
+            AcceptSelection()
         End Sub
     End Class
 

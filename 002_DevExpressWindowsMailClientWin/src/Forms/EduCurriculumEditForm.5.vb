@@ -85,6 +85,7 @@ Namespace Forms
                             ' source at 2.
                             If delRow >= 1 AndAlso delRow < sheet.RowCount Then
                                 sheet.RemoveRows(delRow, 1)
+                                If delRow < targetRow Then targetRow -= 1
                                 Try : RenumberSeq(sheet) : Catch : End Try
                             End If
                         End If

@@ -101,8 +101,8 @@ Namespace Forms
                 Dim 무리합 As Integer = 0
                 For Each c As Control In publisherPanel.Controls
                     Dim 조회체 As Boolean = c Is johoeSpacer OrElse c Is johoeLabel OrElse c Is hakJohoeLabel OrElse
-                        (_assemblyButtons IsNot Nothing AndAlso _assemblyButtons.Values.Contains(DirectCast(c, SimpleButton))) OrElse
-                        (_semesterAssemblyButtons IsNot Nothing AndAlso _semesterAssemblyButtons.Values.Contains(DirectCast(c, SimpleButton)))
+                        (_assemblyButtons IsNot Nothing AndAlso _assemblyButtons.Values.Contains(TryCast(c, SimpleButton))) OrElse
+                        (_semesterAssemblyButtons IsNot Nothing AndAlso _semesterAssemblyButtons.Values.Contains(TryCast(c, SimpleButton)))
                     If Not c.Visible Then Continue For
                     If 조회체 Then
                         ' The spacer's own width is left out because it is the value being
@@ -154,9 +154,14 @@ Namespace Forms
 
             Dim sheet As SheetView = fpSpread.ActiveSheet
             Try
-                ' On [전체] the method returns before the loop, so every row keeps whatever
-                ' visibility it already has.
-                If currentHakJohoe = "전체" Then Return   ' [전체]: 아무 서식도 건드리지 않음
+                ' On [전체] every data row not hidden by the semester filter is shown, and the
+                ' method returns before the lookup loop.
+                If currentHakJohoe = "전체" Then   ' [전체]: 학기 필터 제외 행만 전부 표시
+                    For row As Integer = 1 To sheet.RowCount - 1
+                        sheet.Rows(row).Visible = Not semHiddenRows.Contains(row)
+                    Next
+                    Return
+                End If
 
                 Dim lastDataRow As Integer = sheet.RowCount - 1
                 ' Row 0 is never touched by this filter, so its visibility always stays as it is;
@@ -266,7 +271,7 @@ Namespace Forms
                 For row As Integer = 1 To lastDataRow
                     Dim semFilt As Boolean = semHiddenRows.Contains(row)
 
-                    ' Unlike the 학 filter, [전체] here rewrites every row, showing all rows not
+                    ' As in the 학 filter, [전체] here rewrites every row, showing all rows not
                     ' hidden by the semester filter.
                     If filterVal = "" Then
                         ' [전체]: 학기 필터 제외 행만 전부 표시

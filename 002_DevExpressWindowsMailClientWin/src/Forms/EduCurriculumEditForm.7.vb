@@ -309,6 +309,7 @@ Partial Public Class EduCurriculumEditForm
             Dim regItem As ToolStripItem = popup.Items.Add("'" & reg.PublisherName & "' 을(를) 우리 학교 출판사로 등록")
             AddHandler regItem.Click, AddressOf reg.OnRegisterClick
         End If
+        AddHandler popup.Closed, Sub(s, a) Me.BeginInvoke(New MethodInvoker(AddressOf popup.Dispose))
         popup.Show(btn, e.Location)
     End Sub
 

@@ -343,7 +343,12 @@ Partial Public Class EduCurriculumEditForm
     ''' <summary>기타 그룹 서브메뉴 표시</summary>
     Private Sub ShowOtherSubjectsMenu()
         Dim menu = New ContextMenuStrip()
-        menu.Font = New Font("맑은 고딕", 9.0F)
+        Dim menuFont = New Font("맑은 고딕", 9.0F)
+        menu.Font = menuFont
+        AddHandler menu.Closed, Sub(s, ev) BeginInvoke(New Action(Sub()
+                                                                      menu.Dispose()
+                                                                      menuFont.Dispose()
+                                                                  End Sub))
         ' Each pair is a code, stored as currentSubject, and the name shown in the menu and on the
         ' tab.
         Dim items = {("안", "안전"), ("환", "환경"), ("독", "독서"), ("인", "인성"), ("정", "정보"), ("보", "보건"), ("한", "한자"), ("외", "외국어"), ("문", "문화")}

@@ -235,10 +235,12 @@ Namespace Forms
         Private Function PickKanAreaScope(ByVal defaultArea As String) As List(Of String)
             Dim st As System.Data.DataTable = Nothing
             Try
-                ' A failing summary query is treated like an empty list. The user is told to set
-                ' up areas, and Nothing is returned.
+                ' A failing summary query is reported as an error, and Nothing is returned.
                 st = RelatedAreaService.GetStatusSummary(thak)
-            Catch
+            Catch ex As Exception
+                EduMsg.Show("관련영역 현황 조회 오류: " & ex.Message,
+                            "관련영역 자동 조정", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Return Nothing
             End Try
             If st Is Nothing OrElse st.Rows.Count = 0 Then
                 EduMsg.Show("우리학교 관련영역 목록이 비어 있습니다." & vbCrLf &

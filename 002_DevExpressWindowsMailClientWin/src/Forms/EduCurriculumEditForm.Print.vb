@@ -69,10 +69,11 @@ Partial Public Class EduCurriculumEditForm
             End Try
 
             ' C. 자율자치활동 트랙 — 150대여에 데이터를 로드해 출력 소스가 제대로 살아나는지
+            Dim vf As TallallForm = Nothing
             Try
                 form.currentSubject = "자"
                 form.currentSubjectName = "자율자치활동"
-                Dim vf As New TallallForm()
+                vf = New TallallForm()
                 vf.StartPosition = FormStartPosition.Manual
                 vf.Location = New System.Drawing.Point(-6000, -6000)
                 vf.Show()
@@ -95,6 +96,7 @@ Partial Public Class EduCurriculumEditForm
                 vf.Close()
             Catch ex As Exception
                 log.AppendLine("150대여 예외: " & ex.Message)
+                If vf IsNot Nothing AndAlso Not vf.IsDisposed Then vf.Close()
             End Try
 
             ' D. 개별출력(f1) 한글 파일 경로 자체검증

@@ -43,9 +43,9 @@ Public Class EduMaterialUploadForm
     Private Sub AddPath(p As String)
         Try
             If Directory.Exists(p) Then
-                ' Recurses into all subfolders. Any exception while listing ends this path
-                ' silently, and files already added stay listed.
-                For Each f As String In Directory.GetFiles(p, "*.*", SearchOption.AllDirectories)
+                ' Recurses into all subfolders. A subfolder that cannot be read is skipped, and
+                ' files from the other folders are still listed.
+                For Each f As String In 하위파일목록(p)
                     AddFile(f)
                 Next
             ElseIf File.Exists(p) Then
@@ -54,6 +54,21 @@ Public Class EduMaterialUploadForm
         Catch
         End Try
     End Sub
+
+    Private Shared Function 하위파일목록(dir As String) As List(Of String)
+        Dim result As New List(Of String)
+        Try
+            result.AddRange(Directory.GetFiles(dir))
+        Catch
+        End Try
+        Try
+            For Each d As String In Directory.GetDirectories(dir)
+                result.AddRange(하위파일목록(d))
+            Next
+        Catch
+        End Try
+        Return result
+    End Function
 
     Private Sub AddFile(f As String)
         Try
@@ -152,10 +167,16 @@ Public Class EduMaterialUploadForm
             prg.Show(Me)
             prg.Refresh()
             Dim idx As Integer = 0
+            Dim 사용이름 As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
             For Each it As ListViewItem In lvFiles.Items
                 idx += 1
                 Dim src = CStr(it.Tag)
                 Dim name = Path.GetFileName(src)
+                Dim 번호 As Integer = 1
+                While Not 사용이름.Add(name)
+                    번호 += 1
+                    name = Path.GetFileNameWithoutExtension(src) & " (" & 번호 & ")" & Path.GetExtension(src)
+                End While
                 Dim dst = city & "\" & school & "\" & 새폴더 & "\" & name
 
                 ' 업로드: 재시도 + 취소 여부 확인 (전송중 확인)

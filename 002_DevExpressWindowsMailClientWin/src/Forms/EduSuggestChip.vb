@@ -30,7 +30,7 @@ Namespace Forms
             Try
                 '' 중복 부착 방지
                 For Each c As Control In f.Controls
-                    If c.Name = CHIP_NAME Then Return
+                    If c.Name = CHIP_NAME OrElse FindChild(c, CHIP_NAME) IsNot Nothing Then Return
                 Next
 
                 Dim chipW As Integer = 132, chipH As Integer = 30

@@ -81,7 +81,8 @@ Partial Public Class EduTransferProgressForm
     End Sub
 
     Private Shared Sub 둥글게(ByVal c As Control, ByVal r As Integer)
-        Dim gp As New System.Drawing.Drawing2D.GraphicsPath()
+        Dim 이전 As System.Drawing.Region = c.Region
+        Using gp As New System.Drawing.Drawing2D.GraphicsPath()
         Dim d As Integer = r * 2
         gp.AddArc(0, 0, d, d, 180, 90)
         gp.AddArc(c.Width - d, 0, d, d, 270, 90)
@@ -89,6 +90,8 @@ Partial Public Class EduTransferProgressForm
         gp.AddArc(0, c.Height - d, d, d, 90, 90)
         gp.CloseFigure()
         c.Region = New System.Drawing.Region(gp)
+        End Using
+        If 이전 IsNot Nothing Then 이전.Dispose()
     End Sub
 
     Private Shared Function 크기글(ByVal b As Long) As String

@@ -386,7 +386,9 @@ Public Class ErrorReportForm
       .Title = "그림 넣기"}
       If dlg.ShowDialog(Me) = DialogResult.OK Then
         Try
-          그림넣기(Image.FromFile(dlg.FileName))
+          Using src = Image.FromFile(dlg.FileName)
+            그림넣기(New Bitmap(src))
+          End Using
         Catch
         End Try
       End If
@@ -838,8 +840,9 @@ Public Class ErrorReportForm
   Private Sub lnkMyReports_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkMyReports.LinkClicked
     ' '내가 보낸 보고' 목록을 연다
     Try
-      Dim 폼 As New MyReportsForm()
-      폼.ShowDialog(Me)
+      Using 폼 As New MyReportsForm()
+        폼.ShowDialog(Me)
+      End Using
     Catch
     End Try
   End Sub
@@ -864,6 +867,12 @@ Public Class ErrorReportForm
     Try
       ' The screenshot is released when the window closes.
       If _shot IsNot Nothing Then _shot.Dispose()
+      If _capTimer IsNot Nothing Then
+        _capTimer.Stop()
+        RemoveHandler _capTimer.Tick, AddressOf CapTimer_Tick
+        _capTimer.Dispose()
+        _capTimer = Nothing
+      End If
     Catch
     End Try
   End Sub

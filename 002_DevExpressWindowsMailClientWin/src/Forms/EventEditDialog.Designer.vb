@@ -4,7 +4,7 @@ Partial Class EventEditDialog
 
     Private components As System.ComponentModel.IContainer = Nothing
 
-    Protected Overloads Sub Dispose(disposing As Boolean)
+    Protected Overrides Sub Dispose(disposing As Boolean)
         If disposing AndAlso components IsNot Nothing Then components.Dispose()
         MyBase.Dispose(disposing)
     End Sub

@@ -413,6 +413,7 @@ Namespace Forms
                 ' date are never loaded.
                 For Each row As DataRow In dateEvents
                     If row("행사명").ToString().Trim() = selectedName Then
+                        _foundRow = row
                         FillFieldsFromRow(row)
                         IsNewEvent = False
                         Exit For
@@ -504,8 +505,8 @@ Namespace Forms
                     Dim chk = GetControl(Of CheckEdit)("chkGrade" & i)
                     If chk IsNot Nothing Then
                         Dim val = SafeGet(row, "학년" & i)
-                        ' Only "True" and "1" count as checked in this method.
-                        chk.Checked = (val = "True" OrElse val = "1")
+                        ' "True", "1", "O" and "o" count as checked in this method.
+                        chk.Checked = (val = "True" OrElse val = "1" OrElse val = "O" OrElse val = "o")
                     End If
                 Next
             Catch
@@ -749,6 +750,7 @@ Namespace Forms
                         ' 기존 dateEvents 중 편집 대상 행사명 결정
                         ' txtEvent ComboBox에서 현재 선택된 행사명 사용
                         Dim targetEventName As String = ""
+                        Dim targetDate As String = ""
                         Dim txtEventForFilter = GetControl(Of ComboBoxEdit)("txtEvent")
                         ' targetEventName stays empty for a new event, which skips the delete
                         ' below and turns the save into a plain insert.
@@ -757,12 +759,14 @@ Namespace Forms
                             For Each r As DataRow In dateEvents
                                 If r("행사명").ToString().Trim() = txtEventForFilter.Text.Trim() Then
                                     targetEventName = txtEventForFilter.Text.Trim()
+                                    targetDate = r("날짜").ToString()
                                     Exit For
                                 End If
                             Next
-                            ' fallback: 첫 번째 행사
-                            If targetEventName = "" AndAlso dateEvents.Count > 0 Then
-                                targetEventName = dateEvents(0)("행사명").ToString().Trim()
+                            ' fallback: 현재 불러온 행사
+                            If targetEventName = "" AndAlso _foundRow IsNot Nothing Then
+                                targetEventName = _foundRow("행사명").ToString().Trim()
+                                targetDate = _foundRow("날짜").ToString()
                             End If
                         End If
 
@@ -774,8 +778,9 @@ Namespace Forms
                                 ' written, so duplicate names on one date collapse into a single
                                 ' row with 순번 0.
                                 Using dCmd As New SQLiteCommand(
-                                    "DELETE FROM 학교행사 WHERE 날짜 LIKE @dateLike AND 행사명=@name", conn)
+                                    "DELETE FROM 학교행사 WHERE (날짜 LIKE @dateLike OR 날짜=@rowDate) AND 행사명=@name", conn)
                                     dCmd.Parameters.AddWithValue("@dateLike", dateLike)
+                                    dCmd.Parameters.AddWithValue("@rowDate", targetDate)
                                     dCmd.Parameters.AddWithValue("@name", targetEventName)
                                     dCmd.ExecuteNonQuery()
                                 End Using
@@ -922,9 +927,10 @@ Namespace Forms
                             Dim g = GetGradeFromSource()
                             If Not IsNewEvent AndAlso targetEventName <> "" Then
                                 Using dCmd As New SQLiteCommand(
-                                    "DELETE FROM 학년행사 WHERE 학년=@학년 AND 날짜 LIKE @dateLike AND 행사명=@name", conn)
+                                    "DELETE FROM 학년행사 WHERE 학년=@학년 AND (날짜 LIKE @dateLike OR 날짜=@rowDate) AND 행사명=@name", conn)
                                     dCmd.Parameters.AddWithValue("@학년", g)
                                     dCmd.Parameters.AddWithValue("@dateLike", dateLike)
+                                    dCmd.Parameters.AddWithValue("@rowDate", targetDate)
                                     dCmd.Parameters.AddWithValue("@name", targetEventName)
                                     dCmd.ExecuteNonQuery()
                                 End Using

@@ -24,6 +24,7 @@ Partial Public Class FixedTimeManagerForm
     Private ReadOnly _subjKeys As New List(Of String)           ' 교과 콤보 항목별 과목 이름("" = 전체 교과)
     Private _initialSubject As String = ""          ' 들어왔을 때 미리 고를 교과(한 번 쓰고 비운다)
     Private _loading As Boolean = False             ' 불러오는 동안 콤보 이벤트 막기
+    Private _hakkiIndex As Integer = 1              ' 지금 조회한 학기 콤보 자리
 
     Private Const C_학년 As Integer = 0
     Private Const C_학기 As Integer = 1
@@ -57,6 +58,7 @@ Partial Public Class FixedTimeManagerForm
     Private Shared ReadOnly FIXED_TEXT As Color = Color.FromArgb(48, 0, 88)        ' 먹빛
     Private Shared ReadOnly STALE_TEXT As Color = Color.FromArgb(190, 30, 45)      ' 붉은빛 — 지금 학사일정으로는 셀 수 없는 날
     Private Shared ReadOnly STALE_BG As Color = Color.FromArgb(255, 236, 238)      ' 옅은 분홍 바탕
+    Private Shared ReadOnly STALE_FONT As New Font("맑은 고딕", 9.5, FontStyle.Bold)
 
     ' 전년도(작년) 날짜로 남은 고정 수.
     Private _oldYearCount As Integer = 0
@@ -116,7 +118,9 @@ Partial Public Class FixedTimeManagerForm
 
     Private Sub pnlBottom_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles pnlBottom.Paint
         ' 설명: 단추줄 위 옅은 선 한 줄.
-        e.Graphics.DrawLine(New Pen(Color.FromArgb(220, 225, 230)), 0, 0, pnlBottom.Width, 0)
+        Using p As New Pen(Color.FromArgb(220, 225, 230))
+            e.Graphics.DrawLine(p, 0, 0, pnlBottom.Width, 0)
+        End Using
     End Sub
 
     Private Sub RoundControl(ByVal c As Control, ByVal radius As Integer)
@@ -131,13 +135,16 @@ Partial Public Class FixedTimeManagerForm
         ' overlap; radius 8 on a 40-high button gives d = 16.
         Dim d As Integer = Math.Min(radius * 2, Math.Min(c.Width, c.Height))
         If d < 2 Then Exit Sub
-        Dim gp As New GraphicsPath()
-        gp.AddArc(0, 0, d, d, 180, 90)
-        gp.AddArc(c.Width - d, 0, d, d, 270, 90)
-        gp.AddArc(c.Width - d, c.Height - d, d, d, 0, 90)
-        gp.AddArc(0, c.Height - d, d, d, 90, 90)
-        gp.CloseFigure()
-        c.Region = New Region(gp)
+        Using gp As New GraphicsPath()
+            gp.AddArc(0, 0, d, d, 180, 90)
+            gp.AddArc(c.Width - d, 0, d, d, 270, 90)
+            gp.AddArc(c.Width - d, c.Height - d, d, d, 0, 90)
+            gp.AddArc(0, c.Height - d, d, d, 90, 90)
+            gp.CloseFigure()
+            Dim oldRegion As Region = c.Region
+            c.Region = New Region(gp)
+            If oldRegion IsNot Nothing Then oldRegion.Dispose()
+        End Using
     End Sub
 
     Private Sub fp1_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles fp1.Resize
@@ -236,6 +243,7 @@ Partial Public Class FixedTimeManagerForm
             cbo학기.Items.Add("2학기")
             ' Only "2학기" selects index 2. Any other starting value, including "", starts on 1학기.
             cbo학기.SelectedIndex = If(_hakki = "2학기", 2, 1)
+            _hakkiIndex = cbo학기.SelectedIndex
             cbo교과.Items.Clear()
             cbo교과.Items.Add("전체 교과")
             cbo교과.SelectedIndex = 0
@@ -259,8 +267,8 @@ Partial Public Class FixedTimeManagerForm
             If ans = DialogResult.Cancel Then
                 _loading = True
                 Try
-                    ' Restores the previous choice from _hakki; "" (전체 학기) maps back to index 0.
-                    cbo학기.SelectedIndex = If(_hakki = "2학기", 2, If(_hakki = "1학기", 1, 0))
+                    ' Restores the previously loaded choice.
+                    cbo학기.SelectedIndex = _hakkiIndex
                 Finally
                     _loading = False
                 End Try
@@ -273,6 +281,7 @@ Partial Public Class FixedTimeManagerForm
         ' This is "" when 전체 학기 is chosen. Save and delete fall back to _hakki for rows with an
         ' empty 학기, so they then pass "".
         _hakki = SelectedHakki()
+        _hakkiIndex = cbo학기.SelectedIndex
         ' The calendar is reloaded before LoadFromDb because FillSheet marks rows through 배치불가사유,
         ' which reads _holidays and the term boundaries.
         LoadSchoolCalendar()
@@ -616,7 +625,7 @@ Partial Public Class FixedTimeManagerForm
             If stale <> "" Then
                 sh.Cells(cur, C_날짜).ForeColor = STALE_TEXT
                 sh.Cells(cur, C_날짜).BackColor = STALE_BG
-                sh.Cells(cur, C_날짜).Font = New Font("맑은 고딕", 9.5, FontStyle.Bold)  ' 강조
+                sh.Cells(cur, C_날짜).Font = STALE_FONT  ' 강조
             End If
             ' 학년·학기·과목 묶음이 바뀌면 구분선
             If prevKey <> "" AndAlso prevKey <> rowKey Then

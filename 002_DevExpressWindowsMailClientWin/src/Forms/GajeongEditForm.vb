@@ -317,7 +317,10 @@ Public Class GajeongEditForm
                     ' Clipboard.SetText throws on an empty string, so all-blank rows clear the
                     ' clipboard instead.
                     If txt = "" Then Clipboard.Clear() Else Clipboard.SetText(txt)
-                Catch : End Try
+                Catch
+                    footerLabel.Text = "  클립보드를 사용할 수 없습니다."
+                    Return
+                End Try
                 If op = "cut" Then
                     For Each ri As Integer In rows
                         ' Cut and delete blank the cells but keep the rows, so row count and

@@ -56,10 +56,10 @@ Namespace Forms
             End Sub
 
             Friend Sub ApplySavedDraft()
-                ' (thak + 1) \ 2 * 2 rounds an odd value up to the next even one and leaves an
+                ' ((thak + 1) \ 2) * 2 rounds an odd value up to the next even one and leaves an
                 ' even value as it is, so 1 and 2 both give 2, and 3 and 4 both give 4. The
                 ' saved-draft list below uses the same grouping.
-                Dim table As DataTable = GenerationState.Owner.PickSavedDraft((GenerationState.Owner.thak + 1) \ 2 * 2, GenerationState.Owner.currentSubject)
+                Dim table As DataTable = GenerationState.Owner.PickSavedDraft(((GenerationState.Owner.thak + 1) \ 2) * 2, GenerationState.Owner.currentSubject)
                 If table Is Nothing Then Return
                 GenerationState.Table = table
                 GenerationState.SubjectName3 = GenerationState.Owner.savedTopic
@@ -342,10 +342,10 @@ Namespace Forms
                 StatusLabel.Text = "불러오는 중…"
                 Application.DoEvents()
                 Try
-                    ' Uses the same even-rounding as ApplySavedDraft, (thak + 1) \ 2 * 2, so 3
+                    ' Uses the same even-rounding as ApplySavedDraft, ((thak + 1) \ 2) * 2, so 3
                     ' becomes 4. A failed call leaves SavedDrafts as Nothing, and RefreshTopicGrid
                     ' shows that the same way as an empty list.
-                    SavedDrafts = EduApiClient.AiDraftList((DialogHandlers.GenerationState.Owner.thak + 1) \ 2 * 2, "", "")
+                    SavedDrafts = EduApiClient.AiDraftList(((DialogHandlers.GenerationState.Owner.thak + 1) \ 2) * 2, "", "")
                 Catch ex As Exception
                     SavedDrafts = Nothing
                 End Try

@@ -192,7 +192,8 @@ Partial Public Class GonghyuForm
         Dim 학년시작 As Date
         Dim 학년끝 As Date
         Dim yr As Integer = AppSettings.gYearInt
-        Integer.TryParse(tyear, yr)
+        Dim 입력년 As Integer
+        If Integer.TryParse(tyear, 입력년) Then yr = 입력년
         학년시작 = New Date(yr, 3, 1)
         학년끝 = New Date(yr + 1, 2, Date.DaysInMonth(yr + 1, 2))
 
@@ -347,16 +348,19 @@ Partial Public Class GonghyuForm
             ' When the form is maximized or minimized, RestoreBounds holds the normal size, so
             ' that is what gets stored, as "left,top,width,height".
             Dim rc As Rectangle = If(Me.WindowState = FormWindowState.Normal, Me.Bounds, Me.RestoreBounds)
-            Dim key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(AppSettings.RegRoot)
-            key.SetValue("GonghyuForm_Bounds", rc.Left & "," & rc.Top & "," & rc.Width & "," & rc.Height)
+            Using key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(AppSettings.RegRoot)
+                key.SetValue("GonghyuForm_Bounds", rc.Left & "," & rc.Top & "," & rc.Width & "," & rc.Height)
+            End Using
         Catch
         End Try
     End Sub
 
     Private Sub RestoreFormBounds()
         Try
-            Dim key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(AppSettings.RegRoot)
-            Dim v = key?.GetValue("GonghyuForm_Bounds")?.ToString()
+            Dim v As String
+            Using key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(AppSettings.RegRoot)
+                v = key?.GetValue("GonghyuForm_Bounds")?.ToString()
+            End Using
             If String.IsNullOrEmpty(v) Then Exit Sub
             Dim parts = v.Split(","c)
             If parts.Length < 4 Then Exit Sub

@@ -88,11 +88,11 @@ Namespace Forms
                     End If
                     If shouldSwap Then
                         ' Only columns 1 to 4 move. Column 0 keeps the row number, so numbering
-                        ' stays 1, 2, 3... after the sort. Moved cells are written back as the
-                        ' trimmed text SafeGet returns.
+                        ' stays 1, 2, 3... after the sort. Moved cells keep their original
+                        ' values.
                         For col As Integer = 1 To 4
-                            Dim tmp = SafeGet(sheet, i, col)
-                            sheet.Cells(i, col).Value = SafeGet(sheet, i + 1, col)
+                            Dim tmp = sheet.Cells(i, col).Value
+                            sheet.Cells(i, col).Value = sheet.Cells(i + 1, col).Value
                             sheet.Cells(i + 1, col).Value = tmp
                         Next
                     End If

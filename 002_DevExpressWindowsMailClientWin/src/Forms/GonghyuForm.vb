@@ -316,7 +316,7 @@ Partial Public Class GonghyuForm
     Private Sub SaveDefaultHolidaysToWeb()
         Dim issues = New List(Of Dictionary(Of String, String))
         Dim shv = fpGonghyu.ActiveSheet
-        For r = 0 To shv.RowCount - 1
+        For r = DATA_START To shv.RowCount - 1
             ' Only the date and holiday name of rows that have both are sent to the server.
             ' Remarks are not sent.
             Dim dv = SafeGet(shv, r, 1) : Dim nv = SafeGet(shv, r, 3)

@@ -126,7 +126,9 @@ Public Class HaksaDashboardForm
             .BackColor = Color.White, .BorderStyle = BorderStyle.None
         }
         AddHandler card.Paint, Sub(s, ev)
-                                   ev.Graphics.DrawRectangle(New Pen(Color.FromArgb(220, 220, 225)), 0, 0, card.Width - 1, card.Height - 1)
+                                   Using p As New Pen(Color.FromArgb(220, 220, 225))
+                                       ev.Graphics.DrawRectangle(p, 0, 0, card.Width - 1, card.Height - 1)
+                                   End Using
                                End Sub
         If title <> "" Then
             ' The title width is fixed at creation to the card's 450-pixel width.
@@ -209,6 +211,11 @@ Public Class HaksaDashboardForm
         ' 0.
         If s1s > Date.MinValue AndAlso s1e > Date.MinValue Then days1 = CountDays(s1s, s1e.AddDays(-1), holidays)
         If s2s > Date.MinValue AndAlso s2e > Date.MinValue Then days2 = CountDays(s2s, s2e, holidays)
+        ' Winter vacation weekdays inside semester 2 (after the vacation ceremony, before the return) are not class days.
+        Dim w1 As Date, w2 As Date
+        TryParse(GetVal(dtHaksa, "겨울방학식", "날짜"), w1)
+        TryParse(GetVal(dtHaksa, "겨울개학식", "날짜"), w2)
+        If days2 > 0 AndAlso w1 > Date.MinValue AndAlso w2 > Date.MinValue Then days2 -= CountDays(If(w1.AddDays(1) > s2s, w1.AddDays(1), s2s), If(w2.AddDays(-1) < s2e, w2.AddDays(-1), s2e), holidays)
 
         ' 1학기/2학기 구분: 3월~8월 = 1학기, 9월~2월 = 2학기
         For Each d In holidays

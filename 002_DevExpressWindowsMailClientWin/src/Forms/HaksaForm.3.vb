@@ -498,7 +498,7 @@ Partial Public Class HaksaForm
                     s.Cells(ri, ct).ForeColor = Color.FromArgb(180, 180, 150)
                 Else
                     s.Cells(ri, ct).Value = d.Day : s.Cells(ri, ct).BackColor = clrStudyDay
-                    s.Cells(ri, ct).ForeColor = Color.FromArgb(30, 80, GONGHYU_COL3_WIDTH) : weekDays += 1
+                    s.Cells(ri, ct).ForeColor = Color.FromArgb(30, 80, 140) : weekDays += 1
                 End If
                 s.Cells(ri, ct).HorizontalAlignment = CellHorizontalAlignment.Center
             Next

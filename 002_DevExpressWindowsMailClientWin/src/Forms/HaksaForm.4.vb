@@ -119,9 +119,7 @@ Partial Public Class HaksaForm
             If total(1) = total(2) AndAlso total(1) = total(3) AndAlso total(1) = total(4) Then
                 totalStr = $"[1학년:{total(0)}일] [2~5학년:{total(1)}일] [6학년:{total(5)}일]"
             Else
-                ' This branch overwrites grades 3 to 5 with grade 2 before building the per-grade
-                ' text.
-                total(2) = total(1) : total(3) = total(1) : total(4) = total(1)
+                ' This branch shows each grade's own total in the per-grade text.
                 totalStr = $"[1학년:{total(0)}일] [2학년:{total(1)}일] [3학년:{total(2)}일] [4학년:{total(3)}일] [5학년:{total(4)}일] [6학년:{total(5)}일]"
             End If
 
@@ -329,7 +327,7 @@ Partial Public Class HaksaForm
                                                           ' A date that cannot be parsed becomes
                                                           ' Date.MinValue, which the checks below treat as
                                                           ' missing.
-                                                          Return If(Date.TryParse(SafeGet(Sheet, r, 2).Trim(), dt), dt, Date.MinValue)
+                                                          Return If(Date.TryParse(SafeGet(Sheet, r + 1, 2).Trim(), dt), dt, Date.MinValue)
                                                       End Function
         Dim dSummerBegin = ReadStartDate(2) ' 여름방학식
         Dim dSummerHakky = ReadStartDate(3) ' 여름개학식
@@ -344,9 +342,9 @@ Partial Public Class HaksaForm
                                 ' row. For example, an opening day right after the ceremony gives
                                 ' no row.
                                 If d1 = Date.MinValue OrElse d2 = Date.MinValue OrElse d2 < d1 Then Return
-                                ' The count is the plain date difference, so the end day is not
-                                ' included. 07.25 ~ 08.23 gives 29일.
-                                Dim n = (d2 - d1).Days
+                                ' The count includes both the first and the last day. 07.25 ~
+                                ' 08.23 gives 30일.
+                                Dim n = (d2 - d1).Days + 1
                                 HtmlBuilder.Append("<tr><td class='sum'>" & HtmlEsc(label) & "</td><td>" & d1.ToString("yyyy.MM.dd(ddd)") & " ~ " & d2.ToString("yyyy.MM.dd(ddd)") & "</td><td class='sum'>" & n & "일</td><td>" & HtmlEsc(note) & "</td></tr>")
                             End Sub
 
@@ -412,7 +410,7 @@ Partial Public Class HaksaForm
         ' 방학 구간 시작·끝 날짜
         Dim SortKey As String = "", Title As String = "", IsLoaded As Boolean = False
         ' A queued vacation band is keyed by the number of weeks selected so far, so it is printed
-        ' just before the next week row.
+        ' just before the next week row, or after the last week row.
         Dim FlushLabel = Sub()
                              If IsLoaded Then
                                  Labels(SelectedRows.Count) = vacName & " " & SortKey & " ~ " & Title
@@ -502,6 +500,7 @@ Partial Public Class HaksaForm
             Next
             sb.Append("</tr>")
         Next
+        If Labels.ContainsKey(SelectedRows.Count) Then sb.Append("<tr class='vac'><td colspan='" & nc & "'>" & HtmlEsc(Labels(SelectedRows.Count)) & "</td></tr>")
         If sumRow >= 0 Then
             sb.Append("<tr>")
             For c = 0 To nc - 1

@@ -110,8 +110,8 @@ Partial Public Class HaksaForm
         Next
 
         Dim rowsEventList As New List(Of Tuple(Of Date, String, Integer))
-        ' Any failure while reading grade events is swallowed, so the list keeps only the rows
-        ' added before it.
+        ' Any failure while reading grade events is shown to the user, and the list keeps only
+        ' the rows added before it.
         Try
             Dim dtGrade As System.Data.DataTable = Data.EasyEduDb.Get학년행사(thak)
             If dtGrade IsNot Nothing Then
@@ -124,7 +124,8 @@ Partial Public Class HaksaForm
                     rowsEventList.Add(Tuple.Create(날짜, 행사명, 시수값))
                 Next
             End If
-        Catch
+        Catch ex As Exception
+            Utils.EduMsg.Show("학년 행사를 읽지 못했습니다. 일부 행사가 빠질 수 있습니다." & Environment.NewLine & ex.Message, "학사일정", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
         End Try
 
         Dim activeSv As SheetView = fpHaksa.ActiveSheet

@@ -157,11 +157,11 @@ Namespace Forms
             ' Returns "" when output is disabled, the template is missing, HWP cannot be created,
             ' or any step throws.
             If Not AppSettings.한글출력허용() Then Return ""
+            Dim hwp As Object = Nothing
             Try
                 Dim templatePath As String = FindTemplate(templateTag)
                 If templatePath = "" Then Return ""
 
-                Dim hwp As Object = Nothing
                 Try
                     hwp = CreateObject("HWPFrame.HwpObject")
                 Catch : Return ""
@@ -217,6 +217,9 @@ Namespace Forms
                 Return outPath
 
             Catch ex As Exception
+                If hwp IsNot Nothing Then
+                    Try : hwp.Quit() : Catch : End Try
+                End If
                 ' The log goes under basePath\bin\Debug. If writing it fails, that failure is
                 ' ignored too.
                 Try : File.WriteAllText(Path.Combine(basePath, "bin", "Debug", "exporthwp_error.log"), ex.ToString()) : Catch : End Try
@@ -226,6 +229,7 @@ Namespace Forms
 
         Public Sub ExportHwp(templateTag As String)
             If Not AppSettings.한글출력허용() Then Return
+            Dim hwp As Object = Nothing
             Try
                 Dim templatePath As String = FindTemplate(templateTag)
                 If templatePath = "" Then
@@ -233,7 +237,6 @@ Namespace Forms
                     Return
                 End If
 
-                Dim hwp As Object = Nothing
                 Try
                     hwp = CreateObject("HWPFrame.HwpObject")
                 Catch ex As Exception
@@ -287,6 +290,9 @@ Namespace Forms
                 viewer.Show()
 
             Catch ex As Exception
+                If hwp IsNot Nothing Then
+                    Try : hwp.Quit() : Catch : End Try
+                End If
                 EduMsg.Show("HWP 출력 오류: " & ex.Message, "오류", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub

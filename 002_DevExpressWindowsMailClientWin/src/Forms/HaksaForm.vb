@@ -255,16 +255,17 @@ Namespace Forms
         End Sub
 
         Private Sub OnGonghyuOpenClick(sender As Object, e As EventArgs) Handles btnGonghyuOpen.Click
-            Dim gf As New GonghyuForm()
-            gf.StartPosition = FormStartPosition.Manual
-            gf.Location = Me.Location
-            gf.Size = Me.Size
-            ' The holiday list is reloaded and recalculated only on OK. Cancel leaves the grids as
-            ' they were.
-            If gf.ShowDialog(Me) = DialogResult.OK Then
-                LoadGonghyu()
-                RecalcAll()
-            End If
+            Using gf As New GonghyuForm()
+                gf.StartPosition = FormStartPosition.Manual
+                gf.Location = Me.Location
+                gf.Size = Me.Size
+                ' The holiday list is reloaded and recalculated only on OK. Cancel leaves the grids as
+                ' they were.
+                If gf.ShowDialog(Me) = DialogResult.OK Then
+                    LoadGonghyu()
+                    RecalcAll()
+                End If
+            End Using
         End Sub
 
         Private Sub OnCloseSaveClick(sender As Object, e As EventArgs) Handles btnCloseSave.Click

@@ -441,8 +441,10 @@ Partial Public Class HaksaMenuForm
                 Dim avail As Integer = b.Width - b.Padding.Left - 12
                 Dim f As Single = 10.5!
                 ' Shrinks by 0.5 pt at most five times, from 10.5 down to 8.
-                Do While f > 8.0! AndAlso TextRenderer.MeasureText(b.Text,
-                                     New Font("맑은 고딕", f, FontStyle.Bold)).Width > avail
+                Do While f > 8.0!
+                    Using mf As New Font("맑은 고딕", f, FontStyle.Bold)
+                        If TextRenderer.MeasureText(b.Text, mf).Width <= avail Then Exit Do
+                    End Using
                     f = f - 0.5!
                 Loop
                 ' The font is replaced only when it had to shrink.

@@ -63,23 +63,35 @@ Namespace Forms
         End Sub
 
         Private Sub OnPrevClick(ByVal sender As Object, ByVal e As EventArgs)
+            If Me.busy Then Return
             If schools.Count = 0 Then Return
             If idx <= 0 Then
                 lblStatus.Text = "첫 번째 학교입니다."
                 Return
             End If
             idx -= 1
-            LoadSchoolAt(idx)
+            Me.busy = True
+            Try
+                LoadSchoolAt(idx)
+            Finally
+                Me.busy = False
+            End Try
         End Sub
 
         Private Sub OnNextClick(ByVal sender As Object, ByVal e As EventArgs)
+            If Me.busy Then Return
             If schools.Count = 0 Then Return
             If idx >= schools.Count - 1 Then
                 lblStatus.Text = "마지막 학교입니다. 더 볼 자료가 없습니다."
                 Return
             End If
             idx += 1
-            LoadSchoolAt(idx)
+            Me.busy = True
+            Try
+                LoadSchoolAt(idx)
+            Finally
+                Me.busy = False
+            End Try
         End Sub
 
         Private Sub UpdatePos()
@@ -181,8 +193,12 @@ Namespace Forms
                 curGong = EasyEduWebApi.Load공휴일FromWeb(기관, 학교, AppSettings.gYear, 출처)
                 curSusilsu = EduApiClient.LoadHaksaSusilsu(기관, 학교, AppSettings.gYear, 출처)
             Catch ex As Exception
+                If curHaksa IsNot Nothing Then curHaksa.Clear()
+                If curGong IsNot Nothing Then curGong.Clear()
+                curSusilsu = Nothing
+                FillHaksa() : FillGong() : FillDayCounts()
                 lblStatus.Text = "자료 받기 실패: " & ex.Message
-                ' On failure the grids are not refilled and the error text stays in the status
+                ' On failure the grids are emptied and the error text stays in the status
                 ' bar.
                 Return
             End Try

@@ -75,7 +75,7 @@ Partial Public Class HaksaRefForm
             If curGong IsNot Nothing Then
                 For Each r In curGong
                     Dim dv As Date
-                    If Date.TryParse(GetVal(r, "날짜"), dv) Then open.Add(dv.Date)
+                    If Date.TryParse(GetVal(r, "날짜").Replace(".", "-"), dv) Then open.Add(dv.Date)
                 Next
             End If
         Catch
@@ -270,7 +270,7 @@ Partial Public Class HaksaRefForm
                 For Each cf In 후보
                     종업.Add(New Tuple(Of String, Object, Integer)(cf.Item1.ToString("yyyy.MM.dd") & " (" & DayKor(cf.Item1) & ")", cf.Item1, cf.Item2))
                 Next
-                If 종업.Count = 0 Then
+                If 종업.Count = 1 Then
                     Dim 관행일 = New DateTime(CInt(Val(AppSettings.gYear)) + 1, 1, 12)
                     종업.Add(New Tuple(Of String, Object, Integer)(관행일.ToString("yyyy.MM.dd") & " (" & DayKor(관행일) & ") — 통계 없음·관행", 관행일, 1))
                 End If

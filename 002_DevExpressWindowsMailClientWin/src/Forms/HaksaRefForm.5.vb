@@ -27,10 +27,11 @@ Namespace Forms
             Catch ex As Exception
                 draftPlans = Nothing
                 lblStatus.Text = "안 생성 실패: " & ex.Message
+                Return
             Finally
                 busy = False
             End Try
-            ' A failed or empty build ends here, so the wizard stays on its current step.
+            ' An empty build ends here, so the wizard stays on its current step.
             If draftPlans Is Nothing OrElse draftPlans.Count = 0 Then
                 lblStatus.Text = "조건에 맞는 안을 만들지 못했습니다. 다른 조합을 골라 보세요."
                 Return

@@ -181,6 +181,9 @@ Partial Public Class HangsaAllForm
             ' A cell that fails to copy is skipped so the remaining columns are still copied.
             Try : sv.Cells(activeRow + 1, c).Value = sv.Cells(activeRow, c).Value : Catch : End Try
         Next
+        RenumberRows()
+        ' Row indexes have shifted, so a remembered block could point at the wrong rows.
+        _relLastBlock = Nothing
         isDirty = True
     End Sub
 

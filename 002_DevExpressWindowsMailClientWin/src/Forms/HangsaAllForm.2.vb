@@ -605,13 +605,16 @@ Namespace Forms
             If c.Width <= 2 OrElse c.Height <= 2 Then Return
             Dim d = Math.Min(radius * 2, Math.Min(c.Width, c.Height))
             If d < 2 Then Return
-            Dim gp As New System.Drawing.Drawing2D.GraphicsPath()
+            Using gp As New System.Drawing.Drawing2D.GraphicsPath()
             gp.AddArc(0, 0, d, d, 180, 90)
             gp.AddArc(c.Width - d, 0, d, d, 270, 90)
             gp.AddArc(c.Width - d, c.Height - d, d, d, 0, 90)
             gp.AddArc(0, c.Height - d, d, d, 90, 90)
             gp.CloseFigure()
+            Dim oldRgn = c.Region
             c.Region = New Region(gp)
+            If oldRgn IsNot Nothing Then oldRgn.Dispose()
+            End Using
         End Sub
 
         '=====================================================================

@@ -45,7 +45,7 @@ Partial Public Class HangsaAllForm
 
         For r = 1 To sv.RowCount - 1
             Dim cur As String = SafeGetText(sv, r, 1)
-            If cur = "" Then
+            If cur = "" AndAlso SafeGetText(sv, r, 3) = "" Then
                 insertRow = r
                 Exit For
             End If

@@ -496,7 +496,7 @@ Namespace Forms
                         Return
                     End If
 
-                    Dim ofd As New OpenFileDialog()
+                    Using ofd As New OpenFileDialog()
                     ofd.InitialDirectory = bku
                     ofd.Filter = "스프레드 백업 (*.ss9)|*.ss9"
                     ofd.Title = "학교전체행사 백업 복원"
@@ -520,6 +520,7 @@ Namespace Forms
                     footerLabel.Text = $"  백업 복원 완료  |  {DateTime.Now:HH:mm:ss}  |  {rc}건  |  {Path.GetFileName(ofd.FileName)}"
                     ' A restored sheet is treated as unsaved.
                     isDirty = True
+                    End Using
 
                 Catch ex As Exception
                     EduMsg.Show("복원 오류: " & ex.Message, "오류",
@@ -556,8 +557,9 @@ Namespace Forms
                 Dim m As Integer = Integer.Parse(partsArr(1))
                 Dim d As Integer = Integer.Parse(partsArr(2))
                 ' The year is incremented first and one day is then subtracted, so the 2nd of a
-                ' month maps to the 1st of the same month next year. A Feb 29 source throws in the
-                ' Date constructor and returns Nothing.
+                ' month maps to the 1st of the same month next year. A Feb 29 source maps to the
+                ' last day of February next year.
+                If m = 2 AndAlso d = 29 AndAlso Not Date.IsLeapYear(y) Then Return New Date(y, 2, 28)
                 Return New Date(y, m, d).AddDays(-1)
             Catch
                 Return Nothing

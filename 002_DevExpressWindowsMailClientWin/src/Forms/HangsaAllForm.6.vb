@@ -101,6 +101,7 @@ Namespace Forms
                     .Size = New Size(w + 12, Math.Min(items.Count * 34 + 10, maxPopH)),
                     .AutoScroll = (items.Count * 34 + 10) > maxPopH
                 }
+                AddHandler _hsPopup.Disposed, Sub() fnt.Dispose()
 
                 Dim y As Integer = 5
                 For Each item As String In items
@@ -307,7 +308,7 @@ Namespace Forms
             End If
 
             Dim gYearNum As Integer = AppSettings.gYearInt
-            Integer.TryParse(AppSettings.gYear, gYearNum)
+            If Not Integer.TryParse(AppSettings.gYear, gYearNum) Then gYearNum = AppSettings.gYearInt
             Dim lastYear As Integer = gYearNum - 1
             If DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show("작년(" & lastYear & "학년도) 행사를 올해 학년도로 바꿔 넣습니다. 계속할까요?", "작년자료 가져오기", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.Yes Then Return
 
@@ -339,6 +340,7 @@ Namespace Forms
                         DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show("웹 DB 연결에 실패했습니다.", "오류", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Return
                     End If
+                    Try
 
                     Dim sSql As String = String.Format("Select x1, x2, x3, x4, x5, x7, x8, x9, x10, x11, x12, x15, x16, x17, x18, x19, x20, x21, x22, x24, x25 From TB_Hangsa Where xSido='{0}' And xSchool='{1}' And xYear='{2}' order by x2",
                         EscSql(city), EscSql(school), lastYear)
@@ -349,15 +351,17 @@ Namespace Forms
                             ' Rows from either source use the same "x" keys, so the fill loop
                             ' below works on both.
                             Dim row As New Dictionary(Of String, String)
-                            row("x2") = If(d.Read(2), "") : row("x4") = If(d.Read(4), "") : row("x5") = If(d.Read(5), "")
-                            For j As Integer = 0 To 5 : row("x" & (7 + j)) = If(d.Read(7 + j), "") : Next
-                            row("x15") = If(d.Read(15), "") : row("x16") = If(d.Read(16), "") : row("x17") = If(d.Read(17), "") : row("x18") = If(d.Read(18), "")
-                            row("x19") = If(d.Read(19), "") : row("x20") = If(d.Read(20), "") : row("x21") = If(d.Read(21), "") : row("x22") = If(d.Read(22), "")
-                            row("x24") = If(d.Read(24), "") : row("x25") = If(d.Read(25), "")
+                            row("x2") = If(d.Read(1), "") : row("x4") = If(d.Read(3), "") : row("x5") = If(d.Read(4), "")
+                            For j As Integer = 0 To 5 : row("x" & (7 + j)) = If(d.Read(5 + j), "") : Next
+                            row("x15") = If(d.Read(11), "") : row("x16") = If(d.Read(12), "") : row("x17") = If(d.Read(13), "") : row("x18") = If(d.Read(14), "")
+                            row("x19") = If(d.Read(15), "") : row("x20") = If(d.Read(16), "") : row("x21") = If(d.Read(17), "") : row("x22") = If(d.Read(18), "")
+                            row("x24") = If(d.Read(19), "") : row("x25") = If(d.Read(20), "")
                             rows.Add(row)
                         Loop
                     End If
-                    d.Close() : d.Exit()
+                    Finally
+                        d.Close() : d.Exit()
+                    End Try
                 End If
 
                 If rows Is Nothing OrElse rows.Count = 0 Then

@@ -306,6 +306,7 @@ Namespace Forms
         ' ── 공유 — 즉시 학교에 적용(학교 공통자료, 실시간 전파) ──
         Private Sub OnShareLive()
             SaveData()
+            If isDirty Then Return
             Dim what As String = "· 지금 저장한 학교전체행사를 학교 전체에 곧바로(실시간) 적용합니다." & Environment.NewLine _
                                & "· 전교 선생님에게 이 학교행사가 자동으로 반영됩니다." & Environment.NewLine _
                                & "· 학교 공통자료라 '담당자' 본인 또는 교무·연구 담당만 적용할 수 있습니다." & Environment.NewLine _
@@ -531,6 +532,7 @@ Namespace Forms
                                      MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                 If dr = DialogResult.Yes Then
                     SaveData()
+                    If isDirty Then Return
                 ElseIf dr = DialogResult.Cancel Then
                     ' Cancel keeps the form open. Answering No closes it without saving.
                     Return

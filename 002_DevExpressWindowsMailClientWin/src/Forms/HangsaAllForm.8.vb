@@ -111,7 +111,7 @@ Namespace Forms
                 End If
                 DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Save학년행사(haknyunNow, dt)
                 DevExpress.WindowsMailClient.Win.Data.EasyEduDb.RaiseHangsaChanged(haknyunNow)
-                isDirty = (mergeCount > 0 OrElse dedupCount > 0)
+                isDirty = isDirty OrElse mergeCount > 0 OrElse dedupCount > 0
                 TakeSnapshot()
                 EduMsg.Show(
             haknyunNow & "학년 행사를 저장했습니다(" & dt.Rows.Count & "건).",

@@ -320,6 +320,7 @@ Partial Public Class HangsaAllForm
             ' half-loaded sheet.
             isLoading = True
             SpreadGrid.Open(GetUndoSlotPath(k))
+            HideSheetHeaders()
             undoIndex = k
             isLoading = False
             ' The grid now differs from what was last saved on close.
@@ -336,6 +337,7 @@ Partial Public Class HangsaAllForm
         If undoIndex < 0 Then Return
         Try
             SpreadGrid.Save(GetUndoSlotPath(undoIndex), False)
+            Try : WriteSnapHash(undoIndex, BuildGridValueHash()) : Catch : End Try
             Dim prevIdx = undoIndex - 1
             If prevIdx < 1 OrElse Not File.Exists(GetUndoSlotPath(prevIdx)) Then
                 EduMsg.Show("더 뒤로 갈 사진이 없습니다.", "되살리기", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -358,6 +360,8 @@ Partial Public Class HangsaAllForm
     Private Sub UndoRight()
         If undoIndex < 0 Then Return
         Try
+            SpreadGrid.Save(GetUndoSlotPath(undoIndex), False)
+            Try : WriteSnapHash(undoIndex, BuildGridValueHash()) : Catch : End Try
             Dim nextIdx = undoIndex + 1
             If Not File.Exists(GetUndoSlotPath(nextIdx)) Then
                 EduMsg.Show("더 앞으로 갈 사진이 없습니다.", "되살리기", MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -265,15 +265,15 @@ Namespace Forms
                         Dim fix53 As Integer = 0
                         If dt53 IsNot Nothing Then
                             For Each dr53 As DataRow In dt53.Rows
-                                Dim cur53 As String = CStr(If(dr53("적용과목"), "")).Trim()
-                                Dim new53 As String = Normalize옛과목값(cur53, CStr(If(dr53("영역"), "")).Trim())
+                                Dim cur53 As String = Convert.ToString(dr53("적용과목")).Trim()
+                                Dim new53 As String = Normalize옛과목값(cur53, Convert.ToString(dr53("영역")).Trim())
                                 If new53 <> cur53 Then
                                     dr53("적용과목") = new53
                                     fix53 += 1
                                 End If
                                 '=== [창체 후처리 – fix] ===
-                                Dim r1 = 관련영역창체이름빼기(CStr(If(dr53("관련영역1"), "")), CStr(If(dr53("관련영역2"), "")), CStr(If(dr53("관련영역3"), "")))
-                                If r1(0) <> CStr(If(dr53("관련영역1"), "")).Trim() OrElse r1(1) <> CStr(If(dr53("관련영역2"), "")).Trim() OrElse r1(2) <> CStr(If(dr53("관련영역3"), "")).Trim() Then
+                                Dim r1 = 관련영역창체이름빼기(Convert.ToString(dr53("관련영역1")), Convert.ToString(dr53("관련영역2")), Convert.ToString(dr53("관련영역3")))
+                                If r1(0) <> Convert.ToString(dr53("관련영역1")).Trim() OrElse r1(1) <> Convert.ToString(dr53("관련영역2")).Trim() OrElse r1(2) <> Convert.ToString(dr53("관련영역3")).Trim() Then
                                     dr53("관련영역1") = r1(0)
                                     dr53("관련영역2") = r1(1)
                                     dr53("관련영역3") = r1(2)

@@ -2,7 +2,7 @@ Namespace Forms
 Partial Class HangsaCalendarForm
     Inherits EduStdForm
 
-    Protected Overloads Sub Dispose(disposing As Boolean)
+    Protected Overrides Sub Dispose(disposing As Boolean)
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If

@@ -56,10 +56,10 @@ Public Class HangsaCalendarForm
         ' layout measures these fonts.
         If factor <= 0 OrElse factor = _ownerScale Then Return
         _ownerScale = factor
-        fOwnerTitle = New Font("맑은 고딕", 9.0F * factor, FontStyle.Bold)
-        fOwnerDow = New Font("맑은 고딕", 8.0F * factor)
-        fOwnerDay = New Font("맑은 고딕", 8.0F * factor)
-        fOwnerLabel = New Font("맑은 고딕", 8.0F * factor)
+        fOwnerTitle.Dispose() : fOwnerTitle = New Font("맑은 고딕", 9.0F * factor, FontStyle.Bold)
+        fOwnerDow.Dispose() : fOwnerDow = New Font("맑은 고딕", 8.0F * factor)
+        fOwnerDay.Dispose() : fOwnerDay = New Font("맑은 고딕", 8.0F * factor)
+        fOwnerLabel.Dispose() : fOwnerLabel = New Font("맑은 고딕", 8.0F * factor)
         If _ownerMode Then
             Try : RebuildOwnerStrip() : Catch : End Try
         End If
@@ -106,7 +106,8 @@ Public Class HangsaCalendarForm
         InitializeComponent()
 
         Dim yr As Integer = AppSettings.gYearInt
-        Integer.TryParse(AppSettings.gYear, yr)
+        Dim parsedYr As Integer
+        If Integer.TryParse(AppSettings.gYear, parsedYr) Then yr = parsedYr
         _startDate = New Date(yr, 3, 1)           ' 학년도 시작 = 3월 1일
         ' Example: yr = 2027 gives 2027-03-01 to 2028-02-29.
         _endDate = New Date(yr + 1, 2, Date.DaysInMonth(yr + 1, 2)) ' 다음연도 2월 마지막 날
@@ -223,9 +224,10 @@ Public Class HangsaCalendarForm
 
             ' 휴일 숫자를 붉게 덮어 그림
             If isHoliday Then
-                Dim sf As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
+                Using sf As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
                 Using bh = New SolidBrush(Color.FromArgb(200, 60, 60))
                     e.Cache.Graphics.DrawString(e.DateTime.Day.ToString(), If(_navDayFont, dateNavigator1.Font), bh, New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height), sf)
+                End Using
                 End Using
             End If
 
@@ -320,6 +322,7 @@ Public Class HangsaCalendarForm
         End If
         Try : dateNavigator1.Refresh() : Catch : End Try
         Try : Me.dateNavigator1.Invalidate() : Catch : End Try
+        If _ownerMode Then RebuildOwnerStrip()
     End Sub
     Public Sub SetBigyoJeondamDates(dates As IEnumerable(Of Date))
         _bigyoJeondamDays.Clear()
@@ -330,6 +333,7 @@ Public Class HangsaCalendarForm
         End If
         Try : dateNavigator1.Refresh() : Catch : End Try
         Try : Me.dateNavigator1.Invalidate() : Catch : End Try
+        If _ownerMode Then RebuildOwnerStrip()
     End Sub
 
     ' 외부에서 휴일 날짜 업데이트 (빨간 숫자)

@@ -648,6 +648,7 @@ Partial Public Class HangsaGradeForm
                 ' CaptureActiveRow reads ActiveRowIndex, so the active cell is moved to the
                 ' clicked cell before the menu is shown.
                 _ownerForm.Grid.ActiveSheet.SetActiveCell(e.Row, e.Column)
+                CaptureActiveRow()
                 _insertRowMenuItem.Enabled = _activeRow >= 1
                 _rowContextMenu.Show(_ownerForm.Grid, _ownerForm.Grid.PointToClient(System.Windows.Forms.Cursor.Position))
             End If

@@ -35,13 +35,16 @@ Partial Public Class HangsaGradeForm
         ' corner arcs. On 40x12 it gives 12, so the short ends become half circles.
         Dim d = Math.Min(radius * 2, Math.Min(w, h))
         If d < 2 Then Return
-        Dim p As New System.Drawing.Drawing2D.GraphicsPath()
-        p.AddArc(0, 0, d, d, 180, 90)
-        p.AddArc(w - d, 0, d, d, 270, 90)
-        p.AddArc(w - d, h - d, d, d, 0, 90)
-        p.AddArc(0, h - d, d, d, 90, 90)
-        p.CloseFigure()
-        c.Region = New System.Drawing.Region(p)
+        Using p As New System.Drawing.Drawing2D.GraphicsPath()
+            p.AddArc(0, 0, d, d, 180, 90)
+            p.AddArc(w - d, 0, d, d, 270, 90)
+            p.AddArc(w - d, h - d, d, d, 0, 90)
+            p.AddArc(0, h - d, d, d, 90, 90)
+            p.CloseFigure()
+            Dim oldRegion = c.Region
+            c.Region = New System.Drawing.Region(p)
+            If oldRegion IsNot Nothing Then oldRegion.Dispose()
+        End Using
     End Sub
 
     Private Function EditButtons() As Button()
@@ -407,8 +410,9 @@ Partial Public Class HangsaGradeForm
     End Sub
 
     Private Sub OnRefOther(sender As Object, e As EventArgs) Handles btnRefOther.Click
-        Dim f As New OtherSchoolBrowserForm(OtherSchoolBrowserForm.RefDomain.GradeEvent, thak) With {.OnApplyRows = AddressOf AppendReferenceRows}
-        f.ShowDialog(Me)
+        Using f As New OtherSchoolBrowserForm(OtherSchoolBrowserForm.RefDomain.GradeEvent, thak) With {.OnApplyRows = AddressOf AppendReferenceRows}
+            f.ShowDialog(Me)
+        End Using
     End Sub
     Public Sub AppendReferenceRows(rows As List(Of Dictionary(Of String, String)))
         ' With nothing to import, the sheet is not marked dirty and no snapshot is taken.

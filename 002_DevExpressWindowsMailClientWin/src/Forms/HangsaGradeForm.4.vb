@@ -291,10 +291,10 @@ Partial Public Class HangsaGradeForm
                 Dim hangsaCnt As Integer = 0
                 If dt IsNot Nothing Then
                     For Each r As DataRow In dt.Rows
-                        Dim subj As String = CStr(If(r("적용과목"), "")).Trim()
+                        Dim subj As String = If(r("적용과목"), "").ToString().Trim()
                         If subj = "" OrElse Array.IndexOf(areaList, subj) >= 0 Then Continue For
                         If ChangcheRule.영역판정(subj) = 창체영역.아님 Then Continue For
-                        Dim ar As String = CStr(If(r("영역"), "")).Trim()
+                        Dim ar As String = If(r("영역"), "").ToString().Trim()
                         If ar = "" Then Continue For
                         Dim newSubj As String = ChangcheRule.표시이름(ar)
                         If newSubj = "" OrElse Array.IndexOf(areaList, newSubj) < 0 Then Continue For

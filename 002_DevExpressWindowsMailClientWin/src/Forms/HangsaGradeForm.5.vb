@@ -350,8 +350,8 @@ Partial Public Class HangsaGradeForm
         Try
             ' The repainted span covers both the old and new positions: moving down repaints 선두 to
             ' 말미+1, moving up repaints 선두-1 to 말미.
-            Dim r0 = Math.Min(skipRow, 끼어들)
-            Dim r1a = Math.Max(skipRow + 블록 - 1, 끼어들)
+            Dim r0 = Math.Min(선두, 끼어들)
+            Dim r1a = Math.Max(말미, 끼어들)
             For r2 As Integer = r0 To r1a
                 ReapplyWeekdayColor(s, r2)
             Next

@@ -34,9 +34,10 @@ Partial Public Class HangsaGradeForm
             Dim dt As DataTable = Nothing
             Try
                 If EasyEduDb.DbPath = "" Then EasyEduDb.Initialize(GetBasePath())
-                ' A database error is ignored here, and the grid just stays empty.
+                ' A database error is passed to the outer handler, which shows it to the user.
                 dt = EasyEduDb.Get학년행사(thak)
             Catch ex As Exception
+                Throw
             End Try
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then FillGridFromDataTable(dt)
             ' This runs even when nothing was loaded, so an empty grade still gets blank rows to
@@ -189,8 +190,8 @@ Partial Public Class HangsaGradeForm
     Private Sub ClearGridData()
         If Grid.Sheets.Count = 0 Then Return
         Dim sheet As SheetView = Grid.ActiveSheet
-        ' Only rows 1 to DATA_ROWS are cleared, capped by the sheet size. Column 0 is left alone.
-        Dim lastRow As Integer = Math.Min(DATA_ROWS, sheet.RowCount - 1)
+        ' Every row below the header is cleared, up to the sheet size. Column 0 is left alone.
+        Dim lastRow As Integer = sheet.RowCount - 1
         For r As Integer = 1 To lastRow
             For c As Integer = 1 To COL_ACTIVITY
                 sheet.Cells(r, c).Value = Nothing

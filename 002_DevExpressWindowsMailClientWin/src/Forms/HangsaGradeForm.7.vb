@@ -169,10 +169,10 @@ Partial Public Class HangsaGradeForm
             ' 충돌 창·롤백 없이 바로 해제 후, 해제 내역을 안내한다.
             pYear = AppSettings.gYear
             pHakki = hakki
+            Dim pendingRelease As New List(Of Tuple(Of String, Integer))
             Try
-                ' Matching fixed lessons are deleted from the DB right away, before the local
-                ' save. They stay deleted even if ClearTimesOnConflict or a later step stops the
-                ' save.
+                ' Matching fixed lessons are collected here and deleted from the DB only after
+                ' ClearTimesOnConflict lets the save go on.
                 Dim fixedTable As DataTable = EasyEduDb.Get교과고정시간(thak, pHakki, pYear, -1)
                 If fixedTable IsNot Nothing AndAlso fixedTable.Rows.Count > 0 Then
                     Dim released As New System.Text.StringBuilder()
@@ -202,7 +202,7 @@ Partial Public Class HangsaGradeForm
                                 released.AppendLine(
                                     $"  {rowStartP.ToString("M.d")} {fixPeriod}교시 " &
                                     $"[{row("행사명").ToString()}] ↔ 고정[{fixRow("과목").ToString()}] → 고정 해제")
-                                EasyEduDb.Delete교과고정시간(thak, pHakki, pYear, fixDateStr, fixPeriod, -1)
+                                pendingRelease.Add(Tuple.Create(fixDateStr, fixPeriod))
                             End If
                         Next
                     Next
@@ -222,6 +222,9 @@ Partial Public Class HangsaGradeForm
 
             ' ── 0-5단계: 시간 겹침 시 시간 제거 후 저장 차단 ──
             If ClearTimesOnConflict(dt) = False Then Exit Sub
+            For Each pr As Tuple(Of String, Integer) In pendingRelease
+                Try : EasyEduDb.Delete교과고정시간(thak, pHakki, pYear, pr.Item1, pr.Item2, -1) : Catch : End Try
+            Next
 
             ' 1) SQLite DB 초기화 (최초 실행 시)
             If EasyEduDb.DbPath = "" Then
@@ -380,7 +383,7 @@ Partial Public Class HangsaGradeForm
             End If
 
             ' 3) SS9 파일 선택
-            Dim ofd As New OpenFileDialog()
+            Using ofd As New OpenFileDialog()
             ofd.InitialDirectory = dirSS9
             ofd.Filter = "스프레드 백업 (*.ss9)|*.ss9"
             ofd.Title = $"{thak}학년 행사 백업 복원"
@@ -405,6 +408,7 @@ Partial Public Class HangsaGradeForm
             Next
 
             footerLabel.Text = $"  백업 복원 완료  |  {DateTime.Now.ToString("HH:mm:ss")}  |  {rowCount}건  |  {IO.Path.GetFileName(ofd.FileName)}"
+            End Using
             ' The restored rows exist only in the grid until the next save, so closing will
             ' prompt.
             isDirty = True
@@ -462,6 +466,7 @@ Partial Public Class HangsaGradeForm
         ' The new row is inserted directly below the active row, so active row 4 gives a new row
         ' at 5.
         Dim insertAt As Integer = row + 1
+        If insertAt > sv.RowCount Then insertAt = sv.RowCount
         sv.AddRows(insertAt, 1)                    ' 선택된 행 바로 밑 한 줄
         sv.Rows(insertAt).Height = 30F
         ApplyRowStyle(sv, insertAt)

@@ -2,20 +2,18 @@
 ' Class_Data_Safe post to, and queryvb.php that 002's Class_Data posts to: runs the posted SQL on MariaDB and answers
 ' in the form their Execute/Read/ReadNext split. type=1: "1" when the statement ran, else "0" and the error.
 ' type=2: each field followed by Chr(&H7F), each row followed by Chr(3) (queryvb.php: Chr(13)); no rows, or an
-' error, gives an empty answer. queryvb.php's query comes form-encoded.
+' error, gives an empty answer. The body is form-encoded (application/x-www-form-urlencoded) and decoded as such.
 Module SqlGateway
     Public Sub Handle(ctx As HttpListenerContext)
-        ' The clients post "type=N&query=<SQL>" without form-encoding, so all after "&query=" is the SQL as written.
-        Dim body = Encoding.UTF8.GetString(ReadBody(ctx))
-        Dim q = body.IndexOf("&query=")
-        If Not body.StartsWith("type=") OrElse q < 0 Then
+        ' The clients post "type=N&query=<form-encoded SQL>"; the form is decoded as a form-reading server does.
+        Dim form = System.Web.HttpUtility.ParseQueryString(Encoding.UTF8.GetString(ReadBody(ctx)))
+        Dim type = form("type")
+        Dim sql = form("query")
+        If type Is Nothing OrElse sql Is Nothing Then
             Reply(ctx, 400, "type and query expected")
             Return
         End If
-        Dim type = body.Substring(5, q - 5)
         Dim vb = ctx.Request.RawUrl.Split("?"c)(0).EndsWith("/queryvb.php")
-        Dim sql = body.Substring(q + 7)
-        If vb Then sql = WebUtility.UrlDecode(sql)
 
         Using cn = OpenDb(), cmd As New MySqlCommand(sql, cn)
             If type = "1" Then

@@ -183,16 +183,19 @@ Public Class Class_Data_Safe
             req.Method = "POST"
             req.ContentLength = bytedata.Length
 
-            Dim stream As Stream = req.GetRequestStream()
-            stream.Write(bytedata, 0, bytedata.Length)
-            stream.Close()
+            Using stream As Stream = req.GetRequestStream()
+                stream.Write(bytedata, 0, bytedata.Length)
+                stream.Close()
+            End Using
 
-            Dim response As HttpWebResponse = TryCast(req.GetResponse(), HttpWebResponse)
-            Dim sr As New StreamReader(response.GetResponseStream, System.Text.Encoding.GetEncoding("UTF-8"))
-            Dim result As String = sr.ReadToEnd()
-            sr.Close()
-            response.Close()
-            Return result
+            Using response As HttpWebResponse = TryCast(req.GetResponse(), HttpWebResponse)
+                Using sr As New StreamReader(response.GetResponseStream, System.Text.Encoding.GetEncoding("UTF-8"))
+                    Dim result As String = sr.ReadToEnd()
+                    sr.Close()
+                    response.Close()
+                    Return result
+                End Using
+            End Using
         Catch
             Return String.Empty
         End Try
@@ -308,15 +311,18 @@ Public Class Class_Data
             req.ContentType = "application/x-www-form-urlencoded;charset=UTF-8"
             req.Method = "POST"
             req.ContentLength = bytedata.Length
-            Dim stream As Stream = req.GetRequestStream()
-            stream.Write(bytedata, 0, bytedata.Length)
-            stream.Close()
-            Dim response As HttpWebResponse = CType(req.GetResponse(), HttpWebResponse)
-            Dim sr As New StreamReader(response.GetResponseStream, System.Text.Encoding.GetEncoding("UTF-8"))
-            Dim result As String = sr.ReadToEnd()
-            sr.Close()
-            response.Close()
-            Return result
+            Using stream As Stream = req.GetRequestStream()
+                stream.Write(bytedata, 0, bytedata.Length)
+                stream.Close()
+            End Using
+            Using response As HttpWebResponse = CType(req.GetResponse(), HttpWebResponse)
+                Using sr As New StreamReader(response.GetResponseStream, System.Text.Encoding.GetEncoding("UTF-8"))
+                    Dim result As String = sr.ReadToEnd()
+                    sr.Close()
+                    response.Close()
+                    Return result
+                End Using
+            End Using
         Catch
             Return String.Empty
         End Try

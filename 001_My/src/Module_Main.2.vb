@@ -99,8 +99,11 @@ Module Module_Process
             Dim proc As System.Diagnostics.Process
             For Each proc In System.Diagnostics.Process.GetProcesses
                 If proc.ProcessName = process_name Then
-                    proc.Kill()
-                    proc.WaitForExit(5000)
+                    Try
+                        proc.Kill()
+                        proc.WaitForExit(5000)
+                    Catch
+                    End Try
                 End If
             Next
         Catch

@@ -167,7 +167,9 @@ Public Class Class_Data_Safe
                     Return result
                 End Using
             End Using
-        Catch
+        Catch ex As Exception
+            Dim wex = TryCast(ex, WebException)
+            If wex IsNot Nothing AndAlso wex.Response IsNot Nothing Then wex.Response.Close()
             Return String.Empty
         End Try
     End Function
@@ -196,7 +198,9 @@ Public Class Class_Data_Safe
                     Return result
                 End Using
             End Using
-        Catch
+        Catch ex As Exception
+            Dim wex = TryCast(ex, WebException)
+            If wex IsNot Nothing AndAlso wex.Response IsNot Nothing Then wex.Response.Close()
             Return String.Empty
         End Try
     End Function
@@ -323,7 +327,9 @@ Public Class Class_Data
                     Return result
                 End Using
             End Using
-        Catch
+        Catch ex As Exception
+            Dim wex = TryCast(ex, WebException)
+            If wex IsNot Nothing AndAlso wex.Response IsNot Nothing Then wex.Response.Close()
             Return String.Empty
         End Try
     End Function

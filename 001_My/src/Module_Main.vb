@@ -903,6 +903,8 @@ Module Module_Main
 			reader.Close()
 			Return responseText
 		Catch ex As Exception
+			Dim wex = TryCast(ex, WebException)
+			If wex IsNot Nothing AndAlso wex.Response IsNot Nothing Then wex.Response.Close()
 			MessageBox.Show(ex.Message)
 			Return Nothing
 		Finally

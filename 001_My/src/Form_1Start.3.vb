@@ -154,7 +154,7 @@ Skip:
         Dim v As FarPoint.Win.Spread.Model.CellRange = FpMy.ActiveSheet.GetSelection(0)
         ' _currentSelection is set only by DragOver, so a drop with no earlier DragOver over FpMy
         ' changes nothing.
-        If _currentSelection IsNot Nothing Then
+        If _currentSelection IsNot Nothing AndAlso _range IsNot Nothing Then
             ' Pastes into the selection that DragOver placed under the pointer.
             FpMy.ActiveSheet.SetClip(v.Row, v.Column, v.RowCount, v.ColumnCount, s)
             FpE.ActiveSheet.RemoveSelection(_range.Row, _range.Column, _range.RowCount, _range.ColumnCount)

@@ -112,6 +112,7 @@ Partial Public Class Form_1Start
             FpE.ActiveSheet.Cells(i, 4).Text = ""  '마지막칸
             FpE.ActiveSheet.Cells(i, 5).Text = ""
             FpE.ActiveSheet.Cells(i, 3).ForeColor = Color.Black
+            FpE.ActiveSheet.Cells(i, 4).ForeColor = Color.Black
         Next
 
         '조회파트

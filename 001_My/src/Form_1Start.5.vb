@@ -297,6 +297,8 @@ Partial Public Class Form_1Start
             FpE.ActiveSheet.Cells(i, 3).Text = ""
             FpE.ActiveSheet.Cells(i, 4).Text = ""
             FpE.ActiveSheet.Cells(i, 5).Text = ""
+            FpE.ActiveSheet.Cells(i, 3).ForeColor = Color.Black
+            FpE.ActiveSheet.Cells(i, 4).ForeColor = Color.Black
         Next
 
         If Mid(내아이디, 1, 1) = "전" Then

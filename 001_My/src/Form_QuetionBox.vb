@@ -9,6 +9,9 @@ Public Class Form_QuetionBox
 
     Private Sub MiniQuetionBox_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
         Call ReduceMemory()
+    End Sub
+
+    Private Sub MiniQuetionBox_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
         Call MyBase.Dispose()
     End Sub
 

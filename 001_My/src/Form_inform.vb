@@ -18,7 +18,7 @@ Public Class Form_inform
         If e.KeyCode = Keys.Escape Then Me.Close()
     End Sub
 
-    Private Sub Form_inform_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Form_inform_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         MyBase.Dispose()
     End Sub
 

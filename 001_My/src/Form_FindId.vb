@@ -5,8 +5,10 @@ Public Class Form_FindId
 
         ReduceMemory()
 
-        MyBase.Dispose()
+    End Sub
 
+    Private Sub MiniMessageBox_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        MyBase.Dispose()
     End Sub
 
     Private Sub MiniMessageBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown

@@ -260,7 +260,7 @@ Module Module_Registry
     ''' </summary>
     Public Sub hwpReg(ByVal KeyString As String, ByVal KeyName As String)
         Dim reg As RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\HNC\HwpCtrl", True)
-        reg.CreateSubKey("Modules")
+        reg.CreateSubKey("Modules").Close()
         reg.Close()
 
         reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\HNC\HwpCtrl\Modules", True)

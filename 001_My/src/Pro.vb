@@ -55,7 +55,7 @@ Public Class Pro
 
 		PictureBox_Close.Image = My.Resources.Resource_Messenger.닫기1
 
-		Me.Close()
+		If PictureBox_Close.ClientRectangle.Contains(e.Location) Then Me.Close()
 
 	End Sub
 

@@ -179,7 +179,7 @@ Public Class Form_Exception
     End Sub
     Private Sub PictureBox_Close_MouseUp(sender As Object, e As MouseEventArgs) Handles PictureBox_Close.MouseUp
         PictureBox_Close.Image = Resource_Messenger.닫기1
-        Close()
+        If e Is Nothing OrElse PictureBox_Close.ClientRectangle.Contains(e.Location) Then Close()
     End Sub
 
     '크기조절
@@ -320,7 +320,7 @@ Public Class Form_Exception
         Application.DoEvents()
         Process.Start(Application.StartupPath & ".\Together_system.exe")
         Application.DoEvents()
-        ' The handler ignores its arguments, so passing Nothing works; it closes the form and ends
+        ' The handler closes at once when given Nothing for its arguments; it closes the form and ends
         ' the process while the reinstaller keeps running.
         PictureBox_Close_MouseUp(Nothing, Nothing)
     End Sub

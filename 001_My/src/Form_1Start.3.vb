@@ -109,6 +109,7 @@ Partial Public Class Form_1Start
     End Sub
 
     Private Sub PictureBox_Close_MouseUp(sender As Object, e As MouseEventArgs) Handles PictureBox_Close.MouseUp
+        If Not PictureBox_Close.ClientRectangle.Contains(e.Location) Then Exit Sub
 
         ' These start values close the window without launching the companion program.
         If 내예문시작점 = "주간학습" Then

@@ -32,6 +32,29 @@ Public Class AccountTests
     End Sub
 
     <Fact>
+    Public Sub Register_StoresThePasswordAndTheNameAsTyped()
+        Dim id = "new" & Guid.NewGuid().ToString("N").Substring(0, 10) & "@test.example"
+        Try
+            Using d As New Dialogs
+                Dim f As New Form_Registry()
+                f.Show()
+                Pump()
+                Find(Of TextBox)(f, "TextBox2").Text = "홍길동"
+                Find(Of TextBox)(f, "TextBox3").Text = "sub" & Session.Run
+                Find(Of TextBox)(f, "TextBox5").Text = id
+                Find(Of TextBox)(f, "TextBox4").Text = "pa&ss+wo%rd1"
+                Find(Of TextBox)(f, "TextBox1").Text = "pa&ss+wo%rd1"
+                Click(Find(Of Button)(f, "Button48"))
+                Assert.StartsWith("아이디 등록 성공", d.Last)
+                Assert.Equal("1", Db.Scalar("select count(*) from g5_member_Lanlenix where mb_id = @p0 and mb_password = password(@p1)", id, "pa&ss+wo%rd1"))
+                Assert.Equal("홍길동로 가입함", Db.Scalar("select change_info from member_change_hist where req_member = @p0", id))
+            End Using
+        Finally
+            Db.Drop(id)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Register_AnIdThatExists_IsRefused()
         WithMember(Sub(id, d)
             Registration(id, "password1", "password1")

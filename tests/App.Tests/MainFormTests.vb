@@ -105,6 +105,33 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub Sharing_Box_ShowsADeclinedAnswer_AndTurnsOffOnceTheCancelDateHasPassed()
+        Try
+            WithMember(Sub(id, d)
+                Using k = Registry.CurrentUser.CreateSubKey(Session.Key)
+                    k.SetValue("내예문공유여부", "True")
+                    k.SetValue("내예문공유취소가능날짜", Format(Now.AddDays(-1), "yyyyMMdd"))
+                End Using
+                Dim box = Find(Of CheckBox)(MainForm(id), "CheckBox1")
+                Assert.True(box.Checked)
+                Assert.True(box.Enabled)
+                Click(box)
+                Assert.False(box.Checked)
+                Using k = Registry.CurrentUser.OpenSubKey(Session.Key)
+                    Assert.Equal("False", k.GetValue("내예문공유여부"))
+                End Using
+                d.Answer = False
+                Click(box)
+                Assert.False(box.Checked)
+            End Sub)
+        Finally
+            Using k = Registry.CurrentUser.CreateSubKey(Session.Key)
+                k.SetValue("내예문공유여부", "False")
+            End Using
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SharedList_WithoutConsent_StaysClosed()
         WithMember(Sub(id, d)
             Dim f = MainForm(id)

@@ -914,8 +914,9 @@ Partial Public Class Form_Sido
         requestStream.Write(boundaryByte, 0, boundaryByte.Length)
         requestStream.Close()
 
+        Dim response As HttpWebResponse = Nothing
         Try
-            Dim response As HttpWebResponse = CType(postRequest.GetResponse(), HttpWebResponse)
+            response = CType(postRequest.GetResponse(), HttpWebResponse)
             Dim responseReader As New StreamReader(response.GetResponseStream(), Encoding.Default)
             Dim responseData As String = responseReader.ReadToEnd()
             responseReader.Close()
@@ -923,6 +924,8 @@ Partial Public Class Form_Sido
             Return responseData
         Catch ex As Exception
             EduMsg.Show(ex.Message)
+        Finally
+            If response IsNot Nothing Then response.Close()
         End Try
         Return Nothing
     End Function

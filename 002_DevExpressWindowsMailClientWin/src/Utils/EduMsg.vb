@@ -74,7 +74,7 @@ Public Module EduMsg
         ' A region needs room for the corner arcs. Labels start at their default size, and the
         ' real size arrives through SetBounds, which raises SizeChanged again.
         If w <= 2 OrElse h <= 2 Then Return
-        Dim gp As New System.Drawing.Drawing2D.GraphicsPath
+        Using gp As New System.Drawing.Drawing2D.GraphicsPath
         ' Arcs take a diameter, so radius 8 gives 16×16 corner boxes. The -1 keeps the right and
         ' bottom arcs inside the last pixel column and row.
         Dim d = r * 2
@@ -83,7 +83,10 @@ Public Module EduMsg
         gp.AddArc(w - d - 1, h - d - 1, d, d, 0, 90)
         gp.AddArc(0, h - d - 1, d, d, 90, 90)
         gp.CloseFigure()
+        Dim oldRegion = c.Region
         c.Region = New Region(gp)
+        If oldRegion IsNot Nothing Then oldRegion.Dispose()
+        End Using
     End Sub
 
     Private Function MakeBtn(text As String, bg As Color, fore As Color) As Label

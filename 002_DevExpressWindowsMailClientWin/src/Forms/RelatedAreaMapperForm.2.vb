@@ -87,7 +87,7 @@ Partial Public Class RelatedAreaMapperForm
         ' radius 10 on a 15 x 40 control gives d = min(20, 15) = 15.
         Dim d As Integer = Math.Min(radius * 2, Math.Min(c.Width, c.Height))
         If d < 2 Then Return
-        Dim gp As New GraphicsPath()
+        Using gp As New GraphicsPath()
         ' The arcs go clockwise: top-left from 180°, top-right from 270°, bottom-right from 0°,
         ' bottom-left from 90°. CloseFigure joins the last arc back to the first.
         gp.AddArc(0, 0, d, d, 180, 90)
@@ -96,7 +96,10 @@ Partial Public Class RelatedAreaMapperForm
         gp.AddArc(0, c.Height - d, d, d, 90, 90)
         gp.CloseFigure()
         ' Each call replaces the control's earlier Region, so the shape follows the current size.
+        Dim oldRegion = c.Region
         c.Region = New Region(gp)
+        If oldRegion IsNot Nothing Then oldRegion.Dispose()
+        End Using
     End Sub
 
     ' ═════════════════════════════════════════════════════════════════════════

@@ -194,7 +194,7 @@ Public Class OriginalManagerForm
         ' The radius is clamped to half the shorter side. For a 150×36 button with radius 18 it
         ' stays 18; for a button 30 high it becomes 15.
         Dim rd As Integer = Math.Min(radius, Math.Min(b.Width, b.Height) \ 2)
-        Dim path As New GraphicsPath()
+        Using path As New GraphicsPath()
         path.AddArc(0, 0, rd * 2, rd * 2, 180, 90)
         ' The -1 offsets keep the right and bottom arcs inside the button's last pixel column and
         ' row.
@@ -202,7 +202,10 @@ Public Class OriginalManagerForm
         path.AddArc(b.Width - rd * 2 - 1, b.Height - rd * 2 - 1, rd * 2, rd * 2, 0, 90)
         path.AddArc(0, b.Height - rd * 2 - 1, rd * 2, rd * 2, 90, 90)
         path.CloseFigure()
+        Dim oldRegion = b.Region
         b.Region = New Region(path)
+        If oldRegion IsNot Nothing Then oldRegion.Dispose()
+        End Using
     End Sub
 #End Region
 

@@ -109,6 +109,28 @@ Public Class DataServiceTests
     End Sub
 
     <Fact>
+    Public Sub GradeEvents_SavedIntoATableOfAnOlderLayout_KeepTheOtherGradesEvents()
+        ' 학년행사 as an older program made it (no 업무부서 and later columns), holding a grade 4 event
+        Using cn = EasyEduDb.GetConnection(), cmd = cn.CreateCommand()
+            cmd.CommandText = "ALTER TABLE 학년행사 RENAME TO 학년행사_시험보관;" &
+                "CREATE TABLE 학년행사 (id INTEGER PRIMARY KEY AUTOINCREMENT, 학년 INTEGER NOT NULL, 순번 INTEGER, 날짜 TEXT NOT NULL, " &
+                "요일 TEXT, 행사명 TEXT NOT NULL, 시작시간 TEXT, 종료시간 TEXT, 적용과목 TEXT);" &
+                "INSERT INTO 학년행사 (학년,순번,날짜,요일,행사명,시작시간,종료시간) VALUES (4,0,'2027-05-05','수','4학년 소풍','','')"
+            cmd.ExecuteNonQuery()
+        End Using
+        Try
+            EasyEduDb.Save학년행사(3, Table("순번,날짜,요일,행사명,비고", {"1", "2027-05-06", "목", "현장체험학습", "3학년 것"}))
+            Assert.Equal("3학년 것", EasyEduDb.Get학년행사(3).Rows(0)("비고"))
+            Assert.Equal("4학년 소풍", Assert.Single(EasyEduDb.Get학년행사(4).Rows.Cast(Of DataRow)())("행사명"))
+        Finally
+            Using cn = EasyEduDb.GetConnection(), cmd = cn.CreateCommand()
+                cmd.CommandText = "DROP TABLE 학년행사; ALTER TABLE 학년행사_시험보관 RENAME TO 학년행사"
+                cmd.ExecuteNonQuery()
+            End Using
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SchoolNotice_Saved_ShowsOnTheBoard_AndIsGoneOnceDeleted()
         Dim title = "운동회 안내 " & Guid.NewGuid().ToString("N").Substring(0, 8)
         ' as NoticeAdminForm [저장] sends a new school notice

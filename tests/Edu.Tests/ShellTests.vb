@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 Imports DevExpress.WindowsMailClient.Win
+Imports DevExpress.WindowsMailClient.Win.Data
 Imports DevExpress.WindowsMailClient.Win.Forms
 Imports DevExpress.WindowsMailClient.Win.Services
 
@@ -118,6 +119,19 @@ Public Class ShellTests
             f.Button2.PerformClick()                                  ' "이미 있습니다 … 변경하시겠습니까?" → 예
             Assert.True(f.Panel7.Visible)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClassList_ListsEveryClassOfAGradeBeforeTheNextGrade_AlsoPastClass11()
+        Dim 새것 = {"5-13", "6-2"}.Where(Function(id) EasyEduDb.Get학반ById(id) Is Nothing).ToList()
+        EasyEduDb.Save학반(5, 13, "오선생", False, "")
+        EasyEduDb.Save학반(6, 2, "육선생", False, "")
+        Try
+            Dim ids = EasyEduDb.Get학반목록().Rows.Cast(Of DataRow)().Select(Function(r) r("아이디").ToString()).ToList()
+            Assert.True(ids.IndexOf("5-13") < ids.IndexOf("6-2"), String.Join(",", ids))
+        Finally
+            For Each id In 새것 : EasyEduDb.Delete학반ById(id) : Next
+        End Try
     End Sub
 
     <Fact>

@@ -267,6 +267,7 @@ Partial Public Class SiganpyoAdjustForm
         For Each r As DataRow In dt.Rows
             Dim sect As String = r("학기구분").ToString()
             Dim subj As String = r("교과명").ToString()
+            If Not IsNumeric(r("증감시수")) Then Continue For
             Dim sisu As Integer = Convert.ToInt32(r("증감시수"))
             If Not activeSubjMap.ContainsKey(subj) Then Continue For
             Dim col As Integer = activeSubjMap(subj)
@@ -326,6 +327,7 @@ Partial Public Class SiganpyoAdjustForm
                 Dim subj As String = r("교과명").ToString()
                 If Not activeSubjMap.ContainsKey(subj) Then Continue For
                 Dim col As Integer = activeSubjMap(subj)
+                If Not IsNumeric(r("증감시수")) Then Continue For
                 Dim sisu As Integer = Convert.ToInt32(r("증감시수"))
                 ' A zero change writes nothing, so the cell keeps its earlier content. ApplyDbData
                 ' writes "0" instead.

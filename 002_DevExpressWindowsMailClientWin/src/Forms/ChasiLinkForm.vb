@@ -407,7 +407,7 @@ Public Class ChasiLinkForm
         If backup = "" Then EduMsg.Show(Me, "옛 링크 원본 백업(프로그램자료\DB백업\tb_kyo1_사랑해요원본_*.sqlite)이 없습니다.", Me.Text) : Return
         ' This commits a pending edit so the import treats that cell as already filled.
         dgv.EndEdit()
-        Dim could As Integer = 0, changed As Integer = ImportOldLinks(_rows, Grade(), Hakki(), SelectedCode(), If(cboPub.SelectedItem, "").ToString, backup, could)
+        Dim could As Integer = 0, changed As Integer = ImportOldLinks(_rows, _loadedGrade, _loadedHakki, _loadedCode, _loadedPub, backup, could)
         ' Dirty is set from the returned count rather than from grid edit events.
         dgv.Refresh() : If changed > 0 Then _dirty = True
         lblStatus.Text = "옛 링크 후보 " & could & "행 중 " & changed & "행에 채움(소단원+쪽수 일치) · 링크 있는 행 " & CountLinked() & If(changed > 0, " — [저장]을 눌러야 서버에 반영됩니다.", "")

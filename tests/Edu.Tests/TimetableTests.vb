@@ -311,6 +311,33 @@ Public Class TimetableTests
     End Sub
 
     <Fact>
+    Public Sub BigyoTimePlan_FillingAGradeWithNoClassList_FillsTheFiveClassesTheTableShows()
+        EduEnv.Init(학년, 반)
+        Dim 학교 = AppSettings.gSchool
+        AppSettings.gSchool = 새학교("일괄")          ' no class list registered: the table shows five classes a grade
+        Try
+            Using 닫개 = 대화닫기(), f As New BigyoTimePlanForm()
+                f.Show()
+                f.cboG1.SelectedIndex = 2 : f.cboG2.SelectedIndex = 2 : f.txtHours.Text = "3"     ' 3학년, 3시간
+                f.btnFill.PerformClick()
+                Assert.Equal({"3", "3", "3", "3", "3", ""}, Enumerable.Range(17, 6).Select(Function(c) f.fpBigyo.ActiveSheet.Cells(2, c).Text).ToArray())
+            End Using
+        Finally
+            AppSettings.gSchool = 학교
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BasicTimetable_TheTwoSemesterSummaries_SitSideBySide()
+        EduEnv.Init(학년, 반)
+        Using 닫개 = 대화닫기(), f As New BasicTimetableForm()
+            f.Show()
+            Assert.True(f.pnlSummary1.Visible AndAlso f.pnlSummary2.Visible)
+            Assert.True(f.pnlSummary1.Right <= f.pnlSummary2.Left, f.pnlSummary1.Bounds.ToString() & " / " & f.pnlSummary2.Bounds.ToString())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ASchoolWithoutAPlanOfItsOwn_ShowsNoOtherSchoolsSpecialistLessons()
         EduEnv.Init(학년, 반)
         Dim 시도 = AppSettings.gCity, 학교 = AppSettings.gSchool, 해 = AppSettings.gYear, 다른 = 새학교("다른")

@@ -230,6 +230,7 @@ Namespace Forms
             ' '만들기' 클릭 시 실제 투표 전송
             AddHandler btnOk.Click, Sub()
                                         Dim q As String = txtQ.Text.Trim()
+                                        If q = "질문을 입력하세요" Then q = ""
                                         Dim opts As New List(Of String)()
                                         Dim nText As Integer = 0
                                         For k As Integer = 0 To 4

@@ -152,4 +152,42 @@ Public Class ChatTests
         Room(1)
         Assert.Equal("fixed next version", MyReportsForm.내보고가져오기(100).Single(Function(x) x.Num = num).답변)
     End Sub
+
+    <Fact>
+    Public Sub Poll_WithQuestionAndTwoOptionsTyped_IsSentWithThoseTwoOptionsOnly()
+        Room(1)
+        Dim q = "poll " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim until = Sub(ok As Func(Of Boolean))
+                        Dim t0 = Date.Now
+                        While Not ok() AndAlso (Date.Now - t0).TotalSeconds < 10 : Application.DoEvents() : Thread.Sleep(100) : End While
+                    End Sub
+        Dim f As New ChatForm()
+        ' Fills the poll dialog as a user would (the three optional boxes left untouched) and presses 만들기.
+        Dim fill As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler fill.Tick, Sub()
+                                  Dim dlg = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Modal AndAlso x IsNot f)
+                                  If dlg Is Nothing Then Return
+                                  fill.Stop()
+                                  Dim boxes = dlg.Controls.OfType(Of TextBox)().ToList()   ' the question, then the five options
+                                  boxes(0).Text = q : boxes(1).Text = "A" : boxes(2).Text = "B"
+                                  dlg.Controls.OfType(Of Button)().Single(Function(b) b.Text = "만들기").PerformClick()
+                              End Sub
+        Try
+            ChatWebApi.PendingRoom = "school"
+            f.Show()
+            Dim pollBtn = f.inputPanel.Controls.OfType(Of Button)().Single(Function(b) b.Text = "투표")
+            until(Function() pollBtn.Visible)
+            fill.Start()
+            pollBtn.PerformClick()
+            Dim sent As ChatMsg = Nothing
+            until(Function()
+                      sent = New PollingTransport().LoadRecent("school").FirstOrDefault(Function(m) If(m.Content, "").Contains(q))
+                      Return sent IsNot Nothing
+                  End Function)
+            Assert.NotNull(sent)
+            Assert.Equal({"[[POLL]]", "anon", q, "A", "B"}, sent.Content.Split(ChrW(10)))
+        Finally
+            fill.Dispose() : f.Close()
+        End Try
+    End Sub
 End Class

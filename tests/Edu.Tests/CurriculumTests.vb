@@ -203,4 +203,29 @@ Public Class CurriculumTests
             CleanUp()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub EditForm_IncreaseLesson_MovesTheRowAboveAnEventRowPastIt()
+        EduEnv.Init(Hak, 2)
+        Try
+            SaveAnnualTimetable()
+            SaveCurriculum("2학기", {"1. 재미있는 말", "1/4", "시 읽기", ""}, {"1. 재미있는 말", "2/4", "시 낭송하기", ""},
+                           {"1. 재미있는 말", "3/4", "운동회", ""}, {"1. 재미있는 말", "4/4", "시 쓰기", ""})
+            Using 닫개 = 대화닫기(), f As New EduCurriculumEditForm("2학기", "국")
+                f.Show() : Application.DoEvents()
+                Dim s = f.fpSpread.ActiveSheet
+                Dim rowOf = Function(t As String) Enumerable.Range(0, s.RowCount).First(Function(r) CurriculumSeedBuilder.CurriCell(s, r, 31) = t)
+                Dim ev = rowOf("운동회")
+                ' 운동회 줄은 행사 줄: 시수증배에 밀리지 않는다
+                s.Cells(ev, 0).ForeColor = AppSettings.ClrEventFg
+                s.SetActiveCell(rowOf("시 읽기"), 31)
+                f.btn증배.PerformClick()
+                ' 행사 줄 바로 위의 '시 낭송하기'는 사라지지 않고 행사 줄 너머로 내려간다
+                Assert.Equal("운동회", CurriculumSeedBuilder.CurriCell(s, ev, 31))
+                Assert.Equal("시 낭송하기", CurriculumSeedBuilder.CurriCell(s, ev + 1, 31))
+            End Using
+        Finally
+            CleanUp()
+        End Try
+    End Sub
 End Class

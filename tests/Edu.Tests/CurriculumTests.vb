@@ -228,4 +228,21 @@ Public Class CurriculumTests
             CleanUp()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ChangcheSummary_DatesJanuaryWeeksInTheNextYear_InTheFirstSemesterToo()
+        EduEnv.Init(Hak, 2)
+        Try
+            ' 학년도 이듬해 1월 첫 월요일 주 — 연간시간표는 두 학기를 모두 담는다
+            Dim jan As New Date(CInt(AppSettings.gYear) + 1, 1, 1)
+            While jan.DayOfWeek <> DayOfWeek.Monday : jan = jan.AddDays(1) : End While
+            EasyEduDb.Save연간시간표2(Hak, 2, "연간", AppSettings.gYear, "", "{""weeks"":[" & Week(1, jan, Day("창"), Day(), Day(), "") & "]}")
+            Using 닫개 = 대화닫기(), f As New EduCurriculumEditForm("1학기", "종")
+                f.Show() : Application.DoEvents()
+                Assert.Equal(jan.Month & "." & jan.Day & "(월)-1", f.fpSpread.ActiveSheet.RowHeader.Cells(1, 0).Value)
+            End Using
+        Finally
+            CleanUp()
+        End Try
+    End Sub
 End Class

@@ -428,23 +428,28 @@ Public Class SpecialRoomForm
             If Not DB.Connect() Then Return False
 
             DB.Close()
-            ' Rows are replaced wholesale: every row for this region and school is deleted, then
-            ' the list is inserted again in order.
-            DB.Execute($"Delete From TB_CLASS Where xSido='{Esc(sido)}' And xSchool='{Esc(schoolFull)}'")
+            DB.Execute("START TRANSACTION")
+            DB.Close()
+            ' Rows are replaced wholesale in one transaction: every row for this region and school
+            ' is deleted, then the list is inserted again in order; a failure rolls both back.
+            If Not DB.Execute($"Delete From TB_CLASS Where xSido='{Esc(sido)}' And xSchool='{Esc(schoolFull)}'") Then Throw New Exception("TB_CLASS 삭제 실패")
             Dim idx As Integer = 0
             For Each t In rooms
                 DB.Close()
                 ' xNum is the list position starting at 0. The load query orders by xNum, so the
                 ' saved order comes back unchanged.
-                DB.Execute($"Insert Into TB_CLASS (xNum, xSido, xSchool, xTName, xCount, xDesc) Values ('{idx}', '{Esc(sido)}', '{Esc(schoolFull)}', '{Esc(t.Item1)}', {t.Item2}, '{Esc(t.Item3)}')")
+                If Not DB.Execute($"Insert Into TB_CLASS (xNum, xSido, xSchool, xTName, xCount, xDesc) Values ('{idx}', '{Esc(sido)}', '{Esc(schoolFull)}', '{Esc(t.Item1)}', {t.Item2}, '{Esc(t.Item3)}')") Then Throw New Exception("TB_CLASS 저장 실패")
                 idx += 1
             Next
+            DB.Close()
+            DB.Execute("COMMIT")
             DB.Close()
             DB.Exit()
             Return True
         Catch
             Try
                 DB.Close()
+                DB.Execute("ROLLBACK")
             Catch
             End Try
             Try

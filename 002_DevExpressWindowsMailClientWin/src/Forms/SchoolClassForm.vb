@@ -479,6 +479,8 @@ Public Class SchoolClassForm
                 EscSql(city), EscSql(school))
 
             db.Close()
+            db.Execute("START TRANSACTION")
+            db.Close()
             db.Execute(sqlDel)
 
             Dim ws As SheetView = fp1.ActiveSheet
@@ -546,9 +548,16 @@ Public Class SchoolClassForm
                     "(area, school_name, grade, class, sort, mb_id, insrt_dt, updt_dt, year) VALUES " &
                      String.Join(",", values)
                 db.Close()
-                db.Execute(sqlIns)
+                If Not db.Execute(sqlIns) Then
+                    ' The delete is undone, so the rows saved before stay.
+                    db.Close() : db.Execute("ROLLBACK") : db.Exit()
+                    EduMsg.Show("웹 DB 저장 실패", "오류", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Return
+                End If
             End If
 
+            db.Close()
+            db.Execute("COMMIT")
             db.Exit()
             Try
                 Dim bakDir As String = IO.Path.Combine(AppSettings.GetBasePath(), "프로그램자료", "백업", "학반설정")

@@ -722,7 +722,9 @@ Public Class TextbookSelectForm
                         Dim web As New MariaDB()
                         web.DBConnect = LegacyWebDb.Conn
                         If web.Connect() Then
-                            Dim savedCount = 0
+                            Dim savedCount = 0, insFail = False
+                            web.Close()
+                            web.Execute("START TRANSACTION")
                             For Each subName As String In subjects
                                 Dim myid = MakeMyId(subName)
                                 Dim val = If(allSubjectCombos(subName).Text, "")
@@ -732,12 +734,17 @@ Public Class TextbookSelectForm
                                     web.Close()
                                     If web.Execute("INSERT INTO gum (myid, gum, Bigo) VALUES ('" & myid.Replace("'", "''") & "', '" & val.Replace("'", "''") & "', '" & stamp.Replace("'", "''") & "')") Then
                                         savedCount += 1
+                                    Else
+                                        insFail = True : Exit For
                                     End If
                                 End If
                             Next
+                            ' A failed insert rolls back every delete, so the rows saved before stay.
+                            web.Close()
+                            web.Execute(If(insFail, "ROLLBACK", "COMMIT"))
                             web.Close()
                             web.Exit()
-                            webOk = savedCount & "건 웹 저장"
+                            webOk = If(insFail, "웹 저장 실패", savedCount & "건 웹 저장")
                         Else
                             webOk = "웹 연결 실패"
                         End If

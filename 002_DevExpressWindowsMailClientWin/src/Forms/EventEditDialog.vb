@@ -1024,25 +1024,29 @@ Namespace Forms
                                          EventDate.Day.ToString("00") & "%"
                 Using conn = EasyEduDb.GetConnection()
                     ' Unlike save, this removes every event on the date (for a grade, every event
-                    ' of that grade on the date), not just the one shown. Each branch runs a
-                    ' single DELETE.
-                    If EventSource = "학교행사" Then
-                        ' 학교행사: 날짜 linked → 해당 날짜의 모든 행 삭제
-                        Using cmd As New SQLiteCommand(
-                            "DELETE FROM 학교행사 WHERE 날짜 LIKE @dateLike", conn)
-                            cmd.Parameters.AddWithValue("@dateLike", dateLike)
-                            cmd.ExecuteNonQuery()
-                        End Using
-                    Else
-                        ' 학년행사: 학년 분리 테이블 → 해당 날짜의 모든 행 삭제
-                        Dim g = GetGradeFromSource()
-                        Using cmd As New SQLiteCommand(
-                            "DELETE FROM 학년행사 WHERE 학년=@학년 AND 날짜 LIKE @dateLike", conn)
-                            cmd.Parameters.AddWithValue("@학년", g)
-                            cmd.Parameters.AddWithValue("@dateLike", dateLike)
-                            cmd.ExecuteNonQuery()
-                        End Using
-                    End If
+                    ' of that grade on the date), not just the one shown. Each loaded row's own
+                    ' date text is matched too, so a date stored as "2027.5.4" is also removed.
+                    For Each rowDate In dateEvents.Select(Function(r) r("날짜").ToString()).Distinct().DefaultIfEmpty(EventDate.ToString("yyyy.MM.dd"))
+                        If EventSource = "학교행사" Then
+                            ' 학교행사: 날짜 linked → 해당 날짜의 모든 행 삭제
+                            Using cmd As New SQLiteCommand(
+                                "DELETE FROM 학교행사 WHERE 날짜 LIKE @dateLike OR 날짜=@rowDate", conn)
+                                cmd.Parameters.AddWithValue("@dateLike", dateLike)
+                                cmd.Parameters.AddWithValue("@rowDate", rowDate)
+                                cmd.ExecuteNonQuery()
+                            End Using
+                        Else
+                            ' 학년행사: 학년 분리 테이블 → 해당 날짜의 모든 행 삭제
+                            Dim g = GetGradeFromSource()
+                            Using cmd As New SQLiteCommand(
+                                "DELETE FROM 학년행사 WHERE 학년=@학년 AND (날짜 LIKE @dateLike OR 날짜=@rowDate)", conn)
+                                cmd.Parameters.AddWithValue("@학년", g)
+                                cmd.Parameters.AddWithValue("@dateLike", dateLike)
+                                cmd.Parameters.AddWithValue("@rowDate", rowDate)
+                                cmd.ExecuteNonQuery()
+                            End Using
+                        End If
+                    Next
                 End Using
 
                 DataChanged = True

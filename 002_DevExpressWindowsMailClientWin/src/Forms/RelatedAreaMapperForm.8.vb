@@ -216,9 +216,11 @@ Partial Public Class RelatedAreaMapperForm
         diffState = New AreaDiffState(diffState)
         Dim summary As DataTable = Nothing
         Try
-            ' A failed load is treated the same as an empty list.
+            ' A failed load is reported as an error, and Nothing is returned.
             summary = RelatedAreaService.GetStatusSummary(thak)
-        Catch
+        Catch ex As Exception
+            EduMsg.Show(Me, "관련영역 현황 조회 오류: " & ex.Message, "관련영역 자동추가조정", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Return Nothing
         End Try
         Dim handlers As AdjustPanelHandlers = Nothing
         If summary Is Nothing OrElse summary.Rows.Count = 0 Then

@@ -106,6 +106,28 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
+    Public Sub 행사편집창에서_같은날_두번째_행사를_고쳐_저장하면_그_행사만_바뀐다()
+        EduEnv.Init(3, 1)
+        잠시(AddressOf EasyEduDb.Get학교행사, AddressOf EasyEduDb.Save학교행사,
+            Sub()
+                ' 두 번째 행사는 한 자리 월·일 날짜와 학년 표시 O로 적혀 있다 (예시 자료의 꼴)
+                EasyEduDb.Save학교행사(Table("날짜,행사명,적용학년,학년1,학년2,학년3,학년4,학년5,학년6,시작시간,종료시간,적용과목",
+                    {"2027.05.04", "체육대회", "전학년", "1", "1", "1", "1", "1", "1", "2교시", "4교시", "행사"},
+                    {"2027.5.4", "학부모상담", "3학년", "", "", "O", "", "", "", "1교시", "1교시", "행사"}))
+                Using 닫개 = 대화닫기(), f As New Forms.EventEditDialog(#5/4/2027#, "학교행사")
+                    f.Show()
+                    Dim 행사명 = DirectCast(f.contentPanel.Controls.Find("txtEvent", True)(0), DevExpress.XtraEditors.ComboBoxEdit)
+                    행사명.EditValue = "학부모상담"
+                    행사명.Text = "학부모 상담주간"
+                    f.btnSave.PerformClick()
+                End Using
+                Dim 그날 = EasyEduDb.Get학교행사().Rows.Cast(Of DataRow)().ToList()   ' 표에는 이 날의 행사만 있다
+                Assert.Equal({"체육대회", "학부모 상담주간"}, 그날.Select(Function(r) r("행사명").ToString()).OrderBy(Function(x) x).ToArray())
+                Assert.Equal("1", 그날.Single(Function(r) r("행사명").ToString() = "학부모 상담주간")("학년3").ToString())
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub 행사표_같은날_겹침과_행사일을_줄마다_짚는다()
         Dim sh As New SheetView() With {.RowCount = 7, .ColumnCount = 6}
         Dim 줄 = Sub(r As Integer, d As String, n As String, s As String, e As String, subj As String)

@@ -180,6 +180,29 @@ Public Class CurriculumTests
     End Sub
 
     <Fact>
+    Public Sub OtherSchoolRelatedAreasOnly_LeavesRowsWithoutAMatchingKeyEmpty()
+        EduEnv.Init(Hak, 2)
+        Try
+            SaveAnnualTimetable()
+            SaveCurriculum("2학기", {"1. 재미있는 말", "1/10", "시 읽기", "인성교육"}, {"1. 재미있는 말", "2/10", "시 낭송하기", ""})
+            ' 가져온 첫 줄은 '시 읽기'와 같은 줄(관련영역은 이미 찼다), 둘째 줄은 우리 시트에 없는 주제
+            Dim rows = RowTable({({"1. 재미있는 말", "1/10", "시 읽기", "안전교육"}), ({"2. 다른 단원", "1/5", "그림 그리기", "환경교육"})})
+            Using 닫개 = 대화닫기(), f As New EduCurriculumEditForm("2학기", "국")
+                f.Show() : Application.DoEvents()
+                GetType(EduCurriculumEditForm).GetMethod("MergeOtherSchoolRows", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                    Invoke(f, {rows, "관련영역만", "다른 학교"})
+                Dim s = f.fpSpread.ActiveSheet
+                Dim k1 = Function(topic As String) CurriculumSeedBuilder.CurriCell(s, Enumerable.Range(0, s.RowCount).First(Function(r) CurriculumSeedBuilder.CurriCell(s, r, 31) = topic), CurriculumSeedBuilder.CurriSubjectColMap("k1"))
+                Assert.Equal("인성교육", k1("시 읽기"))
+                Assert.Equal("", k1("시 낭송하기"))
+                f.Close()
+            End Using
+        Finally
+            CleanUp()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub EditForm_ReopensTheSavedSemester_AndTheYearViewShowsBothSemesters()
         EduEnv.Init(Hak, 2)
         Try

@@ -537,15 +537,16 @@ Partial Public Class HaksaForm
     End Function
 
     Private Sub OnGonghyuCellDoubleClick(sender As Object, e As CellClickEventArgs) Handles fpGonghyu.CellDoubleClick
-        Dim frm As New GonghyuForm()
-        frm.StartPosition = FormStartPosition.Manual
-        frm.Location = Me.Location
-        frm.Size = Me.Size
-        ' Holidays reload, and totals are recalculated, only when the editor closes with OK.
-        If frm.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
-            LoadGonghyu()
-            RecalcAll()
-        End If
+        Using frm As New GonghyuForm()
+            frm.StartPosition = FormStartPosition.Manual
+            frm.Location = Me.Location
+            frm.Size = Me.Size
+            ' Holidays reload, and totals are recalculated, only when the editor closes with OK.
+            If frm.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
+                LoadGonghyu()
+                RecalcAll()
+            End If
+        End Using
     End Sub
 
     ''' <summary>

@@ -62,17 +62,15 @@ Partial Public Class HaksaForm
     End Sub
 
     Private Sub UpdatePlanButtons()
-        ' The red channel of the idle colour comes from CAL_COL2_WIDTH (100), so changing that
-        ' width also changes these buttons.
         btn1An.BackColor = If(currentPlan = 1,
             Color.FromArgb(30, 150, 220),
-            Color.FromArgb(CAL_COL2_WIDTH, 180, 220))
+            Color.FromArgb(100, 180, 220))
         btn2An.BackColor = If(currentPlan = 2,
             Color.FromArgb(30, 150, 220),
-            Color.FromArgb(CAL_COL2_WIDTH, 180, 220))
+            Color.FromArgb(100, 180, 220))
         btn3An.BackColor = If(currentPlan = 3,
             Color.FromArgb(30, 150, 220),
-            Color.FromArgb(CAL_COL2_WIDTH, 180, 220))
+            Color.FromArgb(100, 180, 220))
     End Sub
 
     '==========================================================

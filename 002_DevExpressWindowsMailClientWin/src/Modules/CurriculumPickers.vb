@@ -55,7 +55,7 @@ Module CurriculumPickers
 
         ' Rounds the grade up to an even number for the grade band: 1→2, 2→2, 3→4, 5→6. The
         ' integer division happens before the multiply, which is what makes odd grades round up.
-        Dim y = (grade + 1) \ 2 * 2
+        Dim y = ((grade + 1) \ 2) * 2
         Dim dt As DataTable = Nothing
         Try
             dt = EduApiClient.SeongchwiGet(y, subjCode, "")
@@ -475,9 +475,9 @@ Module CurriculumPickers
         ' A topic that is blank after trimming ends here silently, with no message.
         If topic = "" Then Return False
 
-        ' Same grade band as the achievement standard picker: (grade + 1) \ 2 * 2, so grade 3
+        ' Same grade band as the achievement standard picker: ((grade + 1) \ 2) * 2, so grade 3
         ' gives 4.
-        Dim y = (grade + 1) \ 2 * 2
+        Dim y = ((grade + 1) \ 2) * 2
         Dim sem As Integer = If(hakki.Contains("1"), 1, 2)
 
         '' ─ 서버 호출 ─ (기다리는 동안 대기 커서)

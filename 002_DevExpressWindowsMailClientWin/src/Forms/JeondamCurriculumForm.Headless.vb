@@ -64,7 +64,7 @@ Partial Public Class JeondamCurriculumForm
                 sb.AppendLine($"{currentBan}반 주간세션 {sch.Count}개")
                 Dim dates = BuildTeachingDates(sch)
                 sb.AppendLine($"{fhk} 실제 수업날짜 {dates.Count}개, 앞 8개: " & String.Join(", ", dates.Take(8).Select(Function(d) d.ToString("M/d"))))
-                Dim scGrade As Integer = (thak + 1) \ 2 * 2
+                Dim scGrade As Integer = ((thak + 1) \ 2) * 2
                 Dim seong = EduApiClient.SeongchwiGet(scGrade, currentSubject, "")
                 sb.AppendLine($"성취기준 서버조회({currentSubjectName} {scGrade}학년군): " & If(seong Is Nothing, "null", seong.Rows.Count & "건"))
                 Dim slotPath = GetUndoSlotPath(undoIndex)

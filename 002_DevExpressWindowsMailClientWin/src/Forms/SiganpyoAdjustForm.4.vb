@@ -45,7 +45,7 @@ Partial Public Class SiganpyoAdjustForm
         Dim sheet = fp.ActiveSheet
 
         '학년군 계산 (단일학년과 같은 원리)
-        Dim g앞 As Integer = (grade - 1) \ 2 * 2 + 1
+        Dim g앞 As Integer = ((grade - 1) \ 2) * 2 + 1
         Dim g뒤 As Integer = g앞 + 1
 
         Dim isHighSchool As Boolean = grade <= 2

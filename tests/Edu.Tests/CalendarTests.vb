@@ -63,6 +63,50 @@ Public Class CalendarTests
         Assert.Equal(5, 학사일정계산기.수업일수(#3/1/2027#, #3/7/2027#, New HashSet(Of Date)({#3/1/2027#}), New HashSet(Of Date)({#3/6/2027#})))
     End Sub
 
+    ''' <summary>겨울방학이 2학기 안에 있는 학사일정(12.31 방학 · 2.1 개학 · 2.11 종업)을 넣고 일을 한다.</summary>
+    Private Shared Sub 겨울방학낀달력(일 As Action)
+        달력째로(
+            Sub()
+                EasyEduDb.Save학사일정(0, Table("연도,학기,항목명,날짜,요일,비고",
+                    {"2027", "", "시업식", "2027.03.02", "화", ""}, {"2027", "", "여름방학식", "2027.07.16", "금", ""},
+                    {"2027", "", "여름개학식", "2027.08.18", "수", ""}, {"2027", "", "2학기시작일", "2027.08.18", "수", ""},
+                    {"2027", "", "겨울방학식", "2027.12.31", "금", ""}, {"2027", "", "겨울개학식", "2028.02.01", "화", ""},
+                    {"2027", "", "종업식", "2028.02.11", "금", ""}))
+                일()
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub 겨울방학이_2학기안에_있으면_현황판_2학기_수업일수는_방학을_빼고_학사계산과_같다()
+        겨울방학낀달력(
+            Sub()
+                Dim 휴 = New HashSet(Of Date)(HolidayCalc.학년도공휴일(2027).Select(Function(t) t.Item1))
+                Dim 입력 As New 학사일정입력 With {.시업식 = #3/2/2027#, .여름방학식 = #7/16/2027#, .여름개학식 = #8/18/2027#, .이학기시작일 = #8/18/2027#,
+                    .겨울방학식 = #12/31/2027#, .겨울개학식 = #2/1/2028#, .종업식 = #2/11/2028#}
+                Dim 기대 = 학사일정계산기.학년수업일수(입력, 3, 휴, New HashSet(Of Date)).이학기
+                Using 화면 As New Forms.HaksaDashboardForm()
+                    Dim 이름 = 모든칸(화면).OfType(Of Label)().First(Function(l) l.Text = "2학기 수업일수")
+                    Assert.Equal(기대 & "일", 이름.Parent.Controls(이름.Parent.Controls.IndexOf(이름) + 1).Text)
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub 수업일수_문서의_방학표는_학사일정의_방학날짜로_양끝을_넣어_센다()
+        겨울방학낀달력(
+            Sub()
+                Using 닫개 = 대화닫기(), 화면 As New Forms.HaksaForm()
+                    Dim 글 = File.ReadAllText(화면.BuildSusilsuHtml())
+                    Assert.Contains("2027.07.17(", 글)                      ' 여름방학식 다음 날부터
+                    Assert.Matches("2028\.01\.31\([^)]*\)</td><td class='sum'>31일", 글)   ' 겨울방학 1.1 ~ 1.31 = 31일
+                End Using
+            End Sub)
+    End Sub
+
+    Private Shared Function 모든칸(c As Control) As IEnumerable(Of Control)
+        Return {c}.Concat(c.Controls.Cast(Of Control)().SelectMany(Function(x) 모든칸(x)))
+    End Function
+
     <Fact>
     Public Sub 학년행사는_비교과와_고정시간에_막히고_수업없는날도_알린다()
         달력째로(

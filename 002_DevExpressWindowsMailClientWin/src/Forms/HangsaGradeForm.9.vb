@@ -212,6 +212,7 @@ Partial Public Class HangsaGradeForm
         Try
             ' 지금 상태를 한번 기록 (앞으로 돌아올 수 있도록)
             Grid.Save(GetUndoSlotPath(undoIndex), False)
+            Try : WriteSnapHash(undoIndex, BuildGridValueHash()) : Catch : End Try
             Dim prev As Integer = undoIndex - 1
             If prev < 1 OrElse Not System.IO.File.Exists(GetUndoSlotPath(prev)) Then
                 Utils.EduMsg.Show("더 뒤로 갈 사진이 없습니다.", "되살리기", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -234,6 +235,8 @@ Partial Public Class HangsaGradeForm
     Private Sub UndoRight()  ' → 앞으로 간다 (되돌린 뒤 다시 앞으로)
         If undoIndex < 0 Then Return
         Try
+            Grid.Save(GetUndoSlotPath(undoIndex), False)
+            Try : WriteSnapHash(undoIndex, BuildGridValueHash()) : Catch : End Try
             Dim nxt As Integer = undoIndex + 1
             If Not System.IO.File.Exists(GetUndoSlotPath(nxt)) Then
                 Utils.EduMsg.Show("더 앞으로 갈 사진이 없습니다.", "되살리기", MessageBoxButtons.OK, MessageBoxIcon.Information)

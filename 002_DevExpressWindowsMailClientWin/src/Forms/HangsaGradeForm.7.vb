@@ -440,6 +440,7 @@ Partial Public Class HangsaGradeForm
 
             If result = DialogResult.Yes Then
                 SaveData()
+                If isDirty Then Return
             ElseIf result = DialogResult.Cancel Then
                 Return
             End If

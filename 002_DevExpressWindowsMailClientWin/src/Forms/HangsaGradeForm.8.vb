@@ -313,6 +313,8 @@ Partial Public Class HangsaGradeForm
             Dim answer = EduMsg.Show("현재 학년의 변경사항을 저장하시겠습니까?", "저장 확인", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
             If answer = DialogResult.Yes Then
                 SaveData()
+                ' A save that stopped stays on the current grade, so the edits are not dropped.
+                If isDirty Then isLoading = True : cboGrade.SelectedIndex = thak - 1 : isLoading = False : Exit Sub
             ElseIf answer = DialogResult.Cancel Then
                 ' isLoading stops this handler re-entering when the combo is set back to the
                 ' previous grade.

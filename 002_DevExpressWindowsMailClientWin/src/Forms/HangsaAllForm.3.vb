@@ -175,12 +175,13 @@ Partial Public Class HangsaAllForm
     End Sub
 
     Private Sub OnRefOther(sender As Object, e As EventArgs) Handles btnRefOther.Click
-        Dim browser As New OtherSchoolBrowserForm(
+        Using browser As New OtherSchoolBrowserForm(
             OtherSchoolBrowserForm.RefDomain.SchoolEvent, 0)
-        ' The callback must be set before ShowDialog, because the browser applies rows while it is
-        ' still modal.
-        browser.OnApplyRows = AddressOf AppendReferenceRows
-        browser.ShowDialog(Me)
+            ' The callback must be set before ShowDialog, because the browser applies rows while it is
+            ' still modal.
+            browser.OnApplyRows = AddressOf AppendReferenceRows
+            browser.ShowDialog(Me)
+        End Using
     End Sub
     Public Sub AppendReferenceRows(rows As List(Of Dictionary(Of String, String)))
         If rows Is Nothing OrElse rows.Count = 0 Then Return

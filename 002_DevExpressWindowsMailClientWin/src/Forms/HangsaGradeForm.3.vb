@@ -345,8 +345,8 @@ Partial Public Class HangsaGradeForm
         ' 날짜순 위치에 삽입
         For i = 1 To sv.RowCount - 1
             Dim existDate As String = SafeGetText(sv, i, 1)
-            ' 빈 날짜 행이 있으면 최우선 삽입 후보
-            If existDate = "" Then
+            ' 빈 행(날짜·행사명 모두 빈 행)이 있으면 최우선 삽입 후보
+            If existDate = "" AndAlso SafeGetText(sv, i, 3) = "" Then
                 targetRow = i : Exit For
             End If
             Dim edt As Date

@@ -596,9 +596,9 @@ Namespace Forms
             Dim insertAt As Integer = -1
             For r As Integer = 1 To sv.RowCount - 1
                 Dim s = SafeGetText(sv, r, 1)
-                ' The first row with a blank date, or with a date later than d, becomes the insert
+                ' The first row with a blank date and event, or with a date later than d, becomes the insert
                 ' point. Rows dated the same as d are passed over, so a new row lands after them.
-                If s = "" Then
+                If s = "" AndAlso SafeGetText(sv, r, 3) = "" Then
                     insertAt = r
                     Exit For
                 End If

@@ -224,13 +224,14 @@ Namespace Forms
                 '=== v6: DB에서 로드 (엑셀 파싱단계 제거 - 끝) ===
                 Dim dt As DataTable = Nothing
                 Try
-                    ' The database is initialised only on first use. Any database error leaves dt
-                    ' as Nothing, and the grid shows the empty-list message.
+                    ' The database is initialised only on first use. A database error is passed to
+                    ' the outer handler, which shows it to the user.
                     If EasyEduDb.DbPath = "" Then
                         EasyEduDb.Initialize(AppSettings.GetBasePath())
                     End If
                     dt = EasyEduDb.Get학교행사()
                 Catch
+                    Throw
                 End Try
 
                 If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then

@@ -73,6 +73,7 @@ Partial Public Class HangsaGradeForm
                 .Size = New Size(popW + 12, Math.Min(items.Count * 34 + 10, 500)),
                 .AutoScroll = items.Count * 34 + 10 > 500
             }
+            AddHandler _hsPopup.Disposed, Sub() fnt.Dispose()
 
             Dim y As Integer = 5
             For Each it In items

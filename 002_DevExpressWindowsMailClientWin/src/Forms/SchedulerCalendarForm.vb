@@ -13,7 +13,7 @@ Namespace Forms
 
             ' 학사년도 3월~다음해 2월 기본 날짜 설정
             Dim yearInt As Integer = AppSettings.gYearInt
-            Integer.TryParse(AppSettings.gYear, yearInt)
+            If Not Integer.TryParse(AppSettings.gYear, yearInt) Then yearInt = AppSettings.gYearInt
             ' The school year runs from 1 March to the end of February. For yearInt 2027 this is
             ' 2027-03-01 to 2028-02-29.
             _startDate = New Date(yearInt, 3, 1)
@@ -170,7 +170,7 @@ Namespace Forms
 
                 ' 여름방학 / 겨울방학 추가
                 Dim yearInt = AppSettings.gYearInt
-                Integer.TryParse(AppSettings.gYear, yearInt)
+                If Not Integer.TryParse(AppSettings.gYear, yearInt) Then yearInt = AppSettings.gYearInt
                 ' These are fixed vacation dates. For 2025 they are 2025-07-20 to 08-17 and
                 ' 2025-12-26 to 2026-02-28.
                 Dim vacations = {

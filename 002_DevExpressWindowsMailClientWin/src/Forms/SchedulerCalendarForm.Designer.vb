@@ -17,7 +17,7 @@ Namespace Forms
         Friend WithEvents btnViewWeek As System.Windows.Forms.Button
         Friend WithEvents btnViewMonth As System.Windows.Forms.Button
 
-        Protected Overloads Sub Dispose(ByVal disposing As Boolean)
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If

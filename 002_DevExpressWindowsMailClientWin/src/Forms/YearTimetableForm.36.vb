@@ -378,7 +378,7 @@ Partial Public Class YearTimetableForm
                 Dim _mes As Integer
                 If _mtest0 IsNot Nothing AndAlso Integer.TryParse(_mtest0, _mes) Then
                     Dim _ty As Integer = DateTime.Now.Year
-                    Integer.TryParse(AppSettings.gYear, _ty)
+                    If Not Integer.TryParse(AppSettings.gYear, _ty) Then _ty = DateTime.Now.Year
                     ApplyMonthFocus(_mes)
                     ' Months 3 to 12 belong to the school year's own calendar year; months 1 and 2
                     ' belong to the next year. If gYear does not parse, the current year is used.

@@ -189,7 +189,7 @@ Namespace Modules.Output
             Dim 운영통합 As Integer = 값(운영, "통") ' 통합(바·슬·즐) 학년군 운영시수
             Dim 단위 As String = If(hak <= 2, "1-2", If(hak <= 4, "3-4", "5-6"))
             Dim 편성학년 As Integer = 2026
-            Integer.TryParse(AppSettings.gYear, 편성학년)
+            If Not Integer.TryParse(AppSettings.gYear, 편성학년) Then 편성학년 = 2026
             Dim 후년 As Integer = 편성학년 + If(hak Mod 2 = 1, 1, -1)
 
             Dim sb As New System.Text.StringBuilder

@@ -191,6 +191,35 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
+    Public Sub 학년행사_화면은_다시읽으면_남은줄이_없고_저장을_멈추면_고정시간도_그대로다()
+        달력째로(
+            Sub()
+                잠시(Function() EasyEduDb.Get학년행사(3), Sub(t) EasyEduDb.Save학년행사(3, t),
+                    Sub()
+                        Dim 많이 = Table("날짜,행사명,시작시간,종료시간")
+                        For i As Integer = 1 To 60 : 많이.Rows.Add(#5/3/2027#.AddDays(i \ 3).ToString("yyyy.MM.dd"), "옛행사" & i, "", "") : Next
+                        EasyEduDb.Save학년행사(3, 많이)
+                        Dim 해 = AppSettings.gYear
+                        Using 닫개 = 대화닫기(), 화면 As New Forms.HangsaGradeForm()
+                            ' 다른 화면이 일괄 적용한 뒤 새로 읽으면, 앞서 늘어난 줄(51줄 넘어)에 옛 행사가 남지 않는다
+                            EasyEduDb.Save학년행사(3, Table("날짜,행사명,시작시간,종료시간", {"2027.04.10", "토요체험", "2교시", "3교시"}))
+                            화면.RefreshFromExternal()
+                            Dim 시트 = 화면.Grid.ActiveSheet
+                            Assert.DoesNotContain(Enumerable.Range(1, 시트.RowCount - 1), Function(r) 시트.Cells(r, 3).Text.StartsWith("옛행사"))
+                            ' 수업 없는 날(토) 겹침 정리 물음을 취소하면 저장도, 행사와 겹친 고정시간 해제도 일어나지 않는다
+                            EasyEduDb.Save교과고정시간(3, "1학기", 해, "2027-04-10", "토", 2, "국어", "국", "", "", 1)
+                            Try
+                                화면.지금저장()
+                                Assert.Equal(1, EasyEduDb.Get교과고정시간(3, "1학기", 해, -1).Select("교시=2 AND 날짜='2027-04-10'").Length)
+                            Finally
+                                EasyEduDb.Delete교과고정시간(3, "1학기", 해, "2027-04-10", 2, -1)
+                            End Try
+                        End Using
+                    End Sub)
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub 학년행사와_그반_비교과가_같은_시간이면_알린다()
         EduEnv.Init(3, 1)
         Dim 학교 = AppSettings.gSchool

@@ -289,8 +289,11 @@ Partial Public Class EduCurriculumEditForm
         ' ★ 진단 — 과목전환을 구간(load/undo/header)으로 쪼개 로그 + 측정. #61
         Dim swSw As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
         isLoading = True
-        LoadSubjectData(code)
-        isLoading = False
+        Try
+            LoadSubjectData(code)
+        Finally
+            isLoading = False
+        End Try
         Dim lAfterLoad As Long = swSw.ElapsedMilliseconds
         InitUndoSystem()
         Dim lAfterUndo As Long = swSw.ElapsedMilliseconds
@@ -392,8 +395,11 @@ Partial Public Class EduCurriculumEditForm
         Catch : End Try
 
         isLoading = True
-        LoadSubjectData(code)
-        isLoading = False
+        Try
+            LoadSubjectData(code)
+        Finally
+            isLoading = False
+        End Try
         InitUndoSystem()
         UpdateHeader()
         UpdateInfoPanel()

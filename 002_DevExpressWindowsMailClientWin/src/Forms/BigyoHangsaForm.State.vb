@@ -413,9 +413,10 @@ Partial Public Class BigyoHangsaForm
     '  다른 학교 참고 — 선택한 학교 자료를 내 표의 빈 행에 이어 붙임(비교과 담당 본인일 때만).
     ' ═══════════════════════════════════════
     Private Sub OnRefOther(sender As Object, e As EventArgs)
-        Dim f As New OtherSchoolBrowserForm(OtherSchoolBrowserForm.RefDomain.BigyoEvent, 0)
-        f.OnApplyRows = AddressOf AppendReferenceRows
-        f.ShowDialog(Me)
+        Using f As New OtherSchoolBrowserForm(OtherSchoolBrowserForm.RefDomain.BigyoEvent, 0)
+            f.OnApplyRows = AddressOf AppendReferenceRows
+            f.ShowDialog(Me)
+        End Using
     End Sub
 
     ''' <summary>

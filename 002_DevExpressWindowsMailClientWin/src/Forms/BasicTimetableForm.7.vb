@@ -104,7 +104,9 @@ Partial Public Class BasicTimetableForm
                 Catch
                 End Try
             Next
-        Catch
+        Catch ex As Exception
+            Utils.EduMsg.Show("내 전담 지정을 불러오지 못했습니다: " & ex.Message, "오류",
+                MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 

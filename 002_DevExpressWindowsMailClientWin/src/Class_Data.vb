@@ -140,6 +140,8 @@ Public Class Class_Data
             STR.Close()
             HWS.Close()
             Return Data
+        Catch ex As WebException
+            If ex.Response IsNot Nothing Then ex.Response.Close()
         Catch
         Finally
             If SM IsNot Nothing Then SM.Close()

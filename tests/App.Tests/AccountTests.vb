@@ -122,6 +122,13 @@ Public Class AccountTests
             Using k = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(Session.Key)
                 Assert.Equal("", k.GetValue("SAVE_TA_PWD_Lanlenix"))
             End Using
+            ' 서브아이디 변경은 회원의 mb_id2에 들어간다
+            Click(Find(Of Panel)(Open(Of Form_1Start)(), "MYINFO"))
+            f = Open(Of Form_MyInfo)()
+            Find(Of TextBox)(f, "TextBox4").Text = "sub" & id.Substring(1, 8)
+            Click(Find(Of Button)(f, "Button1"))
+            Assert.Equal("서브아이디를 변경했습니다. 다시 로그인 해 주세요.", d.Last)
+            Assert.Equal("sub" & id.Substring(1, 8), Db.Scalar("select mb_id2 from g5_member_Lanlenix where mb_id = @p0", id))
         End Sub)
     End Sub
 End Class

@@ -81,8 +81,7 @@ Public Module AdminGuard_A_Memory
     End Function
 
     Public Function GetLockRemainingSeconds() As Integer
-        Dim secs As Double = (lockedUntilUtc - DateTime.UtcNow).TotalSeconds
-        Dim remain As Integer = If(secs < 0, 0, CInt(secs))
+        Dim remain As Integer = CInt(Math.Max(0, (lockedUntilUtc - DateTime.UtcNow).TotalSeconds))
         If remain < 0 Then remain = 0
         Return remain
     End Function

@@ -204,9 +204,8 @@ Namespace Forms
                                             ' An impossible date such as 2.30 throws here. The
                                             ' exception is caught, dateOk stays False and the week
                                             ' is skipped.
-                                            Dim sDt = New DateTime(If(m < 3, yr + 1, yr), m, d)
                                             ' 1~2월은 다음 해 (연간 시간표는 두 학기를 모두 포함)
-                                            If hakkiName = "2학기" AndAlso m < 3 Then sDt = New DateTime(yr + 1, m, d)
+                                            Dim sDt = New DateTime(If(m < 3, yr + 1, yr), m, d)
                                             ' 시작일을 월요일로 (같은 주 월~토 복원)
                                             Dim mon = sDt
                                             ' A start on Sunday rolls back six days to the

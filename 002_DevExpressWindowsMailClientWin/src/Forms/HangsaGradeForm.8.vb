@@ -181,13 +181,14 @@ Partial Public Class HangsaGradeForm
         ' Indexed by DayOfWeek, where Sunday = 0.
         Dim wnames = {"일", "월", "화", "수", "목", "금", "토"}
         s.Cells(capturedRow, 2).Value = wnames(picked.Value.DayOfWeek)
-        ' Only Sunday and Saturday recolour here. A weekday pick leaves the row's fore colours as
-        ' they are.
+        ' Sunday and Saturday are coloured here, and ReapplyWeekdayColor then sets the final
+        ' colours for every day, holidays included.
         If picked.Value.DayOfWeek = DayOfWeek.Sunday Then
             For c As Integer = 0 To COL_ACTIVITY : s.Cells(capturedRow, c).ForeColor = Color.Red : Next
         ElseIf picked.Value.DayOfWeek = DayOfWeek.Saturday Then
             For c As Integer = 0 To COL_ACTIVITY : s.Cells(capturedRow, c).ForeColor = Color.Blue : Next
         End If
+        ReapplyWeekdayColor(s, capturedRow)
         isDirty = True
         Try : RefreshCalendarEvents() : Catch : End Try
     End Sub
@@ -517,8 +518,8 @@ Partial Public Class HangsaGradeForm
             For rowIdx As Integer = 0 To rows.Count - 1
                 ' Rows beyond the sheet's row count are dropped, so count reports only the rows
                 ' actually written.
-                If rowIdx >= s.RowCount Then Exit For
-                FillRowFromWeb(s, rowIdx, rows(rowIdx), curYear)
+                If rowIdx + 1 >= s.RowCount Then Exit For
+                FillRowFromWeb(s, rowIdx + 1, rows(rowIdx), curYear)
                 count += 1
             Next
         Finally

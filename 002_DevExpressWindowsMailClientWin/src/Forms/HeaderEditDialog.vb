@@ -229,7 +229,9 @@ Namespace Forms
                     ' selected under its name.
                     Try
                         Using fs As New FileStream(filePath, FileMode.Open, FileAccess.Read)
-                            pb.Image = Image.FromStream(fs)
+                            Using img As Image = Image.FromStream(fs)
+                                pb.Image = New Bitmap(img)
+                            End Using
                         End Using
                     Catch
                     End Try

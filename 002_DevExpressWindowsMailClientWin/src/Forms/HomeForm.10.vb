@@ -482,8 +482,12 @@ Namespace Forms
             If boardLeft Is Nothing OrElse boardLeft.IsDisposed Then Return
             If boardRight Is Nothing OrElse boardRight.IsDisposed Then Return
             Try
+                Dim oldControls As Control() = boardLeft.Controls.Cast(Of Control)().Concat(boardRight.Controls.Cast(Of Control)()).ToArray()
                 boardLeft.Controls.Clear()
                 boardRight.Controls.Clear()
+                For Each oldControl As Control In oldControls
+                    oldControl.Dispose()
+                Next
                 AddNoticeGroup(boardLeft, "🏫  학교 공지사항", schoolNotices, True, schoolShowAll)
                 AddNoticeGroup(boardRight, "Ⓔ  이지에듀 공지", eduNotices, False, eduShowAll)
                 ' This must come after the 이지에듀 group is added, because the reports section is
@@ -503,6 +507,7 @@ Namespace Forms
                 Next
                 LayoutBoard()
             Catch ex As Exception
+                EduMsg.Show("공지를 표시하지 못했습니다: " & ex.Message, "공지", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         End Sub
 

@@ -128,6 +128,7 @@ Partial Public Class HomeForm
 
         Dim applied As Integer = 0
         Dim appliedNames As New List(Of String)
+        Dim failed As Boolean = False
         Cursor = Cursors.WaitCursor
         ' An exception stops the remaining keys, but keys already received stay counted. Finally
         ' always restores the cursor.
@@ -137,15 +138,18 @@ Partial Public Class HomeForm
                 If n > 0 Then applied += n : appliedNames.Add(SchoolShareState.DisplayName(k))
             Next
         Catch
+            failed = True
         Finally
             Cursor = Cursors.Default
         End Try
 
-        ' The card is cleared even when nothing was applied. The same keys return only on the next
-        ' CheckSharesAsync.
-        shareAlertKeys = Nothing    ' 카드 해제 후 재렌더
+        ' Unless a receive failed, the card is cleared even when nothing was applied. The same keys
+        ' return only on the next CheckSharesAsync.
+        If Not failed Then shareAlertKeys = Nothing    ' 카드 해제 후 재렌더
         RenderNotices()
-        If applied > 0 Then
+        If failed Then
+            PrettyBox("일부 학교 공유본을 받지 못했습니다. [지금 받기]를 다시 눌러 주세요.", "받기", False)
+        ElseIf applied > 0 Then
             PrettyBox(String.Join("·", appliedNames) & " 학교 공유본을 받아 반영했습니다. (" & applied & "건)", "받기 완료", False)
         Else
             ' Zero applied covers both "nothing new" and a failure, so one message serves both.
@@ -184,6 +188,9 @@ Partial Public Class HomeForm
         Try
             ' Old rows are removed before the list is rebuilt, so repeated calls do not stack
             ' rows.
+            For i As Integer = host.Controls.Count - 1 To 0 Step -1
+                host.Controls(i).Dispose()
+            Next
             host.Controls.Clear()
             If items Is Nothing OrElse items.Count = 0 Then
                 Dim e = Lbl("  등록된 제출·주요 일정이 없습니다.", MF(9, False), cGray, ContentAlignment.MiddleLeft)
@@ -210,6 +217,7 @@ Partial Public Class HomeForm
                 ' One failing layout does not stop the others.
                 Try : a.Invoke() : Catch : End Try
             Next
+            deferredLayouts.Clear()
             LayoutBoard()
         Catch : End Try
     End Sub
@@ -429,8 +437,9 @@ Partial Public Class HomeForm
 
     Private Sub ShowMyReportsDialog()
         Try
-            Dim f As New MyReportsForm()
-            f.ShowDialog(Me)
+            Using f As New MyReportsForm()
+                f.ShowDialog(Me)
+            End Using
             ' The reports section reloads after the dialog closes, whatever the user did in it.
             LoadMyReportsSectionAsync()
         Catch : End Try

@@ -347,7 +347,10 @@ Partial Public Class HomeForm
             FirstTimer.Stop()
             FirstTimer.Dispose()
             Try
-                If Context.Home.IsDisposed OrElse Not Context.Home.Visible Then Return
+                If Context.Home.IsDisposed OrElse Not Context.Home.Visible Then
+                    Context.Home._시작배치중 = False
+                    Return
+                End If
                 If Context.Home.WindowState <> FormWindowState.Maximized Then
                     ' The flag is raised around the state change so CheckPlacement ignores the
                     ' resulting resize. The Finally always lowers it.

@@ -35,7 +35,7 @@ Namespace Forms
                     Me.Location = New Point(prim.WorkingArea.X + 30,
                                             prim.WorkingArea.Y + 30)
                     ' 캡처 창은 다른 창에 가리지 않도록 항상 위
-                    Me.WindowState = FormWindowState.Maximized
+                    Me.WindowState = FormWindowState.Normal
                     Me.TopMost = True
                 Else
                     Dim _guard As New WindowPlacementGuard(Nothing)

@@ -88,7 +88,7 @@ Namespace Forms
         Private Sub RunRecentMenu(nm As String)
             If nm IsNot Nothing AndAlso menuActions.ContainsKey(nm) Then
                 ' RecordRecent runs only if the action did not throw.
-                Try : menuActions(nm).Invoke() : RecordRecent(nm) : Catch : End Try
+                Try : menuActions(nm).Invoke() : RecordRecent(nm) : Catch ex As Exception : Utils.EduMsg.Show(nm & " 실행 오류: " & ex.Message, nm, MessageBoxButtons.OK, MessageBoxIcon.Warning) : End Try
             End If
         End Sub
 

@@ -272,7 +272,7 @@ Namespace Forms
 
             ' ▼ 그 밖의 기능 (사용 빈도 낮은 항목 묶음)
             Dim extras = New List(Of AccordionControlElement) From {
-                itemNoticeAdmin, AccItem("학사일정 현황", Sub() LaunchForm(Of HaksaDashboardForm)),
+                AccItem("학사일정 현황", Sub() LaunchForm(Of HaksaDashboardForm)),
                 AccItem("연간시수", Sub() LaunchForm(Of AnnualHoursForm)),
                 AccItem("진도표", Sub() LaunchForm(Of TallallForm)),
                 AccItem("전과목", Sub() LaunchForm(Of AllSubjectForm)),
@@ -339,6 +339,8 @@ Namespace Forms
             Dim allElements As New List(Of AccordionControlElement)
             ' 요청: "시작화면으로 나가기"를 맨 위로
             allElements.Add(itemLogout)
+            allElements.AddRange({grpNewYear, grpSiganpyo, itemCurriculumEdit, itemRelatedAreaEdit, itemHangsaGrade, itemWeekly, itemTodayLesson, itemOutput,
+                                  itemHakban, itemDataManage, itemNoticeAdmin, itemRealtimeShare, grpExtras, itemHistoryView, itemRemote, itemForceUpdate, grpTest})
             allElements.Add(itemBj)
             allElements.Add(itemMun)
             allElements.Add(itemGyomu)

@@ -101,9 +101,10 @@ Namespace Forms
             DragMove.잡고끌기(dlg, New Control() {bar, tl})
 
             Dim ml As LabelControl = Lbl(message, msgFont, cText, ContentAlignment.MiddleLeft)
+            ml.AutoSizeMode = LabelAutoSizeMode.None
             ml.SetBounds(pad, barH + 14, px - pad * 2, msgH - 14)
             ml.Appearance.TextOptions.VAlignment = DevExpress.Utils.VertAlignment.Top
-            ml.Appearance.TextOptions.WordWrap = DevExpress.Utils.WordWrap.NoWrap
+            ml.Appearance.TextOptions.WordWrap = DevExpress.Utils.WordWrap.Wrap
             dlg.Controls.Add(ml)
 
             ' Buttons start 16 px into the 66 px area; at 38 px high that leaves 12 px below them.
@@ -142,6 +143,7 @@ Namespace Forms
             ' Modal. The click handlers set result before closing, so it is read only after
             ' ShowDialog returns.
             dlg.ShowDialog(Me)
+            dlg.Dispose()
             Return result
         End Function
 

@@ -246,13 +246,16 @@ Partial Public Class HomeForm
         ' 지름은 짧은 변을 넘지 않게
         Dim d = System.Math.Min(r * 2, System.Math.Min(w, h))
         If d < 2 Then Return
-        Dim gp = New System.Drawing.Drawing2D.GraphicsPath()
+        Using gp As New System.Drawing.Drawing2D.GraphicsPath()
         gp.AddArc(0, 0, d, d, 180, 90)
         gp.AddArc(w - d, 0, d, d, 270, 90)
         gp.AddArc(w - d, h - d, d, d, 0, 90)
         gp.AddArc(0, h - d, d, d, 90, 90)
         gp.CloseFigure()
+        Dim oldRegion = c.Region
         c.Region = New Region(gp)
+        If oldRegion IsNot Nothing Then oldRegion.Dispose()
+        End Using
     End Sub
     Private Sub IconText(parent As Control, x As Integer, y As Integer, emoji As String, emSize As Single, txt As String, txtFont As Font, fore As Color, Optional txtWidth As Integer = 180, Optional rowH As Integer = 24)
         If emoji <> "" Then
@@ -289,7 +292,7 @@ Partial Public Class HomeForm
             ' GetWindowPlacement needs length set to the structure size before the call.
             wp.length = System.Runtime.InteropServices.Marshal.SizeOf(GetType(WINDOWPLACEMENT))
             If Not GetWindowPlacement(Me.Handle, wp) Then Return
-            Dim cur As New Rectangle(wp.rcLeft, wp.rcTop, wp.rcRight - wp.rcLeft, wp.rcBottom - wp.rcTop)
+            Dim cur As New Rectangle(wp.rcLeft + wa.X, wp.rcTop + wa.Y, wp.rcRight - wp.rcLeft, wp.rcBottom - wp.rcTop)
             If cur.Width >= 300 AndAlso cur.Height >= 300 AndAlso wa.Contains(cur) Then Return
 
             ' WINDOWPLACEMENT normal-position coordinates are relative to the work area, so the

@@ -55,12 +55,12 @@ Public Class HomeWebForm
         Catch ex As Exception
             ' WebView2 런타임 없는 PC (학생 전용 PC 등) → 브라우저로 열기
             Try
-                ' If the browser also fails to open, the error is dropped and the message still
-                ' shows.
+                ' If the browser also fails to open, the user is told that nothing opened.
                 Services.HomepageLogin.열기(_go)
-            Catch
+                Utils.EduMsg.Show(Me, "이 컴퓨터에서는 안에서 못 열어 브라우저로 열었습니다.", Me.Text)
+            Catch ex2 As Exception
+                Utils.EduMsg.Show(Me, "페이지를 열지 못했습니다: " & ex2.Message, Me.Text)
             End Try
-            Utils.EduMsg.Show(Me, "이 컴퓨터에서는 안에서 못 열어 브라우저로 열었습니다.", Me.Text)
             Me.Close()
         End Try
     End Sub

@@ -503,6 +503,9 @@ Partial Public Class HwpAssembleForm
 
         새로고침.Invoke()
         창.ShowDialog(Me)
+        Dim 글꼴 = 창.Font
+        창.Dispose()
+        글꼴.Dispose()
     End Sub
 
     '"슬롯_hak-ban(-n)" → "슬롯 (학년 반)" — 화면용

@@ -101,8 +101,11 @@ Public Class HwpViewerForm
         If HwpApplication Is Nothing Then Return
 
         Try
-            HwpApplication.Open(filePath, "", "versionwarning:false")
-            ' The path and titles are updated only after Open returns without throwing.
+            If Not CType(HwpApplication.Open(filePath, "", "versionwarning:false"), Boolean) Then
+                EduMsg.Show("파일 열기 실패: " & filePath, "HWP 오류", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return
+            End If
+            ' The path and titles are updated only after Open reports success.
             _currentFilePath = filePath
             lblFileName.Text = PrettyTitle(filePath)
             Me.Text = "한글 편집 - " & IO.Path.GetFileName(filePath)
@@ -265,7 +268,10 @@ Public Class HwpViewerForm
             dlg.FileName = IO.Path.GetFileName(_currentFilePath)
             If dlg.ShowDialog() = DialogResult.OK Then
                 Try
-                    HwpApplication.SaveAs(dlg.FileName, "HWP", "")
+                    If Not CType(HwpApplication.SaveAs(dlg.FileName, "HWP", ""), Boolean) Then
+                        EduMsg.Show("저장 실패: " & dlg.FileName, "오류", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Return
+                    End If
                     ' The current path and titles change only after SaveAs succeeds.
                     _currentFilePath = dlg.FileName
                     lblFileName.Text = PrettyTitle(dlg.FileName)
@@ -369,7 +375,8 @@ Public Class HwpViewerForm
             If key Is Nothing Then key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\HNC\HwpAutomation")
             ' The value name matches the module name passed to RegisterModule. It is written only
             ' if hwpcheckerauto.dll sits next to the application.
-            key.CreateSubKey("Modules")
+            Using modulesKey As Microsoft.Win32.RegistryKey = key.CreateSubKey("Modules")
+            End Using
             key.Close()
             key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\HNC\HwpAutomation\Modules", True)
             If key IsNot Nothing Then

@@ -193,7 +193,7 @@ Partial Class ImportVb6Form
         txtLog.ScrollBars = ScrollBars.Vertical
         txtLog.Font = New System.Drawing.Font("맑은 고딕", 9.0!)
         txtLog.BackColor = clrLogBg
-        txtLog.Location = New System.Drawing.Point(0, 415)
+        txtLog.Location = New System.Drawing.Point(0, 455)
         txtLog.Size = New System.Drawing.Size(650, 165)
         txtLog.Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right
 

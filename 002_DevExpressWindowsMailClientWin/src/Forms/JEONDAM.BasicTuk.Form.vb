@@ -348,8 +348,8 @@ Partial Public Class JeondamBasicTukForm
 
         '── ② 대체: MariaDB g5_grade_class_info 직접 읽기
         If nums.Count = 0 Then
+            Dim db As New MariaDB
             Try
-                Dim db As New MariaDB
                 db.DBConnect = LegacyWebDb.Conn
                 If db.Connect() Then
                     db.Close()
@@ -364,6 +364,8 @@ Partial Public Class JeondamBasicTukForm
                     db.Close() : db.Exit()
                 End If
             Catch
+                Try : db.Close() : Catch : End Try
+                Try : db.Exit() : Catch : End Try
             End Try
         End If
 

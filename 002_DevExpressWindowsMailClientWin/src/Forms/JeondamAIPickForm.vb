@@ -830,6 +830,10 @@ Partial Public Class JeondamAIPickForm
     ''' preview in the main table exactly once.
     ''' </summary>
     Private Sub JeondamAIPickForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        If _돌리는중 AndAlso e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            Return
+        End If
         If DialogResult <> System.Windows.Forms.DialogResult.OK AndAlso _미리보기중 Then
             Try
                 If 본표복원 IsNot Nothing Then 본표복원.Invoke()

@@ -223,7 +223,7 @@ Partial Public Class JeondamAutoOptionForm
         Try
             My.Computer.Registry.SetValue(REG_KEY, "시작교시", 고른옵션.시작교시)
             My.Computer.Registry.SetValue(REG_KEY, "끝교시", 고른옵션.끝교시)
-            My.Computer.Registry.SetValue(REG_KEY, "두시간잇달아_" & 과목핵심(lblTarget.Text), If(고른옵션.두시간잇달아, 1, 0))
+            My.Computer.Registry.SetValue(REG_KEY, "두시간잇달아_" & 과목핵심(If(고른과목 <> "", 고른과목, If(고른학기 = "모두", _대상글("1학기"), lblTarget.Text))), If(고른옵션.두시간잇달아, 1, 0))
         Catch : End Try
     End Sub
 

@@ -194,7 +194,7 @@ Public Class JeondamBasicTimetableForm
         If isDirty Then
             Dim res = EduMsg.Show("교사를 바꾸기 전에 저장하시겠습니까?", "확인", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
             If res = DialogResult.Yes Then OnSave(Nothing, Nothing)
-            If res = DialogResult.Cancel Then
+            If res = DialogResult.Cancel OrElse (res = DialogResult.Yes AndAlso isDirty) Then
                 ' Reselects the previous teacher under the guard so the list change does not fire
                 ' this handler again.
                 isLoading = True
@@ -803,11 +803,13 @@ Public Class JeondamBasicTimetableForm
 
             ' 다른 학기가 비어 있으면 같은 내용으로 함께 저장
             Dim otherHakki = If(hakki = "1학기", "2학기", "1학기")
+            Dim bothSaved As Boolean = False
             Try
                 Dim otherCheck = EasyEduDb.Get전담교사기본시간표(teacherName, otherHakki, tyear)
                 If otherCheck.Rows.Count = 0 AndAlso dt.Rows.Count > 0 Then
                     EasyEduDb.Save전담교사기본시간표(teacherName, otherHakki, tyear, dt)
                     footerLabel.Text = $"  1,2학기 모두 저장됨  |  {teacherName}  |  {Date.Now:HH:mm:ss}"
+                    bothSaved = True
                 End If
             Catch
             End Try
@@ -817,7 +819,7 @@ Public Class JeondamBasicTimetableForm
             If sender IsNot Nothing Then
                 EduMsg.Show("전담기본시간표가 저장되었습니다.", "저장 완료", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
-            footerLabel.Text = $"  저장 완료  |  {hakki}  |  {teacherName}  |  {Date.Now:HH:mm:ss}"
+            If Not bothSaved Then footerLabel.Text = $"  저장 완료  |  {hakki}  |  {teacherName}  |  {Date.Now:HH:mm:ss}"
             UpdateSummary()
 
         Catch ex As Exception
@@ -897,6 +899,7 @@ Public Class JeondamBasicTimetableForm
             If res = DialogResult.No Then Return
             ' Runs only when there are unsaved changes; No leaves without the notice.
             OnSave(Nothing, Nothing)
+            If isDirty Then Return
         End If
         EduMsg.Show("전담 기본시간표가 저장되어 있어, 연간시간표가 자동으로 반영합니다." & vbCrLf &
                     "각 학반의 연간시간표를 열면 해당 셀이 전담 과목으로 표시됩니다.",

@@ -126,7 +126,7 @@ Namespace Forms
             If 자리없음합 > 0 Then 문구.Add(String.Format("자리 없음 {0}건", 자리없음합))
             If _preview.시도횟수 > 1 Then 문구.Add(String.Format("{0}번째 안", _preview.시도횟수))
             lblPreview.Text = String.Join("  ·  ", 문구)
-            lblPreview.ForeColor = If(_preview.자리없음 > 0, Color.FromArgb(180, 40, 40), Color.FromArgb(120, 80, 10))
+            lblPreview.ForeColor = If(자리없음합 > 0, Color.FromArgb(180, 40, 40), Color.FromArgb(120, 80, 10))
             lblPreview.AutoSize = True
             ' Width is measured from a fixed two-digit sample rather than the live text, so the
             ' bar stays put as the numbers change.

@@ -285,7 +285,8 @@ Partial Public Class JeondamBasicTukForm
                         If 방 <> "" AndAlso 방이름목록().Length > 1 AndAlso Not 방이름목록().Contains(방) Then 방 = ""
                         ' Keys have the form "id|subject", the same form used for targets and
                         ' combo choices.
-                        If id <> "" AndAlso 방 <> "" Then 옛방(id & "|" & 과목들(j).Trim()) = 방
+                        Dim 방키 As String = id & "|" & 과목들(j).Trim()
+                        If id <> "" AndAlso 방 <> "" AndAlso Not 옛방.ContainsKey(방키) Then 옛방(방키) = 방
                     Next
                 Next
             End If
@@ -312,7 +313,8 @@ Partial Public Class JeondamBasicTukForm
                 ' hours.
                 _배당(키)(항목.학년)(항목.반) = 항목.시수
             Next
-        Catch
+        Catch ex As Exception
+            EduMsg.Show(Me, "배당 자료를 읽다 문제가 생겼습니다: " & ex.Message, "전담 시간표")
         End Try
     End Sub
 

@@ -88,7 +88,7 @@ Partial Public Class JeondamBasicTukForm
                     conn.Close()
                     conn.Exit()
                 End If
-            Catch
+            Catch ex As Exception
                 Try
                     conn.Close()
                 Catch
@@ -97,6 +97,7 @@ Partial Public Class JeondamBasicTukForm
                     conn.Exit()
                 Catch
                 End Try
+                EduMsg.Show(Me, "계획 불러오기 오류: " & ex.Message, "계획 불러오기")
             End Try
         End If
         ' The grid now matches what was loaded, so there is nothing unsaved. This also runs after

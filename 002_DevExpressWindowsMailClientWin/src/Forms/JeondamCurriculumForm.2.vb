@@ -260,13 +260,16 @@ Partial Public Class JeondamCurriculumForm
             ' radius 8 gets d = 16. The -1 offsets keep the right and bottom arcs inside the
             ' control.
             Dim d As Integer = Math.Min(radius * 2, Math.Min(c.Width, c.Height))
-            Dim path As New GraphicsPath()
+            Using path As New GraphicsPath()
             path.AddArc(0, 0, d, d, 180.0F, 90.0F)
             path.AddArc(c.Width - d - 1, 0, d, d, 270.0F, 90.0F)
             path.AddArc(c.Width - d - 1, c.Height - d - 1, d, d, 0.0F, 90.0F)
             path.AddArc(0, c.Height - d - 1, d, d, 90.0F, 90.0F)
             path.CloseFigure()
+            Dim oldRegion As Region = c.Region
             c.Region = New Region(path)
+            If oldRegion IsNot Nothing Then oldRegion.Dispose()
+            End Using
         Catch
         End Try
     End Sub

@@ -118,9 +118,12 @@ Partial Public Class JeondamCurriculumForm
             For idx As Integer = 0 To _assigns.Count - 1
                 Dim asg As Assign = _assigns(idx)
                 isLoading = True
-                ApplySelectedAssign(idx)
-                LoadSubjectData(currentSubject)
-                isLoading = False
+                Try
+                    ApplySelectedAssign(idx)
+                    LoadSubjectData(currentSubject)
+                Finally
+                    isLoading = False
+                End Try
                 Dim view As SheetView = fpSpread.ActiveSheet
                 Dim contents As New List(Of String)()
                 Dim dates As New List(Of String)()
@@ -144,9 +147,12 @@ Partial Public Class JeondamCurriculumForm
             Next
             ' Leaves the form on the first assignment after the per-class walk.
             isLoading = True
-            ApplySelectedAssign(0)
-            LoadSubjectData(currentSubject)
-            isLoading = False
+            Try
+                ApplySelectedAssign(0)
+                LoadSubjectData(currentSubject)
+            Finally
+                isLoading = False
+            End Try
             sb.AppendLine("[판정] 같은 학년·과목의 서로 다른 반은 내용이 같아야 하고(공용 한 벌),")
             sb.AppendLine("       적용일시만 달라야 한다. 학년이 다르면 내용도 달라야 한다.")
         Catch ex As Exception
@@ -445,8 +451,12 @@ Partial Public Class JeondamCurriculumForm
     Private Sub UndoBack()
         If undoIndex < 0 Then Return
         Try
-            ' The current slot is rewritten even when there is no earlier slot to go back to.
-            WriteSnapshotFile(GetUndoSlotPath(undoIndex))
+            ' The current state is snapshotted, when it differs from the current slot, even when there
+            ' is no earlier slot to go back to. An unchanged state keeps the forward slot.
+            Dim nowPath As String = Path.Combine(undoFolder, "snap_now.txt")
+            WriteSnapshotFile(nowPath)
+            If Not SnapFilesEqual(nowPath, GetUndoSlotPath(undoIndex)) Then TakeSnapshot()
+            File.Delete(nowPath)
             Dim target As Integer = undoIndex - 1
             If target < 1 OrElse Not File.Exists(GetUndoSlotPath(target)) Then
                 DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show("더 뒤로 갈 사진이 없습니다.", "자료복원", MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -170,6 +170,7 @@ Partial Public Class JeondamCurriculumForm
         End If
 
         Dim cm As New ContextMenuStrip() With {.Font = New Font("맑은 고딕", 10.0!)}
+        DisposeMenuWhenClosed(cm)
         If SchoolName = schoolPub Then
             Dim d = cm.Items.Add("'" & SchoolName & "' 우리 학교 교과서 등록 해제")
             AddHandler d.Click, Sub(s2, e2)
@@ -186,6 +187,15 @@ Partial Public Class JeondamCurriculumForm
                                 End Sub
         End If
         cm.Show(btn, e.Location)
+    End Sub
+
+    '-- 메뉴가 닫히면 메뉴와 글꼴을 정리 --
+    Private Sub DisposeMenuWhenClosed(menu As ContextMenuStrip)
+        Dim f As Font = menu.Font
+        AddHandler menu.Closed, Sub(s, e) BeginInvoke(New Action(Sub()
+                                                                      menu.Dispose()
+                                                                      f.Dispose()
+                                                                  End Sub))
     End Sub
 
     '================================================================================
@@ -275,6 +285,7 @@ Partial Public Class JeondamCurriculumForm
 
             '-- 메뉴 생성 및 표시 --
             Dim menu As New ContextMenuStrip() With {.Font = New Font("맑은 고딕", 10.0!)}
+            DisposeMenuWhenClosed(menu)
             For Each row As DataRow In pubs.Rows
                 Dim SubjectCode As String = row("출판사").ToString().Trim()
                 Dim src As String = row("출처").ToString().Trim()
@@ -368,6 +379,7 @@ Partial Public Class JeondamCurriculumForm
             ' The second form is raised first so this form ends up in front.
             f2.BringToFront() : Me.BringToFront()
         Catch ex As Exception
+            isLoading = False
             EduMsg.Show("1·2학기 나란히 열기 오류: " & ex.Message, "1·2학기", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
@@ -384,6 +396,8 @@ Partial Public Class JeondamCurriculumForm
             UpdateSemesterButtons()
             UpdateHeader()
         Catch
+            isLoading = False
+            Throw
         End Try
     End Sub
 

@@ -142,6 +142,11 @@ Partial Public Class JeondamCurriculumForm
             Dim af As String = "f1"
             ' 진도표 마크업. 대상이 없으면 빈 문자열 → 여기서 막고 알림.
             Dim htmlPath As String = Me.BuildJindoPreviewHtml(af)
+            If htmlPath = "" AndAlso Me._previewHtmlError <> "" Then
+                DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show("출력 오류: " & Me._previewHtmlError, "출력",
+                                         MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Return
+            End If
             If htmlPath = "" Then
                 DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show(
                     Me, "출력할 내용이 없습니다." & vbCrLf &
@@ -202,12 +207,16 @@ Partial Public Class JeondamCurriculumForm
         Return (If(t, "")).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
     End Function
 
+    ''' <summary>마지막 미리보기 HTML 만들기 오류 메시지 (없으면 빈 문자열).</summary>
+    Private _previewHtmlError As String = ""
+
     ''' <summary>
     ''' 전담 진도표의 미리보기용 HTML을 임시 파일로 쓰고 경로를 반환.
     '''  열: 날짜 / 요일 / 교시 / 대단원 / 단원명 / 차시 / 학습주제
     '''    (tp 양식은 평가계획, th 양식은 성취기준 열을 더한다)
     '''  진도행이 없거나 오류면 빈 문자열.</summary>
     Private Function BuildJindoPreviewHtml(fmt As String) As String
+        Me._previewHtmlError = ""
         Try
             Dim rows As List(Of Modules.Tallall.진도행) =
                 Modules.Tallall.JindoRowProvider.Build(thak, currentBan, hakki, tyear, currentSubject)
@@ -260,7 +269,8 @@ Partial Public Class JeondamCurriculumForm
             ' Written as UTF-8 without a BOM, matching the meta charset in the head.
             System.IO.File.WriteAllText(tmp, sb.ToString(), New System.Text.UTF8Encoding(False))
             Return tmp
-        Catch
+        Catch ex As Exception
+            Me._previewHtmlError = ex.Message
             Return ""
         End Try
     End Function
@@ -318,10 +328,14 @@ Partial Public Class JeondamCurriculumForm
             If filled.Any(Function(x) x.Item2 = kor AndAlso x.Item1 = Me.currentSubject) Then
                 ' UI 스레드에서 재로드
                 Me.isLoading = True
-                Me.LoadSubjectData(Me.currentSubject)
-                Me.isLoading = False
+                Try
+                    Me.LoadSubjectData(Me.currentSubject)
+                Finally
+                    Me.isLoading = False
+                End Try
             End If
-        Catch
+        Catch ex As Exception
+            System.Diagnostics.Debug.WriteLine("ReloadIfCurrentSubjectFilled: " & ex.ToString())
         End Try
     End Sub
 
@@ -349,8 +363,11 @@ Partial Public Class JeondamCurriculumForm
                     ' 이 화면을 그 학교 자료로 바꾼다.
                     Me.TakeSnapshot()
                     Me.isLoading = True
-                    Modules.CurriculumSeedBuilder.ApplyRowsToGrid(Me.fpSpread.ActiveSheet, dlg.ResultRows, False, Nothing)
-                    Me.isLoading = False
+                    Try
+                        Modules.CurriculumSeedBuilder.ApplyRowsToGrid(Me.fpSpread.ActiveSheet, dlg.ResultRows, False, Nothing)
+                    Finally
+                        Me.isLoading = False
+                    End Try
                     Me.AfterSampleApplied()
                     DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show(
                         "'" & dlg.ResultLabel & "' 자료를 가져왔습니다." & vbCrLf &

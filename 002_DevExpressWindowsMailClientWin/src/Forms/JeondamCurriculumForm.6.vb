@@ -99,7 +99,8 @@ Partial Public Class JeondamCurriculumForm
             End If
         Next
         ' The anchor row now holds what was the next row, so the renumbering covers the run that
-        ' this row belongs to.
+        ' this row belongs to and the run just above it.
+        RenumberChasiAround(s, row - 1)
         RenumberChasiAround(s, row)
         RenumberSeq(s)
         Try
@@ -358,16 +359,25 @@ Partial Public Class JeondamCurriculumForm
             Dim filePath = Path.Combine(basePath, "프로그램자료", baseName & ".ss9")
             Dim filePath7 = Path.Combine(basePath, "프로그램자료", baseName & ".ss7")
 
+            Dim opened As Boolean = False
             If File.Exists(filePath) Then
                 Try
                     fpSpread.Open(filePath)
+                    opened = True
                 Catch
                 End Try
             ElseIf File.Exists(filePath7) Then
                 Try
                     fpSpread.Open(filePath7)
+                    opened = True
                 Catch
                 End Try
+            End If
+            If Not opened Then
+                fpSpread.Sheets.Clear()
+                isDirty = False
+                EduMsg.Show("교육과정 양식을 열 수 없습니다.", "알림", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Exit Try
             End If
 
             ' VB6 양식 열폭을 화면 비율로 보정(양식만 - GubunWidth/NameWidth 등

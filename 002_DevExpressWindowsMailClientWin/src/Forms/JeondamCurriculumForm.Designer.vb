@@ -273,7 +273,7 @@ Namespace Forms
             flowUnits.Controls.Add(UnitButton13)
             flowUnits.Controls.Add(UnitButton14)
             flowUnits.Controls.Add(UnitButton15)
-            flowUnits.Location = New Point(546, 10)
+            flowUnits.Location = New Point(686, 10)
             flowUnits.Name = "flowUnits"
             flowUnits.Size = New Size(680, 32)
             flowUnits.WrapContents = False
@@ -774,7 +774,7 @@ Namespace Forms
             btn차시정렬.Appearance.TextOptions.HAlignment = DevExpress.Utils.HorzAlignment.Center
             btn차시정렬.ButtonStyle = XtraEditors.Controls.BorderStyles.UltraFlat
             btn차시정렬.Cursor = Cursors.Hand
-            btn차시정렬.Location = New Point(605, 8)
+            btn차시정렬.Location = New Point(768, 8)
             btn차시정렬.Name = "btn차시정렬"
             btn차시정렬.Size = New Size(100, 32)
             btn차시정렬.Text = "차시 정렬"

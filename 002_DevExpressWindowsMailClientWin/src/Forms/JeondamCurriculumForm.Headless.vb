@@ -304,6 +304,10 @@ Partial Public Class JeondamCurriculumForm
                 ' An empty header after the call counts as erased even when it was already empty
                 ' before.
                 sb.AppendLine($"[6-3] 세션 0건일 때 적용일시 유지: '{before}' → '{after}' " & If(before <> after OrElse after = "", "✘ 지워짐", "✔ 유지됨"))
+                eAfter = 0
+                For i = sheet.FrozenRowCount To sheet.RowCount - 1
+                    If IsEventRow(sheet, i) Then eAfter += 1
+                Next
             End If
 
             ' [7] 저장 JSON에 행사명이 섞이지 않았는지 확인

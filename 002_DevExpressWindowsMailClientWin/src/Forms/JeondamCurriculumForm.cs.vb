@@ -459,11 +459,15 @@ Partial Public Class JeondamCurriculumForm
                 Context.Info.Host.isDirty = True
                 Context.Info.Host.RenumberSeq(activeSheet)
                 Context.Info.Host.FillApplyDates()
-                ' A save failure here is ignored.
+                ' A save failure here is reported and the dialog stays open. OnSave reports its own
+                ' failures and leaves isDirty set.
                 Try
                     Context.Info.Host.OnSave(Nothing, Nothing)
-                Catch
+                Catch ex As Exception
+                    EduMsg.Show(Context.Owner, "저장하지 못했습니다: " & ex.Message, "받기", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    Return
                 End Try
+                If Context.Info.Host.isDirty Then Return
 
                 EduMsg.Show(Context.Owner, "다운로드 완료 — " & download.Download.Item1.Rows.Count & "차시 (저장됨)", "받기", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 ' Setting DialogResult closes the share dialog when it is shown modally.

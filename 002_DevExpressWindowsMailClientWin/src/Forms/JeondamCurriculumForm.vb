@@ -318,6 +318,12 @@ Partial Public Class JeondamCurriculumForm
             ' Resetting here means a failure partway through never leaves the form stuck in
             ' loading state.
             isLoading = False
+            Try
+                UpdateSemesterButtons()
+                UpdateHeader()
+            Catch
+            End Try
+            Throw
         End Try
     End Sub
 End Class

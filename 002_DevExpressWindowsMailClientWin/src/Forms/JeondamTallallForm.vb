@@ -497,7 +497,7 @@ Public Class JeondamTallallForm
             End If
 
             ' ── 교육과정2 내용 행 로드 (과목별 1회, CurriculumRowsReader 경유) ──
-            _curriRows = CurriculumRowsReader.Load(currentTargetGrade, hakki, currentSubject, tyear)
+            _curriRows = CurriculumRowsReader.Load(currentTargetGrade, hakki, If(currentSubject = "창", "종", currentSubject), tyear)
 
             ' ── JSON 데이터 취득 (전담시간표) ──
             Dim json = EasyEduDb.GetJeondamTeacher(currentTeacher, hakki, tyear)
@@ -588,7 +588,7 @@ Public Class JeondamTallallForm
             LoadJeondamOverrides()
 
             ' ★ 과목별 열맵 1회 구축
-            Dim cm As Dictionary(Of String, Integer) = CurriculumRowsReader.MapFor(currentSubject)
+            Dim cm As Dictionary(Of String, Integer) = CurriculumRowsReader.MapFor(If(currentSubject = "창", "종", currentSubject))
 
             ' ★ 변수 초기화
             Dim nRowStart As Integer = 4

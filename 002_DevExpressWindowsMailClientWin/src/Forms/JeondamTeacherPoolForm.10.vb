@@ -6,9 +6,9 @@ Partial Public Class JeondamTeacherPoolForm
 #Region "1학기 자료 그대로 펴기"
 
     Private Sub 일학기그대로펴기()
+        Dim back = DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamPlanStore.학기
         Try
             ' 1학기에 저장해 둔 정본안이 있으면 그것을, 없으면 빈 표로 시작한다.
-            Dim back = DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamPlanStore.학기
             ' The store reads and writes by its current 학기, so it is switched to the first
             ' semester only long enough to find and load that semester's canonical plan, then set
             ' back at the next step.
@@ -29,6 +29,7 @@ Partial Public Class JeondamTeacherPoolForm
                 lblStatus.Text = "2학기 — 1학기에도 저장된 배정안이 없어 빈 표로 시작합니다"
             End If
         Catch
+            DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamPlanStore.학기 = back
         End Try
     End Sub
 #End Region

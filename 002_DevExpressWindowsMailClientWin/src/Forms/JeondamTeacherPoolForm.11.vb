@@ -126,9 +126,8 @@ Partial Public Class JeondamTeacherPoolForm
     ''' </summary>
     Private Function DoAIFit(Optional silent As Boolean = False, Optional 제약 As JeondamHoursCalc.배정제약 = Nothing) As Double
         Try
-            ' Only Nothing triggers a reload. An empty map stays cached for the form's lifetime,
-            ' and every later call then returns -1.
-            If _classMapCache Is Nothing Then _classMapCache = JeondamHoursCalc.학급수맵()
+            ' A missing or empty cached map triggers a reload, so a later call can succeed.
+            If _classMapCache Is Nothing OrElse _classMapCache.Count = 0 Then _classMapCache = JeondamHoursCalc.학급수맵()
             Dim classMap = _classMapCache
             If classMap Is Nothing OrElse classMap.Count = 0 Then
                 If Not silent Then DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show("학급수 정보를 불러오지 못했습니다(서버). 잠시 후 다시 시도하세요.", "AI 배정",
@@ -190,12 +189,14 @@ Partial Public Class JeondamTeacherPoolForm
 
     Private Sub On배정안담기(sender As Object, e As EventArgs)
         Try
-            ' Save errors are swallowed here, and the confirmation message is skipped with them.
+            ' A save error skips the confirmation message and shows a warning instead.
             JeondamPlanStore.Save안(Sel안(), SnapshotFromGrid())
             UpdateBalanceStatus(fpTeacher.ActiveSheet)
             DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show("현재 배정을 안" & Sel안() & "에 담았습니다.", "배정안",
                                     System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
-        Catch
+        Catch ex As Exception
+            DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show("배정안을 담지 못했습니다: " & ex.Message, "배정안",
+                                    System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
         End Try
     End Sub
 

@@ -77,6 +77,7 @@ Partial Public Class JeondamTeacherPoolForm
                 End Sub
             ' This toggles the semester every 9 seconds for as long as the form is open.
             tBg.Start()
+            AddHandler Me.FormClosed, Sub() tBg.Dispose()
         End If
         If Environment.GetEnvironmentVariable("EASYEDU_207CHECK") = "1" Then
             Try : Run담당학년경고검증() : Catch : End Try
@@ -398,7 +399,10 @@ Partial Public Class JeondamTeacherPoolForm
             ' saved.
             JeondamPlanStore.Save안(_sel안, SnapshotFromGrid())
             JeondamPlanStore.Set정본안(_sel안) : UpdateSelAnLook()   '(1~3: 배정선택 T자색 갱신)
-        Catch : End Try
+        Catch ex As Exception
+            EduMsg.Show("배정안을 로컬에 담지 못해 저장하지 않았습니다: " & ex.Message, "전담/비교과 시간배당", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Return
+        End Try
         Dim 결과 = SaveTeachersCore()
         lblStatus.Text = 결과
         '<<변경>> "방금 눌러서 서버에 들어갔다"는 사실로 판을 여닫는다. 방금 것이 정본이 됐고 화면은 그것을 비춘다.

@@ -107,12 +107,10 @@ Partial Public Class JeondamTeacherPoolForm
         _baseStatus = lblStatus.Text
         _suppressGrid = False
         ApplyCompactView()
+        _classMapCache = Nothing
         반열학급수맞춤()
 
         Try
-            ' The cache is dropped after the column pass, so the next use of _classMapCache
-            ' reloads class counts.
-            _classMapCache = Nothing
             For i As Integer = 1 To 20
                 If sh.Rows(슬롯첫행(i)).Visible Then RecalcTeacherTime(sh, 슬롯첫행(i))
             Next
@@ -266,28 +264,32 @@ Partial Public Class JeondamTeacherPoolForm
         ' 빈 배열을 저장해 전담 수업 칸을 비운다.
         Dim 지움 As Integer = 0
         For Each v In 비운
-            ' Both semesters are overwritten with an empty list. Each call's failure is ignored,
-            ' and 지움 counts people attempted, not saves that succeeded.
+            ' Both semesters are overwritten with an empty list. A failed call does not stop the
+            ' others, and 지움 counts only people whose saves all succeeded.
+            Dim 성공 As Boolean = True
             For Each hk In New String() {"1학기", "2학기"}
                 Try
-                    EduApiClient.TukPlanSave(sido, schoolFull, tyear, hk, v.Item1, v.Item2,
-                        MakerId(), Date.Now.ToString("yyyy.MM.dd"), New List(Of Dictionary(Of String, String)))
+                    If EduApiClient.TukPlanSave(sido, schoolFull, tyear, hk, v.Item1, v.Item2,
+                        MakerId(), Date.Now.ToString("yyyy.MM.dd"), New List(Of Dictionary(Of String, String))) < 0 Then 성공 = False
                 Catch
+                    성공 = False
                 End Try
             Next
             ' 연간 배정도 빈 데이터로 실어 보낸다. (실패해도 되돌리지 않는다.)
             For Each hk In New String() {"연간", "1학기", "2학기"}
                 Try
-                    EduApiClient.SaveJeondamYear(sido, schoolFull, tyear,
+                    If Not EduApiClient.SaveJeondamYear(sido, schoolFull, tyear,
                         Date.Now.ToString("yyyy-MM-dd HH:mm") & " 정리", New List(Of Dictionary(Of String, String)) From {
-                        New Dictionary(Of String, String) From {{"semester", hk}, {"teacher", v.Item2}, {"data", ""}}})
+                        New Dictionary(Of String, String) From {{"semester", hk}, {"teacher", v.Item2}, {"data", ""}}}).GetValueOrDefault() Then 성공 = False
                 Catch
+                    성공 = False
                 End Try
             Next
-            지움 += 1
+            If 성공 Then 지움 += 1
         Next
-        Utils.EduMsg.Show("떠난 슬롯 " & 지움 & "명의 전담 자료를 정리했습니다.", "정리 완료",
-                   MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Utils.EduMsg.Show("떠난 슬롯 " & 지움 & "명의 전담 자료를 정리했습니다." &
+                   If(지움 < 비운.Count, vbCrLf & (비운.Count - 지움) & "명은 저장하지 못했습니다.", ""), "정리 완료",
+                   MessageBoxButtons.OK, If(지움 < 비운.Count, MessageBoxIcon.Warning, MessageBoxIcon.Information))
     End Sub
 
 #Region "배당바뀜안내"

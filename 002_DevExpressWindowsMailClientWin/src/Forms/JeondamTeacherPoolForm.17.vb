@@ -365,8 +365,8 @@ Namespace Forms
             ''' btnEditCond becomes visible before capturing or applying.
             ''' </summary>
             Friend Sub CheckAndCapture()
-                ' Exceptions are swallowed. If one happens before StepTimer.Stop, the next tick
-                ' tries again.
+                ' An exception after StepTimer.Stop is logged and the process exits. If one happens
+                ' before StepTimer.Stop, the next tick tries again.
                 Try
                     If Parent.Context.Mode = "3" OrElse Parent.Context.Mode = "4" Then
                         If Not Applied Then
@@ -406,6 +406,10 @@ Namespace Forms
                     ' Exits from inside the dialog, so ShowDialog never returns in these modes.
                     Environment.Exit(0)
                 Catch ex As Exception
+                    If Not StepTimer.Enabled Then
+                        Parent.Context.Host.줄로그("aipick 캡처 실패: " & ex.Message)
+                        Environment.Exit(0)
+                    End If
                 End Try
             End Sub
         End Class

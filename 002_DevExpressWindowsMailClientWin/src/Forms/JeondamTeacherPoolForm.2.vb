@@ -168,8 +168,10 @@ Partial Public Class JeondamTeacherPoolForm
 
             Dim 타전담칸 As New Dictionary(Of Integer, Integer)
             Dim 타비교과칸 As New Dictionary(Of Integer, Integer)
+            Dim 읽음 As Boolean = False
             Try
                 Dim result = EduApiClient.TukTeacher2Load(sido, schoolFull, tyear, other)
+                읽음 = result IsNot Nothing
                 If result IsNot Nothing AndAlso result.Item2 IsNot Nothing AndAlso (result.Item1 Is Nothing OrElse result.Item1 = other) Then
                     For Each td In result.Item2
                         Dim num As Integer = 0
@@ -198,12 +200,15 @@ Partial Public Class JeondamTeacherPoolForm
                     Next
                 End If
             Catch
+                읽음 = False
             End Try
-            ' The cache is stored even when the load threw or was rejected, so empty results are
-            ' reused until the other semester changes.
-            _타학기캐시키 = other
-            _타전담칸캐시 = 타전담칸
-            _타비교과칸캐시 = 타비교과칸
+            ' The cache is stored even when the load was rejected, so empty results are
+            ' reused until the other semester changes. A load that failed is not cached.
+            If 읽음 Then
+                _타학기캐시키 = other
+                _타전담칸캐시 = 타전담칸
+                _타비교과칸캐시 = 타비교과칸
+            End If
             아래요약값채우기(타전담칸, 타비교과칸, hk, other, 반목록)
         Catch
         End Try

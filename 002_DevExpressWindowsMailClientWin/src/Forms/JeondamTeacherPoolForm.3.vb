@@ -356,6 +356,7 @@ Namespace Forms
         End Sub
 
         Private Sub 비교과칸고침(ByVal row As Integer, ByVal col As Integer)
+            Dim 이전 As Boolean = _suppressGrid
             Try
                 ' Rows outside the category block are ignored.
                 Dim idx As Integer = row - ROW_BG_FIRST
@@ -386,10 +387,11 @@ Namespace Forms
                 Catch
                 End Try
                 lblStatus.Text = "비교과 시수를 고쳤습니다 — [" & JeondamPlanStore.학기 & " 저장]을 누르면 서버에 담깁니다."
-            Catch
-                ' On failure the flag is forced back to False, even if it was set before this
+            Catch ex As Exception
+                ' On failure the error is logged and the flag goes back to its value before this
                 ' call.
-                _suppressGrid = False
+                줄로그("비교과칸고침 오류: " & ex.ToString())
+                _suppressGrid = 이전
             End Try
         End Sub
 

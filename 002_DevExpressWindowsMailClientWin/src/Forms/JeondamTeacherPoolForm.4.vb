@@ -155,7 +155,7 @@ Partial Public Class JeondamTeacherPoolForm
         ' The year box is built only once, so repeated calls do nothing.
         If cboYear207 IsNot Nothing Then Return
         Dim yr As Integer = 2026
-        Integer.TryParse(If(tyear, AppSettings.gYear), yr)
+        If Not Integer.TryParse(If(tyear, AppSettings.gYear), yr) Then yr = 2026
         cboYear207 = New System.Windows.Forms.ComboBox() With {
             .DropDownStyle = ComboBoxStyle.DropDownList,
             .Font = New Font("맑은 고딕", 12.0F, FontStyle.Bold),

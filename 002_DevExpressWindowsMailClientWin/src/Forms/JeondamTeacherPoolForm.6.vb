@@ -612,9 +612,9 @@ Namespace Forms
 
                     '' 기준 시간(3열)과의 차이
                     Dim 기준시간 As Integer = 20
-                    ' Column 3 text like "18시간" has the suffix stripped; an empty cell falls back
-                    ' to 20, but text that doesn't parse leaves the target at 0.
-                    Integer.TryParse((If(s.Cells(첫행, 3).Text, 기준시간.ToString())).Replace("시간", "").Trim(), 기준시간)
+                    ' Column 3 text like "18시간" has the suffix stripped; an empty cell or text
+                    ' that doesn't parse falls back to 20.
+                    If Not Integer.TryParse(If(s.Cells(첫행, 3).Text, "").Replace("시간", "").Trim(), 기준시간) Then 기준시간 = 20
                     Dim 차이 As Integer = 슬롯시간합계 - 기준시간
                     ' With a total of 20 against a target of 18 this shows "+2"; an exact match
                     ' shows "딱맞음".

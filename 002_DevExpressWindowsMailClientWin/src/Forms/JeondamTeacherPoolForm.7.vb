@@ -488,9 +488,10 @@ Namespace Forms
                                 prevRow = cell.Y
                             End If
                         Next
-                        ' A clipboard failure is swallowed, and the clearing below still runs.
+                        ' A clipboard failure skips the clearing below, so no cell is emptied.
                         Clipboard.SetText(sb.ToString())
                     Catch
+                        Throw
                     End Try
                     For Each cell As Point In cells
                         ' Locked cells are copied but not cleared.

@@ -169,7 +169,9 @@ Namespace Forms
                         {"makeTime", stamp}})
                 End If
                 Dim 학기 As String = JeondamPlanStore.학기
-                EduApiClient.TukTeacher2UpdateRows(sido, schoolFull, tyear, 학기, rows)
+                If EduApiClient.TukTeacher2UpdateRows(sido, schoolFull, tyear, 학기, rows) < 0 Then
+                    EduMsg.Show(Me, "비교과 시수를 서버에 저장하지 못했습니다.", "저장")
+                End If
 
                 ' 다른 학기 자료가 서버에 있으면 같은 행을 그쪽에도 저장한다.
                 Try
@@ -183,7 +185,8 @@ Namespace Forms
                     End If
                 Catch
                 End Try
-            Catch
+            Catch ex As Exception
+                EduMsg.Show(Me, "비교과 저장 중 오류: " & ex.Message, "저장")
             End Try
         End Sub
 

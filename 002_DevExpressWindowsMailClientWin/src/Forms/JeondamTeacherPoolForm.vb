@@ -306,7 +306,8 @@ Partial Public Class JeondamTeacherPoolForm
                 Me.lblStatus.Text &= String.Format(If(양학기빔같음, "   · 2학기 배정이 없어 1학기 내용을 2학기에도 저장했습니다({1}줄 {2}시간)", "   · {0}에도 같게 저장했습니다({1}줄 {2}시간)"), 다른학기, r.줄수, r.시간합)
             End If
             학기다름배지갱신()
-        Catch
+        Catch ex As Exception
+            Me.lblStatus.Text &= "   ⚠다른 학기 저장 실패: " & ex.Message
         End Try
     End Sub
     ''' <summary>

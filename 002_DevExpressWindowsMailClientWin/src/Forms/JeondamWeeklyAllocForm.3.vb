@@ -124,6 +124,7 @@ Partial Public Class JeondamWeeklyAllocForm
                 db.Close()
                 db.[Exit]()
             Catch ex As Exception
+                lblStatus.Text = "특별실/전담 서버 연결 실패"
                 Try
                     db.Close()
                 Catch ex2 As Exception
@@ -132,6 +133,7 @@ Partial Public Class JeondamWeeklyAllocForm
                     db.[Exit]()
                 Catch ex3 As Exception
                 End Try
+                Return
             End Try
         End If
         ' Total classes over all six grades.
@@ -454,6 +456,10 @@ Partial Public Class JeondamWeeklyAllocForm
                 db.Close()
                 db.[Exit]()
             Catch ex As Exception
+                Try
+                    lblStatus.Text = "특별실/전담 서버 연결 실패"
+                Catch ex1 As Exception
+                End Try
                 Try
                     db.Close()
                 Catch ex2 As Exception

@@ -199,12 +199,22 @@ Namespace Forms
                     For Each u As String In subj.Replace(" ", "").Split(","c)
                         If u <> "" Then subjSet.Add(u)
                     Next
+                    ' 같은 슬롯의 다른 줄 과목 — 그 줄에서 점검하므로 여기서는 건너뜀
+                    Dim sibSet As New HashSet(Of String)(StringComparer.Ordinal)
+                    For r2 = 3 To ROW_T_LAST Step 2
+                        If r2 = r OrElse Not s.GetRowVisible(r2) Then Continue For
+                        If If(s.Cells(r2, 0).Text, "").Trim() <> slot Then Continue For
+                        For Each u2 As String In If(s.Cells(r2, 2).Text, "").Replace(" ", "").Split(","c)
+                            If u2 <> "" AndAlso Not subjSet.Contains(u2) Then sibSet.Add(u2)
+                        Next
+                    Next
                     ' 어긋난 칸 집계
                     Dim wrongCt As New Dictionary(Of String, Integer)
                     Dim wrongTot = 0
                     For Each en In plan
                         Dim pGrd = If(en.ContainsKey("grade"), en("grade"), "")
                         Dim pSubj = If(en.ContainsKey("subject"), en("subject"), "").Trim()
+                        If pSubj <> "" AndAlso sibSet.Contains(pSubj) Then Continue For
                         Dim g = 0 : Integer.TryParse(pGrd.Replace("학년", "").Trim(), g)
                         ' A grade is only checked when the registered set is non-empty and the
                         ' entry's grade parsed to 1 or more. An empty registration disables that

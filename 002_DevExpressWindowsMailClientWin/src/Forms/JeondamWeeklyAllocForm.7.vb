@@ -79,9 +79,12 @@ Partial Public Class JeondamWeeklyAllocForm
         Try
             db = New Connector3.MariaDB()
             db.DBConnect = LegacyWebDb.Conn
-            ' A failed connect returns without the local merge, unlike the exception path, which
-            ' still merges below.
-            If db.Connect() = False Then Return rows
+            ' A failed connect still merges local rows before returning, like the exception path
+            ' below.
+            If db.Connect() = False Then
+                MergeLocalBigyo(rows)
+                Return rows
+            End If
             Dim qur As String
             qur = String.Format( _
                 "Select xClassId, x4, x5, x7, x8, x16 From TB_HangsaBigyo " & _
@@ -496,8 +499,9 @@ Partial Public Class JeondamWeeklyAllocForm
             ' whatever it returned, and reload errors are swallowed.
             If e.Row < ROW_BG_FIRST OrElse e.Row > ROW_BG_LAST Then Return
 
-            Dim f As New BigyoTimePlanForm()
-            f.ShowDialog(Me)
+            Using f As New BigyoTimePlanForm()
+                f.ShowDialog(Me)
+            End Using
 
             Try
                 LoadAll()

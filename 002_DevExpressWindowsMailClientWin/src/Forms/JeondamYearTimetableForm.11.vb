@@ -401,6 +401,7 @@ Partial Public Class JeondamYearTimetableForm
                 dlg.ShowDialog(Me)
             End Using
         Catch ex As Exception
+            EduMsg.Show("행사 정보를 표시하는 중 오류가 발생했습니다." & Environment.NewLine & ex.Message, "알림", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 

@@ -323,9 +323,9 @@ Namespace Forms
                     Dim actualYear As Integer = If(mv >= 1 AndAlso mv <= 2, schoolYear + 1, schoolYear)
                     Dim weekMon As Date
                     Try : weekMon = New Date(actualYear, mv, sv) : Catch : Continue For : End Try
-                    ' The walk back to Monday stops at the 1st of the month. A week whose start
-                    ' date is the 1st and not a Monday is offset from that date instead.
-                    While weekMon.DayOfWeek <> DayOfWeek.Monday AndAlso weekMon > New Date(actualYear, mv, 1)
+                    ' The walk back to Monday may cross into the previous month, as in
+                    ' GetDateFromCell, so each day block gets its real weekday's date.
+                    While weekMon.DayOfWeek <> DayOfWeek.Monday
                         weekMon = weekMon.AddDays(-1)
                     End While
 

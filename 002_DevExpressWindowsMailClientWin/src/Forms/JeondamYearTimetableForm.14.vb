@@ -15,6 +15,9 @@ Partial Public Class JeondamYearTimetableForm
 
     ' ── 빠른 연타 중 같은 단축키가 두 번 들어오면 한 번만 처리하기 위한 기록 ──
 
+    ' 마지막으로 띄운 수업 칸 메뉴(다음 메뉴를 띄울 때 정리)
+    Private _lastCellCtx As ContextMenuStrip
+
     ' 마지막으로 띄운 도구 메뉴
 
     ''' <summary>Ctrl+Y / Ctrl+Shift+Z — Undo로 물렸던 편집을 다시 실행한다.</summary>
@@ -495,10 +498,17 @@ Partial Public Class JeondamYearTimetableForm
         paletteRow = row
         paletteCol = col
 
+        If _lastCellCtx IsNot Nothing Then
+            Dim oldFont = _lastCellCtx.Font
+            _lastCellCtx.Dispose()
+            oldFont.Dispose()
+            _lastCellCtx = Nothing
+        End If
         Dim ctxMenu As New ContextMenuStrip()
         ctxMenu.Font = New Font("맑은 고딕", 10)
         ctxMenu.BackColor = Color.White
         ctxMenu.ShowImageMargin = False
+        _lastCellCtx = ctxMenu
 
         Dim miCopy As New ToolStripMenuItem("  복사  (Ctrl+C)")
         AddHandler miCopy.Click, Sub() CopyCells()

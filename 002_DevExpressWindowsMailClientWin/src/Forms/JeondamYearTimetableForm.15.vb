@@ -211,15 +211,21 @@ Partial Public Class JeondamYearTimetableForm
             Return
         End If
         restoreSnapPos = pos
+        Dim loaded As Boolean = False
         Me.Cursor = Cursors.WaitCursor
         Try
-            Try : JsonToGrid(json) : Catch : End Try
+            Try : loaded = JsonToGrid(json) : Catch : End Try
         Finally
             Me.Cursor = Cursors.Default
         End Try
         ' Re-applied after loading so the previewed sheet cannot be edited.
         Try : SpreadView.ActiveSheet.OperationMode = OperationMode.ReadOnly : Catch : End Try
-        lblRestoreBanner.Text = $"{restoreSnaps(pos).Item3:M/d HH:mm} 저장본 — 당시 모습 그대로 보는 중  ({pos + 1}/{restoreSnaps.Count}, ◀ 이전 · 다음 ▶)"
+        If loaded Then
+            lblRestoreBanner.Text = $"{restoreSnaps(pos).Item3:M/d HH:mm} 저장본 — 당시 모습 그대로 보는 중  ({pos + 1}/{restoreSnaps.Count}, ◀ 이전 · 다음 ▶)"
+        Else
+            lblRestoreBanner.Text = $"{restoreSnaps(pos).Item3:M/d HH:mm} 저장본 — 화면에 불러오지 못했습니다  ({pos + 1}/{restoreSnaps.Count}, ◀ 이전 · 다음 ▶)"
+            EduMsg.Show("이 저장본을 화면에 불러오지 못했습니다.", "자료복원", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        End If
         ' Prev stays enabled until the oldest entry is shown, and Next until the newest one (index
         ' 0).
         btnRestorePrev.Enabled = pos < restoreSnaps.Count - 1
@@ -287,18 +293,32 @@ Partial Public Class JeondamYearTimetableForm
             If preRestoreJson <> "" Then WriteSnapshot(preRestoreJson)
         Catch
         End Try
+        Dim beforeJson As String = preRestoreJson, beforeDirty As Boolean = preRestoreDirty
         ExitRestoreViewCore()
+        Dim applied As Boolean = False
         Me.Cursor = Cursors.WaitCursor
         Try
             Try
-                JsonToGrid(json)
+                applied = JsonToGrid(json)
                 ' 고침 상태로 두고 [적용]으로 저장.
-                isDirty = True : UpdateHoursSummary()
+                If applied Then isDirty = True : UpdateHoursSummary()
             Catch
             End Try
+            If Not applied Then
+                Try
+                    If beforeJson <> "" Then JsonToGrid(beforeJson) Else LoadData()
+                    isDirty = beforeDirty : UpdateHoursSummary()
+                Catch
+                End Try
+            End If
         Finally
             Me.Cursor = Cursors.Default
         End Try
+        If Not applied Then
+            footerLabel.Text = "  저장본을 화면에 적용하지 못했습니다 — 보기 전 화면으로 되돌렸습니다."
+            EduMsg.Show("저장본을 화면에 적용하지 못했습니다.", "자료복원", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Return
+        End If
         footerLabel.Text = $"  ✓ {whenText} 내용으로 되돌렸습니다 — [적용]을 눌러야 실제로 저장됩니다."
         EduMsg.Show($"[{whenText}] 내용을 화면에 되돌렸습니다." & vbCrLf &
                     "확인하신 뒤 [적용]을 누르셔야 실제로 저장됩니다.", "자료복원",

@@ -297,6 +297,8 @@ Partial Public Class JeondamYearTimetableForm
             isRangeSelectionLocal = totalCount > 1
         End If
 
+        Dim prevVal As String = SafeGetText(sheet, paletteRow, paletteCol).Trim()
+
         isLoading = True
 
         If isRangeSelectionLocal Then
@@ -334,7 +336,6 @@ Partial Public Class JeondamYearTimetableForm
         If selectedGrade <= 2 AndAlso Not AppSettings.gBaSeulJeulSplit Then
             Dim isTong As Boolean = (abbr = "통" OrElse abbr = "바" OrElse abbr = "슬" OrElse abbr = "즐")
             ' 현재 셀 값이 "통/바/슬/즐"인지 확인
-            Dim prevVal As String = SafeGetText(sheet, paletteRow, paletteCol).Trim()
             Dim wasStacked As Boolean = (prevVal = "통" OrElse prevVal = "바" OrElse prevVal = "슬" OrElse prevVal = "즐")
 
             If isTong OrElse wasStacked Then

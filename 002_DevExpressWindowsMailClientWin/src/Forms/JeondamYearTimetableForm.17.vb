@@ -214,10 +214,10 @@ Partial Public Class JeondamYearTimetableForm
                     ' If parsing fails, pr stays 0 and the range check drops the row.
                     Dim pr As Integer = 0 : Integer.TryParse(r("교시").ToString(), pr)
                     Dim sj = r("과목").ToString().Trim()
-                    ' When the column is missing, the current grade and class are used. A null
-                    ' value throws, which ends the scan and keeps whatever was gathered so far.
-                    Dim gr As Integer = If(dtBasic.Columns.Contains("대상학년"), Convert.ToInt32(r("대상학년")), selectedGrade)
-                    Dim bn As Integer = If(dtBasic.Columns.Contains("대상반"), Convert.ToInt32(r("대상반")), selectedBan)
+                    ' When the column is missing or the value is empty, the current grade and
+                    ' class are used.
+                    Dim gr As Integer = If(dtBasic.Columns.Contains("대상학년"), ToIntOrDefault(r("대상학년"), selectedGrade), selectedGrade)
+                    Dim bn As Integer = If(dtBasic.Columns.Contains("대상반"), ToIntOrDefault(r("대상반"), selectedBan), selectedBan)
                     If dayMap.ContainsKey(dy) AndAlso pr >= 1 AndAlso pr <= 10 Then
                         ' Keys are "day,period", both zero-based, e.g. 화 with 교시 3 gives "1,2".
                         Dim key = $"{dayMap(dy)},{pr - 1}"
@@ -273,6 +273,11 @@ Partial Public Class JeondamYearTimetableForm
 
         Next
     End Sub
+
+    Private Function ToIntOrDefault(v As Object, fallback As Integer) As Integer
+        If v Is Nothing OrElse IsDBNull(v) OrElse v.ToString().Trim() = "" Then Return fallback
+        Return Convert.ToInt32(v)
+    End Function
 
     Private Sub cboMaxPeriod_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboMaxPeriod.SelectedIndexChanged
         Dim sel = cboMaxPeriod.SelectedItem

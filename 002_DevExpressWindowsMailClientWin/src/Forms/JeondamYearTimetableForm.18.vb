@@ -36,8 +36,8 @@ Namespace Forms
             ' The total column sits right after the last subject. For example, 5 subjects fill
             ' columns 70–74, and the total goes in 75.
             Dim gyeColNum As Integer = startCol + _jeondamWeeklySubjects.Count
-            ' With 28 or more subjects the total column is pinned to 97, the last weekly column.
-            If gyeColNum >= COL_BIGO Then gyeColNum = 97
+            ' With 28 or more subjects there is no room left for a total column.
+            If gyeColNum >= COL_BIGO Then gyeColNum = COL_BIGO
 
             Dim headerFont As New Font("맑은 고딕", 10.0F, FontStyle.Bold)
             Dim subjFont As New Font("맑은 고딕", 10.0F, FontStyle.Bold)
@@ -296,6 +296,7 @@ Namespace Forms
             End Try
             headerPanel.Controls.Add(sisuForm)
             AddHandler sisuForm.SizeChanged, AddressOf AlignSisuWithBand
+            RemoveHandler Me.Resize, AddressOf RefreshSisuPosition
             AddHandler Me.Resize, AddressOf RefreshSisuPosition
             sisuForm.Show()
             sisuForm.AutoFitSize(fpHoursSummary)

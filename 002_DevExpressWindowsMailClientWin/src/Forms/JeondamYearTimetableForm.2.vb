@@ -100,10 +100,9 @@ Partial Public Class JeondamYearTimetableForm
                 b.Anchor = AnchorStyles.Top Or AnchorStyles.Right
             Next
             btnApplyTool.Location = New Point(filterPanel.ClientSize.Width - btnApplyTool.Width - CW_즐, 7)
-            ' btnRestore sits 8 px left of btnApplyTool when that button is visible. Otherwise it
-            ' takes the same right-edge slot, CW_즐 from the panel edge. The top-right anchor keeps
-            ' both in place when the panel resizes.
-            btnRestore.Location = New Point(If(btnApplyTool.Visible, btnApplyTool.Left - 8, filterPanel.ClientSize.Width - CW_즐) - btnRestore.Width, 7)
+            ' btnRestore sits 8 px left of btnApplyTool. The two are shown and hidden together.
+            ' The top-right anchor keeps both in place when the panel resizes.
+            btnRestore.Location = New Point(btnApplyTool.Left - 8 - btnRestore.Width, 7)
         Catch
         End Try
 

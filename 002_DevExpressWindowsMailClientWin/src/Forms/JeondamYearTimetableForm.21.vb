@@ -391,7 +391,7 @@ Partial Public Class JeondamYearTimetableForm
             SaveToDb()
             log.AppendLine("2차 저장 완료")
 
-            Dim sem As String = If(hakki.Contains("2"), "2학기", "1학기")
+            Dim sem As String = "연간"
             Dim js As String = EasyEduDb.GetJeondamTeacher(teacherName, sem, AppSettings.gYear)
             Dim inDb As Boolean = (js IsNot Nothing AndAlso js.Contains(nv))
             log.AppendLine($"DB에 '{nv}' 들어있나: {inDb}  (JSON {If(js Is Nothing, 0, js.Length)}자)")

@@ -476,9 +476,9 @@ Partial Public Class JeondamYearTimetableForm
 
         Dim tag As String = ""
         If sheet.Cells(row, col).Tag IsNot Nothing Then tag = sheet.Cells(row, col).Tag.ToString()
-        ' A drag starts only from a cell tagged holiday, event, fixed, vacation or summary whose
-        ' text is not 휴, 대, 행 or empty.
-        If tag <> "holiday" AndAlso tag <> "event" AndAlso tag <> "fixed" AndAlso tag <> "vacation" AndAlso tag <> "summary" Then Return
+        ' A drag starts only from a cell not tagged holiday, event, fixed, vacation, summary or
+        ' bigyo whose text is not 휴, 대, 행 or empty.
+        If tag = "holiday" OrElse tag = "event" OrElse tag = "fixed" OrElse tag = "vacation" OrElse tag = "summary" Then Return
         If tag = "bigyo" Then Return
 
         Dim val = SafeGetText(sheet, row, col).Trim()
@@ -561,11 +561,11 @@ Partial Public Class JeondamYearTimetableForm
 
         Dim targetTag As String = ""
         If sheet.Cells(row, col).Tag IsNot Nothing Then targetTag = sheet.Cells(row, col).Tag.ToString()
-        If targetTag <> "holiday" AndAlso targetTag <> "event" AndAlso targetTag <> "fixed" AndAlso targetTag <> "vacation" AndAlso targetTag <> "summary" Then Return
+        If targetTag = "holiday" OrElse targetTag = "event" OrElse targetTag = "fixed" OrElse targetTag = "vacation" OrElse targetTag = "summary" Then Return
         If targetTag = "bigyo" Then Return
 
         Dim targetVal = SafeGetText(sheet, row, col).Trim()
-        ' Unlike the source, an empty target is allowed. Dropping on an empty tagged cell moves
+        ' Unlike the source, an empty target is allowed. Dropping on an empty cell moves
         ' the value and leaves "" behind.
         If targetVal = "휴" OrElse targetVal = "대" OrElse targetVal = "행" Then Return
 

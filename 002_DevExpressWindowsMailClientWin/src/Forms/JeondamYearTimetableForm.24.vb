@@ -103,7 +103,7 @@ Partial Public Class JeondamYearTimetableForm
             jp결 = DevExpress.WindowsMailClient.Win.Modules.YearTime.AiTalk.알아듣기(Value, jps)
         End If
         Dim jp되읽기 = DevExpress.WindowsMailClient.Win.Modules.YearTime.AiTalk.되읽기(jp결)
-        If jp출처 = "AI" Then jp되읽기 = "[AI가 알아들었습니다]" & vbCrLf & jp되읽기
+        If jp출처 = "AI" AndAlso jp결.있나 Then jp되읽기 = "[AI가 알아들었습니다]" & vbCrLf & jp되읽기
         If Not jp결.있나 Then
             EduMsg.Show(If(jp되읽기 = "", "무슨 말씀인지 못 알아들었습니다.", jp되읽기),
                 "말로 고치기", MessageBoxButtons.OK, MessageBoxIcon.Information)

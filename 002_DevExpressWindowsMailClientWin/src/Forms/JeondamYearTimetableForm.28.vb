@@ -119,8 +119,10 @@ Partial Public Class JeondamYearTimetableForm
         Friend Sub DrawBorder(s2 As Object, pe As PaintEventArgs)
             ' The border uses width and height minus 1 because a 1-pixel pen draws on the far
             ' edges, which would otherwise fall outside the client area.
-            pe.Graphics.DrawRectangle(New Pen(Color.FromArgb(180, 180, 180), 1.0F), 0, 0,
-                                      Form.ClientSize.Width - 1, Form.ClientSize.Height - 1)
+            Using borderPen As New Pen(Color.FromArgb(180, 180, 180), 1.0F)
+                pe.Graphics.DrawRectangle(borderPen, 0, 0,
+                                          Form.ClientSize.Width - 1, Form.ClientSize.Height - 1)
+            End Using
         End Sub
     End Class
 
@@ -204,8 +206,10 @@ Partial Public Class JeondamYearTimetableForm
         End Sub
 
         Friend Sub DrawBorder(s2 As Object, pe As PaintEventArgs)
-            pe.Graphics.DrawRectangle(New Pen(Color.FromArgb(180, 180, 180), 1.0F), 0, 0,
-                                      DialogForm.ClientSize.Width - 1, DialogForm.ClientSize.Height - 1)
+            Using borderPen As New Pen(Color.FromArgb(180, 180, 180), 1.0F)
+                pe.Graphics.DrawRectangle(borderPen, 0, 0,
+                                          DialogForm.ClientSize.Width - 1, DialogForm.ClientSize.Height - 1)
+            End Using
         End Sub
     End Class
 

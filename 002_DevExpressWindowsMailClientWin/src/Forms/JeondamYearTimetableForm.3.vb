@@ -255,6 +255,14 @@ Partial Public Class JeondamYearTimetableForm
         ' btnViewYear 클릭 시 연간/1학기/2학기 메뉴
         Dim menu As New ContextMenuStrip()
         menu.Font = New Font("맑은 고딕", 10)
+        ' The menu and its font are released after it closes, once any item click has been handled.
+        AddHandler menu.Closed, Sub(s2, e2)
+                                    BeginInvoke(New Action(Sub()
+                                                               Dim f = menu.Font
+                                                               menu.Dispose()
+                                                               f.Dispose()
+                                                           End Sub))
+                                End Sub
 
         For Each item As String In {"연간", "1학기", "2학기"}
             Dim mi As New ToolStripMenuItem(item)
@@ -443,7 +451,9 @@ Partial Public Class JeondamYearTimetableForm
         If String.IsNullOrEmpty(key) OrElse key.Length < 2 Then Return
 
         ' 괄호 형식: 약칭(학년-반)
-        Dim parenIdx = key.IndexOf("("c)
+        ' Only the last "(" followed by a digit opens the grade part, so an abbreviation such as "창(자)" stays whole.
+        Dim parenIdx = key.LastIndexOf("("c)
+        If parenIdx >= 0 AndAlso (parenIdx + 1 >= key.Length OrElse Not Char.IsDigit(key(parenIdx + 1))) Then parenIdx = -1
         ' Bracket form: "국(4-3)" gives "국", 4, 3, and "국(4학년)" gives "국", 4, 0. The "(" must not
         ' be the first character. A key starting with "(" goes to the digit scan instead.
         If parenIdx > 0 Then

@@ -104,8 +104,8 @@ Partial Public Class JeondamYearTimetableForm
     ''' </summary>
     Private Function ResolveServerTeacherId(name As String) As String
         Try
-            ' The dictionary is assigned before loading. If TukTeacherLoad throws, the empty or
-            ' partial cache stays and is never reloaded.
+            ' The dictionary is assigned before loading. If TukTeacherLoad throws, the cache is
+            ' cleared so the next call loads it again.
             If _teacherIdCache Is Nothing Then
                 _teacherIdCache = New Dictionary(Of String, String)(StringComparer.Ordinal)
                 Dim school As String = (AppSettings.gSchool & "").Trim()
@@ -127,6 +127,7 @@ Partial Public Class JeondamYearTimetableForm
             ' The lookup is exact ordinal on the trimmed name. An unknown name returns "".
             If _teacherIdCache.ContainsKey(k) Then Return _teacherIdCache(k)
         Catch
+            _teacherIdCache = Nothing
         End Try
         Return ""
     End Function
@@ -619,13 +620,31 @@ Partial Public Class JeondamYearTimetableForm
     Private Sub btnShareLive_Click(sender As Object, e As EventArgs) Handles btnShareLive.Click
         ' A new menu is built on each click and shown just below the button.
         Dim shareMenu As New ContextMenuStrip() With {.Font = New Font("맑은 고딕", 10), .ShowImageMargin = False}
+        AddHandler shareMenu.Closed, Sub(s2, e2) If e2.CloseReason <> ToolStripDropDownCloseReason.ItemClicked Then DisposeMenuLater(shareMenu)
         Dim miConfirm As New ToolStripMenuItem("  확정 보내기 (담임이 받기로 가져감)") With {.ForeColor = Color.FromArgb(27, 94, 32)}
-        AddHandler miConfirm.Click, Sub(s2, e2) ConfirmShareToHomeroom()
+        AddHandler miConfirm.Click, Sub(s2, e2)
+                                        ConfirmShareToHomeroom()
+                                        DisposeMenuLater(shareMenu)
+                                    End Sub
         Dim miLive As New ToolStripMenuItem("  실시간반영 (담임 화면에 즉시 적용)") With {.ForeColor = Color.FromArgb(176, 42, 42)}
-        AddHandler miLive.Click, Sub(s2, e2) ShareLiveToHomeroom()
+        AddHandler miLive.Click, Sub(s2, e2)
+                                     ShareLiveToHomeroom()
+                                     DisposeMenuLater(shareMenu)
+                                 End Sub
         shareMenu.Items.Add(miConfirm)
         shareMenu.Items.Add(miLive)
         shareMenu.Show(btnShareLive, New Point(0, btnShareLive.Height))
+    End Sub
+
+    Private Sub DisposeMenuLater(menu As ContextMenuStrip)
+        Try
+            Me.BeginInvoke(New MethodInvoker(Sub()
+                                                 Dim menuFont As Font = menu.Font
+                                                 menu.Dispose()
+                                                 menuFont.Dispose()
+                                             End Sub))
+        Catch
+        End Try
     End Sub
 
     Private Function 실시간대상학반() As String

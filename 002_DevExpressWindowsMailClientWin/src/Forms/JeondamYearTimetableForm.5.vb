@@ -131,7 +131,7 @@ Namespace Forms
                     dbg_CLICK &= $"[r{sl.Row} c{sl.Column} {sl.RowCount}x{sl.ColumnCount}] "
                 Next
             End If
-            Me.Text = dbg_CLICK
+            System.Diagnostics.Debug.WriteLine(dbg_CLICK)
 
             ' ---------- 2) 쓰기 (★ 다중 선택이면 먼저 처리) ----------
             If isMulti Then

@@ -533,6 +533,8 @@ Partial Public Class JeondamYearTimetableForm
                                     For ci As Integer = 8 To Math.Min(97, fpWg.ColumnCount - 1)
                                         Dim lbW As String = If(TryCast(fpWg.Cells(ri, ci).Tag, String), "")
                                         If lbW = "holiday" OrElse lbW = "vacation" OrElse lbW = "event" Then Continue For
+                                        Dim txW As String = SafeGetText(fpWg, ri, ci)
+                                        If txW = "휴" OrElse txW = "행" OrElse txW = "대" Then Continue For
                                         fpWg.Cells(ri, ci).Value = Nothing : fpWg.Cells(ri, ci).Tag = Nothing
                                     Next
                                 Next

@@ -503,7 +503,7 @@ Namespace Forms
                                            "저장 확인", MessageBoxButtons.YesNoCancel,
                                            MessageBoxIcon.Question)
                 If result = DialogResult.Yes Then
-                    SaveData()
+                    If Not 지금저장() Then Return
                 ElseIf result = DialogResult.Cancel Then
                     ' Cancel leaves the form open and keeps the changes.
                     Return

@@ -107,6 +107,7 @@ Public Class LastYearDownForm
                                       ' each click, so handlers never pile up.
                                       AddHandler Downloader.LogMessage, Sub(m As String) worker.ReportProgress(0, m)
 
+                                      Try
                                       Downloader.PrepareTemp()
 
                                       If IncludeSchoolEvents Then Downloader.Down학교행사()
@@ -161,9 +162,11 @@ Public Class LastYearDownForm
                                           _옮김점검.AddRange(svc.옮김점검)
                                       End If
 
-                                      ' If any earlier step throws, this line is not reached, and
+                                      ' If any earlier step throws, this line still runs, and
                                       ' the exception arrives as e2.Error in RunWorkerCompleted.
-                                      Downloader.Cleanup()
+                                      Finally
+                                          Downloader.Cleanup()
+                                      End Try
                                   End Sub
 
         AddHandler worker.ProgressChanged, Sub(s2, e2)
@@ -190,6 +193,10 @@ Public Class LastYearDownForm
                                                       lblProgress.Text = "완료"
                                                       If dnOk = 0 Then
                                                           summary.AppendLine(CStr(prevYear) & "년에 올려둔 자료가 없습니다.")
+                                                      ElseIf dbFail > 0 Then
+                                                          summary.AppendLine(
+                                                              "작년 자료를 받았지만 (" & CStr(dnOk) & "건) " &
+                                                              CStr(dbFail) & "건은 저장하지 못했습니다.")
                                                       Else
                                                           summary.AppendLine(
                                                               "작년 자료를 받았습니다 (" & CStr(dnOk) & "건). " &

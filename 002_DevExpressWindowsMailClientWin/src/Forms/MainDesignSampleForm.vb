@@ -169,7 +169,7 @@ Public Class MainDesignSampleForm
     Private Shared Sub Round(c As Control, r As Integer)
         Dim w = c.Width, h = c.Height
         If w <= 0 OrElse h <= 0 Then Return
-        Dim path As New GraphicsPath()
+        Using path As New GraphicsPath()
         If r * 2 > w Then r = w \ 2
         If r * 2 > h Then r = h \ 2
         path.AddArc(0, 0, r * 2, r * 2, 180, 90)
@@ -180,6 +180,7 @@ Public Class MainDesignSampleForm
         path.AddArc(0, h - r * 2 - 1, r * 2, r * 2, 90, 90)
         path.CloseFigure()
         c.Region = New Region(path)
+        End Using
     End Sub
 
     Private Sub SetContentBg(c As Color)

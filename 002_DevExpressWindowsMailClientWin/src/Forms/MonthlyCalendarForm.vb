@@ -11,6 +11,7 @@ Public Class MonthlyCalendarForm
 
     Private holidayDates As New Dictionary(Of String, String)   ' yyyy.MM.dd -> 휴일명
     Private events As New Dictionary(Of String, String)         ' yyyy.MM.dd -> 행사명(,로 연결)
+    Private contentRowHeights As New Dictionary(Of Integer, Integer) ' 행 -> FillMonth 후 높이
 
     ''' <summary>
     ''' The order follows DayOfWeek, with Sunday as 0, so d.DayOfWeek can index this array directly.
@@ -235,6 +236,12 @@ Public Class MonthlyCalendarForm
             Next
         Next
 
+        ' Heights grown by FillMonth for the event and holiday rows are kept for AdjustColumnWidths.
+        contentRowHeights.Clear()
+        For r = 0 To 29
+            If r Mod 10 >= 8 Then contentRowHeights(r) = CInt(s.Rows(r).Height)
+        Next
+
         ' 월 구분선 (세로)
         Dim thinBorder As New ComplexBorderSide(Color.FromArgb(200, 200, 200), 1)
         Dim thickBorder As New ComplexBorderSide(Color.FromArgb(100, 100, 100), 2)
@@ -417,11 +424,13 @@ Public Class MonthlyCalendarForm
                         Dim minH As Integer = CInt(unitHeight * 4)
                         ' This keeps any height that FillMonth grew for long lists, so the row is
                         ' never shrunk below it.
-                        If s.Rows(r).Height > minH Then minH = CInt(s.Rows(r).Height)
+                        Dim contentH As Integer
+                        If contentRowHeights.TryGetValue(r, contentH) AndAlso contentH > minH Then minH = contentH
                         s.Rows(r).Height = minH
                     Case 9 ' 국경일 행: 기존 높이 유지
                         Dim minH As Integer = CInt(unitHeight * 3)
-                        If s.Rows(r).Height > minH Then minH = CInt(s.Rows(r).Height)
+                        Dim contentH As Integer
+                        If contentRowHeights.TryGetValue(r, contentH) AndAlso contentH > minH Then minH = contentH
                         s.Rows(r).Height = minH
                     Case Else : s.Rows(r).Height = CInt(unitHeight * 2.5)
                 End Select

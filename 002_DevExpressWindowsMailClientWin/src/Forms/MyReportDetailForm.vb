@@ -26,6 +26,9 @@ Public Class MyReportDetailForm
     ''' </summary>
     Private _붙임시작 As Boolean = False   ' 첨부 그림을 처음 넣을 때 표식을 한 번만 넣으려는 표지
 
+    ' 답변에 딸린 첨부 — 스레드를 가져올 때 미리 받아 두어 제 답글 아래에 바로 그린다 (FileId → 내용)
+    Private ReadOnly _받은파일 As New System.Collections.Concurrent.ConcurrentDictionary(Of Integer, Byte())
+
     Public Sub New(item As MyReportsForm.내보고항목)
         InitializeComponent()
         _item = item
@@ -363,6 +366,11 @@ Public Class MyReportDetailForm
         f.Controls.Add(top)
         layoutBtns() : show()
         f.ShowDialog(Me)
+        pb.Image = Nothing
+        For Each ci In imgCache.Values : ci.Dispose() : Next
+        f.Dispose()
+        cnt.Font.Dispose()
+        For Each fb In btns : fb.Font.Dispose() : Next
     End Sub
 
     ' 이 보고에 달린 답글 하나와, 그 뒤에 같은 보낸이가 이어 보낸 첨부들
@@ -404,6 +412,19 @@ Public Class MyReportDetailForm
                     r.파일들.Add(nxt)
                 Next
                 list.Add(r)
+            Next
+            For Each r In list
+                Dim 글 = r.파일들.FirstOrDefault(Function(f) (If(f.FileName, "")).EndsWith(".rtf", StringComparison.OrdinalIgnoreCase))
+                For Each f In If(글 Is Nothing, r.파일들, New List(Of DevExpress.WindowsMailClient.Win.Services.ChatMsg) From {글})
+                    Dim b As Byte() = Nothing
+                    If _받은파일.TryGetValue(f.FileId, b) AndAlso b IsNot Nothing Then Continue For
+                    Try
+                        Dim res = DevExpress.WindowsMailClient.Win.Services.ChatWebApi.DownloadFile(f.FileId)
+                        _받은파일(f.FileId) = If(res Is Nothing, Nothing, res.Item2)
+                    Catch
+                        _받은파일(f.FileId) = Nothing
+                    End Try
+                Next
             Next
         Catch
             ' Same as above: an exception gives Nothing so the failure is not shown as an empty
@@ -462,12 +483,14 @@ Public Class MyReportDetailForm
         Else
             그림들 = New List(Of DevExpress.WindowsMailClient.Win.Services.ChatMsg) From {글}
         End If
-        Task.Run(Sub()
+        Dim 그리기 As Action = Sub()
                      For Each m In 그림들
                          Dim bytes As Byte() = Nothing
                          Try
-                             Dim r = DevExpress.WindowsMailClient.Win.Services.ChatWebApi.DownloadFile(m.FileId)
-                             If r IsNot Nothing Then bytes = r.Item2
+                             If Not _받은파일.TryGetValue(m.FileId, bytes) Then
+                                 Dim r = DevExpress.WindowsMailClient.Win.Services.ChatWebApi.DownloadFile(m.FileId)
+                                 If r IsNot Nothing Then bytes = r.Item2
+                             End If
                          Catch
                          End Try
                          Try
@@ -508,7 +531,8 @@ Public Class MyReportDetailForm
                          Catch
                          End Try
                      Next
-                 End Sub)
+                 End Sub
+        If 그림들.All(Function(x) _받은파일.ContainsKey(x.FileId)) Then 그리기() Else Task.Run(그리기)
     End Sub
 
     Private Shared Function ShortTime(t As String) As String

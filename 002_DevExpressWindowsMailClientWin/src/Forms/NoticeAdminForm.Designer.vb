@@ -145,7 +145,7 @@ Partial Class NoticeAdminForm
         Me.cboScope.FormattingEnabled = True
         Me.cboScope.Location = New System.Drawing.Point(68, 15)
         Me.cboScope.Name = "cboScope"
-        Me.cboScope.Size = New System.Drawing.Size(340, 27)
+        Me.cboScope.Size = New System.Drawing.Size(300, 27)
         Me.cboScope.TabIndex = 1
         '
         'btnNew
@@ -155,7 +155,7 @@ Partial Class NoticeAdminForm
         Me.btnNew.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnNew.Font = New System.Drawing.Font("맑은 고딕", 9.5!, System.Drawing.FontStyle.Bold)
         Me.btnNew.ForeColor = System.Drawing.Color.White
-        Me.btnNew.Location = New System.Drawing.Point(452, 10)
+        Me.btnNew.Location = New System.Drawing.Point(380, 10)
         Me.btnNew.Name = "btnNew"
         Me.btnNew.Size = New System.Drawing.Size(104, 38)
         Me.btnNew.TabIndex = 2
@@ -171,7 +171,7 @@ Partial Class NoticeAdminForm
         Me.btnSave.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnSave.Font = New System.Drawing.Font("맑은 고딕", 9.5!, System.Drawing.FontStyle.Bold)
         Me.btnSave.ForeColor = System.Drawing.Color.White
-        Me.btnSave.Location = New System.Drawing.Point(564, 10)
+        Me.btnSave.Location = New System.Drawing.Point(492, 10)
         Me.btnSave.Name = "btnSave"
         Me.btnSave.Size = New System.Drawing.Size(104, 38)
         Me.btnSave.TabIndex = 3
@@ -187,7 +187,7 @@ Partial Class NoticeAdminForm
         Me.btnDelete.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnDelete.Font = New System.Drawing.Font("맑은 고딕", 9.5!, System.Drawing.FontStyle.Bold)
         Me.btnDelete.ForeColor = System.Drawing.Color.White
-        Me.btnDelete.Location = New System.Drawing.Point(676, 10)
+        Me.btnDelete.Location = New System.Drawing.Point(604, 10)
         Me.btnDelete.Name = "btnDelete"
         Me.btnDelete.Size = New System.Drawing.Size(104, 38)
         Me.btnDelete.TabIndex = 4
@@ -203,7 +203,7 @@ Partial Class NoticeAdminForm
         Me.btnUp.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnUp.Font = New System.Drawing.Font("맑은 고딕", 9.5!, System.Drawing.FontStyle.Bold)
         Me.btnUp.ForeColor = System.Drawing.Color.White
-        Me.btnUp.Location = New System.Drawing.Point(796, 10)
+        Me.btnUp.Location = New System.Drawing.Point(716, 10)
         Me.btnUp.Name = "btnUp"
         Me.btnUp.Size = New System.Drawing.Size(96, 38)
         Me.btnUp.TabIndex = 8
@@ -219,7 +219,7 @@ Partial Class NoticeAdminForm
         Me.btnDown.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnDown.Font = New System.Drawing.Font("맑은 고딕", 9.5!, System.Drawing.FontStyle.Bold)
         Me.btnDown.ForeColor = System.Drawing.Color.White
-        Me.btnDown.Location = New System.Drawing.Point(900, 10)
+        Me.btnDown.Location = New System.Drawing.Point(820, 10)
         Me.btnDown.Name = "btnDown"
         Me.btnDown.Size = New System.Drawing.Size(108, 38)
         Me.btnDown.TabIndex = 9

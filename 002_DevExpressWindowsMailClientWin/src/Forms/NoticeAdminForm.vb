@@ -137,13 +137,14 @@ Public Class NoticeAdminForm
     Private Sub RoundControl(c As Control, radius As Integer)
         Try
             Dim d As Integer = radius * 2
-            Dim gp As New System.Drawing.Drawing2D.GraphicsPath()
-            gp.AddArc(0, 0, d, d, 180, 90)
-            gp.AddArc(c.Width - d, 0, d, d, 270, 90)
-            gp.AddArc(c.Width - d, c.Height - d, d, d, 0, 90)
-            gp.AddArc(0, c.Height - d, d, d, 90, 90)
-            gp.CloseFigure()
-            c.Region = New Region(gp)
+            Using gp As New System.Drawing.Drawing2D.GraphicsPath()
+                gp.AddArc(0, 0, d, d, 180, 90)
+                gp.AddArc(c.Width - d, 0, d, d, 270, 90)
+                gp.AddArc(c.Width - d, c.Height - d, d, d, 0, 90)
+                gp.AddArc(0, c.Height - d, d, d, 90, 90)
+                gp.CloseFigure()
+                c.Region = New Region(gp)
+            End Using
         Catch
         End Try
     End Sub
@@ -477,6 +478,9 @@ Public Class NoticeAdminForm
             EduMsg.Show("삭제할 공지를 왼쪽 목록에서 먼저 선택하세요.", "공지 관리", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Return
         End If
+        If CurrentScope() = "school" AndAlso Not IsHQ() Then
+            If Not DevExpress.WindowsMailClient.Win.Services.ShareGuard.교무연구만("학교 공지 삭제") Then Return
+        End If
         If EduMsg.Show("선택한 공지를 삭제할까요?", "공지 삭제", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.Yes Then Return
 
         Dim ok As Boolean
@@ -512,6 +516,9 @@ Public Class NoticeAdminForm
         End If
         Dim j As Integer = i + delta
         If j < 0 OrElse j >= rows.Count Then Return
+        If CurrentScope() = "school" AndAlso Not IsHQ() Then
+            If Not DevExpress.WindowsMailClient.Win.Services.ShareGuard.교무연구만("학교 공지 순서변경") Then Return
+        End If
 
         ' Uses server numbers, not list positions. An unparsable number becomes 0.
         Dim idA As Long = ParseLong(rows(i)(0))

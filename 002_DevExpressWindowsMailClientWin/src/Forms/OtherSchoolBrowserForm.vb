@@ -269,7 +269,7 @@ Namespace Forms
                                                 Try
                                                     list = EasyEduWebApi.Load참고학교목록(EventKind, Region, Grade, Year, Nationwide, "")
                                                 Catch
-                                                    list = New List(Of String())()
+                                                    list = Nothing
                                                 End Try
                                                 Try
                                                     ' Results are marshalled back to the UI thread with
@@ -288,7 +288,7 @@ Namespace Forms
             busy = False
             btnSearch.Enabled = True
             Cursor = Cursors.Default
-            ' A Nothing list is treated as empty.
+            ' A Nothing list (failed fetch) shows no schools and is reported as a failure below.
             schoolList = If(list, New List(Of String())())
 
             dgvSchools.Rows.Clear()
@@ -301,7 +301,10 @@ Namespace Forms
                 dgvSchools.Rows.Add(sido, MaskSchool(nm).Replace("초등학교", ""), ShortStamp(stamp))
             Next
 
-            If schoolList.Count = 0 Then
+            If list Is Nothing Then
+                lblStatus.Text = "* 다른 학교 목록을 불러오지 못했습니다. 인터넷 연결을 확인해 주세요."
+                lblCount.Text = ""
+            ElseIf schoolList.Count = 0 Then
                 lblStatus.Text = "* 올해 다른 학교가 올린 자료가 아직 없습니다."
                 lblCount.Text = ""
             Else
@@ -327,7 +330,8 @@ Namespace Forms
         ''' <summary>우리 학교에 이미 있는 행사명 집합(정규화). 통계에 표시용 — 한 번 구해 캐시.</summary>
         Private Function OurEventSet() As HashSet(Of String)
             ' Cached per form. Only OnGradeChanged clears it, because the grade-event set depends
-            ' on curGrade.
+            ' on curGrade. A failed read gives Nothing and is not cached, so the next call tries
+            ' again.
             If ourEvents IsNot Nothing Then Return ourEvents
             ourEvents = New HashSet(Of String)(StringComparer.Ordinal)
             Try
@@ -344,6 +348,7 @@ Namespace Forms
                     If nm <> "" Then ourEvents.Add(nm)
                 Next
             Catch
+                ourEvents = Nothing
             End Try
             Return ourEvents
         End Function
@@ -391,7 +396,7 @@ Namespace Forms
 
         ''' <summary>학년행사 — 상단 학년 콤보 바뀌면 해당 학년 행사로 전환.</summary>
         Private Sub OnGradeChanged()
-            If busy Then Return
+            If busy Then cboGrade.SelectedIndex = curGrade - 1 : Return
             ' Combo index 0..5 maps to grade 1..6.
             curGrade = cboGrade.SelectedIndex + 1 ' 0~5 → 1~6
             ' Dropping the cache makes the "우리학교" marks follow the newly chosen grade.
@@ -511,7 +516,7 @@ Namespace Forms
                 ' Both sides go through NormName, so entries in schoolOnly must be written without
                 ' spaces.
                 Dim isSchool As Boolean = schoolOnly.Contains(NormName(it.Item1))
-                Dim mineOk As Boolean = myEv.Contains(NormName(it.Item1))
+                Dim mineOk As Boolean = myEv IsNot Nothing AndAlso myEv.Contains(NormName(it.Item1))
                 ' Percent is count over topTotal as returned by the server, not over the sum of
                 ' listed counts, so this column need not add up to 100. For example, 37 of 120
                 ' gives 30.8%.
@@ -526,11 +531,11 @@ Namespace Forms
                 ' is not highlighted as a suggestion.
                 If isSchool Then
                     dgvPreview.Rows(rIdx).DefaultCellStyle.ForeColor = Color.FromArgb(150, 158, 170) ' 학교단위: 흐리게
-                ElseIf Not mineOk Then
+                ElseIf Not mineOk AndAlso myEv IsNot Nothing Then
                     dgvPreview.Rows(rIdx).DefaultCellStyle.BackColor = Color.FromArgb(255, 249, 196) ' 우리 학교에 없는 행사 = 담기 추천(노랑)
                 End If
             Next
-            Dim mineCount As Integer = myEv.Count
+            Dim mineCount As Integer = If(myEv Is Nothing, 0, myEv.Count)
             ' topAvg is shown as returned, without rounding.
             lblCount.Text = "전국 평균 " & topAvg & "개 · 우리 학교 " & mineCount & "개"
             lblStatus.Text = "* 노랑=우리 학교에 없는 인기 행사 · 더블클릭=월별 분포 · 행사검색+[사례 찾기]=전국 사례"
@@ -558,7 +563,7 @@ Namespace Forms
                                                 End Sub)
             ElseIf statMode = 2 OrElse statMode = 3 Then
                 ' 분포/사례 표에서 더블클릭 → 순위표로 복귀
-                ShowTopStat()
+                If topItems.Count = 0 Then RefreshTopStat() Else ShowTopStat()
             End If
         End Sub
 

@@ -384,7 +384,7 @@ Namespace Forms
                 Case "내용만" : what = loadedRows.Rows.Count.ToString() & "행의 내용(단원·주제·차시 등)을 편집 화면의 빈 행에 추가합니다."
                 Case Else : what = loadedRows.Rows.Count.ToString() & "행 전체(내용+관련영역)를 편집 화면의 빈 행에 추가합니다."
             End Select
-            Dim r = EduMsg.Show(loadedLabel & " 자료를 가져옵니다. 계속할까요?", "다른학교 자료 가져오기", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            Dim r = EduMsg.Show(loadedLabel & " 자료를 가져옵니다." & Environment.NewLine & what & Environment.NewLine & "계속할까요?", "다른학교 자료 가져오기", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
             If r <> DialogResult.Yes Then Return
             confirmedRows = loadedRows.Copy()
             ResultMode = mode

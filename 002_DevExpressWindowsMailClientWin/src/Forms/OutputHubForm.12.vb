@@ -404,7 +404,8 @@ Partial Public Class OutputHubForm
             preview.DocBan = ban
             preview.Show(owner)
             Return html
-        Catch
+        Catch ex As Exception
+            If owner IsNot Nothing AndAlso Not _조용히 Then EduMsg.Show(owner, "연간시간표를 출력하지 못했습니다." & vbCrLf & ex.Message, "출력")
             Return ""
         End Try
     End Function

@@ -355,8 +355,9 @@ Partial Public Class OutputHubForm
             viewer.DocKind = "kancurri" : viewer.DocGrade = hak : viewer.DocBan = 0
             viewer.Show(owner)
             Return 중앙
-        Catch
-            ' Any failure returns "" without a message.
+        Catch ex As Exception
+            ' Any failure returns "" after telling the user why.
+            If owner IsNot Nothing AndAlso Not _조용히 Then Utils.EduMsg.Show(owner, "관련영역 교육과정을 출력하지 못했습니다." & vbCrLf & ex.Message, "출력")
             Return ""
         End Try
     End Function

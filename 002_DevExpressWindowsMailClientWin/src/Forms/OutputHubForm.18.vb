@@ -219,10 +219,10 @@ Partial Public Class OutputHubForm
             Dim p = 증배감축열기(hak, ban, 단원영, 바꿈영, Nothing, 묶음)
             If p = "" OrElse Not File.Exists(p) Then 기록.AppendLine("◆문서 생성 실패◆") : Return 기록.ToString()
             Dim 본문 As String = File.ReadAllText(p)
-            ' AndAlso binds before OrElse, so the narration check below passes on "증배" alone, or
-            ' on "재구성" and "원안 유지" together.
+            ' The narration check below passes when a drafted 방법 text appears in the document.
+            ' "재구성" and "증배" alone prove nothing, since the title and headers always carry them.
             Dim 노랑 = Regex.Matches(본문, "FFF7CC", RegexOptions.IgnoreCase).Count
-            기록.AppendLine("문서: " & Path.GetFileName(p) & " · " & 본문.Length & "자 · 연노랑 칸 " & 노랑 & If(노랑 > 0, " ✔", " ◆초안 표시 없음◆") & " · 서술 담김 " & If(본문.Contains("재구성") AndAlso 본문.Contains("원안 유지") OrElse 본문.Contains("증배"), "✔", "◆없음◆"))
+            기록.AppendLine("문서: " & Path.GetFileName(p) & " · " & 본문.Length & "자 · 연노랑 칸 " & 노랑 & If(노랑 > 0, " ✔", " ◆초안 표시 없음◆") & " · 서술 담김 " & If(묶음.Values.Any(Function(x) x.방법 <> "" AndAlso 본문.Contains(x.방법)), "✔", "◆없음◆"))
         Catch ex As Exception
             기록.AppendLine("예외: " & ex.Message)
         Finally

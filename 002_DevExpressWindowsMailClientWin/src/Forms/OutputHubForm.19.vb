@@ -68,16 +68,21 @@ Partial Class OutputHubForm
             End If
         Next
 
-        ' Any failure while listing or parsing the blobs is swallowed, so this diagnostic section
-        ' can be missing from the report without notice.
+        ' Any failure while listing or parsing the blobs is recorded in the report, and a blob
+        ' that fails to parse does not stop the remaining blobs.
         Try
             For Each blob As Tuple(Of String, String) In YearTimetableForm.Load전담연간Blob목록()
-                Dim weeks As List(Of WeeklyPlanData) = WeeklyPlanService.ParseAllWeeks(blob.Item2)
-                ' -1 means ParseAllWeeks returned Nothing, which keeps it apart from a blob that
-                ' parsed to zero weeks.
-                sb.AppendLine("  전담blob [" & blob.Item1 & "] " & blob.Item2.Length & "자 · 주 " & If(weeks Is Nothing, -1, weeks.Count))
+                Try
+                    Dim weeks As List(Of WeeklyPlanData) = WeeklyPlanService.ParseAllWeeks(blob.Item2)
+                    ' -1 means ParseAllWeeks returned Nothing, which keeps it apart from a blob that
+                    ' parsed to zero weeks.
+                    sb.AppendLine("  전담blob [" & blob.Item1 & "] " & blob.Item2.Length & "자 · 주 " & If(weeks Is Nothing, -1, weeks.Count))
+                Catch ex As Exception
+                    sb.AppendLine("  전담blob [" & blob.Item1 & "] 예외: " & ex.Message)
+                End Try
             Next
-        Catch
+        Catch ex As Exception
+            sb.AppendLine("전담blob 예외: " & ex.Message)
         End Try
 
         Try

@@ -98,8 +98,8 @@ Partial Public Class OutputHubForm
                 For Each 과목 In TallallForm.SubjectListFor(고른학년())
                     cboSubject.Properties.Items.Add(과목(1))
                 Next
-                ' Index 1 selects the first grade subject rather than [전과목].
-                If cboSubject.Properties.Items.Count > 0 Then cboSubject.SelectedIndex = 1
+                ' Index 1 selects the first grade subject rather than [전과목] when the grade has one.
+                If cboSubject.Properties.Items.Count > 0 Then cboSubject.SelectedIndex = Math.Min(1, cboSubject.Properties.Items.Count - 1)
             End If
         End Sub
 
@@ -342,15 +342,15 @@ Partial Public Class OutputHubForm
         ' is on.
         lblDocOptCap.Visible = 있음 AndAlso (Not 진도칸켜기 OrElse 학부모진도칸)
         pnl문서옵션.Visible = 있음
-        ' Nothing to show, so the panel is emptied and the cache key is left unchanged.
-        If Not 있음 Then pnl문서옵션.Controls.Clear() : Exit Sub
+        ' Nothing to show, so the panel is emptied and the cache key is reset.
+        If Not 있음 Then 문서옵션비우기() : _문서옵션갈래 = Nothing : Exit Sub
         lblDocOptCap.Text = If(줄문서 IsNot Nothing, "문서 고르기",
             If(쓰기모르기, "AI 도움", If(양식칸있음 AndAlso 옵션목록.Count = 0, "양식 고르기", 옵션제목(갈래))))
             Dim 새갈래 As String = 갈래 & If(쓰기모르기, "+초안", "") & If(d IsNot Nothing AndAlso d.양식목록 IsNot Nothing, "/" & 고른양식(), "") & If(줄문서 IsNot Nothing, "@" & 줄문서.Code & ">" & If(d Is Nothing, "", d.Code), "")
             If _문서옵션갈래 = 새갈래 AndAlso _진도학부모 = 학부모진도칸 Then Exit Sub
             _문서옵션갈래 = 새갈래
             _진도학부모 = 학부모진도칸
-        pnl문서옵션.Controls.Clear()
+        문서옵션비우기()
             If 줄문서 IsNot Nothing Then 문서알약만들기(줄문서, d)
         If d IsNot Nothing AndAlso d.양식목록 IsNot Nothing AndAlso
            d.Code <> "jindo" AndAlso d.Code <> "jindoall" Then 양식알약만들기(d)
@@ -417,6 +417,19 @@ Partial Public Class OutputHubForm
         End If
         Catch
         End Try
+    End Sub
+
+    '문서 옵션칸을 비우고 빠진 칸과 그 글꼴을 놓아 줍니다
+    Private Sub 문서옵션비우기()
+        Dim 옛칸 As Control() = pnl문서옵션.Controls.Cast(Of Control)().ToArray()
+        Dim 옛글꼴 As Font() = 옛칸.Select(Function(c) c.Font).Where(Function(f) f IsNot pnl문서옵션.Font).Distinct().ToArray()
+        pnl문서옵션.Controls.Clear()
+        If 옛칸.Length = 0 Then Exit Sub
+        Dim 버리기 As Action = Sub()
+                                For Each c In 옛칸 : c.Dispose() : Next
+                                For Each f In 옛글꼴 : f.Dispose() : Next
+                            End Sub
+        If IsHandleCreated Then BeginInvoke(버리기) Else 버리기()
     End Sub
 
     '초안 열쇠 — 학년|학기|과목

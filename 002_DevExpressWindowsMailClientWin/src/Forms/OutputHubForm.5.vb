@@ -342,6 +342,7 @@ Namespace Forms
                 For Each c As Control In pnl문서옵션.Controls
                     Dim 알약 = TryCast(c, Button)
                     If 알약 Is Nothing OrElse 알약.Tag Is Nothing Then Continue For
+                    If 알약.Tag.ToString().StartsWith("doc:") OrElse 알약.Tag.ToString().StartsWith("form:") Then Continue For
                     Dim 켜 As Boolean = (알약.Tag.ToString() = _디자인)
                     알약.BackColor = If(켜, Color.FromArgb(36, 82, 145), Color.White)
                     알약.ForeColor = If(켜, Color.White, Color.FromArgb(60, 80, 100))

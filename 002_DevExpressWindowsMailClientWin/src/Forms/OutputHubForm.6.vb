@@ -20,7 +20,14 @@ Partial Public Class OutputHubForm
             ' Read before Clear, because Clear always leaves the count at zero. An empty panel
             ' means this is the first build, and on the first build every subject starts checked.
             Dim 처음 = (pnl과목열.Controls.Count = 0)
+            Dim 옛것(pnl과목열.Controls.Count - 1) As Control
+            pnl과목열.Controls.CopyTo(옛것, 0)
             pnl과목열.Controls.Clear()
+            For Each 옛 As Control In 옛것
+                Dim 옛글꼴 As Font = 옛.Font
+                옛.Dispose()
+                옛글꼴.Dispose()
+            Next
             Dim 이름표 As New Label() With {.Text = "넣을 과목:", .AutoSize = False, .Size = New Size(진도체크내림, 24), .Font = New Font("맑은 고딕", 9.0!, FontStyle.Bold), .ForeColor = Color.FromArgb(40, 60, 90), .TextAlign = ContentAlignment.MiddleLeft, .BackColor = Color.Transparent}
             pnl과목열.Controls.Add(이름표)
             For Each b In TallallForm.SubjectListFor(고른학년())
@@ -144,7 +151,7 @@ Partial Public Class OutputHubForm
     Private Sub pnlPreview_Paint(sender As Object, e As PaintEventArgs) Handles pnlPreview.Paint
         Dim g As Graphics = e.Graphics
         Dim 문서미리 As Boolean = True
-        If 문서미리 Then
+        If 문서미리 AndAlso 고른문서 IsNot Nothing Then
             문서미리보기(g, 고른문서)
             Return
         End If

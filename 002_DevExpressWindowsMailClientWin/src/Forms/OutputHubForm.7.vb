@@ -279,7 +279,7 @@ Partial Public Class OutputHubForm
                         If TypeOf 통제 Is OutputPreviewForm Then 떴음 = True : Exit For
                     Next
                     If 떴음 Then 성 += 1 Else 빈 += 1
-                    미리보기로그((If(떴음, "○ 떴다   ", "● 비었다 ")) & 문.Code & " / " & If(양, "(기본)") & "  — " & 문.Name)
+                    미리보기로그((If(떴음, "○ 떴다   ", "● 비었다 ")) & 문.Code & " / " & If(양 = "", "(기본)", 양) & "  — " & 문.Name)
                 Next
             Next
             미리보기로그("──────── 전수 확인 끝 — 뜬 것 " & CStr(성) & " · 빈 것 " & CStr(빈) & " ────────")

@@ -364,9 +364,9 @@ Namespace Forms
         ' 그렇지 않거나 못 읽으면 자리채움 경로로 만든다.
         Private Function 모델문서(model As String) As Hwpx문서
             ' Only models containing a 자료자리 key are laid over the official document. The official
-            ' document is built lazily and kept for later calls.
+            ' document is built lazily and kept for later calls on the same tag.
             If (If(model, "")).Contains("""자료자리""") Then
-                If _공식원본 Is Nothing AndAlso MakeDoc IsNot Nothing Then
+                If MakeDoc IsNot Nothing AndAlso (_공식원본 Is Nothing OrElse _공식원본태그 <> If(_viewTag <> "", _viewTag, _defaultTag)) Then
                     Try
                         _공식원본태그 = If(_viewTag <> "", _viewTag, _defaultTag)
                         _공식원본 = MakeDoc.Invoke(_공식원본태그)
@@ -864,6 +864,9 @@ Namespace Forms
                     OutputHubForm.미리보기로그("이어넣기 실패 — " & HwpInsert.LastError)
                     EduMsg.Show(Me, "넣지 못했습니다. 한글 창이 닫혔거나 커서를 놓을 수 없는 자리입니다.", Me.Text)
                 End If
+            Catch ex As Exception
+                OutputHubForm.미리보기로그("이어넣기 실패 — " & ex.Message)
+                EduMsg.Show(Me, "넣지 못했습니다: " & ex.Message, Me.Text)
             Finally
                 Cursor = Cursors.Default
                 btnHwpAppend.Enabled = True

@@ -161,14 +161,17 @@ Namespace Forms
             ' The radius is capped at half the shorter side. A 52×34 button keeps 15, and a 40×20
             ' button gets 10.
             Dim r As Integer = Math.Min(radius, Math.Min(b.Width, b.Height) \ 2)
-            Dim path As New System.Drawing.Drawing2D.GraphicsPath()
-            path.AddArc(0, 0, r * 2, r * 2, 180, 90)
-            ' The -1 keeps the right and bottom arcs inside the button's pixel area.
-            path.AddArc(b.Width - r * 2 - 1, 0, r * 2, r * 2, 270, 90)
-            path.AddArc(b.Width - r * 2 - 1, b.Height - r * 2 - 1, r * 2, r * 2, 0, 90)
-            path.AddArc(0, b.Height - r * 2 - 1, r * 2, r * 2, 90, 90)
-            path.CloseFigure()
-            b.Region = New Region(path)
+            Using path As New System.Drawing.Drawing2D.GraphicsPath()
+                path.AddArc(0, 0, r * 2, r * 2, 180, 90)
+                ' The -1 keeps the right and bottom arcs inside the button's pixel area.
+                path.AddArc(b.Width - r * 2 - 1, 0, r * 2, r * 2, 270, 90)
+                path.AddArc(b.Width - r * 2 - 1, b.Height - r * 2 - 1, r * 2, r * 2, 0, 90)
+                path.AddArc(0, b.Height - r * 2 - 1, r * 2, r * 2, 90, 90)
+                path.CloseFigure()
+                Dim oldRegion As Region = b.Region
+                b.Region = New Region(path)
+                If oldRegion IsNot Nothing Then oldRegion.Dispose()
+            End Using
         End Sub
 
         ''' <summary>Spread 초기 설정: 2열(표시순서, 출판사) 고정 구성</summary>
@@ -308,7 +311,7 @@ Namespace Forms
                 If srv IsNot Nothing Then
                     serverMode = True
                     ' extraByPub is filled only by the local branch. After a server load a later
-                    ' save writes blank homepage and memo to the local rows.
+                    ' save takes homepage and memo from the existing local rows.
                     For Each pub In srv
                         If pub = "" Then Continue For
                         If Not originalPubs.Contains(pub) Then originalPubs.Add(pub)
@@ -591,6 +594,9 @@ Namespace Forms
                     If dt IsNot Nothing Then
                         For Each row As DataRow In dt.Rows
                             Dim pub As String = row("출판사").ToString()
+                            If pub <> "" AndAlso seen.Contains(pub) AndAlso Not extraByPub.ContainsKey(pub) Then
+                                extraByPub(pub) = New String() {row("홈페이지").ToString(), row("메모").ToString()}
+                            End If
                             If pub = "" OrElse seen.Contains(pub) Then Continue For
                             LanleNixDb.Delete검인정마스터(curGrade, hk, curSubj, pub, curYear)
                             removed.Add(pub)

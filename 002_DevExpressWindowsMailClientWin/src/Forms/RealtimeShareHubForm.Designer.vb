@@ -131,7 +131,7 @@ Partial Class RealtimeShareHubForm
         Me.btnHistory.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnHistory.ForeColor = System.Drawing.Color.White
         Me.btnHistory.Anchor = System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right
-        Me.btnHistory.Location = New System.Drawing.Point(836, 12)
+        Me.btnHistory.Location = New System.Drawing.Point(560, 12)
         Me.btnHistory.Name = "btnHistory"
         Me.btnHistory.Size = New System.Drawing.Size(140, 32)
         Me.btnHistory.TabIndex = 1
@@ -147,7 +147,7 @@ Partial Class RealtimeShareHubForm
         Me.btnRefresh.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnRefresh.ForeColor = System.Drawing.Color.White
         Me.btnRefresh.Anchor = System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right
-        Me.btnRefresh.Location = New System.Drawing.Point(984, 12)
+        Me.btnRefresh.Location = New System.Drawing.Point(708, 12)
         Me.btnRefresh.Name = "btnRefresh"
         Me.btnRefresh.Size = New System.Drawing.Size(100, 32)
         Me.btnRefresh.TabIndex = 2
@@ -163,7 +163,7 @@ Partial Class RealtimeShareHubForm
         Me.btnClose.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnClose.ForeColor = System.Drawing.Color.White
         Me.btnClose.Anchor = System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right
-        Me.btnClose.Location = New System.Drawing.Point(1092, 12)
+        Me.btnClose.Location = New System.Drawing.Point(816, 12)
         Me.btnClose.Name = "btnClose"
         Me.btnClose.Size = New System.Drawing.Size(100, 32)
         Me.btnClose.TabIndex = 3

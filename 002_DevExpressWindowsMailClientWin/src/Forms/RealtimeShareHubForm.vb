@@ -62,6 +62,7 @@ Public Class RealtimeShareHubForm
         New String() {"haksagong", "학사·공휴일", "학교", "apply", "A", "haksa_gong"},
         New String() {"sisu", "시수배당", "학교", "apply", "A", "sisu"},
         New String() {"schoolhangsa", "학교전체행사", "학교", "apply", "A", "schoolhangsa"},
+        New String() {"hangsa", "학년행사", "동학년", "apply", "A", "hangsa"},
         New String() {"tuk", "특별실배정", "학교", "open", "A", "tuk"},
         New String() {"jeondam", "전담시간표", "해당학반", "apply", "A", "jeondam"},
         New String() {"bigyo", "비교과수업", "해당학반", "apply", "A", "bigyo"},
@@ -148,48 +149,52 @@ Public Class RealtimeShareHubForm
         Try : pfJeondam = EasyEduDb.Get전담교사목록(AppSettings.gYear) : Catch : pfJeondam = New List(Of String)() : End Try
         Call HubLog("pf: 전담목록 " & If(pfJeondam Is Nothing, "null", pfJeondam.Count.ToString()))
         Try
-            pfBigyo = New List(Of String())()
+            Dim bl As New List(Of String())()
             Dim dt = EasyEduDb.Get비교과목록()
             If dt IsNot Nothing Then
                 For Each r As DataRow In dt.Rows
-                    pfBigyo.Add(New String() {Convert.ToString(r("교사명")), Convert.ToString(r("아이디"))})
+                    bl.Add(New String() {Convert.ToString(r("교사명")), Convert.ToString(r("아이디"))})
                 Next
             End If
+            pfBigyo = bl
         Catch : pfBigyo = New List(Of String())() : End Try
         Call HubLog("pf: 비교과 " & If(pfBigyo Is Nothing, "null", pfBigyo.Count.ToString()) & " → audit")
         ' On failure pfAudit is not reset, so it keeps the list from the previous load, or Nothing
         ' on the first load.
         Try : pfAudit = EasyEduWebApi.GetShareAuditRecent(300) : Catch : End Try
         Call HubLog("pf: audit done → jeondamWeb")
-        pfSharedJeondam = New HashSet(Of String)()
+        Dim sj As New HashSet(Of String)()
         Try
             Dim [shared] = EasyEduWebApi.Load전담연간FromWeb(AppSettings.gCity, AppSettings.gSchool, AppSettings.gYear)
             If [shared] IsNot Nothing Then
                 For Each row In [shared]
                     If row.ContainsKey("교사명") AndAlso row("교사명") IsNot Nothing Then
-                        pfSharedJeondam.Add(row("교사명").Trim())
+                        sj.Add(row("교사명").Trim())
                     End If
                 Next
             End If
         Catch : End Try
+        pfSharedJeondam = sj
         Call HubLog("pf: jeondamWeb done → bigyoOwners")
-        pfSharedBigyo = New HashSet(Of String)()
+        Dim sb As New HashSet(Of String)()
         Try
             Dim owners = EasyEduWebApi.Get공유된비교과학반()
             If owners IsNot Nothing Then
                 For Each o In owners
-                    pfSharedBigyo.Add(o.Trim())
+                    sb.Add(o.Trim())
                 Next
             End If
         Catch : End Try
+        pfSharedBigyo = sb
         Call HubLog("pf: bigyoOwners done → shareInfos")
-        pfInfo = New Dictionary(Of String, SchoolShareState.ShareInfo)()
+        Dim inf As New Dictionary(Of String, SchoolShareState.ShareInfo)()
         ' Only these keys are fetched. A card whose key is not in this list gets Nothing from
         ' PInfo and always shows "아직 적용 안됨". "haksagong" is read through "haksa" and "gonghyu".
         For Each ik In New String() {"haksa", "gonghyu", "sisu", "schoolhangsa", "hangsa"}
-            Try : pfInfo(ik) = SchoolShareState.GetShareInfo(ik) : Catch : End Try
+            Try : inf(ik) = SchoolShareState.GetShareInfo(ik) : Catch : End Try
             Call HubLog("pf: info " & ik & " done")
         Next
+        pfInfo = inf
         ' "확인 불가" stays if GetOwner throws, "(미지정)" means no owner id, and the display name
         ' (Item2) is preferred over the id (Item1).
         pfOwnerText = "확인 불가"
@@ -242,7 +247,19 @@ Public Class RealtimeShareHubForm
     ' ── 카드 구성 (그룹 헤더 + 카드 + 줄바꿈) ──
     Private Sub BuildCards()
         flpCards.SuspendLayout()
+        Dim oldCtrls As New List(Of Control)()
+        Dim oldRes As New List(Of IDisposable)()
+        For Each oc As Control In flpCards.Controls
+            oldCtrls.Add(oc)
+            If oc.Font IsNot flpCards.Font Then oldRes.Add(oc.Font)
+            If oc.Region IsNot Nothing Then oldRes.Add(oc.Region)
+            For Each ch As Control In oc.Controls
+                If ch.Font IsNot oc.Font Then oldRes.Add(ch.Font)
+            Next
+        Next
         flpCards.Controls.Clear()
+        For Each oc In oldCtrls : oc.Dispose() : Next
+        For Each d In oldRes : d.Dispose() : Next
         cardRefs.Clear()
         cardCount = 0
 

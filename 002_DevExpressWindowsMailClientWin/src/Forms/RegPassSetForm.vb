@@ -50,7 +50,12 @@ Partial Public Class RegPassSetForm
     Private Sub ApplyRound(b As Control, radius As Integer)
         ' If the region cannot be built, the error is swallowed and the button keeps its square
         ' shape.
-        Try : b.Region = New Region(RoundRect(b.Width, b.Height, radius)) : Catch : End Try
+        Try
+            Using p = RoundRect(b.Width, b.Height, radius)
+                b.Region = New Region(p)
+            End Using
+        Catch
+        End Try
     End Sub
 
     Private Function RoundRect(w As Integer, h As Integer, radius As Integer) As Drawing2D.GraphicsPath

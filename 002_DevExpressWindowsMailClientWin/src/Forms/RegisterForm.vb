@@ -135,6 +135,7 @@ Partial Public Class RegisterForm : Inherits EduXtraForm
         Catch : End Try
         ' No row appears selected on open, so save falls back to the combo boxes unless the user
         ' picks a row.
+        dgvClasses.CurrentCell = Nothing
         dgvClasses.ClearSelection()
     End Sub
 

@@ -53,6 +53,9 @@ Namespace Forms
                 Sub(title As String, fn As String)
                     Dim sSum = SubjectSpread.ActiveSheet
                     Dim mism As Integer = 0
+                    Dim leftSum As Integer = 0
+                    Dim mshL = fpF1.ActiveSheet
+                    Integer.TryParse((If(mshL.Cells(mshL.RowCount - 1, 6).Value, "0")).ToString(), leftSum)
                     Dim gCnt As Integer = 0, gRatio As Integer = 0
                     Dim badAddr As String = ""
                     For r = 1 To sSum.RowCount - 1
@@ -71,7 +74,8 @@ Namespace Forms
                         If dsc <> "" Then gRatio += 1
                         If dew <> "" Then gRatio += 1
                     Next
-                    Dim gOk As Boolean = (gCnt = 0) AndAlso (gRatio = mism)
+                    mism = Math.Abs(leftSum - gRatio)
+                    Dim gOk As Boolean = (mism = 0)
                     If Not gOk Then ok = False
                     log.AppendLine(If(gOk, "[PASS] ", "[FAIL] ") & title & " 좌우 합계 — 차시행 차이 " & mism & "건, 영역묶음 포함행 " & gCnt & "건, 영역내용 합계≠성취편성 " & gRatio & "건" & If(mism > 0, " (대표주소: " & badAddr & ")", ""))
                 End Sub
@@ -358,7 +362,9 @@ Namespace Forms
                     ' The width is measured with fpAdd's own Graphics so the result follows that
                     ' control's DPI.
                     Using g As Graphics = fpAdd.CreateGraphics()
-                        durW = g.MeasureString("12. 24(수)-6", New Font("맑은 고딕", 9.5F)).Width
+                        Using mFont As New Font("맑은 고딕", 9.5F)
+                            durW = g.MeasureString("12. 24(수)-6", mFont).Width
+                        End Using
                     End Using
                     Dim colPx As Integer = CInt(sPnl.Columns(2).Width)
                     ' Six pixels of padding are required. Example: a measured width of 71.2 rounds

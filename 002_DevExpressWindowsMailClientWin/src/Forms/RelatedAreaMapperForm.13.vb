@@ -30,7 +30,10 @@ Namespace Forms
                     headerSubLabel.Text = headerSubLabel.Text.Replace("   |   자료를 불러오는 중…", "")
                 Catch
                 End Try
-            Catch
+            Catch ex As Exception
+                Utils.StartupTimer.Log("055 관련영역편집", "  자료 불러오기 실패: " & ex.Message)
+                headerSubLabel.Text = headerSubLabel.Text.Replace("   |   자료를 불러오는 중…", "")
+                Utils.EduMsg.Show(Me, "자료를 불러오지 못했습니다." & Environment.NewLine & ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
 

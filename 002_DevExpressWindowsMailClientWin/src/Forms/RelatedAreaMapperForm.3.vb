@@ -131,6 +131,7 @@ Partial Public Class RelatedAreaMapperForm
             StartupTimer.Log("055 관련영역편집", "  LoadData> 날짜 채우기")
 
             fpF1.SuspendLayout()
+            Try
 
             Dim dtMaster = RelatedAreaService.GetMasterList(thak)
             StartupTimer.Log("055 관련영역편집", "  LoadData> 마스터 목록")
@@ -238,7 +239,9 @@ Partial Public Class RelatedAreaMapperForm
 
             leftCountLabel.Text = vLeft & "개 항목"
 
-            fpF1.ResumeLayout()
+            Finally
+                fpF1.ResumeLayout()
+            End Try
 
             ' Blank area names all share the key "zzz", so they group together.
             _chuView = vMaster.AsEnumerable().

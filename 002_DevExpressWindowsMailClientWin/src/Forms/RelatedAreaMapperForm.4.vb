@@ -6,6 +6,9 @@ Namespace Forms
 
         ' 숨김 컬럼: 17=대단원, 18=쪽수, 19=비고
 
+        Private Shared ReadOnly _chuAreaBoldFont As New Font("맑은 고딕", 9.5, FontStyle.Bold)
+        Private Shared ReadOnly _chuAreaItalicFont As New Font("맑은 고딕", 9.5, FontStyle.Italic)
+
         ' ============================================================
         '  과목약식 매핑
         ' ============================================================
@@ -243,11 +246,11 @@ Namespace Forms
                     End If
                     If area <> "" Then
                         sv.Cells(sheetRow, 2).Value = area
-                        sv.Cells(sheetRow, 2).Font = New Font("맑은 고딕", 9.5, FontStyle.Bold)
+                        sv.Cells(sheetRow, 2).Font = _chuAreaBoldFont
                         sv.Cells(sheetRow, 2).ForeColor = Color.FromArgb(0, 0, 180)
                     Else
                         sv.Cells(sheetRow, 2).Value = "(미배정)"
-                        sv.Cells(sheetRow, 2).Font = New Font("맑은 고딕", 9.5, FontStyle.Italic)
+                        sv.Cells(sheetRow, 2).Font = _chuAreaItalicFont
                         sv.Cells(sheetRow, 2).ForeColor = Color.Gray
                     End If
                     prevArea = area

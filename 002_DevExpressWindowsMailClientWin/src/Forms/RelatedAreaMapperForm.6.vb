@@ -320,9 +320,13 @@ Partial Public Class RelatedAreaMapperForm
                 Return
             End If
             ' Cancelling leaves everything unchanged.
-            If Not fixForm.ShowDialog(Me) = DialogResult.OK Then Return
+            If Not fixForm.ShowDialog(Me) = DialogResult.OK Then
+                fixForm.Dispose()
+                Return
+            End If
             backup.UnsetFixMap = fixForm.ReplaceMap
             backup.UnsetFixList = fixForm.NewAreaTags
+            fixForm.Dispose()
             ' The result is cleared before the run so that the message shows only this run's text.
             backup.BackupResult = ""
             EduBusy.Run(Me, "미설정 정리", New Action(Of EduBusy.Ctx)(AddressOf backup.RunBackup), False)

@@ -383,9 +383,9 @@ Partial Public Class RelatedAreaMapperForm
 
             picked = New List(Of String)()
             For r As Integer = 0 To handlers.Grid.Rows.Count - 1
-                ' Row r is read as names(r) because rows were added in names order. An empty check
-                ' cell counts as unchecked.
-                If CBool(If(handlers.Grid.Rows(r).Cells("chk").Value, False)) Then picked.Add(names(r))
+                ' The name is read from the row's own 영역명 cell, so sorting the grid does not
+                ' change which area is picked. An empty check cell counts as unchecked.
+                If CBool(If(handlers.Grid.Rows(r).Cells("chk").Value, False)) Then picked.Add(Convert.ToString(handlers.Grid.Rows(r).Cells("영역명").Value))
             Next
             ' An empty pick returns Nothing, so callers never receive an empty list from this
             ' function.

@@ -279,8 +279,8 @@ Namespace Forms
                         rows.Add(x)
                     Next
                 End If
-                Dim cboSubjSel = If(cboSubject.Text, "전과목")
-                Dim areaSel = If(cboArea.Text, "전체보기")
+                Dim cboSubjSel = If(String.IsNullOrEmpty(cboSubject.Text), "전과목", cboSubject.Text)
+                Dim areaSel = If(String.IsNullOrEmpty(cboArea.Text), "전체보기", cboArea.Text)
                 Dim xp As New RelatedAreaHwpExporter(AppSettings.GetBasePath(), thak, tyear, AppSettings.gSchool)
                 xp.ExportEditDocument(cboSubjSel, areaSel, rows, chkActivity.Checked, chkAchievement.Checked) ' ★ 학습활동/성취기준 체크값 반영
             Catch ex As System.Exception

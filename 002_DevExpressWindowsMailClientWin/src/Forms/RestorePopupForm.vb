@@ -12,6 +12,8 @@ Public Class RestorePopupForm
     Private _jumpCb As Action(Of Integer) = Nothing
     Private _leftCb As Action = Nothing
     Private _rightCb As Action = Nothing
+    Private _canLeft As Boolean = False
+    Private _canRight As Boolean = False
     Private _applying As Boolean = False
 
     Private ReadOnly clrBlue As Color = Color.FromArgb(47, 111, 180)
@@ -28,6 +30,8 @@ Public Class RestorePopupForm
         _jumpCb = jumpCb
         _leftCb = leftCb
         _rightCb = rightCb
+        _canLeft = canLeft
+        _canRight = canRight
         lblNow.Text = If(nowText, "")
         lstItems.Items.Clear()
         For Each en In _entries
@@ -54,6 +58,8 @@ Public Class RestorePopupForm
         btnClose.Left = pnlBottom.ClientSize.Width - btnClose.Width - 14
         btnClose.Anchor = AnchorStyles.Top Or AnchorStyles.Right
 
+        ' A one-pixel padding keeps the docked controls off the edge, so the frame stays visible.
+        Me.Padding = New Padding(1)
         AddHandler Me.Paint, Sub(o, pe)
                                  Using p As New Pen(Color.FromArgb(180, 195, 210))
                                      ' Width - 1 and Height - 1, because DrawRectangle covers one
@@ -178,16 +184,26 @@ Public Class RestorePopupForm
     End Function
 
     Private Sub UpdatePrevNext()
-        btnPrev.Enabled = NeighborIndex(True) >= 0
-        btnNext.Enabled = NeighborIndex(False) >= 0
+        btnPrev.Enabled = NeighborIndex(True) >= 0 OrElse (_canLeft AndAlso _leftCb IsNot Nothing)
+        btnNext.Enabled = NeighborIndex(False) >= 0 OrElse (_canRight AndAlso _rightCb IsNot Nothing)
     End Sub
 
     Private Sub btnPrev_Click(sender As Object, e As EventArgs) Handles btnPrev.Click
-        ApplyAt(NeighborIndex(True))
+        Dim i = NeighborIndex(True)
+        If i >= 0 Then
+            ApplyAt(i)
+        ElseIf _canLeft AndAlso _leftCb IsNot Nothing Then
+            _leftCb()
+        End If
     End Sub
 
     Private Sub btnNext_Click(sender As Object, e As EventArgs) Handles btnNext.Click
-        ApplyAt(NeighborIndex(False))
+        Dim i = NeighborIndex(False)
+        If i >= 0 Then
+            ApplyAt(i)
+        ElseIf _canRight AndAlso _rightCb IsNot Nothing Then
+            _rightCb()
+        End If
     End Sub
 
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click

@@ -471,13 +471,15 @@ Public Partial Class ScheduleCheckForm
             Else
                 길 = r.걸림.사유
             End If
+            ' A 학년행사 row's own name is "행사명 · 학습주제", so the topic is cut off to leave the
+            ' stored 행사명 that the delete matches on.
             grid.Rows(i).Tag = New 이동정보 With {
                 .갈래 = 밀갈래(길),
                 .학년 = r.학년,
                 .날짜 = r.걸림.날짜,
                 .교시 = r.걸림.교시,
                 .과목코드 = If(밀갈래(길) = "고정시간", 과목코드로(과목), ""),
-                .이름 = If(길 = r.내자료, "", r.걸림.상대)
+                .이름 = If(길 <> r.내자료, r.걸림.상대, If(r.내자료 = "학년행사" AndAlso r.내주제 <> "" AndAlso r.내이름.EndsWith(" · " & r.내주제), r.내이름.Substring(0, r.내이름.Length - r.내주제.Length - 3), r.내이름))
             }
             If 비 Then offCount += 1 Else ovCount += 1
         Next

@@ -450,6 +450,7 @@ Partial Public Class SchoolAllTimetableForm
         EnsureCardHost()
         ShowCards(True)
         cardHost.SuspendLayout()
+        For ci As Integer = cardHost.Controls.Count - 1 To 0 Step -1 : cardHost.Controls(ci).Dispose() : Next
         cardHost.Controls.Clear()
         Dim w As Integer = CurrentWeekNum(), DC As Integer = DayCountFor(w)
         ' The card view shows class cards only. Specialist and extracurricular rows are not

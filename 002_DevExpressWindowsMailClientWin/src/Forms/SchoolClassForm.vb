@@ -19,6 +19,7 @@ Public Class SchoolClassForm
 
     Private Const TOTAL_ROWS As Integer = 21
     Private Const TOTAL_COLS As Integer = 9
+    Private 저장성공 As Boolean = False
     Private ReadOnly REG_KEY As String = "HKEY_CURRENT_USER\" & AppSettings.RegRoot & "\FormSettings\SchoolClassForm"
 
     Private Const COL_SEQ As Integer = 0
@@ -298,6 +299,7 @@ Public Class SchoolClassForm
             Dim db = New Connector3.MariaDB()
             db.DBConnect = DB_CONNECT
             If Not db.Connect() Then Return
+            Try
 
             Dim sqlSel As String = String.Format(
             "SELECT grade, class, sort, mb_id, updt_dt " &
@@ -388,6 +390,11 @@ Public Class SchoolClassForm
             If lastUpdt <> "" Then
                 lblLastSave.Text = "최종저장: " & lastUpdt
             End If
+            Catch
+                db.Close()
+                db.Exit()
+                Throw
+            End Try
 
         Catch ex As Exception
             lblLastSave.Text = "조회 오류: " & ex.Message
@@ -453,6 +460,7 @@ Public Class SchoolClassForm
                     UpdateClassCountLabel(apiStr, apiJd, apiBy)
                     lblLastSave.Text = "저장 완료 | " & DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") & " | " & apiStr & "학급(전담 " & apiJd & "명, 비교과 " & apiBy & "명)"
                     저장이력기록(apiStr, apiJd, apiBy)
+                    저장성공 = True
                     Try
                         For Each apiTm In {"1학기", "2학기"}
                             Dim apiCur = EduApiClient.TukTeacher2Load(city, school, apiYear, apiTm)
@@ -474,6 +482,7 @@ Public Class SchoolClassForm
                 Return
             End If
 
+            Try
             Dim sqlDel As String = String.Format(
                 "DELETE FROM g5_grade_class_info WHERE area='{0}' AND school_name='{1}'",
                 EscSql(city), EscSql(school))
@@ -568,6 +577,12 @@ Public Class SchoolClassForm
             UpdateClassCountLabel(strCnt, jdCnt, byCnt2)
             lblLastSave.Text = "저장 완료 | " & DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") & " | " & strCnt & "학급(전담 " & jdCnt & "명, 비교과 " & byCnt2 & "명)"
             저장이력기록(strCnt, jdCnt, byCnt2)
+            저장성공 = True
+            Catch
+                db.Close()
+                db.Exit()
+                Throw
+            End Try
 
         Catch ex As Exception
             EduMsg.Show("저장 오류: " & ex.Message, "오류", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -645,8 +660,9 @@ Public Class SchoolClassForm
          "모든 선생님의 학반 명부·전담 시간표 이름표가 이 내용으로 바뀝니다." & vbCrLf & vbCrLf & _
          "계속할까요?", "전체 적용 확인", MessageBoxButtons.YesNo, MessageBoxIcon.Warning)
         If r = DialogResult.Yes Then
+            저장성공 = False
             SaveToWeb()
-            SyncJeondamRoster()
+            If 저장성공 Then SyncJeondamRoster()
         End If
     End Sub
 

@@ -45,7 +45,7 @@ Public Class SchoolDaysStatsForm
         thak = AppSettings.gHaknyun
         tyear = AppSettings.gYear
 
-        If tyear = "" OrElse tyear = "0" Then tyear = AppSettings.gYear
+        If tyear = "" OrElse tyear = "0" Then tyear = If(Date.Today.Month >= 3, Date.Today.Year, Date.Today.Year - 1).ToString()
         ' A grade of zero or less falls back to 1, so the per-grade database queries still have a
         ' key.
         If thak <= 0 Then thak = 1

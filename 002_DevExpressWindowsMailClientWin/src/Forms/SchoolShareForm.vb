@@ -1108,7 +1108,8 @@ Public Class SchoolShareForm
                                                Dim i As Integer = 0
                                                For Each _key In selected
                                                    Dim _disp = SchoolShareState.DisplayName(_key)
-                                                   Try : dlg.BeginInvoke(Sub() lbl.Text = _disp & " 올리는 중...  (" & (i + 1) & "/" & selected.Count & ")") : Catch : End Try
+                                                   Dim _n As Integer = i + 1
+                                                   Try : dlg.BeginInvoke(Sub() lbl.Text = _disp & " 올리는 중...  (" & _n & "/" & selected.Count & ")") : Catch : End Try
                                                    Dim _r As String = ""
                                                    Try
                                                        If _key = "haksa" Then
@@ -1187,6 +1188,7 @@ Public Class SchoolShareForm
         End If
         EduMsg.Show(msg, "학교 전체 공유", MessageBoxButtons.OK, If(failed.Count > 0, MessageBoxIcon.Warning, MessageBoxIcon.Information))
         RefreshSchoolSection()   '  최종 업로드 문구 갱신
+        lblSchoolLast.Text = 갈래최종글(New String() {"haksa", "sisu", "schoolhangsa"})
     End Sub
 
     '  학년자료 업로드 — 선택 항목을 "지금 로그인한 반"의 동학년 판에

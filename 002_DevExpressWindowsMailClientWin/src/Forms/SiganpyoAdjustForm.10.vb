@@ -438,7 +438,8 @@ Partial Public Class SiganpyoAdjustForm
         ' 3) 체크마크 Label (좌측)
         Dim lblCheck As New Label()
         lblCheck.Text = ChrW(&H2713)
-        lblCheck.Font = New Font("맑은 고딕", 13.0F)
+        Dim checkFont = New Font("맑은 고딕", 13.0F)
+        lblCheck.Font = checkFont
         lblCheck.ForeColor = Color.FromArgb(100, 220, 130)  ' 녹색
         lblCheck.Size = New Size(32, toastH)
         lblCheck.TextAlign = ContentAlignment.MiddleCenter
@@ -456,6 +457,10 @@ Partial Public Class SiganpyoAdjustForm
 
         panel.Controls.Add(lblCheck)
         panel.Controls.Add(lblMsg)
+        AddHandler panel.Disposed, Sub(sender3 As Object, e3 As EventArgs)
+                                       lblFont.Dispose()
+                                       checkFont.Dispose()
+                                   End Sub
         Me.Controls.Add(panel)
         panel.BringToFront()
 

@@ -19,7 +19,8 @@ Partial Public Class SiganpyoAdjustForm
             SelectGrade(currentGrade, False)
 
 
-        Catch
+        Catch ex As Exception
+            DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' This runs in Finally so the flag is cleared even when loading fails. Otherwise later
             ' user edits would still look like part of a reload.

@@ -413,7 +413,8 @@ Namespace Forms
             Try
                 If _접힌단추.Count = 0 Then Return
                 Dim moreMenu As New ContextMenuStrip()
-                moreMenu.Font = New Font("맑은 고딕", 10.0F)
+                moreMenu.Font = fontData
+                AddHandler moreMenu.Closed, Sub() Me.BeginInvoke(New MethodInvoker(AddressOf moreMenu.Dispose))
                 For Each folded As Control In _접힌단추
                     ' A new invoker for each item gives each menu entry its own Target.
                     invoker = New ClickInvoker(invoker)
@@ -459,7 +460,7 @@ Namespace Forms
         End Sub
 
         Private Sub ApplyRoundRegion(btn As Control, radius As Integer)
-            Dim roundPath As New System.Drawing.Drawing2D.GraphicsPath()
+            Using roundPath As New System.Drawing.Drawing2D.GraphicsPath()
             Dim w As Integer = btn.Width
             Dim h As Integer = btn.Height
             ' Each corner is an arc of diameter radius*2, so the control must be at least 2*radius
@@ -472,7 +473,10 @@ Namespace Forms
             roundPath.CloseFigure()
             ' The region clips both drawing and mouse hits to the rounded shape. It is fixed to
             ' the size at this moment, so it has to be reapplied after a resize.
+            Dim oldRegion As System.Drawing.Region = btn.Region
             btn.Region = New System.Drawing.Region(roundPath)
+            If oldRegion IsNot Nothing Then oldRegion.Dispose()
+            End Using
         End Sub
 
         Private Sub 스타일_도구버튼(c As Control)

@@ -548,10 +548,13 @@ Partial Public Class SiganpyoAdjustForm
         '저장된 데이터 적용
         If Not resetToBase Then
             Try
-                ' A failure while applying saved data is swallowed, so the sheet shows whatever
-                ' was applied before the error.
+                ' A failure while applying saved data is reported to the user, and the sheet shows
+                ' whatever was applied before the error.
                 ApplyDbDataAll()
-            Catch
+            Catch ex As Exception
+                DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show("저장된 시간배당 자료를 불러오는 중 오류가 발생했습니다." & vbCrLf &
+                                    "화면의 값이 저장된 값과 다를 수 있습니다." & vbCrLf & ex.Message,
+                                    "불러오기 오류", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End Try
         End If
         ApplyAllGradeColors()

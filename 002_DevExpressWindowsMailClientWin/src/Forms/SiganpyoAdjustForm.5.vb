@@ -33,7 +33,7 @@ Partial Public Class SiganpyoAdjustForm
             Dim sc As Double = Me.DeviceDpi / 96.0
             ' Scale never goes below 1.0, so below 96 DPI the width is used unscaled.
             If sc < 1.0 Then sc = 1.0
-            If sc > 3.0 Then sc = 1.5
+            If sc > 3.0 Then sc = 3.0
             Dim gridLogical As Double = gridW / sc
             ' Beside the label columns, 72 logical pixels stay reserved. At 96 DPI with gridW
             ' 1150, labelW 200 and 13 value columns: 1150 − 200 − 72 = 878, and 878 / 13 ≈ 67.5,

@@ -9,6 +9,8 @@ Namespace Forms
 Partial Public Class SiganpyoAdjustForm
     Inherits EduXtraForm
 
+    Private 시수저장실패 As Boolean = False
+
     '/// 편성행(vb6Row)에서 증감행(편성+1)을 역산. colStart~colEnd 범위
     Private Sub 편성행에서증감역산(fp As FarPoint.Win.Spread.FpSpread, 편성행vb6 As Integer, colStart As Integer, colEnd As Integer)
         Try
@@ -95,7 +97,7 @@ Partial Public Class SiganpyoAdjustForm
         Catch
             Return False
         End Try
-        ' This is True unless OnSave threw before it cleared isDirty.
+        ' This is True unless OnSave threw or a database write failed before it cleared isDirty.
         Return Not isDirty
     End Function
 
@@ -112,13 +114,22 @@ Partial Public Class SiganpyoAdjustForm
         ' Only the button passes a sender, so 지금저장 and SaveAllHeadless save without the rule check
         ' and without the toast.
         If sender IsNot Nothing AndAlso Not 저장전검산() Then Return
+        시수저장실패 = False
         If currentGrade = "전" Then
             SaveAllGradeData()
         ElseIf Val(currentGrade) >= 1 AndAlso Val(currentGrade) <= 6 Then
             SaveGradeData(CInt(currentGrade), False)
         End If
-        ' SaveGradeData logs and swallows its own errors, so this line is reached even when a
-        ' database write failed.
+        ' SaveGradeData logs its own errors and marks a failed database write, which keeps the
+        ' unsaved state.
+        If 시수저장실패 Then
+            If sender IsNot Nothing Then
+                EduMsg.Show("시수조정 자료를 저장하지 못했습니다.", "시간배당 조정",
+                            MessageBoxButtons.OK,
+                            MessageBoxIcon.Error)
+            End If
+            Return
+        End If
         isDirty = False
         Try
             DevExpress.WindowsMailClient.Win.Modules.저장이력.기록("시간배당", (If(currentGrade = "전", "전학년", currentGrade & "학년") & " 시수조정"))
@@ -292,6 +303,7 @@ Partial Public Class SiganpyoAdjustForm
             End If
         Catch ex As Exception
             Debug.WriteLine($"시수조정 DB 저장 실패: {ex.Message}")
+            시수저장실패 = True
         End Try
 
         '현 화면 백업

@@ -176,7 +176,18 @@ Partial Public Class SijeongForm
                     거르는중 = True
                     Try
                         꼴판.Controls("h0").Text = If(반별, "학급", "학년")
+                        Dim 옛것 = 몸판.Controls.Cast(Of System.Windows.Forms.Control)().ToArray()
                         몸판.Controls.Clear() : 시각칸들.Clear() : 분칸들.Clear() : 살잇칸들.Clear()
+                        For Each c In 옛것
+                            Dim 옛꼴 As Font = Nothing
+                            If TypeOf c Is DevExpress.XtraEditors.TextEdit Then
+                                옛꼴 = DirectCast(c, DevExpress.XtraEditors.TextEdit).Properties.Appearance.Font
+                            ElseIf TypeOf c Is System.Windows.Forms.Label Then
+                                옛꼴 = c.Font
+                            End If
+                            c.Dispose()
+                            If 옛꼴 IsNot Nothing Then 옛꼴.Dispose()
+                        Next
                         For i As Integer = 0 To 칼러.Count - 1
                             Dim 줄 As 학급시정 = 줄맵(칼러(i))
                             Dim h = i * 34 + 6
@@ -431,10 +442,12 @@ Partial Public Class SijeongForm
             e.Cancel = True
         ElseIf 답 = DialogResult.Yes Then
             Try
-                ' Only rows with 물려받음 False are written. Any exception from the save is caught
-                ' here and the form still closes.
+                ' Only rows with 물려받음 False are written. Any exception from the save is shown
+                ' and the form stays open with the edits in place.
                 SijeongStore.여러줄저장(_줄.Where(Function(r) Not r.물려받음), "")
-            Catch
+            Catch ex As Exception
+                EduMsg.Show(Me, "저장하지 못했습니다: " + ex.Message, "학급 시정표")
+                e.Cancel = True
             End Try
         End If
     End Sub

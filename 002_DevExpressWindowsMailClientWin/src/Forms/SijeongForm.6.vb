@@ -105,7 +105,18 @@ Namespace Forms
                 ' IsUpdating keeps every EditValueChanged handler added below from recalculating
                 ' while rows are built. One recalculation runs at the end.
                 IsUpdating = True
+                Dim 옛칸들 As New List(Of Control)(RowsPanel.Controls.Cast(Of Control)())
+                Dim 옛글꼴 As New List(Of Font)()
+                For Each 옛칸 As Control In 옛칸들
+                    If (TypeOf 옛칸 Is Label OrElse TypeOf 옛칸 Is ComboBox) AndAlso 옛칸.Font IsNot RowsPanel.Font Then 옛글꼴.Add(옛칸.Font)
+                Next
                 RowsPanel.Controls.Clear()
+                For Each 옛칸 As Control In 옛칸들
+                    옛칸.Dispose()
+                Next
+                For Each 글꼴 As Font In 옛글꼴
+                    글꼴.Dispose()
+                Next
                 StartEdits.Clear()
                 EndEdits.Clear()
                 LunchBoxes.Clear()

@@ -111,6 +111,7 @@ Partial Public Class SijeongForm
         Me.pnlBar.Controls.Add(Me.btnBulk)
         Me.pnlBar.Controls.Add(Me.btnSame)
         Me.pnlBar.Controls.Add(Me.btnCopyUp)
+        Me.pnlBar.Controls.Add(Me.btnFillGrade)
         Me.pnlBar.Controls.Add(Me.chkSimple)
         Me.pnlBar.Controls.Add(Me.btnStd)
         Me.pnlBar.Dock = System.Windows.Forms.DockStyle.Top

@@ -190,7 +190,18 @@ Namespace Forms
             ' Read after the refill, so the drafts use the new grade's focus subjects.
             _안들 = SisuAutoDraft.Build3(학년, 고른중점())
 
+            ' Old cards and the fonts they set for themselves are released once they are removed.
+            ' The fonts are read while the cards are still attached, so inherited ones are Me.Font.
+            Dim 옛카드 = pnlCards.Controls.Cast(Of System.Windows.Forms.Control)().ToArray()
+            Dim 옛글꼴 = 옛카드.SelectMany(Function(c) c.Controls.Cast(Of System.Windows.Forms.Control)()).
+                Select(Function(x) x.Font).Where(Function(f) f IsNot Nothing AndAlso f IsNot Me.Font).Distinct().ToList()
             pnlCards.Controls.Clear()
+            For Each 옛 In 옛카드
+                옛.Dispose()
+            Next
+            For Each 글꼴 In 옛글꼴
+                글꼴.Dispose()
+            Next
             For Each 한안 In _안들
                 pnlCards.Controls.Add(카드(학년, 한안))
             Next

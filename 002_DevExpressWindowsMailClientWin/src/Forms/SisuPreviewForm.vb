@@ -555,8 +555,8 @@ Public Class SisuPreviewForm
     Public Sub RestorePosition()
         Try
             Dim RegPath As String = "HKEY_CURRENT_USER\" & AppSettings.RegRoot & "\FormSettings"
-            Dim x As Integer = CInt(My.Computer.Registry.GetValue(RegPath, "SisuLeft", -1))
-            Dim y As Integer = CInt(My.Computer.Registry.GetValue(RegPath, "SisuTop", -1))
+            Dim x As Integer = CInt(If(My.Computer.Registry.GetValue(RegPath, "SisuLeft", -1), -1))
+            Dim y As Integer = CInt(If(My.Computer.Registry.GetValue(RegPath, "SisuTop", -1), -1))
             ' The default of -1 means nothing was saved. Any negative saved coordinate is also not
             ' restored.
             If x >= 0 AndAlso y >= 0 Then Me.Location = New Point(x, y)

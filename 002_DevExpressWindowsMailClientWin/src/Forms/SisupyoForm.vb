@@ -41,6 +41,7 @@ Namespace Forms
         ReadOnly fontData As New Font("맑은 고딕", 9.5!)
 
         Private suppressComboEvents As Boolean = False
+        Private 검증Stats As List(Of WeekStat)
 
         ' ══════════════════════════════════════════════════════════════
         '  생성자 및 초기화
@@ -1195,6 +1196,7 @@ Namespace Forms
             End If
             MergeMonth(sheet, 2 + weekCount)
             ApplyThickBorders(sheet, totalCols)
+            검증Stats = stats
             ValidateSisu(sheet, weekCount, acc, totalCols)
         End Sub
 
@@ -1214,7 +1216,7 @@ Namespace Forms
 
             If thak < 3 Then
                 ' Column 7 (입학초) is hidden for grades 1–2. It shows the count on the 1학기 sheet and
-                ' 0 on the 2학기 sheet whatever st.Ip holds. ValidateSisu reads this cell back.
+                ' 0 on the 2학기 sheet whatever st.Ip holds.
                 SV(sheet, r, 7, If(hakki = "2학기", "0", NZ(st.Ip)), bg)
                 SV(sheet, r, 8, NZ(st.Counts("국")), bg)
                 SV(sheet, r, 9, NZ(st.Counts("수")), bg)
@@ -1483,8 +1485,8 @@ Namespace Forms
         End Sub
 
         ''' <summary>
-        ''' Checks each week row using the text in the cells, not WeekStat: the activity columns
-        ''' (plus column 7 for grades 1–2) must add up to the 창합 cell. All failing weeks give one
+        ''' Checks each week row: the activity column cells plus the week's 미정/기타 and 입학초
+        ''' counts must add up to the 창합 cell. All failing weeks give one
         ''' message per sheet. Each semester is built separately, so one grade change can show two
         ''' dialogs.
         ''' </summary>
@@ -1504,7 +1506,7 @@ Namespace Forms
                 For wi As Integer = 0 To weekCount - 1
                     Dim r As Integer = 2 + wi
 
-                    Dim vCol7 As Integer = SI(SS(sheet.Cells(r, 7).Value))
+                    Dim vCol7 As Integer = 검증Stats(wi).Ip + 검증Stats(wi).Undecided
                     Dim v자 As Integer = SI(SS(sheet.Cells(r, 15).Value))
                     Dim v동 As Integer = SI(SS(sheet.Cells(r, 16).Value))
                     Dim v봉 As Integer = SI(SS(sheet.Cells(r, 17).Value))
@@ -1525,7 +1527,7 @@ Namespace Forms
                     Dim v진_g6 As Integer = SI(SS(sheet.Cells(r, 22).Value))
                     Dim v창_g6 As Integer = SI(SS(sheet.Cells(r, 24).Value))
 
-                    Dim calc_g6 As Integer = v자_g6 + v동_g6 + v봉_g6 + v진_g6
+                    Dim calc_g6 As Integer = v자_g6 + v동_g6 + v봉_g6 + v진_g6 + 검증Stats(wi).Undecided + 검증Stats(wi).Ip
 
                     If calc_g6 <> v창_g6 Then allOk = False
                 Next

@@ -71,7 +71,7 @@ Namespace Forms
             End Using
 
             ' 겹치는 칸은 줄을 나눈다
-            Dim rowEnd(3) As Integer, groupEnd(3) As Integer, groupUsed As Boolean = False
+            Dim rowEnd(3) As Integer, groupEnd(3) As Integer, groupUsed As Boolean = False, laneCount As Integer = 1
             For ri = 0 To 3 : rowEnd(ri) = -1 : groupEnd(ri) = -1 : Next
             For Each z In myShows
                 Dim ri As Integer = 0
@@ -82,6 +82,7 @@ Namespace Forms
                     ri = q
                 Next
                 If ri > 0 Then groupUsed = True
+                laneCount = Math.Max(laneCount, ri + 1)
                 groupEnd(ri) = z.끝
             Next
 
@@ -103,10 +104,9 @@ Namespace Forms
                         ' marked.
                         Dim overlap As Boolean = ri >= Math.Max(1, 방줄수(_띠방, z.교시))
                         rowEnd(ri) = z.끝
-                        Dim slotW As Integer = If(groupUsed, Math.Max(40, (w - leftX - 12) \ 2), Math.Max(60, w - leftX - 12))
-                        ' Lanes 1 and 3 go in the right half, and lanes 0 and 2 share the left
-                        ' half.
-                        Dim slotX As Integer = leftX + 4 + If(ri > 0, (ri Mod 2) * (slotW + 4), 0)
+                        Dim slotW As Integer = If(groupUsed, Math.Max(40, (w - leftX - 12 - 4 * (laneCount - 1)) \ laneCount), Math.Max(60, w - leftX - 12))
+                        ' Each lane in use gets its own column, side by side from the left.
+                        Dim slotX As Integer = leftX + 4 + ri * (slotW + 4)
                         ' Blocks are at least 12 px high. The check below skips text under 13 px,
                         ' so minimum-height blocks are drawn without a label.
                         Dim yTop As Integer = yy(z.시작), hh As Integer = Math.Max(12, yy(z.끝) - yTop)
@@ -311,7 +311,7 @@ Namespace Forms
                     End If
                     For Each f In 화면쓰임(roomName, DayIdx)
                         ' Skips the clicked entry itself.
-                        If f.교시 = 교시 AndAlso f.이름 = ban Then Continue For
+                        If f.교시 = 교시 AndAlso f.이름 = If(ban = "", If(sv.Cells(r, c).Text, "").Trim(), ban) Then Continue For
                         Dim two As Boolean = f.교시 = 교시
                         ' Half-open overlap test: a booking that ends exactly when this one starts
                         ' is not listed.

@@ -232,7 +232,7 @@ Namespace Forms
                     db.DBConnect = LegacyWebDb.ConnTuk
                     If Not db.Connect() Then
                         lblStatus.Text = "특별실/전담 서버 연결 실패"
-                        Return
+                        Exit Try
                     End If
                     db.Close()
                     If db.ExecuteRead(String.Format("Select xTName, xCount From TB_CLASS Where xSido='{0}' And xSchool='{1}' Order by xNum", Esc(sido), Esc(schoolFull))) Then
@@ -419,6 +419,7 @@ Namespace Forms
                 Try
                     Dim teachers = EduApiClient.TukTeacherLoad(sido, schoolFull, tyear)
                     If teachers IsNot Nothing Then
+                        Dim pending As New List(Of Tuple(Of Integer, Integer, String, String, String, String, String))()
                         For Each tr In teachers
                             Dim tid As String = If(tr("id"), "").Trim()
                             Dim tname As String = If(tr("name"), "").Trim()
@@ -431,8 +432,11 @@ Namespace Forms
                                 If room = "" OrElse room = "." Then Continue For
                                 ' Val turns a missing or non-numeric day or time into 0, which
                                 ' places that entry on Monday, period 1.
-                                FillPlanCell(SV, CInt(Val(If(p("day"), "0"))), CInt(Val(If(p("time"), "0"))), If(p("subject"), ""), If(p("grade"), "").Replace("학년", ""), If(p("cls"), "").Replace("반", ""), room, tname)
+                                pending.Add(Tuple.Create(CInt(Val(If(p("day"), "0"))), CInt(Val(If(p("time"), "0"))), If(p("subject"), ""), If(p("grade"), "").Replace("학년", ""), If(p("cls"), "").Replace("반", ""), room, tname))
                             Next
+                        Next
+                        For Each q In pending
+                            FillPlanCell(SV, q.Item1, q.Item2, q.Item3, q.Item4, q.Item5, q.Item6, q.Item7)
                         Next
                         ' A non-null teacher list ends loading here, even when it is empty. The
                         ' database is read only when the server call fails or returns Nothing.

@@ -142,6 +142,7 @@ Namespace Forms
                         Next
                     End If
                 Catch
+                    불러옴 = False
                 End Try
             End If
             If Not 불러옴 Then
@@ -245,6 +246,7 @@ Namespace Forms
                     Dim 방 As String = kv.Key.Substring(0, 콤마)
                     Dim 자리 As Integer = If(방자리.ContainsKey(방), 방자리(방), 1)   ' 모르면 1칸
                     Dim 목록 = kv.Value
+                    Dim 본무리 As New HashSet(Of String)
                     For i = 0 To 목록.Count - 1
                         Dim 서로 As New List(Of Integer)
                         For j = 0 To 목록.Count - 1
@@ -255,6 +257,7 @@ Namespace Forms
                         Next
                         ' 같은 방을 같은 시각에 자리 수보다 많이 쓸 때만 겹친다.
                         If 서로.Count <= 자리 Then Continue For
+                        If Not 본무리.Add(String.Join(",", 서로)) Then Continue For
                         Dim 적음 As New List(Of String)
                         For Each k In 서로
                             Dim 칸 = sh.Cells(목록(k).Item1, 목록(k).Item2)
@@ -275,8 +278,8 @@ Namespace Forms
                         End If
                         Dim 내용 As String = 방 & $" — 같은 시각에 {서로.Count}곳이 씁니다(자리 {자리})" & vbCrLf & String.Join(vbCrLf, 적음) &
                               If(겹친분 > 0, vbCrLf & "겹치는 시간 " & 겹친분 & "분 — 교시 번호가 달라도 실제로 겹칩니다.", "")
-                        ' Each clashing cell is visited once per entry that sees it, so one
-                        ' overlapping pair raises the count by 2 and the note is rewritten.
+                        ' Each distinct group of clashing cells is handled once, so one
+                        ' overlapping pair raises the count by 1.
                         For Each k In 서로
                             Try : sh.Cells(목록(k).Item1, 목록(k).Item2).Note = 내용 : Catch : End Try
                         Next

@@ -94,18 +94,18 @@ Namespace Forms
 
             ' ① 현재 화면 상태를 읽어 본다 (폼은 Load에서 자동 조회됨).
             Dim sh = fpAssign.ActiveSheet
-            ' The skip test for direct entries reads only row 0, cells 0 and 1. That one test
-            ' therefore drops every column at once when row 0 has 0 and a name other than "총괄".
+            ' The skip test for direct entries reads cells 0 and 1 of each row. That test
+            ' therefore drops a row's entries when the row has 0 and a name other than "총괄".
             ' Entries read "name라인tag:value", and an empty sheet gives an empty list.
             Dim vis1 = Function(direct As Boolean) As List(Of String)
                            Dim acc As New List(Of String)
                            If sh.RowCount > 0 Then
-                               Dim ad = CInt(sh.Cells(0, 0).Value)
-                               Dim nm = CStr(sh.Cells(0, 1).Value)
                                For c As Integer = 2 To sh.ColumnCount - 1
                                    Dim se = CInt(sh.ColumnHeaders(0, c).Tag)
-                                   If direct AndAlso ad = 0 AndAlso nm <> "총괄" Then Continue For
                                    For r As Integer = 0 To sh.RowCount - 1
+                                       Dim ad = CInt(sh.Cells(r, 0).Value)
+                                       Dim nm = CStr(sh.Cells(r, 1).Value)
+                                       If direct AndAlso ad = 0 AndAlso nm <> "총괄" Then Continue For
                                        If sh.Cells(r, c).Value IsNot Nothing Then
                                            acc.Add(CStr(sh.Cells(r, 1).Value) & "라인" & se & ":" & CStr(sh.Cells(r, c).Value))
                                        End If

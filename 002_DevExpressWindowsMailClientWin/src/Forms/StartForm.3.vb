@@ -273,6 +273,8 @@ Partial Public Class StartForm
     Private Sub logoLbl_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles logoLbl.Paint
         DrawLogoFace(e.Graphics, logoLbl.Width, logoLbl.Height)
     End Sub
+    Private Declare Auto Function DestroyLogoIconHandle Lib "user32.dll" Alias "DestroyIcon" (hIcon As IntPtr) As Boolean
+
     '윈도우 타이틀바용 — 같은 로고 얼굴을 임의 크기의 아이콘으로. 호출 측에서 Dispose.
     Private Function CreateLogoIcon(size As Integer) As Icon
         Dim bmp As New Bitmap(size, size)
@@ -290,6 +292,8 @@ Partial Public Class StartForm
         ' the temporary one disposed next.
         Dim owned = CType(ic.Clone(), Icon)
         ic.Dispose()
+        ' user32 is missing under Mono; the icon is still returned there.
+        Try : DestroyLogoIconHandle(hic) : Catch : End Try
         bmp.Dispose()
         Return owned
     End Function

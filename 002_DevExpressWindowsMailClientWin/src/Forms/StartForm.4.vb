@@ -347,7 +347,12 @@ Partial Public Class StartForm
     '  '사용자 타일맵' 타일 Click: 종류 선택 후 타일 추가
     Private Sub AddCustomProgram()
         Dim popup As New ContextMenuStrip()
-        popup.Font = New Font("맑은 고딕", 10)
+        Dim popupFont As New Font("맑은 고딕", 10)
+        popup.Font = popupFont
+        AddHandler popup.Closed, Sub() BeginInvoke(New MethodInvoker(Sub()
+                                                                         popup.Dispose()
+                                                                         popupFont.Dispose()
+                                                                     End Sub))
         Dim miProg As ToolStripItem = popup.Items.Add("프로그램 · 바로가기")
         Dim miUrl As ToolStripItem = popup.Items.Add("웹사이트 (인터넷 주소)")
         Dim miFolder As ToolStripItem = popup.Items.Add("폴더 열기")

@@ -501,6 +501,7 @@ Partial Class StartForm
             Dim encPass As String = Module_App.EncryptData("1234")
             report.AppendLine("대상: " & city & " " & school & " " & applyYear & " KID=" & kid & "  (테이블: N_PASS_NEW)")
             Dim db As New Class_Data()
+            Try
             Dim count As Integer = db.ExecuteCount("Select Count(KID) From N_PASS_NEW Where KSIDO = '" & SqlText(city) & "' and KSCHOOL = '" & SqlText(school) & "' And KYEAR = '" & SqlText(applyYear) & "' And KID = '" & SqlText(kid) & "'")
             If count > 0 Then
                 db.Execute("Update N_PASS_NEW Set KPASS = '" & SqlText(encPass) & "' Where KSIDO = '" & SqlText(city) & "' and KSCHOOL = '" & SqlText(school) & "' And KYEAR = '" & SqlText(applyYear) & "' And KID = '" & SqlText(kid) & "'")
@@ -509,7 +510,9 @@ Partial Class StartForm
                 db.Execute("Insert into N_PASS_NEW (KSIDO, KSCHOOL, KID, KYEAR, KPASS, KGROUP, KBIGO) Values ('" & SqlText(city) & "', '" & SqlText(school) & "', '" & SqlText(kid) & "', '" & SqlText(applyYear) & "', '" & SqlText(encPass) & "', '1학년', '검증시연')")
                 report.AppendLine("→ 1-1 KPASS '1234' 신규 등록")
             End If
-            db.Close()
+            Finally
+                db.Close()
+            End Try
             report.AppendLine("")
             report.AppendLine("[검증 결과]")
             report.AppendLine("비번 존재확인(WebPassExists): " & CStr(WebPassExists(kid)) & "  (>0 = 비번 있음)")

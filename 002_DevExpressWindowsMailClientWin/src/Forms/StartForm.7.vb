@@ -208,6 +208,7 @@ Namespace Forms
 
                 If isDarkMode Then EasyEduDesign.ApplyDarkToDialog(frm)   ' ★★★ 코드로 열면 panel → dark
                 frm.ShowDialog(Me)
+                frm.Dispose()
             Catch ex As Exception
                 EduMsg.Show("비번설정 화면 오류: " & ex.Message, "알림",
                                 MessageBoxButtons.OK, MessageBoxIcon.Warning)

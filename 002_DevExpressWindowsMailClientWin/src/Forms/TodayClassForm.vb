@@ -321,9 +321,9 @@ Partial Public Class TodayClassForm
             ' This skips the weekend. Example: Monday 2026-03-09 goes back to Friday 2026-03-06,
             ' and the next branch takes Friday forward to Monday.
             Case "prev" : _date = If(_date.DayOfWeek = DayOfWeek.Monday, _date.AddDays(-3), _date.AddDays(-1))
-                If _date.DayOfWeek = DayOfWeek.Sunday Then _date = _date.AddDays(-2)
+                If _date.DayOfWeek = DayOfWeek.Saturday Then _date = _date.AddDays(-1)
             Case "next" : _date = If(_date.DayOfWeek = DayOfWeek.Friday, _date.AddDays(3), _date.AddDays(1))
-                If _date.DayOfWeek = DayOfWeek.Saturday Then _date = _date.AddDays(2)
+                If _date.DayOfWeek = DayOfWeek.Sunday Then _date = _date.AddDays(1)
             ' Week jumps always land on the Monday of the target week, whatever weekday was shown.
             Case "prevweek" : _date = 이번주월.AddDays(-7)
             Case "nextweek" : _date = 이번주월.AddDays(7)

@@ -381,7 +381,11 @@ Partial Public Class WeeklyHorizForm
     Private Sub RebuildMenuButtons()
         Try
             ' Removes every button, including btn주안형태, which CreateMenuButtons creates again.
+            Dim oldButtons = menuPanel.Controls.OfType(Of Button)().ToArray()
+            Dim oldFonts = oldButtons.Select(Function(b) b.Font).Where(Function(f) f IsNot menuPanel.Font).Distinct().ToArray()
             menuPanel.Controls.Clear()
+            For Each b In oldButtons : b.Dispose() : Next
+            For Each f In oldFonts : f.Dispose() : Next
             CreateMenuButtons()
         Catch
         End Try

@@ -318,7 +318,9 @@ Namespace Forms
                 ' visibility is left unchanged.
                 If File.Exists(picPath) Then
                     Using fs = New FileStream(picPath, FileMode.Open, FileAccess.Read)
-                        sv.Cells(0, COL_RELATED).Value = Image.FromStream(fs)
+                        Using img = Image.FromStream(fs)
+                            sv.Cells(0, COL_RELATED).Value = New Bitmap(img)
+                        End Using
                     End Using
                     fpHeader.Visible = True
                 End If

@@ -418,10 +418,12 @@ Partial Public Class WeeklyHorizForm
                 s.Cells(r, 10).Value = Nothing
                 s.Cells(r, COL_RELATED).Value = Nothing
                 s.Cells(r, COL_NOTE).Value = Nothing
+                s.Cells(r, 7).Font = fontGrid
                 ' Event and fixed-lesson colours from the previous week are reset here. Background
-                ' colours are not reset in this loop.
+                ' colours are reset to white, skipping column 4 as in setup.
                 For c As Integer = 3 To COL_NOTE
                     s.Cells(r, c).ForeColor = Color.Black
+                    If c <> 4 Then s.Cells(r, c).BackColor = Color.White
                 Next
             Next
 
@@ -483,7 +485,7 @@ Partial Public Class WeeklyHorizForm
                 End If
                 If lc <> "" Then
                     s.Cells(r, 7).Value = lc
-                    ' Text longer than 30 characters switches to the small font. The font is not
+                    ' Text longer than 30 characters switches to the small font. The font is
                     ' reset when the grid is cleared.
                     If lc.Length > 30 Then s.Cells(r, 7).Font = fontSmall
                 End If

@@ -270,7 +270,7 @@ Namespace Forms
                 Dim s = fpSpread1.ActiveSheet
                 Dim FOOT_TOP As Integer = 2 + periodsPerDay * 5
 
-                Dim editForm As New GajeongEditForm(thak, tban, hakki, tyear, currentWeek)
+                Using editForm As New GajeongEditForm(thak, tban, hakki, tyear, currentWeek)
 
                 '' 로드: D열(3)의 가정통신 행들을 줄 단위로 모은다
                 Dim ssRows As New List(Of String)
@@ -295,6 +295,7 @@ Namespace Forms
                     SaveFooterToDb()
                     footerLabel.Text = "  가정통신 저장됨"
                 End If
+                End Using
             Catch ex As Exception
                 footerLabel.Text = "  가정통신 편집 오류: " & ex.Message
             End Try
@@ -415,8 +416,11 @@ Namespace Forms
                             '' 빈셀을 기본시간표 모드에서도 override/base row로 부활시키지 않기 위해 삭제한다.
                             EasyEduDb.Delete교과고정시간(thak, hakki, tyear, dbDate, period, tban)
                         End If
-                    Catch : End Try
-                    ' The in-memory lesson is cleared even if the database call above threw.
+                    Catch ex As Exception
+                        footerLabel.Text = "  ⚠ 저장 실패: " & ex.Message
+                        Exit Sub
+                    End Try
+                    ' The in-memory lesson is cleared only after the database call above succeeds.
                     Dim delLesson = If(currentData Is Nothing, Nothing, currentData.GetLesson(dayIndex, period))
                     If delLesson IsNot Nothing Then
                         delLesson.SubjectCode = ""

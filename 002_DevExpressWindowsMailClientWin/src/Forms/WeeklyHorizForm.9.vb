@@ -32,6 +32,7 @@ Namespace Forms
                 Dim limit As Integer = Math.Min(maxWeeks, If(weekRanges Is Nothing, 0, weekRanges.Count))
                 ' LoadWeekData follows currentWeek, and the loop below changes it for every week.
                 Dim savedWeek As Integer = currentWeek
+                Try
                 ' Weeks are absolute and 1-based, while weekRanges is 0-based.
                 For absW As Integer = 1 To limit
                     currentWeek = absW
@@ -104,7 +105,10 @@ Namespace Forms
 
                     sb.AppendLine()
                 Next
-                currentWeek = savedWeek
+                Finally
+                    currentWeek = savedWeek
+                    LoadWeekData()
+                End Try
                 ' 가정통신 보이는 줄 점검
                 Try
                     Dim show As SheetView = fpSpread1.ActiveSheet

@@ -227,10 +227,10 @@ Namespace Forms
                 sb.AppendLine("② 한글 파일 만들기 완료")
 
                 Dim hwpDir = Path.Combine(basePath, "한글출력자료")
-                ' Takes the first match in sort order, not the newest file. Older matching files
-                ' in the folder can be the one checked.
+                ' Sorted newest first by write time, so the file just exported is the one
+                ' checked.
                 Dim hwpFiles = Directory.GetFiles(hwpDir, "전담 *주간학습안내*.hwp")
-                Array.Sort(hwpFiles)
+                Array.Sort(hwpFiles, Function(a, b) File.GetLastWriteTime(b).CompareTo(File.GetLastWriteTime(a)))
                 If hwpFiles.Length = 0 Then
                     sb.AppendLine("[✗] 만들어진 한글 파일이 없다")
                     passed = False

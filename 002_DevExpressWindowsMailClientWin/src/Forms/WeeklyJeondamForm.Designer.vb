@@ -117,6 +117,7 @@ Namespace Forms
                                "전체 주 일괄 한글변환", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) <> DialogResult.OK Then Return
 
                 Dim cnt = 0
+                Dim failedWeeks As New List(Of String)()
                 For w As Integer = savedWeek To maxWeek
                     currentWeek = w
                     LoadWeekData()
@@ -126,10 +127,15 @@ Namespace Forms
                         exporter.UseApproval = approvalOn
                         exporter.Export(False, True, False)
                         cnt += 1
-                    Catch
+                    Catch exWeek As Exception
+                        failedWeeks.Add($"{w}주: {exWeek.Message}")
                     End Try
                 Next
-                EduMsg.Show($"일괄 변환 완료: {cnt}개 주차" & vbCrLf & "한글출력자료 폴더를 확인하세요.", "전체 주 일괄 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                If failedWeeks.Count > 0 Then
+                    EduMsg.Show($"일괄 변환 완료: {cnt}개 주차" & vbCrLf & $"실패 {failedWeeks.Count}개 주차:" & vbCrLf & String.Join(vbCrLf, failedWeeks) & vbCrLf & "한글출력자료 폴더를 확인하세요.", "전체 주 일괄 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Else
+                    EduMsg.Show($"일괄 변환 완료: {cnt}개 주차" & vbCrLf & "한글출력자료 폴더를 확인하세요.", "전체 주 일괄 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End If
             Catch ex As Exception
                 EduMsg.Show("일괄 변환 오류: " & ex.Message, "전체 주 일괄 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally

@@ -215,10 +215,12 @@ Namespace Forms
             LoadTeacherSubjects()
 
             Try
-                ' The database is initialised only when no path is set yet. A failure is ignored
-                ' and shows up later as empty lookups.
+                ' The database is initialised only when no path is set yet. A failure is reported
+                ' to the user, and the form still opens with empty lookups.
                 If EasyEduDb.DbPath = "" Then EasyEduDb.Initialize(basePath)
-            Catch : End Try
+            Catch ex As Exception
+                Utils.EduMsg.Show("데이터베이스를 열 수 없습니다: " & ex.Message, "오류", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
 
             CreateGradeClassSelector()
             BuildGrid()

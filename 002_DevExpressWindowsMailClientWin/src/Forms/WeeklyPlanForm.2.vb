@@ -466,9 +466,11 @@ Partial Public Class WeeklyPlanForm
                     For d As Integer = 0 To 2
                         fpSheet.Cells(r0 + d, c).Value = Nothing
                         fpSheet.Cells(r0 + d, c).ForeColor = Color.Black
+                        fpSheet.Cells(r0 + d, c).BackColor = DayBg(i)
                     Next
                     ' 과목행(r0, 서브헤더) 글자색
                     fpSheet.Cells(r0, c).ForeColor = Color.FromArgb(20, 40, 70)
+                    fpSheet.Cells(r0, c).BackColor = Color.FromArgb(243, 244, 247)
                 Next
             Next
 
@@ -477,6 +479,8 @@ Partial Public Class WeeklyPlanForm
                 currentData = repo.LoadWeek(thak, tban, hakki, tyear, currentWeek)
             Catch ex As Exception
                 Debug.WriteLine("LoadWeek 오류: " & ex.Message)
+                EduMsg.Show("주간학습 불러오기 오류: " & ex.Message, "주간학습",
+                           MessageBoxButtons.OK, MessageBoxIcon.Error)
                 currentData = Nothing
             End Try
             ' With no data the grid stays cleared, but the footer, book, dajim and view toggles

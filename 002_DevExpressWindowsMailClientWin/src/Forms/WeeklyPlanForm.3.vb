@@ -90,7 +90,7 @@ Partial Public Class WeeklyPlanForm
     '  주입을 만들어 반환. 제목 석션·결재 석션·하단정보 폴드의 단일 구현.
     Private Function 출력설정W() As WeeklyVertDoc.설정
         Dim c As New WeeklyVertDoc.설정
-        c.학반 = AppSettings.gYear & "학년도 " & thak & "학년 " & tban & "반"
+        c.학반 = tyear & "학년도 " & thak & "학년 " & tban & "반"
         ' 입력폼 확정값(재로드 손실 없음)
         Try
             If currentData IsNot Nothing Then
@@ -347,7 +347,7 @@ Partial Public Class WeeklyPlanForm
                 For Each row As System.Data.DataRow In tbl.Rows
                     ' Several DB subjects mapping to the same code are summed into one row.
                     Dim code = SubNameToCode(row("교과명").ToString()) : If code = "" Then Continue For
-                    Dim 기준 As Integer = Convert.ToInt32(If(row("기준시수"), 0))
+                    Dim 기준 As Integer = If(IsDBNull(row("기준시수")), 0, Convert.ToInt32(row("기준시수")))
                     Dim 배당 As Integer = 0
                     Try
                         ' A semester string containing "1" selects the first-semester hours, and
@@ -479,7 +479,7 @@ Partial Public Class WeeklyPlanForm
         SyncWeekCombo()                                         ' 섹션1 통합 주차 콤보 동기화
 
         Dim schPart As String = If(schoolName <> "", schoolName & "  |  ", "")  ' 학교명 비면 구분자 생략(앞 두칸 공백 방지)
-        Dim t7 = If(AppSettings.gTeacher, "").Trim()
+        Dim t7 = If(teacherName, "").Trim()
         ' [FIX] 담임이름이 비면 앞의 구분자도 제거
         Dim teacherPart As String = If(t7 <> "", "  |  " & t7, "")
         lblDateInfo.Text = $"{schPart}{tyear}학년도 {thak}학년 {tban}반 · {hakki}{teacherPart}"

@@ -585,8 +585,8 @@ Partial Public Class WeeklyPlanForm
         Try
             Dim parts As New List(Of String)
             For Each kvp In viewToggles
-                ' Only hidden entries are written; a missing key reads back as the default.
-                If Not kvp.Value Then parts.Add(kvp.Key & ":0")
+                ' Shown and hidden entries are both written; a missing key reads back as the default.
+                parts.Add(kvp.Key & If(kvp.Value, ":1", ":0"))
             Next
             Microsoft.Win32.Registry.SetValue("HKEY_CURRENT_USER\Software\MibeVia\EasyeduTogether\WeeklyVert", "ViewToggles", String.Join(",", parts))
         Catch

@@ -60,7 +60,7 @@ Partial Public Class WeeklyPlanForm
                 For Each row As DataRow In dt.Rows
                     Dim sub1 = SubNameToCode(row("교과명").ToString())
                     If sub1 = "" Then Continue For
-                    Dim tv As Integer = Convert.ToInt32(If(row("기준시수"), 0))
+                    Dim tv As Integer = If(row.IsNull("기준시수"), 0, Convert.ToInt32(row("기준시수")))
                     Dim tb As Integer = 0
                     Try
                         ' Any hakki containing "1" reads the first-semester column, and anything

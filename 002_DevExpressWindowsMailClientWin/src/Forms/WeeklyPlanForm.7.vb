@@ -416,7 +416,7 @@ Partial Public Class WeeklyPlanForm
         Try
             Dim s = PlanSpread.ActiveSheet
             Dim fs As Integer = FooterStartRow()
-            Dim gfrm As New GajeongEditForm(thak, tban, hakki, tyear, currentWeek)
+            Using gfrm As New GajeongEditForm(thak, tban, hakki, tyear, currentWeek)
             gfrm.Content = GajeongTextFromRows(s, fs)
             If gfrm.ShowDialog(Me) = DialogResult.OK Then
                 ' Rows are written before SaveFooterToDb because the save reads the text back from
@@ -425,6 +425,7 @@ Partial Public Class WeeklyPlanForm
                 SaveFooterToDb()
                 footerLabel.Text = "  가정통신 저장됨"
             End If
+            End Using
         Catch ex As Exception
             footerLabel.Text = "  가정통신 편집 오류: " & ex.Message
         End Try

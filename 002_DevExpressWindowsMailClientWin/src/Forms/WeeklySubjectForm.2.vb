@@ -219,15 +219,17 @@ Partial Public Class WeeklySubjectForm
 
                 Dim lessonList As List(Of PeriodLesson) = grouped(groupName)
 
-                ' Lessons are ordered by the number parsed from Chasi only when both numbers are
-                ' positive and differ. Otherwise they fall back to day*100+period, so day 2 period
-                ' 3 gives 203 and sorts after day 1 period 7 (107).
+                ' Lessons with a positive number parsed from Chasi come before those without one.
+                ' Two lessons are ordered by that number only when both numbers are positive and
+                ' differ. Otherwise they fall back to day*100+period, so day 2 period 3 gives 203
+                ' and sorts after day 1 period 7 (107).
                 lessonList.Sort(Function(a As PeriodLesson, b As PeriodLesson) As Integer
                                     Dim aSun As Integer = ParseSun(a.Chasi)
                                     Dim bSun As Integer = ParseSun(b.Chasi)
                                     If aSun <> bSun AndAlso aSun > 0 AndAlso bSun > 0 Then
                                         Return aSun.CompareTo(bSun)
                                     End If
+                                    If (aSun > 0) <> (bSun > 0) Then Return If(aSun > 0, -1, 1)
                                     Dim aKey As Integer = a.DayIndex * 100 + a.Period
                                     Dim bKey As Integer = b.DayIndex * 100 + b.Period
                                     Return aKey.CompareTo(bKey)

@@ -152,6 +152,7 @@ Partial Public Class WeeklySubjectForm
 
         Catch ex As Exception
             Debug.WriteLine("190 CellChanged 오류: " & ex.Message)
+            footerLabel.Text = $"  저장 오류: {ex.Message}"
         End Try
     End Sub
 
@@ -199,6 +200,7 @@ Partial Public Class WeeklySubjectForm
 
             ' Keep the cached lesson in step with the grid. Setting IsFixed makes the next render
             ' colour the content as fixed.
+            ls.UnitName = ""
             ls.LearningContent = contentV
             ls.Page = pageV
             ls.Chasi = chasiV
@@ -207,6 +209,7 @@ Partial Public Class WeeklySubjectForm
 
         Catch ex As Exception
             Debug.WriteLine("190 SaveRowToDb 오류: " & ex.Message)
+            Throw
         Finally
             isSavingCell = False
         End Try
@@ -324,15 +327,15 @@ Partial Public Class WeeklySubjectForm
     End Sub
 
     Private Function LoadCurriculum(code As String) As List(Of CurriculumRow)
-        ' A failed or empty load is cached as an empty list too, so it is not retried for that
+        ' An empty load is cached as an empty list too, so it is not retried for that
         ' code while the cache holds it.
         If curriculumCache.ContainsKey(code) Then Return curriculumCache(code)
         Dim list As New List(Of CurriculumRow)()
         Try
             Dim json As String = LanleNixDb.Get교육과정2(thak, hakki, code, tyear)
             list = WeeklyPlanService.ParseCurriculumJson(json, False)
+            curriculumCache(code) = list
         Catch : End Try
-        curriculumCache(code) = list
         Return list
     End Function
 

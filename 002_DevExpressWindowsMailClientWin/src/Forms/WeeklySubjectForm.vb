@@ -307,10 +307,11 @@ Partial Public Class WeeklySubjectForm
 
         basePath = AppSettings.GetBasePath()
         Try
-            ' The database is initialized only when no path is set yet. A failure here is ignored
+            ' The database is initialized only when no path is set yet. A failure here is reported
             ' and the form still opens.
             If EasyEduDb.DbPath = "" Then EasyEduDb.Initialize(basePath)
         Catch ex As Exception
+            Utils.EduMsg.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
 
         ' Grades 1 and 2 use 5 periods, all others 6. This must be set before BuildGrid lays out

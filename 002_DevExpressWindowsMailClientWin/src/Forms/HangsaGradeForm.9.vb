@@ -9,8 +9,9 @@ Partial Public Class HangsaGradeForm
 
     Private Sub 구버전학년행사받기(prevYear As Integer)
         Me.Cursor = Cursors.WaitCursor
+        Dim down As Services.LastYearVb6Download = Nothing
         Try
-            Dim down = New Services.LastYearVb6Download()
+            down = New Services.LastYearVb6Download()
             down.PrepareTemp()
             down.Down학년행사(thak)
             ' Returning here still restores the cursor through Finally.
@@ -20,8 +21,6 @@ Partial Public Class HangsaGradeForm
             End If
             Dim importer = New Services.ImportVb6DataService(down.TempRoot2, AppSettings.gYear, 1)
             importer.RunImportAll({"학년행사"}.ToList())
-            ' A cleanup failure is ignored so that a finished import is not reported as an error.
-            Try : down.Cleanup() : Catch : End Try
             LoadData()
             ' The importer has already saved the data, so the reloaded grid starts unchanged.
             isDirty = False
@@ -40,6 +39,10 @@ Partial Public Class HangsaGradeForm
             Utils.EduMsg.Show("받기 오류: " & ex.Message, "오류", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Finally
             Me.Cursor = Cursors.Default
+            ' A cleanup failure is ignored so that a finished import is not reported as an error.
+            If down IsNot Nothing Then
+                Try : down.Cleanup() : Catch : End Try
+            End If
         End Try
     End Sub
 

@@ -408,8 +408,9 @@ Public Class OriginalManagerForm
         End SyncLock
         Dim dt As DataTable = Nothing
         Try : dt = EduApiClient.CurriList(grade, hakki, tyear) : Catch : End Try
-        ' Whatever CurriList returned stays cached for the life of the form with no expiry, and
-        ' that includes Nothing.
+        ' A table CurriList returned stays cached for the life of the form with no expiry. A
+        ' Nothing result is not cached, so the next call asks again.
+        If dt Is Nothing Then Return Nothing
         SyncLock webPubCache : webPubCache(k) = dt : Return webPubCache(k) : End SyncLock
     End Function
 

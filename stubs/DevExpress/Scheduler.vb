@@ -201,7 +201,7 @@ Namespace DevExpress.XtraScheduler
             Dim d = [date].Date
             If _limit IsNot Nothing Then
                 If d < _limit.Start.Date Then d = _limit.Start.Date
-                If d > _limit.End.Date Then d = _limit.End.Date
+                If d >= _limit.End Then d = _limit.End.AddDays(-1).Date
             End If
             _date = d : _selected = d
             Invalidate()

@@ -17,7 +17,7 @@ Namespace Forms
             ' The school year runs from 1 March to the end of February. For yearInt 2027 this is
             ' 2027-03-01 to 2028-02-29.
             _startDate = New Date(yearInt, 3, 1)
-            Dim endDate As New Date(yearInt + 1, 2, Date.DaysInMonth(yearInt + 1, 2))
+            Dim endDate As Date = New Date(yearInt + 1, 2, Date.DaysInMonth(yearInt + 1, 2)).AddDays(1)
             ' LimitInterval keeps both navigation and the navigator inside the school year.
             schedulerControl1.LimitInterval = New TimeInterval(_startDate, endDate)
             schedulerControl1.Start = _startDate
@@ -59,10 +59,11 @@ Namespace Forms
             If e.Appointment.Subject IsNot Nothing AndAlso (e.Appointment.Subject.StartsWith("★") OrElse e.Appointment.Subject = "방학") Then Return
 
             ' The dialog receives only the date and the source, not the appointment itself.
-            Dim dlg As New EventEditDialog(apptDate, eventType)
-            dlg.ShowDialog(Me)
-            ' The calendar reloads only when the dialog reports a change.
-            If dlg.DataChanged Then LoadAppointments()
+            Using dlg As New EventEditDialog(apptDate, eventType)
+                dlg.ShowDialog(Me)
+                ' The calendar reloads only when the dialog reports a change.
+                If dlg.DataChanged Then LoadAppointments()
+            End Using
         End Sub
 
         Private Sub btnViewDay_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnViewDay.Click
@@ -203,6 +204,7 @@ Namespace Forms
                 If EasyEduDb.DbPath = "" Then EasyEduDb.Initialize(AppSettings.GetBasePath())
                 Dim eventType = If(cboEventSource.EditValue IsNot Nothing, cboEventSource.EditValue.ToString(), "학교행사")
                 Dim conn = EasyEduDb.GetConnection()
+                Try
                 For Each appt As Appointment In schedulerStorage1.Appointments.Items
                     If appt.Subject Is Nothing OrElse appt.Subject = "" Then Continue For
                     If appt.Subject.StartsWith("★") OrElse appt.Subject = "방학" Then Continue For
@@ -239,7 +241,9 @@ Namespace Forms
                         End Using
                     End If
                 Next
-                conn.Close()
+                Finally
+                    conn.Close()
+                End Try
             Catch
             End Try
         End Sub

@@ -108,7 +108,7 @@ Namespace Forms
             '
             Me.cboEventSource.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
             Me.cboEventSource.EditValue = "학교행사"
-            Me.cboEventSource.Location = New System.Drawing.Point(2467, 15)
+            Me.cboEventSource.Location = New System.Drawing.Point(1062, 15)
             Me.cboEventSource.Margin = New System.Windows.Forms.Padding(4, 5, 4, 5)
             Me.cboEventSource.Name = "cboEventSource"
             Me.cboEventSource.Properties.Items.AddRange(New Object() {"학교행사", "1학년행사", "2학년행사", "3학년행사", "4학년행사", "5학년행사", "6학년행사"})
@@ -124,7 +124,7 @@ Namespace Forms
             Me.btnClose.FlatStyle = System.Windows.Forms.FlatStyle.Flat
             Me.btnClose.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
             Me.btnClose.ForeColor = System.Drawing.Color.White
-            Me.btnClose.Location = New System.Drawing.Point(2675, 7)
+            Me.btnClose.Location = New System.Drawing.Point(1270, 7)
             Me.btnClose.Margin = New System.Windows.Forms.Padding(4, 5, 4, 5)
             Me.btnClose.Name = "btnClose"
             Me.btnClose.Size = New System.Drawing.Size(100, 47)

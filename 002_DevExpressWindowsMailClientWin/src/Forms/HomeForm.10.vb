@@ -488,6 +488,7 @@ Namespace Forms
                 For Each oldControl As Control In oldControls
                     oldControl.Dispose()
                 Next
+                deferredLayouts.Clear()
                 AddNoticeGroup(boardLeft, "🏫  학교 공지사항", schoolNotices, True, schoolShowAll)
                 AddNoticeGroup(boardRight, "Ⓔ  이지에듀 공지", eduNotices, False, eduShowAll)
                 ' This must come after the 이지에듀 group is added, because the reports section is

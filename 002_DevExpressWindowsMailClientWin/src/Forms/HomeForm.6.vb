@@ -158,9 +158,10 @@ Partial Public Class HomeForm
             Try
                 menuActions(key).Invoke()
                 ' Recorded only after the action returns without an exception; a failed launch is
-                ' swallowed and leaves the recent list unchanged.
+                ' reported and leaves the recent list unchanged.
                 RecordRecent(key)
-            Catch
+            Catch ex As Exception
+                Utils.EduMsg.Show(key & " 실행 오류: " & ex.Message, key, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End Try
         End If
     End Sub

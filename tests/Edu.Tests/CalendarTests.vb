@@ -220,6 +220,27 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
+    Public Sub 학년행사_화면의_전년도_가져오기는_첫행사를_제목줄_아래_첫줄에_넣는다()
+        EduEnv.Init(3, 1)
+        Dim 학교 = AppSettings.gSchool, 해 = AppSettings.gYear
+        AppSettings.gSchool = "전년도시험" & Process.GetCurrentProcess().Id & "초등학교"   ' 서버에 이 시험만의 학교
+        Try
+            AppSettings.gYear = (CInt(해) - 1).ToString()   ' 지난해 학교 공유본을 올려 둔다
+            EasyEduWebApi.Save학년행사ToWeb(3, Table("날짜,행사명", {"2026.04.07", "입학식"}, {"2026.04.08", "진단평가"}), True)
+            AppSettings.gYear = 해
+            Using 닫개 = 대화닫기(True), 화면 As New Forms.HangsaGradeForm()
+                GetType(Forms.HangsaGradeForm).GetMethod("btnLoadLastYear_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                    Invoke(화면, {화면, EventArgs.Empty})
+                Dim 시트 = 화면.Grid.ActiveSheet
+                Assert.Equal("행사명(단원명)", 시트.Cells(0, 3).Text)
+                Assert.Equal({"입학식", "진단평가"}, {시트.Cells(1, 3).Text, 시트.Cells(2, 3).Text})
+            End Using
+        Finally
+            AppSettings.gSchool = 학교 : AppSettings.gYear = 해
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub 학년행사와_그반_비교과가_같은_시간이면_알린다()
         EduEnv.Init(3, 1)
         Dim 학교 = AppSettings.gSchool

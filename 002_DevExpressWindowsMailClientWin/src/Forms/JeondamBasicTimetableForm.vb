@@ -834,9 +834,9 @@ Public Class JeondamBasicTimetableForm
                                           "확인",
                                           MessageBoxButtons.YesNoCancel,
                                           MessageBoxIcon.Question)
-            ' Yes saves first, then continues with the switch.
+            ' Yes saves first, then continues with the switch unless the save failed.
             If res = DialogResult.Yes Then OnSave(Nothing, Nothing)
-            If res = DialogResult.Cancel Then
+            If res = DialogResult.Cancel OrElse (res = DialogResult.Yes AndAlso isDirty) Then
                 ' The combo is restored with isLoading set so that changing it back does not
                 ' re-enter this handler.
                 isLoading = True
@@ -863,7 +863,7 @@ Public Class JeondamBasicTimetableForm
                                           MessageBoxButtons.YesNoCancel,
                                           MessageBoxIcon.Question)
             If res = DialogResult.Yes Then OnSave(Nothing, Nothing)
-            If res = DialogResult.Cancel Then
+            If res = DialogResult.Cancel OrElse (res = DialogResult.Yes AndAlso isDirty) Then
                 isLoading = True
                 ' Same guarded rollback as for the semester combo.
                 cboTeacher.EditValue = teacherName
@@ -966,10 +966,9 @@ Public Class JeondamBasicTimetableForm
         If isDirty Then
             Dim res = EduMsg.Show("변경사항을 저장하시겠습니까?", "확인",
                                   MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
-            ' Saving proceeds to close even if the save failed. Cancel keeps the form open and
-            ' skips saving the position.
+            ' A failed save keeps the form open like Cancel, which also skips saving the position.
             If res = DialogResult.Yes Then OnSave(Nothing, Nothing)
-            If res = DialogResult.Cancel Then
+            If res = DialogResult.Cancel OrElse (res = DialogResult.Yes AndAlso isDirty) Then
                 e.Cancel = True
                 Return
             End If

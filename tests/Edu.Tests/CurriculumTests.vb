@@ -253,6 +253,27 @@ Public Class CurriculumTests
     End Sub
 
     <Fact>
+    Public Sub JeondamEditForm_BackAfterCuttingALesson_BringsTheLessonBack()
+        EduEnv.Init(Hak, 2)
+        Try
+            Using 닫개 = 대화닫기(), f As New JeondamCurriculumForm()
+                f.Show() : Application.DoEvents()
+                Dim s = f.fpSpread.ActiveSheet
+                Dim r = 1   ' 0행은 머리 줄
+                s.Cells(r, 31).Value = "시 읽기"
+                s.SetActiveCell(r, 31)
+                f.btn감축.PerformClick()
+                Assert.Equal("", CurriculumSeedBuilder.CurriCell(s, r, 31))
+                ' 오른쪽 단추 메뉴의 '되살리기 (뒤로)'는 감축 바로 전 상태로 — 지운 차시가 돌아온다
+                GetType(JeondamCurriculumForm).GetMethod("UndoBackCommand", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing)
+                Assert.Equal("시 읽기", CurriculumSeedBuilder.CurriCell(s, r, 31))
+            End Using
+        Finally
+            CleanUp()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ChangcheSummary_DatesJanuaryWeeksInTheNextYear_InTheFirstSemesterToo()
         EduEnv.Init(Hak, 2)
         Try

@@ -343,6 +343,7 @@ Partial Public Class JeondamWeeklyAllocForm
         Dim applyRow As New NumberedScheduleAction(Of String, String, String, String)(AddressOf state.ApplyRosterRow)
         If EduApiClient.UseServerApi() Then
             Dim loaded As Tuple(Of String, List(Of Dictionary(Of String, String))) = EduApiClient.TukTeacher2Load(sido, schoolFull, tyear, targetHakki)
+            If loaded Is Nothing Then lblStatus.Text = "특별실/전담 서버 연결 실패"
             If loaded IsNot Nothing Then
                 Dim rowByKey As New Dictionary(Of String, Integer)(StringComparer.Ordinal)
                 Dim knownIds As New HashSet(Of String)(StringComparer.Ordinal)
@@ -431,7 +432,10 @@ Partial Public Class JeondamWeeklyAllocForm
             Dim db As New Connector3.MariaDB()
             Try
                 db.DBConnect = LegacyWebDb.ConnTuk
-                If Not db.Connect() Then Return
+                If Not db.Connect() Then
+                    lblStatus.Text = "특별실/전담 서버 연결 실패"
+                    Return
+                End If
                 db.Close()
                 Dim count2 As Integer = db.ExecuteCount(String.Format("Select Count(xID) From TB_TEACHER2 Where xSido='{0}' And xSchool='{1}' And xYear='{2}' And xHakki='2학기'", Esc(sido), Esc(schoolFull), Esc(tyear)))
                 db.Close()

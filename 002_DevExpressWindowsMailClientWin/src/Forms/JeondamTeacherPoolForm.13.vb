@@ -98,6 +98,7 @@ Partial Public Class JeondamTeacherPoolForm
                     Try : 전시간배당(False) : Catch : End Try
                 End Sub
             tRoom.Start()
+            AddHandler Me.FormClosed, Sub() tRoom.Dispose()
         End If
         '<<추가>> EASYEDU_207POPUP=1 → 5초마다 AI 시간표짜기 실행.
         If Environment.GetEnvironmentVariable("EASYEDU_207POPUP") = "1" Then
@@ -107,6 +108,7 @@ Partial Public Class JeondamTeacherPoolForm
                     Try : MakeClassTeacherOpenAI() : Catch : End Try
                 End Sub
             tPop.Start()
+            AddHandler Me.FormClosed, Sub() tPop.Dispose()
         End If
         Dim aipickcap As String = Environment.GetEnvironmentVariable("EASYEDU_AIPICKCAP")
         If aipickcap = "1" OrElse aipickcap = "2" OrElse aipickcap = "3" OrElse aipickcap = "4" Then

@@ -266,6 +266,34 @@ Public Class TimetableTests
     End Sub
 
     <Fact>
+    Public Sub TeacherPool_AIFit_TakesTheClassesAddedToTheRosterWhileTheScreenIsOpen()
+        EduEnv.Init(학년, 반)
+        Dim 학교 = AppSettings.gSchool
+        AppSettings.gSchool = 새학교("AI배정")
+        ' the school's roster (학반/전담/비교과 편성): first the specialist only, later the classes too
+        Dim 명부 = Sub(줄 As String())
+                     Dim items As New List(Of Dictionary(Of String, String))
+                     For i = 0 To 줄.Length - 1 Step 2
+                         items.Add(New Dictionary(Of String, String) From {{"grade", 줄(i)}, {"cls", 줄(i + 1)}, {"sort", (i \ 2 + 1).ToString()}})
+                     Next
+                     EduApiClient.GradeClassSave(AppSettings.gCity, AppSettings.gSchool, "t", Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), AppSettings.gYear, items)
+                 End Sub
+        Try
+            명부({"전담", "전-김과학"})
+            Using 닫개 = 대화닫기(), f As New JeondamTeacherPoolForm()
+                f.Show()
+                For i = 1 To 20 : Application.DoEvents() : Next
+                명부({"전담", "전-김과학", "4학년", "1반", "4학년", "2반"})
+                Dim AI배정 = GetType(JeondamTeacherPoolForm).GetMethod("DoAIFit", BindingFlags.NonPublic Or BindingFlags.Instance)
+                ' the automatic fit (silent, as the AI chat's refit runs it): -1 is its failure, e.g. no class counts
+                Assert.NotEqual(-1.0, CDbl(AI배정.Invoke(f, {True, Nothing})))
+            End Using
+        Finally
+            AppSettings.gSchool = 학교
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub JeondamYear_OpensAndSaves_AndTheSpecialistWeeklyPlanTakesThatSemestersWeeks()
         EduEnv.Init(학년, 반)
         Dim 옛 = {AppSettings.gTeacherType, AppSettings.gTeacher, AppSettings.gSchool}

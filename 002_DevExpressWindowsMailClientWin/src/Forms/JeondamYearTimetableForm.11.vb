@@ -444,7 +444,7 @@ Partial Public Class JeondamYearTimetableForm
                 If Not DateTime.TryParse(r("날짜").ToString(), rDate) Then Continue For
                 If rDate.ToString("yyyy-MM-dd") <> cellInfo.DateStr Then Continue For
                 ' A 교시 value that cannot convert throws, and the outer Catch ends the method with
-                ' no message.
+                ' an error message.
                 If Convert.ToInt32(r("교시")) = cellInfo.Period Then
                     targetRow = r
                     Exit For
@@ -552,6 +552,7 @@ Partial Public Class JeondamYearTimetableForm
                 dlg3.ShowDialog(Me)
             End Using
         Catch ex As Exception
+            EduMsg.Show("고정시간 정보를 표시하는 중 오류가 발생했습니다." & Environment.NewLine & ex.Message, "알림", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 

@@ -188,8 +188,9 @@ Partial Public Class JeondamYearTimetableForm
         Dim subjStart As Integer = COL_WEEKLY_START
         Dim subjEnd As Integer = subjStart + _jeondamWeeklySubjects.Count
         ' Subject columns start at 70 and the total sits in the column just after them. With 5
-        ' subjects that is 70-74, with the total in 75. The column is capped below COL_BIGO.
-        If subjEnd >= COL_BIGO Then subjEnd = COL_BIGO - 1
+        ' subjects that is 70-74, with the total in 75. With 28 or more subjects there is no room
+        ' left for a total column, as in ApplyWeeklyColumnVisibility.
+        If subjEnd >= COL_BIGO Then subjEnd = COL_BIGO
 
         ' Holiday dates are normalised to yyyy-MM-dd so they match the weekday loop below. Repeats
         ' are absorbed by the set. If loading fails the set stays empty and no holidays are

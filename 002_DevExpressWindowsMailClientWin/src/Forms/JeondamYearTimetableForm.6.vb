@@ -111,10 +111,10 @@ Partial Public Class JeondamYearTimetableForm
                 If rows1 IsNot Nothing AndAlso rows1.Rows.Count > 0 Then
                     Dim totalSlotsFound = 0
                     For Each row As DataRow In rows1.Rows
-                        ' If the column is missing, the selected grade and class are used. A null
-                        ' value here throws, and the Catch below reports it as a DB error.
-                        Dim grade = If(rows1.Columns.Contains("대상학년"), Convert.ToInt32(row("대상학년")), selectedGrade)
-                        Dim ban = If(rows1.Columns.Contains("대상반"), Convert.ToInt32(row("대상반")), selectedBan)
+                        ' If the column is missing or the value is empty, the selected grade and
+                        ' class are used.
+                        Dim grade = If(rows1.Columns.Contains("대상학년"), ToIntOrDefault(row("대상학년"), selectedGrade), selectedGrade)
+                        Dim ban = If(rows1.Columns.Contains("대상반"), ToIntOrDefault(row("대상반"), selectedBan), selectedBan)
                         Dim dayName = row("요일").ToString().Trim()
                         Dim period = 0
                         Integer.TryParse(row("교시").ToString(), period)
@@ -154,8 +154,8 @@ Partial Public Class JeondamYearTimetableForm
                     Dim db2Count = 0
                     If rows2 IsNot Nothing AndAlso rows2.Rows.Count > 0 Then
                         For Each row As DataRow In rows2.Rows
-                            Dim grade = If(rows2.Columns.Contains("대상학년"), Convert.ToInt32(row("대상학년")), selectedGrade)
-                            Dim ban = If(rows2.Columns.Contains("대상반"), Convert.ToInt32(row("대상반")), selectedBan)
+                            Dim grade = If(rows2.Columns.Contains("대상학년"), ToIntOrDefault(row("대상학년"), selectedGrade), selectedGrade)
+                            Dim ban = If(rows2.Columns.Contains("대상반"), ToIntOrDefault(row("대상반"), selectedBan), selectedBan)
                             Dim dayName = row("요일").ToString().Trim()
                             Dim period = 0
                             Integer.TryParse(row("교시").ToString(), period)

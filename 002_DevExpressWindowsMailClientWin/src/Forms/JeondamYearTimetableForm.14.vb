@@ -558,6 +558,12 @@ Partial Public Class JeondamYearTimetableForm
     Private Sub ShowToolsContextMenu()
         HidePalette()
         If Not editAllowed Then Return   ' 편집할 수 없을 때는 도구 메뉴를 띄우지 않음
+        If _lastToolCtx IsNot Nothing Then
+            Dim oldFont = _lastToolCtx.Font
+            _lastToolCtx.Dispose()
+            oldFont.Dispose()
+            _lastToolCtx = Nothing
+        End If
         Dim ctxMenu As New ContextMenuStrip()
         ctxMenu.Font = New Font("맑은 고딕", 10)
         ctxMenu.BackColor = Color.White

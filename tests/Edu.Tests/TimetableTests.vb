@@ -318,6 +318,26 @@ Public Class TimetableTests
     End Sub
 
     <Fact>
+    Public Sub JeondamYear_WritingASubject_KeepsTheWindowTitle()
+        EduEnv.Init(학년, 반)
+        Dim 옛 = {AppSettings.gTeacherType, AppSettings.gTeacher}
+        AppSettings.gTeacherType = "전담" : AppSettings.gTeacher = "제목시험"
+        Try
+            Using 닫개 = 대화닫기(), f As New JeondamYearTimetableForm()
+                f.Show()
+                For i = 1 To 20 : Application.DoEvents() : Next
+                Dim 제목 = f.Text
+                Dim 국어 = CType(GetType(JeondamYearTimetableForm).GetProperty("btn국어", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Button)
+                Assert.True(국어.CanSelect)
+                국어.PerformClick()
+                Assert.Equal(제목, f.Text)
+            End Using
+        Finally
+            AppSettings.gTeacherType = 옛(0) : AppSettings.gTeacher = 옛(1)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub BigyoTimePlan_SavedHours_AreStoredAndReadBack()
         EduEnv.Init(학년, 반)
         Dim 학교 = AppSettings.gSchool

@@ -255,8 +255,9 @@ Partial Public Class OutputHubForm
                 End Using
                 Using f As New System.Drawing.Font("맑은 고딕", 8.5!, System.Drawing.FontStyle.Bold)
                     Using wbr As New System.Drawing.SolidBrush(System.Drawing.Color.FromArgb(42, 62, 88))
-                        Dim sf As New System.Drawing.StringFormat() With {.Alignment = System.Drawing.StringAlignment.Center, .LineAlignment = System.Drawing.StringAlignment.Center}
-                        g.DrawString(t.Item1, f, wbr, rc, sf)
+                        Using sf As New System.Drawing.StringFormat() With {.Alignment = System.Drawing.StringAlignment.Center, .LineAlignment = System.Drawing.StringAlignment.Center}
+                            g.DrawString(t.Item1, f, wbr, rc, sf)
+                        End Using
                     End Using
                 End Using
                 x += w

@@ -283,8 +283,8 @@ Partial Public Class OutputHubForm
                 g.FillRectangle(hb, gx, hy, colW * cols.Length, 30)
             End Using
             Using pn_ = New Pen(Color.FromArgb(180, 196, 214))
-                Using hf = New Font("맑은 고딕", 7.5F, FontStyle.Bold), ht = New SolidBrush(Color.FromArgb(31, 56, 100))
-                    Dim sf As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center, .Trimming = StringTrimming.EllipsisCharacter}
+                Using hf = New Font("맑은 고딕", 7.5F, FontStyle.Bold), ht = New SolidBrush(Color.FromArgb(31, 56, 100)),
+                      sf = New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center, .Trimming = StringTrimming.EllipsisCharacter}
                     For c As Integer = 0 To cols.Length - 1
                         Dim cr As New Rectangle(gx + c * colW, hy, colW, 30)
                         g.DrawRectangle(pn_, cr)

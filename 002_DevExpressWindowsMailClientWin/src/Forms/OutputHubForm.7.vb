@@ -183,8 +183,8 @@ Partial Public Class OutputHubForm
 
     ''' <summary>카드 가운데에 안내 글만 씁니다.</summary>
     Private Shared Sub 안내만(g As Graphics, card As Rectangle, 글 As String)
-        Using font As New Font("맑은 고딕", 11.0F), 브러시 As New SolidBrush(Color.FromArgb(120, 134, 150))
-            Dim 서식 As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
+        Using font As New Font("맑은 고딕", 11.0F), 브러시 As New SolidBrush(Color.FromArgb(120, 134, 150)),
+              서식 As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
             ' The text box starts 60 px below the card top and is 80 px tall, centred both ways.
             g.DrawString(글, font, 브러시, New RectangleF(card.X, card.Y + 60, card.Width, 80), 서식)
         End Using

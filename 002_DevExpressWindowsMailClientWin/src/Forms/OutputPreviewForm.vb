@@ -717,13 +717,14 @@ Namespace Forms
             ' fully round ends. The diameter never exceeds the shorter side.
             Dim d As Integer = Math.Min(radius * 2, Math.Min(c.Width, c.Height))
             If d < 2 Then Exit Sub
-            Dim p As New System.Drawing.Drawing2D.GraphicsPath()
-            p.AddArc(0, 0, d, d, 180, 90)
-            p.AddArc(c.Width - d, 0, d, d, 270, 90)
-            p.AddArc(c.Width - d, c.Height - d, d, d, 0, 90)
-            p.AddArc(0, c.Height - d, d, d, 90, 90)
-            p.CloseFigure()
-            c.Region = New System.Drawing.Region(p)
+            Using p As New System.Drawing.Drawing2D.GraphicsPath()
+                p.AddArc(0, 0, d, d, 180, 90)
+                p.AddArc(c.Width - d, 0, d, d, 270, 90)
+                p.AddArc(c.Width - d, c.Height - d, d, d, 0, 90)
+                p.AddArc(0, c.Height - d, d, d, 90, 90)
+                p.CloseFigure()
+                c.Region = New System.Drawing.Region(p)
+            End Using
         End Sub
 
         ' 창 안 미리보기를 준비하고 HTML을 띄운다. WebView2를 쓸 수 없으면 브라우저로 연다.

@@ -141,15 +141,16 @@ Partial Public Class OutputHubForm
             ' The arc size is capped at the control's shorter side. For example, radius 10 on a
             ' 100×30 panel gives d = 20, while radius 40 on the same panel gives d = 30.
             Dim d As Integer = Math.Min(radius * 2, Math.Min(c.Width, c.Height))
-            Dim gp As New GraphicsPath()
-            gp.AddArc(0, 0, d, d, 180, 90)
-            ' The -1 keeps the right and bottom arcs inside Width-1 and Height-1, the last pixel
-            ' that is drawn.
-            gp.AddArc(c.Width - d - 1, 0, d, d, 270, 90)
-            gp.AddArc(c.Width - d - 1, c.Height - d - 1, d, d, 0, 90)
-            gp.AddArc(0, c.Height - d - 1, d, d, 90, 90)
-            gp.CloseFigure()
-            c.Region = New Region(gp)
+            Using gp As New GraphicsPath()
+                gp.AddArc(0, 0, d, d, 180, 90)
+                ' The -1 keeps the right and bottom arcs inside Width-1 and Height-1, the last pixel
+                ' that is drawn.
+                gp.AddArc(c.Width - d - 1, 0, d, d, 270, 90)
+                gp.AddArc(c.Width - d - 1, c.Height - d - 1, d, d, 0, 90)
+                gp.AddArc(0, c.Height - d - 1, d, d, 90, 90)
+                gp.CloseFigure()
+                c.Region = New Region(gp)
+            End Using
         Catch
             ' 둥근 모서리는 꾸밈일 뿐 — 실패해도 프로그램은 그대로 간다
         End Try

@@ -232,7 +232,7 @@ Partial Public Class OutputHubForm
             For ri = 0 To dt.Rows.Count - 1
                 For ci = 0 To 열.Length - 1
                     ' Columns are read by their header names, so the summary table must supply
-                    ' every one of them. A missing column throws, and the method returns "".
+                    ' every one of them. A missing column throws, and the method says so and returns "".
                     ' DBNull becomes an empty cell.
                     Dim v As String = If(dt.Rows(ri)(열(ci)) Is DBNull.Value, "", dt.Rows(ri)(열(ci)).ToString())
                     sheet.Cells(ri + 1, ci).Value = v
@@ -255,7 +255,8 @@ Partial Public Class OutputHubForm
             preview.DocBan = 0
             preview.Show(owner)
             Return html
-        Catch
+        Catch ex As Exception
+            If owner IsNot Nothing AndAlso Not _조용히 Then EduMsg.Show(owner, "관련영역 시수 현황을 출력하지 못했습니다." & vbCrLf & ex.Message, "출력")
             Return ""
         End Try
     End Function

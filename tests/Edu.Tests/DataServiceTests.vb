@@ -149,6 +149,19 @@ Public Class DataServiceTests
     End Sub
 
     <Fact>
+    Public Sub SchoolNotice_DeleteInNoticeAdmin_ByATeacherWithoutTheRole_IsRefused()
+        Dim title = "상담 주간 " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Assert.Equal("OK", NoticeWebApi.SaveNotice(0, "school", "공지", title, "5월 둘째 주", "05-10", False, "김선생", "notice", ""))
+        ' a class teacher (not 교무·연구) picks the notice and presses [삭제], answering every box with Enter (예)
+        Using f As New Forms.NoticeAdminForm(), t = 대화닫기(엔터:=True)
+            f.Show()
+            f.lstNotices.SelectedIndex = f.lstNotices.Items.Cast(Of Object)().ToList().FindIndex(Function(x) x.ToString().Contains(title))
+            f.btnDelete.PerformClick()
+        End Using
+        Assert.Contains(NoticeWebApi.LoadSchoolNotices(), Function(n) n(1) = title)
+    End Sub
+
+    <Fact>
     Public Sub ServerDown_NoticesMaterialsAndShares_AnswerAsTheFormsExpect_AndKeepLocalData()
         EasyEduDb.Save학년행사(3, 행사("내 것"))
         ' the server address pointing at a port where nothing listens

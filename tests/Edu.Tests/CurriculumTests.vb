@@ -289,4 +289,26 @@ Public Class CurriculumTests
             CleanUp()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub PubMaster_SavedAfterAServerLoad_KeepsTheLocalHomepageAndMemo()
+        EduEnv.Init(Hak, 2)
+        Dim 연도 = AppSettings.gYear
+        ' the web list holds 미래엔 for grade 5 사회; the local cache row also has its homepage and memo
+        Assert.True(EduApiClient.GumMasterSave(연도, "sampleuser5사", New List(Of String) From {"미래엔"}))
+        EasyEduDb.Save검인정마스터(Hak, "1학기", "사", "미래엔", 연도, 1, "https://book.example", "지도서 있음")
+        Try
+            Environment.SetEnvironmentVariable("LANLENIX_FORCE_HQ", "1")
+            Using 닫개 = 대화닫기(엔터:=True), f As New PubMasterManageForm()
+                f.Show() : Application.DoEvents()
+                f.btnSave.PerformClick()
+            End Using
+            Dim row = EasyEduDb.Get검인정마스터(Hak, "1학기", "사", 연도).Rows(0)
+            Assert.Equal("https://book.example", row("홈페이지"))
+            Assert.Equal("지도서 있음", row("메모"))
+        Finally
+            Environment.SetEnvironmentVariable("LANLENIX_FORCE_HQ", Nothing)
+            For Each 학기 In {"1학기", "2학기"} : EasyEduDb.Delete검인정마스터(Hak, 학기, "사", "미래엔", 연도) : Next
+        End Try
+    End Sub
 End Class

@@ -378,7 +378,7 @@ Namespace Forms
                 ' 첫 행에 선택된 영역명(nm) 표시, 나머지 행은 빈칸
                 If i = 0 Then
                     sv.Cells(sheetRow, 2).Value = nm
-                    sv.Cells(sheetRow, 2).Font = New Font("맑은 고딕", 9.5, FontStyle.Bold)
+                    sv.Cells(sheetRow, 2).Font = _chuAreaBoldFont
                     sv.Cells(sheetRow, 2).ForeColor = Color.FromArgb(0, 0, 180)
                 Else
                     sv.Cells(sheetRow, 2).Value = ""

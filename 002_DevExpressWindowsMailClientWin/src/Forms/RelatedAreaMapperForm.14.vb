@@ -176,7 +176,7 @@ Partial Public Class RelatedAreaMapperForm
             If e.RowIndex < 0 OrElse e.RowIndex >= Weights.Weights.Count Then Return
             Dim name As String = Grid.Columns(e.ColumnIndex).Name
             If name <> "차이" AndAlso name <> "할일" Then Return
-            e.CellStyle.ForeColor = If(Weights.Weights(e.RowIndex) > 0, Color.FromArgb(214, 48, 49), Color.FromArgb(0, 92, 197))
+            e.CellStyle.ForeColor = If(CInt(Grid.Rows(e.RowIndex).Cells("차이").Value) > 0, Color.FromArgb(214, 48, 49), Color.FromArgb(0, 92, 197))
         End Sub
         ' 체크 칸은 누르는 즉시 값이 들어가게 한다
         Friend Sub OnDirtyCheck(sender As Object, e As EventArgs)
@@ -188,7 +188,7 @@ Partial Public Class RelatedAreaMapperForm
             For i As Integer = 0 To Grid.Rows.Count - 1
                 If Not CBool(If(Grid.Rows(i).Cells("chk").Value, False)) Then Continue For
                 n += 1
-                If i < Weights.Weights.Count Then lessons += Math.Abs(Weights.Weights(i))
+                If i < Weights.Weights.Count Then lessons += Math.Abs(CInt(Grid.Rows(i).Cells("차이").Value))
             Next
             SummaryLabel.Text = n & "개 영역 (" & lessons & "차시) 조정"
         End Sub

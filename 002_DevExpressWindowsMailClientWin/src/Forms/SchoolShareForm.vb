@@ -44,6 +44,7 @@ Public Class SchoolShareForm
     ' ── 메타(최종업로드·누가) 라벨 ──
     Private schoolMetaLabels As New Dictionary(Of String, Label)
     Private lblPersonalLast As Label   ' 개인자료 올리기 결과물 카드 최종업로드 라벨
+    Private lblGradeLast As Label
 
     <System.Runtime.InteropServices.DllImport("dwmapi.dll")>
     Private Shared Function DwmSetWindowAttribute(ByVal hwnd As IntPtr, ByVal attr As Integer, ByRef attrValue As Integer, ByVal attrSize As Integer) As Integer
@@ -615,6 +616,7 @@ Public Class SchoolShareForm
         _jLbl.TextAlign = ContentAlignment.MiddleLeft
         _jLbl.Location = New Point(20, ladY + 8)
         Dim ladLbl = _jLbl
+        lblGradeLast = _jLbl
         grpGrade.Controls.Add(ladLbl)
         ' gradeBottom = 54 + 8 + 38 + 6 = 106, so the button sits at y 106 - 38 - 14 = 54, level
         ' with the label row.
@@ -1322,6 +1324,7 @@ Public Class SchoolShareForm
             summary &= "실패/스킵: " & String.Join(", ", bad)
         End If
         Try : RefreshSchoolMetas() : Catch : End Try   ' 최종업로드 시각 갱신
+        If lblGradeLast IsNot Nothing Then lblGradeLast.Text = 갈래최종글(New String() {"hangsa"})
         EduMsg.Show(summary, "학년자료 공유", MessageBoxButtons.OK,
                      If(bad.Count > 0, MessageBoxIcon.Warning, MessageBoxIcon.Information))
     End Sub

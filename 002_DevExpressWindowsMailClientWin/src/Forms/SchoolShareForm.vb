@@ -1170,7 +1170,8 @@ Public Class SchoolShareForm
                                                        failed.Add(_disp & "(" & _r & ")")
                                                    End If
                                                    i += 1
-                                                   Try : dlg.BeginInvoke(Sub() prog.Value = Math.Min(prog.Maximum, i)) : Catch : End Try
+                                                   Dim _done As Integer = i
+                                                   Try : dlg.BeginInvoke(Sub() prog.Value = Math.Min(prog.Maximum, _done)) : Catch : End Try
                                                Next
                                                Try : dlg.BeginInvoke(Sub() dlg.Close()) : Catch : End Try
                                            End Sub)

@@ -92,7 +92,9 @@ Partial Public Class RegisterForm : Inherits EduXtraForm
     ' 둥근 영역 (WinForms 표준)
     Private Sub ApplyRound(b As Control, radius As Integer)
         Try
-            b.Region = New Region(RoundRect(b.Width, b.Height, radius))
+            Using p = RoundRect(b.Width, b.Height, radius)
+                b.Region = New Region(p)
+            End Using
         Catch : End Try
     End Sub
     Private Function RoundRect(w As Integer, h As Integer, radius As Integer) As GraphicsPath

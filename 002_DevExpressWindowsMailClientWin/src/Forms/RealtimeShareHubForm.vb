@@ -360,7 +360,9 @@ Public Class RealtimeShareHubForm
             .BackColor = Color.White
         }
         ' The Region clips the panel to rounded corners. The border itself is drawn in Card_Paint.
-        card.Region = New Region(RoundedRect(New Rectangle(0, 0, CARD_W, CARD_H), 12))
+        Using rp = RoundedRect(New Rectangle(0, 0, CARD_W, CARD_H), 12)
+            card.Region = New Region(rp)
+        End Using
         AddHandler card.Paint, AddressOf Card_Paint
 
         ' 자료 이름 (왼쪽)

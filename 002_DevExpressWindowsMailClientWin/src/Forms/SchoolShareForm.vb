@@ -330,7 +330,7 @@ Public Class SchoolShareForm
                                   End Using
                               End Sub
         Try
-            Dim gp As New GraphicsPath()
+            Using gp As New GraphicsPath()
             Dim rad As Integer = 12
             ' Only the top corners are rounded, so the header sits flat on the card below. Here
             ' rad is the arc's diameter, whereas FillRoundRectF doubles its rad.
@@ -339,6 +339,7 @@ Public Class SchoolShareForm
             gp.AddLine(w, h, 0, h)
             gp.CloseFigure()
             pnl.Region = New Region(gp)
+            End Using
         Catch
         End Try
         bodyPanel.Controls.Add(pnl)
@@ -350,13 +351,14 @@ Public Class SchoolShareForm
         Try
             g.SmoothingMode = SmoothingMode.AntiAlias
             Dim d As Single = rad * 2.0F
-            Dim gp As New GraphicsPath()
+            Using gp As New GraphicsPath()
             gp.AddArc(r.X, r.Y, d, d, 180.0F, 90.0F)
             gp.AddArc(r.Right - d, r.Y, d, d, 270.0F, 90.0F)
             gp.AddArc(r.Right - d, r.Bottom - d, d, d, 0.0F, 90.0F)
             gp.AddArc(r.X, r.Bottom - d, d, d, 90.0F, 90.0F)
             gp.CloseFigure()
             g.FillPath(br, gp)
+            End Using
         Catch
         End Try
     End Sub
@@ -872,13 +874,14 @@ Public Class SchoolShareForm
             ' The arc size is capped at the shorter side so the corners fit small controls. The -1
             ' offsets keep the right and bottom arcs inside the client area.
             Dim d As Integer = Math.Min(r * 2, Math.Min(c.Width, c.Height))
-            Dim gp As New GraphicsPath()
+            Using gp As New GraphicsPath()
             gp.AddArc(0, 0, d, d, 180, 90)
             gp.AddArc(c.Width - d - 1, 0, d, d, 270, 90)
             gp.AddArc(c.Width - d - 1, c.Height - d - 1, d, d, 0, 90)
             gp.AddArc(0, c.Height - d - 1, d, d, 90, 90)
             gp.CloseFigure()
             c.Region = New Region(gp)
+            End Using
         Catch
         End Try
     End Sub
@@ -887,7 +890,7 @@ Public Class SchoolShareForm
         Try
             g.SmoothingMode = SmoothingMode.AntiAlias
             Dim d As Integer = r * 2
-            Dim gp As New GraphicsPath()
+            Using gp As New GraphicsPath()
             gp.AddArc(0, 0, d, d, 180, 90)
             ' The path sits one pixel further in than the region RoundPanel sets, so the 1-pixel
             ' stroke is not clipped.
@@ -897,6 +900,7 @@ Public Class SchoolShareForm
             gp.CloseFigure()
             Using p As New Pen(col, 1)
                 g.DrawPath(p, gp)
+            End Using
             End Using
         Catch
         End Try

@@ -241,6 +241,26 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
+    Public Sub 일정점검에서_수업없는날의_학년행사를_지우면_그_행사만_지운다()
+        달력째로(
+            Sub()
+                잠시(Function() EasyEduDb.Get학년행사(3), Sub(t) EasyEduDb.Save학년행사(3, t),
+                    Sub()
+                        ' 부처님오신날(5.13) 1교시에 학년행사 둘 — 하나는 학습주제가 있다
+                        EasyEduDb.Save학년행사(3, Table("날짜,행사명,시작시간,종료시간,적용과목,학습주제",
+                            {"2027-05-13", "현장체험학습", "1교시", "1교시", "창체", "안전교육"}, {"2027-05-13", "학년회의", "1교시", "1교시", "창체", ""}))
+                        Using 닫개 = 대화닫기(True), f As New Forms.ScheduleCheckForm()
+                            Dim 부름 = Sub(n As String, a As Object()) GetType(Forms.ScheduleCheckForm).GetMethod(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, a)
+                            부름("RunCheck", Nothing)
+                            Dim 줄 = f.grid.Rows.Cast(Of DataGridViewRow)().Single(Function(r) Convert.ToString(r.Cells(4).Value) = "안전교육")
+                            부름("OnDeleteOne", {줄.Index})   ' 지울까요? → 예
+                        End Using
+                        Assert.Equal({"학년회의"}, EasyEduDb.Get학년행사(3).Rows.Cast(Of DataRow)().Select(Function(r) r("행사명").ToString()).ToArray())
+                    End Sub)
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub 학년행사와_그반_비교과가_같은_시간이면_알린다()
         EduEnv.Init(3, 1)
         Dim 학교 = AppSettings.gSchool

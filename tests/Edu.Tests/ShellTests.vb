@@ -135,6 +135,27 @@ Public Class ShellTests
     End Sub
 
     <Fact>
+    Public Sub RegisterForm_SavingWithoutPickingARow_KeepsTheClassItOpenedWith()
+        Dim 새것 = {"1-1", "3-2"}.Where(Function(id) EasyEduDb.Get학반ById(id) Is Nothing).ToList()
+        Dim 옛설정 = {"시도", "학교명", "학교약칭", "학기", "현재학년", "현재반", "교사명", "교무연구담당"}.ToDictionary(Function(k) k, Function(k) EasyEduDb.GetSetting(k, ""))
+        Dim 옛교사 = AppSettings.gTeacher
+        EasyEduDb.Save학반(1, 1, "일선생", False, "")
+        EasyEduDb.Save학반(3, 2, "삼선생", False, "")
+        AppSettings.gBan = 2
+        Try
+            Using f As New RegisterForm(), 닫개 = 대화닫기()
+                f.Show()
+                f.btnSave.PerformClick()                                  ' the grid lists 1-1 first; no row was picked
+            End Using
+            Assert.Equal("3-2 삼선생", AppSettings.gHaknyun & "-" & AppSettings.gBan & " " & AppSettings.gTeacher)
+        Finally
+            For Each id In 새것 : EasyEduDb.Delete학반ById(id) : Next
+            For Each kv In 옛설정 : EasyEduDb.SetSetting(kv.Key, kv.Value) : Next
+            AppSettings.gTeacher = 옛교사
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Restart_FromHomeForm_OpensTheStartScreenAsARestart()
         ' HomeForm's "시작화면으로 나가기" starts the exe with no arguments and these two variables.
         Dim exe = Path.Combine(Path.GetDirectoryName(GetType(ShellTests).Assembly.Location), "DevExpressWindowsMailClientWin.exe")

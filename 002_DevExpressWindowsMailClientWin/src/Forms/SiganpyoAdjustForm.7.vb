@@ -375,6 +375,7 @@ Partial Public Class SiganpyoAdjustForm
                 SaveGradeData(g, True)
             Catch ex As Exception
                 Debug.WriteLine($"SyncAllToIndividual {g}학년 실패: {ex.Message}")
+                시수저장실패 = True
             End Try
         Next
         ' "전학년" 뷰에서는 통합 스프레드만 표시

@@ -311,4 +311,27 @@ Public Class CurriculumTests
             For Each 학기 In {"1학기", "2학기"} : EasyEduDb.Delete검인정마스터(Hak, 학기, "사", "미래엔", 연도) : Next
         End Try
     End Sub
+
+    <Fact>
+    Public Sub Sisupyo_UnsplitChangcheCountsInTheCheck_SoNoMismatchWarning()
+        EduEnv.Init(Hak, 2)
+        Try
+            SaveAnnualTimetable()   ' 2학기 주에 '자' 한 칸과 영역 없는 '창' 한 칸
+            Dim 경고 As Integer = 0
+            Using t As New Timer With {.Interval = 150}
+                AddHandler t.Tick, Sub()
+                                       For Each m In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                           경고 += 1 : m.Close()
+                                       Next
+                                   End Sub
+                t.Start()
+                Using f As New SisupyoForm()
+                    Assert.Equal("2", f.Spread2ForExport.ActiveSheet.Cells(2, 24).Text)   ' 창합 = 자 + 창
+                End Using
+            End Using
+            Assert.Equal(0, 경고)
+        Finally
+            CleanUp()
+        End Try
+    End Sub
 End Class

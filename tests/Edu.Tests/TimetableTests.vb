@@ -464,4 +464,14 @@ Public Class TimetableTests
             AppSettings.gSchool = 학교
         End Try
     End Sub
+
+    <Fact>
+    Public Sub Sijeong_FillByGradeButtonIsOnTheToolBar()
+        EduEnv.Init(학년, 반)
+        Using 닫개 = 대화닫기(), f As New SijeongForm()
+            f.Show() : Application.DoEvents()
+            Assert.Same(f.pnlBar, f.btnFillGrade.Parent)
+            Assert.True(f.btnFillGrade.Visible)
+        End Using
+    End Sub
 End Class

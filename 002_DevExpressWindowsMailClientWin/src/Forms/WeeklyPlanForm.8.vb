@@ -53,7 +53,10 @@ Partial Public Class WeeklyPlanForm
                     Else
                         LanleNixDb.Delete교과고정시간(thak, hakki, tyear, computedDate, period, tban)
                     End If
-                Catch : End Try
+                Catch ex As Exception
+                    footerLabel.Text = "  ⚠ 저장 실패: " & ex.Message
+                    Return
+                End Try
 
                 Dim _delEntry As PeriodLesson = If(currentData IsNot Nothing, currentData.GetLesson(dayIndex, period), Nothing)
                 If _delEntry IsNot Nothing Then

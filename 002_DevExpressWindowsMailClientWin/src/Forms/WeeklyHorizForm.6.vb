@@ -431,6 +431,7 @@ Partial Public Class WeeklyHorizForm
                 currentData = repo.LoadWeek(thak, tban, hakki, tyear, currentWeek)
             Catch ex As Exception
                 Debug.WriteLine("LoadWeek (180) 오류: " & ex.Message)
+                Utils.EduMsg.Show("주간학습 불러오기 오류: " & ex.Message, "주간학습", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 currentData = Nothing
             End Try
 

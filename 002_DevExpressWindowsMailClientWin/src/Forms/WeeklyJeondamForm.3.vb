@@ -273,6 +273,7 @@ Namespace Forms
                     ' On an exception _noMyYearPlan keeps its previous value and the week shows an
                     ' empty plan.
                     Debug.WriteLine("LoadWeek (200) 오류: " & ex.Message)
+                    EduMsg.Show("주간학습 불러오기 오류: " & ex.Message, "주간학습", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     currentData = Nothing
                 End Try
 

@@ -136,6 +136,7 @@ Partial Public Class WeeklySubjectForm
             currentData = repo.LoadWeekForGrade(thak, hakki, tyear, currentWeek, tban)
         Catch ex As Exception
             Debug.WriteLine("LoadWeek (190) 오류: " & ex.Message)
+            Utils.EduMsg.Show("주간학습 불러오기 오류: " & ex.Message, "주간학습", MessageBoxButtons.OK, MessageBoxIcon.Error)
             currentData = Nothing
         End Try
 

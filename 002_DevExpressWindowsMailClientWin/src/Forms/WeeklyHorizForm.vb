@@ -252,14 +252,15 @@ Namespace Forms
 
             ' ── EasyEduDb 초기화 ──
             Try
-                ' This only initializes when no DB path is set yet. Any failure is swallowed so
-                ' the form still builds.
+                ' This only initializes when no DB path is set yet. A failure is reported to the
+                ' user and the form still builds.
                 If EasyEduDb.DbPath = "" Then
                     EasyEduDb.Initialize(basePath)
                 End If
                 ' ★ 자동 전환(DataConverter) OFF — DB 데이터 싱크 시 파일 재생성 방지
                 '    사용자가 수동으로 "구버전 전환" 버튼 클릭 시에만 실행
-            Catch
+            Catch ex As Exception
+                Utils.EduMsg.Show("데이터베이스를 열 수 없습니다: " & ex.Message, "오류", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             ' This default is set before RestoreFormBounds runs, so any bounds restored there win.

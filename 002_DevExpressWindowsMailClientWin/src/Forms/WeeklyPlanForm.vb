@@ -176,10 +176,11 @@ Namespace Forms
             WeeklyMode.SyncFromSaved(tyear, hakki, thak, tban)
             AddHandler WeeklyMode.모드변경됨, AddressOf OnWeeklyModeChanged
             Try
-                ' The database is initialized only when no path is set yet. Any failure is
-                ' swallowed and construction continues.
+                ' The database is initialized only when no path is set yet. A failure is
+                ' reported to the user and construction continues.
                 If EasyEduDb.DbPath = "" Then EasyEduDb.Initialize(AppSettings.GetBasePath())
             Catch ex As Exception
+                EduMsg.Show("데이터베이스를 열 수 없습니다: " & ex.Message, "오류", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
             ' Grades 1 to 4 get 6 periods and grade 5 and up get 7. This must be set before
             ' BuildGrid, because MaterialRow and FooterStartRow depend on it.

@@ -320,8 +320,9 @@ Partial Public Class WeeklyHorizForm
             If ans = System.Windows.Forms.DialogResult.Yes Then
                 ' 실제 EduCurriculumEditForm 열기
                 Try
-                    Dim frm As New EduCurriculumEditForm()
-                    frm.ShowDialog(Me)
+                    Using frm As New EduCurriculumEditForm()
+                        frm.ShowDialog(Me)
+                    End Using
                 Catch
                 End Try
                 Return

@@ -162,8 +162,7 @@ Partial Public Class WeeklyHorizForm
 
         ' ── 왼쪽 날짜정보 (결재선 제외, 순수 학급 정보) ──
         Dim schoolPart As String = If(db_school <> "", db_school & "  |  ", "")
-        ' This label takes the teacher from AppSettings, not from the header row read above.
-        Dim teacherPart As String = (AppSettings.gTeacher & "").Trim()
+        Dim teacherPart As String = (db_teacher & "").Trim()
         Dim teacherPartStr As String = If(teacherPart <> "", "  |  " & teacherPart, "")
         lblDateInfo.Text = $"{schoolPart}{tyear}학년도 {thak}학년 {tban}반 · {hakki}{teacherPartStr}"
 

@@ -65,12 +65,11 @@ Namespace Forms
             Try
                 Dim json = EasyEduDb.Get교육과정2(thak, hakki, 과목코드, tyear)
                 rows = DevExpress.WindowsMailClient.Win.Modules.Weekly.WeeklyPlanService.ParseCurriculumJson(json, False)
+                curriculumCache(과목코드) = rows
             Catch
-                ' A failed load is cached as an empty list, so the same subject is not queried
-                ' again while the entry stays.
+                ' A failed load is not cached, so the next call queries the subject again.
                 rows = New List(Of DevExpress.WindowsMailClient.Win.Modules.Weekly.CurriculumRow)()
             End Try
-            curriculumCache(과목코드) = rows
             Return rows
         End Function
 

@@ -467,15 +467,15 @@ Partial Public Class WeeklyPlanForm
     '  교육과정 캐시 로더
     ' ═══════════════════════════════════════════════════════════
     Private Function LoadCurriculumCached(과목코드 As String) As List(Of CurriculumRow)
-        ' Results are cached per code, including empty ones, so a failed load is not retried for
-        ' that code while the cache holds it.
+        ' Results are cached per code, including empty ones; a failed load is not cached, so it is
+        ' retried on the next call.
         If curriculumCache.ContainsKey(과목코드) Then Return curriculumCache(과목코드)
         Dim rows As New List(Of CurriculumRow)()
         Try
             rows = WeeklyPlanService.ParseCurriculumJson(EasyEduDb.Get교육과정2(thak, hakki, 과목코드, tyear), False)
+            curriculumCache(과목코드) = rows
         Catch
         End Try
-        curriculumCache(과목코드) = rows
         Return rows
     End Function
 

@@ -499,16 +499,16 @@ Namespace Forms
 
         Private Function LoadJeondamCurriculum(grade As Integer, 과목코드 As String) As List(Of CurriculumRow)
             ' The key holds only grade and subject; hakki and tyear are read at first load. Empty
-            ' or failed results are cached too, so they are not fetched again through this cache.
+            ' results are cached too; a failed load is not cached, so it is fetched again.
             Dim cacheKey As String = grade & "-" & 과목코드
             If curriculumCache.ContainsKey(cacheKey) Then Return curriculumCache(cacheKey)
             Dim rows As New List(Of CurriculumRow)()
             Try
                 Dim json As String = EasyEduDb.Get교육과정2(grade, hakki, 과목코드, tyear)
                 rows = WeeklyPlanService.ParseCurriculumJson(json, False)
+                curriculumCache(cacheKey) = rows
             Catch
             End Try
-            curriculumCache(cacheKey) = rows
             Return rows
         End Function
 

@@ -203,6 +203,7 @@ Namespace Forms
                         $"(총 {count}개, 시간이 걸릴 수 있습니다)", "전체 주 일괄 한글변환",
                         MessageBoxButtons.OKCancel, MessageBoxIcon.Question) <> DialogResult.OK Then Return
                 Dim done As Integer = 0
+                Dim failed As String = ""
                 For w = origWeek To maxWeek
                     currentWeek = w
                     ' Only LoadWeekData runs for each week. The display is not refreshed while
@@ -212,12 +213,13 @@ Namespace Forms
                         Dim exp As WeeklyHorizHwpExporter = NewExporter()
                         exp.Export(False, True, False)
                         ' A week that throws is skipped and left out of the count, so done can be
-                        ' less than count.
+                        ' less than count; its error is listed in the closing message.
                         done += 1
-                    Catch
+                    Catch exW As Exception
+                        failed &= vbCrLf & w & "주: " & exW.Message
                     End Try
                 Next
-                EduMsg.Show($"일괄 변환 완료: {done}개 주차" & vbCrLf & "한글출력자료 폴더를 확인하세요.", "전체 주 일괄 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                EduMsg.Show($"일괄 변환 완료: {done}개 주차" & If(failed <> "", vbCrLf & "실패:" & failed, "") & vbCrLf & "한글출력자료 폴더를 확인하세요.", "전체 주 일괄 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Catch ex As Exception
                 EduMsg.Show("일괄 변환 오류: " & ex.Message, "전체 주 일괄 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally

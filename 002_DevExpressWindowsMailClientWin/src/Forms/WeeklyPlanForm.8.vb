@@ -389,16 +389,19 @@ Partial Public Class WeeklyPlanForm
             If dr <> DialogResult.OK Then Return
 
             Dim cnt As Integer = 0
+            Dim failed As String = ""
             For wk As Integer = orig To maxWeek
                 currentWeek = wk : LoadWeekData()
                 Try
                     Dim vexp As WeeklyVertHwpExporter = NewVertExporter()
                     ' cnt counts only weeks that exported without an exception; failed weeks are
-                    ' skipped silently.
+                    ' skipped and listed in the closing message.
                     vexp.Export(False, True, False) : cnt += 1
-                Catch : End Try
+                Catch exW As Exception
+                    failed &= vbCrLf & wk & "주: " & exW.Message
+                End Try
             Next
-            Utils.EduMsg.Show($"일괄 변환 완료: {cnt}개 주차" & vbCrLf & "한글출력자료 폴더를 확인하세요.", "전체 주 일괄 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Utils.EduMsg.Show($"일괄 변환 완료: {cnt}개 주차" & If(failed <> "", vbCrLf & "실패:" & failed, "") & vbCrLf & "한글출력자료 폴더를 확인하세요.", "전체 주 일괄 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As Exception
             Utils.EduMsg.Show("일괄 변환 오류: " & ex.Message, "전체 주 일괄 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally

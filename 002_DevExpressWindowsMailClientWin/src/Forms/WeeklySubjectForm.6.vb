@@ -477,20 +477,23 @@ Partial Public Class WeeklySubjectForm
                 $"(총 {total}개, 시간이 걸릴 수 있습니다)",
                 "전체 주 일괄 한글변환", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = DialogResult.OK) Then Return
             Dim cnt As Integer = 0
+            Dim failed As String = ""
             For w As Integer = savedWeek To maxWeek
                 ' The exporter reads the form's loaded state, so currentWeek must be set and
                 ' LoadWeekData run before NewExporter.
                 currentWeek = w
                 LoadWeekData()
-                ' A failing week is skipped without notice. cnt counts only successful exports.
+                ' A failing week is skipped and listed in the closing message. cnt counts only
+                ' successful exports.
                 Try
                     Dim exp As WeeklySubjectHwpExporter = NewExporter()
                     exp.Export(True, False)
                     cnt += 1
-                Catch
+                Catch exW As Exception
+                    failed &= vbCrLf & w & "주: " & exW.Message
                 End Try
             Next
-            EduMsg.Show($"일괄 변환 완료: {cnt}개 주차" & vbCrLf & "한글출력자료 폴더를 확인하세요.",
+            EduMsg.Show($"일괄 변환 완료: {cnt}개 주차" & If(failed <> "", vbCrLf & "실패:" & failed, "") & vbCrLf & "한글출력자료 폴더를 확인하세요.",
                         "전체 주 일괄 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As Exception
             EduMsg.Show("일괄 변환 오류: " & ex.Message, "전체 주 일괄 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)

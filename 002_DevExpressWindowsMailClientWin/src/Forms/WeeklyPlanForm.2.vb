@@ -467,7 +467,9 @@ Partial Public Class WeeklyPlanForm
                         fpSheet.Cells(r0 + d, c).Value = Nothing
                         fpSheet.Cells(r0 + d, c).ForeColor = Color.Black
                         fpSheet.Cells(r0 + d, c).BackColor = DayBg(i)
+                        fpSheet.Cells(r0 + d, c).Locked = False
                     Next
+                    fpSheet.Cells(r0 + 1, c).Font = fontData
                     ' 과목행(r0, 서브헤더) 글자색
                     fpSheet.Cells(r0, c).ForeColor = Color.FromArgb(20, 40, 70)
                     fpSheet.Cells(r0, c).BackColor = Color.FromArgb(243, 244, 247)

@@ -444,6 +444,23 @@ Public Class TimetableTests
     End Sub
 
     <Fact>
+    Public Sub TodayPage_PrevAndNext_FromAWeekendDay_LandOnFridayAndMonday()
+        EduEnv.Init(학년, 반)
+        Using f As New TodayClassForm(#3/13/2027#, "page")                ' a Saturday
+            f.webPage.EnsureCoreWebView2Async().Wait()
+            Dim 받기 = GetType(TodayClassForm).GetMethod("OnPageMessage", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Dim 날짜 = Function(json As String)
+                         받기.Invoke(f, {Nothing, Activator.CreateInstance(GetType(CoreWebView2WebMessageReceivedEventArgs), BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {json}, Nothing)})
+                         Return JsonNode.Parse(f.webPage.Controls(0).Text.Trim())("today")("date").ToString()
+                     End Function
+            Assert.Equal("2027-03-13", 날짜("{""cmd"":""ready""}"))
+            Assert.Equal("2027-03-15", 날짜("{""cmd"":""nav"",""to"":""next""}"))       ' Saturday → Monday
+            Assert.Equal("2027-03-21", 날짜("{""cmd"":""nav"",""to"":""day"",""day"":6}"))   ' that week's Sunday
+            Assert.Equal("2027-03-19", 날짜("{""cmd"":""nav"",""to"":""prev""}"))       ' Sunday → Friday
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SpecialRoomButton_BringsTheClassesSpecialistLessonsOfBothSemesters_WithTheirRooms()
         EduEnv.Init(학년, 반)
         Dim 학교 = AppSettings.gSchool, 해 = AppSettings.gYear

@@ -122,6 +122,21 @@ Public Class WeeklyTests
     End Sub
 
     <Fact>
+    Public Sub PlanForm_관련영역_켠것이_다시_연_창에도_켜져있다()
+        EduEnv.Init()
+        Dim T = GetType(Forms.WeeklyPlanForm), bf = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        레지스트리잠시("Software\MibeVia\EasyeduTogether\WeeklyVert", "ViewToggles", "", Sub()
+            Using 닫개 = 대화닫기(), f As New Forms.WeeklyPlanForm()
+                Assert.False(CBool(T.GetMethod("IsShown", bf).Invoke(f, {"관련영역"})))   ' hidden by default
+                T.GetMethod("OnViewToggleClick", bf).Invoke(f, {New Button() With {.Tag = "관련영역"}, EventArgs.Empty})
+            End Using
+            Using 닫개 = 대화닫기(), f As New Forms.WeeklyPlanForm()
+                Assert.True(CBool(T.GetMethod("IsShown", bf).Invoke(f, {"관련영역"})))
+            End Using
+        End Sub)
+    End Sub
+
+    <Fact>
     Public Sub 지혜의글_줄은_심어둔_글을_보이고_다음으로_넘긴다()
         EduEnv.Init()
         Dim 글 = Function(주 As Integer) EasyEduDb.Get주간부록순환묶음(FooterCategory.속한카테고리("지혜의 글"), 주)("내용").ToString()

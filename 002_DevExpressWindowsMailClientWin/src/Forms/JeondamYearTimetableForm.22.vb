@@ -639,9 +639,10 @@ Partial Public Class JeondamYearTimetableForm
                 ' Any semester value other than "2학기" is treated as "1학기".
                 Dim fkSem = If(hakki = "2학기", "2학기", "1학기")
                 ' Only the first character of the subject is passed. A failure while setting up
-                ' assignment mode is ignored, and the form still opens.
+                ' assignment mode is shown, and the form still opens.
                 frm.담당지정(teacherName, If(fkSub = "", "", fkSub.Substring(0, 1)), fkGrade, fkPeriod, fkSem)
-            Catch
+            Catch ex As Exception
+                EduMsg.Show("담당 지정 중 오류: " & ex.Message, "오류", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End Try
             frm.Show()
 

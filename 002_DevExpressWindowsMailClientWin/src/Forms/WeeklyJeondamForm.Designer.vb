@@ -78,7 +78,8 @@ Namespace Forms
                             End If
                         End If
                     End If
-                Catch
+                Catch ex As Exception
+                    EduMsg.Show("교육과정편집 학기 전환 오류: " & ex.Message, "오류", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End Try
             Catch ex As Exception
                 Debug.WriteLine("전담 교육과정편집 열기 오류: " & ex.Message)

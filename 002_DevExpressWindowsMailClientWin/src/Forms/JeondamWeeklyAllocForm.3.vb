@@ -460,10 +460,7 @@ Partial Public Class JeondamWeeklyAllocForm
                 db.Close()
                 db.[Exit]()
             Catch ex As Exception
-                Try
-                    lblStatus.Text = "특별실/전담 서버 연결 실패"
-                Catch ex1 As Exception
-                End Try
+                lblStatus.Text = "특별실/전담 서버 연결 실패"
                 Try
                     db.Close()
                 Catch ex2 As Exception

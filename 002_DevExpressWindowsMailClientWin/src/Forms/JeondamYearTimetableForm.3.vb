@@ -256,13 +256,7 @@ Partial Public Class JeondamYearTimetableForm
         Dim menu As New ContextMenuStrip()
         menu.Font = New Font("맑은 고딕", 10)
         ' The menu and its font are released after it closes, once any item click has been handled.
-        AddHandler menu.Closed, Sub(s2, e2)
-                                    BeginInvoke(New Action(Sub()
-                                                               Dim f = menu.Font
-                                                               menu.Dispose()
-                                                               f.Dispose()
-                                                           End Sub))
-                                End Sub
+        AddHandler menu.Closed, Sub(s2, e2) DisposeMenuLater(menu)
 
         For Each item As String In {"연간", "1학기", "2학기"}
             Dim mi As New ToolStripMenuItem(item)

@@ -41,7 +41,6 @@ Namespace Forms
         ReadOnly fontData As New Font("맑은 고딕", 9.5!)
 
         Private suppressComboEvents As Boolean = False
-        Private 검증Stats As List(Of WeekStat)
 
         ' ══════════════════════════════════════════════════════════════
         '  생성자 및 초기화
@@ -1196,8 +1195,7 @@ Namespace Forms
             End If
             MergeMonth(sheet, 2 + weekCount)
             ApplyThickBorders(sheet, totalCols)
-            검증Stats = stats
-            ValidateSisu(sheet, weekCount, acc, totalCols)
+            ValidateSisu(sheet, weekCount, acc, totalCols, stats)
         End Sub
 
         Private Sub FillWeekRow(ByVal sheet As FarPoint.Win.Spread.SheetView,
@@ -1493,7 +1491,8 @@ Namespace Forms
         Private Sub ValidateSisu(ByVal sheet As FarPoint.Win.Spread.SheetView,
                                  ByVal weekCount As Integer,
                                  ByVal acc() As Integer,
-                                 ByVal totalCols As Integer)
+                                 ByVal totalCols As Integer,
+                                 ByVal 검증Stats As List(Of WeekStat))
 
             Dim msgs As New StringBuilder()
             Dim allOk As Boolean = True

@@ -31,8 +31,8 @@ Partial Public Class WeeklyTypeSelectForm
         UpdateClassLabel()
 
         ' Handlers are attached only after ApplySelectionToUI, so the initial Checked assignments
-        ' do not run OnTypeChanged or OnOptionChanged. The status label and the rdYearSync enabled
-        ' state are not set from the loaded values.
+        ' do not run OnTypeChanged or OnOptionChanged. The status label is not set from the loaded
+        ' values; ApplySelectionToUI disables rdYearSync only for a specialist teacher.
         AddHandler rdHoriz.CheckedChanged, AddressOf OnTypeChanged
         AddHandler rdVert.CheckedChanged, AddressOf OnTypeChanged
         AddHandler rdSubject.CheckedChanged, AddressOf OnTypeChanged
@@ -122,6 +122,7 @@ Partial Public Class WeeklyTypeSelectForm
                 EduMsg.Show("전담용 주간학습으로 선택됩니다.", "전담 안내", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Me.SelectedType = 7
             End If
+            Me.SelectedOption = 3
         Else
             ' 비전담: 전담교사용(7) 선택 불가
             If Me.SelectedType = 7 Then
@@ -149,8 +150,11 @@ Partial Public Class WeeklyTypeSelectForm
         ' 전담교사면 전담교사용 강제 선택
         If isJeondam Then
             ' A specialist teacher always sees 전담교사용 checked, whatever was saved. SelectedType
-            ' itself is only forced to 7 in OnOkClick.
+            ' is forced to 7 with the classic option, and rdYearSync is disabled.
             rdJeondam.Checked = True
+            Me.SelectedType = 7
+            Me.SelectedOption = 3
+            rdYearSync.Enabled = False
         End If
 
         If Me.SelectedOption = 3 Then

@@ -207,10 +207,11 @@ Partial Public Class YearTimetableForm
             Dim templatePath = System.IO.Path.Combine(programDataPath, "연간시간표.ss9")
             If System.IO.File.Exists(templatePath) Then
                 Try
-                    ' A template that fails to open is ignored here, unlike LoadTemplate, which
-                    ' then builds the grid in code.
+                    ' A template that fails to open is replaced by the grid built in code, as in
+                    ' LoadTemplate.
                     Spread.Open(templatePath)
                 Catch
+                    BuildGridProgrammatically()
                 End Try
             Else
                 BuildGridProgrammatically()

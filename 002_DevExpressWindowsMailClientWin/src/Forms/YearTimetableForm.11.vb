@@ -57,7 +57,7 @@ Namespace Forms
             End Try
 
             ' Any exception in this block stops the rest of the load, including the non-curricular
-            ' cells and the notes sort, and is only written to debug output.
+            ' cells and the notes sort, and is written to debug output and shown to the user.
             Try
                 ' 1. 공휴일 데이터 로드 & 적용 (우선순위 1)
                 Dim dtHol As DataTable = EasyEduDb.Get공휴일(thak)
@@ -319,6 +319,7 @@ Namespace Forms
 
             Catch ex As Exception
                 Debug.WriteLine("LoadEventsFromDb 오류: " & ex.Message)
+                EduMsg.Show("행사 데이터를 불러오는 중 오류가 발생했습니다." & vbLf & ex.Message, "오류", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
 

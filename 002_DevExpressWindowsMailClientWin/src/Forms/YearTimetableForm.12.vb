@@ -395,10 +395,11 @@ Namespace Forms
 
         Private Function ApplyFixedTimeFromDb(s As FarPoint.Win.Spread.SheetView, lastValidRow As Integer, dayCols As Integer()) As Integer
             Dim currentYear = AppSettings.gYear
-            ' In year mode, semester 1 is queried and semester 2 is merged in. Every row is then
-            ' recorded with 고정학기 = queryHakki, which is "1학기" for both sets.
+            ' In year mode, semester 1 is queried and semester 2 is merged in after it. Rows past
+            ' the semester 1 count are recorded with 고정학기 = "2학기".
             Dim queryHakki = If(hakki = "연간", "1학기", hakki)
             Dim tt_db = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get고정시간(thak, tban, queryHakki, currentYear)
+            Dim sem1RowCount As Integer = If(tt_db Is Nothing, 0, tt_db.Rows.Count)
             If hakki = "연간" Then
                 Dim tt_db2 = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get고정시간(thak, tban, "2학기", currentYear)
                 If tt_db2 IsNot Nothing AndAlso tt_db2.Rows.Count > 0 Then
@@ -427,14 +428,23 @@ Namespace Forms
                 If colStart >= s.ColumnCount OrElse colStart >= COL_BIGO Then Continue For
 
                 Dim startRow As Integer = lastValidRow
-                ' The lesson is written into every row from 2 through lastValidRow in that column.
+                Dim rowHakki As String = If(hakki = "연간", If(tt_db.Rows.IndexOf(row) < sem1RowCount, "1학기", "2학기"), hakki)
+                Dim inSem2 As Boolean = False
+                ' The lesson is written into the rows from 2 through lastValidRow in that column,
+                ' in year mode only the rows of its own semester.
                 For rr = 2 To startRow
                     If rr >= s.RowCount Then Exit For
                     Dim csv = SafeGetText(s, rr, colStart)
                     If csv = "휴" OrElse csv = "대" Then Continue For
                     Dim cellTag As Object = s.Cells(rr, colStart).Tag
                     Dim csTag = If(cellTag Is Nothing, "", cellTag.ToString())
-                    If csTag = "holiday" OrElse csTag = "eventday" OrElse csTag = "vacation" OrElse csTag = "summary" Then Continue For
+                    ' The full sort clears the period cells' tags, so the row is told by column 0.
+                    Dim rowTag As String = If(s.Cells(rr, 0).Tag, "").ToString()
+                    If hakki = "연간" Then
+                        If rowTag = "sem2_separator" Then inSem2 = True
+                        If (rowHakki = "2학기") <> inSem2 Then Continue For
+                    End If
+                    If csTag = "holiday" OrElse csTag = "eventday" OrElse csTag = "vacation" OrElse csTag = "summary" OrElse rowTag = "summary" OrElse rowTag = "sem2_separator" Then Continue For
 
                     '  고정보다 순위가 높은 주인이 있으면 건너뜀 (행사 칸 제외)
                     Try
@@ -449,7 +459,7 @@ Namespace Forms
                     If csv <> "" AndAlso cellTag IsNot Nothing AndAlso csTag = "event" AndAlso Not bigyoCellOwner.ContainsKey(rr & "," & colStart) Then
                         Dim conflict As New EventFixedConflict With {
                             .Row = rr, .Col = colStart, .교시 = period, .EventText = csv, .FixedText = subjectCode,
-                            .고정종류 = "요일", .고정요일 = dayName, .고정학기 = queryHakki, .고정학년 = thak, .고정반 = tban, .고정연도 = currentYear
+                            .고정종류 = "요일", .고정요일 = dayName, .고정학기 = rowHakki, .고정학년 = thak, .고정반 = tban, .고정연도 = currentYear
                         }
                         Dim monday As DateTime? = WeekMonday(s, rr)
                         If monday.HasValue Then

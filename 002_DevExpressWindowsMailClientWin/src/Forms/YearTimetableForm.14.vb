@@ -250,7 +250,14 @@ Namespace Forms
                 Dim col As Integer = dayCols(dayIndex) + (교시 - 1)
                 If col < 8 OrElse col >= sheet.ColumnCount Then Return
                 _eventPopupAt = 화면위치
-                ShowEventEditDialog(row, col)
+                Dim info As CellDateInfo = GetDateFromCell(row, col)
+                If info Is Nothing Then Return
+                행사수정팝업(Me, thak, info.DateStr, info.Period, 화면위치, Sub()
+                                                                          Try
+                                                                              RefreshFromExternal()
+                                                                          Catch ex As Exception
+                                                                          End Try
+                                                                      End Sub)
             Catch ex As Exception
             End Try
         End Sub

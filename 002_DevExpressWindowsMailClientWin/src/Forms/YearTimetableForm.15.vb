@@ -121,6 +121,10 @@ Partial Public Class YearTimetableForm
                                                    titleBar.Capture = True
                                                End If
                                            End Sub
+            AddHandler titleBar.MouseUp, Sub(s, e1args)
+                                             dragging = False
+                                             titleBar.Capture = False
+                                         End Sub
             AddHandler titleBar.MouseMove, Sub(s, e1args)
                                                If dragging Then
                                                    ' The grabbed point stays under the cursor. Grabbed
@@ -464,6 +468,10 @@ Partial Public Class YearTimetableForm
                                                    titleBar.Capture = True
                                                End If
                                            End Sub
+            AddHandler titleBar.MouseUp, Sub(s, e1args)
+                                             dragging = False
+                                             titleBar.Capture = False
+                                         End Sub
             AddHandler titleBar.MouseMove, Sub(s, e1args)
                                                If dragging Then
                                                    popup.Location = New Point(popup.Location.X + e1args.X - dragStartPos.X,

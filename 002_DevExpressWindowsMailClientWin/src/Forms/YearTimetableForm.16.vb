@@ -200,6 +200,7 @@ Partial Public Class YearTimetableForm
             Try : newEventForm.BringToFront() : Catch : End Try
 
         Catch ex As Exception
+            EduMsg.Show("전담 수업 팝업 오류: " & ex.Message, "전담 수업", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
@@ -512,12 +513,15 @@ Partial Public Class YearTimetableForm
                                            Dim f = CType(s, Form)
                                            ' The width and height are reduced by 1 so the right
                                            ' and bottom border lines fall inside the form.
-                                           e.Graphics.DrawRectangle(New Pen(AppSettings.ClrFixedFg, 2), 0, 0, f.Width - 1, f.Height - 1)
+                                           Using borderPen As New Pen(AppSettings.ClrFixedFg, 2)
+                                               e.Graphics.DrawRectangle(borderPen, 0, 0, f.Width - 1, f.Height - 1)
+                                           End Using
                                        End Sub
             infoForm.Show(Me)
             infoForm.BringToFront()
             infoForm.Activate()
         Catch ex As Exception
+            EduMsg.Show("고정시간 정보 오류: " & ex.Message, "고정시간 정보", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 

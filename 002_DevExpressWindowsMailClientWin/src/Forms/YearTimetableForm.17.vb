@@ -253,9 +253,8 @@ Partial Public Class YearTimetableForm
                 ' year starts in March; with gYear 2024, "1.6" means 2025-01-06.
                 Dim monDate As Date
                 Try : monDate = New Date(tYr, mm, dd0) : Catch : Continue For : End Try
-                ' Walks back to the Monday of the week but never before the 1st of the month, so
-                ' for a week that begins in the previous month monDate stays on the 1st.
-                Do While monDate.DayOfWeek <> DayOfWeek.Monday AndAlso monDate > New Date(tYr, mm, 1)
+                ' Walks back to the Monday of the week, which may fall in the previous month.
+                Do While monDate.DayOfWeek <> DayOfWeek.Monday
                     monDate = monDate.AddDays(-1)
                 Loop
                 Dim sDate As Date

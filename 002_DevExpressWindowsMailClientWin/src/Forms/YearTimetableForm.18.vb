@@ -59,7 +59,7 @@ Partial Public Class YearTimetableForm
                 Integer.TryParse(dayVal, dayNum)
 
                 If weekNum <= 7 Then
-                    sem1LastRow = r
+                    If weekNum >= 3 Then sem1LastRow = r
                     sem1Days += dayNum
                 Else
                     If sem2FirstRow < 0 Then sem2FirstRow = r
@@ -73,8 +73,8 @@ Partial Public Class YearTimetableForm
                     sem2LastRow = r
                     sem2Days += dayNum
                     sem1Days -= dayNum
-                    ' Clearing this means the semester 1 subtotal goes only after a 3–7 row found
-                    ' later in the scan. If none follows, no semester 1 subtotal is added.
+                    ' sem1LastRow is set only by 3–7 rows, so a 1–2 row keeps the last semester 1
+                    ' row found earlier in the scan.
                     If sem1LastRow = r Then sem1LastRow = -1
                 End If
             Next

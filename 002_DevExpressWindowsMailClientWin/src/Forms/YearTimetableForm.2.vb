@@ -171,12 +171,13 @@ Namespace Forms
             ' Starts on the whole-year view, replacing the "1학기" default.
             hakki = "연간"
             is비교과조회 = Detect비교과신분()
-            ' The database is initialized only when no path is set yet. A failure is swallowed, so
-            ' the form still opens and later reads meet an uninitialized database.
+            ' The database is initialized only when no path is set yet. A failure is shown to the
+            ' user, and the form still opens.
             If EasyEduDb.DbPath = "" Then
                 Try
                     EasyEduDb.Initialize(GetBasePath())
-                Catch
+                Catch ex As Exception
+                    EduMsg.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
             End If
             StartupTimer.Log("120 연간시간표", "신분·DB 준비")
@@ -273,10 +274,14 @@ Namespace Forms
                     ' area.
                     If Me.Width > primaryArea.Width OrElse Me.Height > primaryArea.Height Then Me.Size = New Size(Math.Min(Me.Width, primaryArea.Width), Math.Min(Me.Height, primaryArea.Height))
                 End If
-                ownedByHome = Me.Owner Is Nothing OrElse TypeOf Me.Owner Is HomeForm
+                AddHandler Me.Load, Sub(s, ev)
+                                        ownedByHome = Me.Owner Is Nothing OrElse TypeOf Me.Owner Is HomeForm
+                                        If ownedByHome Then Me.WindowState = FormWindowState.Maximized
+                                    End Sub
                 ' FormWindowState.Maximized is 2. The window maximizes when it has no owner or is
-                ' owned by HomeForm, when it was saved maximized, or when no bounds were saved.
-                If ownedByHome OrElse savedState = 2 OrElse Not hasSaved Then Me.WindowState = FormWindowState.Maximized
+                ' owned by HomeForm (checked at Load, once the owner is set), when it was saved
+                ' maximized, or when no bounds were saved.
+                If savedState = 2 OrElse Not hasSaved Then Me.WindowState = FormWindowState.Maximized
             Catch
             End Try
             StartupTimer.Log("120 연간시간표", "창 위치·크기 복원")

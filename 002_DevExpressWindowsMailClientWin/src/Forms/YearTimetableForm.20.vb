@@ -508,7 +508,7 @@ Namespace Forms
             AddHandler palettePanel.Paint, AddressOf PalettePanel_Paint
 
             ' 버튼 생성
-            Dim btnFont As New Font("맑은 고딕", 9, FontStyle.Bold)
+            Static btnFont As New Font("맑은 고딕", 9, FontStyle.Bold)
             Dim btnY As Integer = 4
             For Each rowItems In rows
                 Dim btnX As Integer = 4

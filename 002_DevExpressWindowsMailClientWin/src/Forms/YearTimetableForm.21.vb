@@ -32,6 +32,7 @@ Partial Public Class YearTimetableForm
         paletteCol = col
 
         Dim ctx As New ContextMenuStrip()
+        메뉴닫히면정리(ctx)
         ctx.Font = New Font("맑은 고딕", 10.0!)
         ctx.BackColor = Color.White
         ctx.ShowImageMargin = False
@@ -199,11 +200,29 @@ Partial Public Class YearTimetableForm
         ctx.Items.Add(itemRedo)
     End Sub
 
+    ' 메뉴가 닫힌 뒤 메뉴와 글꼴을 놓아줌
+    Private Sub 메뉴닫히면정리(ctx As ContextMenuStrip)
+        AddHandler ctx.Closed, Sub(s2 As Object, ev2 As ToolStripDropDownClosedEventArgs)
+                                   Me.BeginInvoke(New Action(Sub()
+                                                                 If ctx.IsDisposed Then Return
+                                                                 Dim fonts As New List(Of Font) From {ctx.Font}
+                                                                 For Each it As ToolStripItem In ctx.Items
+                                                                     If Not fonts.Contains(it.Font) Then fonts.Add(it.Font)
+                                                                 Next
+                                                                 ctx.Dispose()
+                                                                 For Each f As Font In fonts
+                                                                     f.Dispose()
+                                                                 Next
+                                                             End Sub))
+                               End Sub
+    End Sub
+
     ' ── 도구 메뉴 (≡ 버튼 / 빈 공간 우클릭 공통) ──
     Private Sub ShowToolsContextMenu()
         ' 색 팔레트가 살아있으면 지움
         HidePalette()
         Dim ctx As New ContextMenuStrip()
+        메뉴닫히면정리(ctx)
         ctx.Font = New Font("맑은 고딕", 10.0!)
         ctx.BackColor = Color.White
         ctx.ShowImageMargin = False

@@ -31,7 +31,6 @@ Namespace Forms
     '   - 적용된 칸은 연노랑으로 표시한다.
     Private Sub RunPartialSort()
         If Spread.Sheets.Count = 0 OrElse Spread.ActiveSheet Is Nothing Then Exit Sub
-        되살리기비우기()
 
         Dim sheet As SheetView = Spread.ActiveSheet
 
@@ -81,8 +80,8 @@ Namespace Forms
         Dim dayIdx As New Dictionary(Of String, Integer) From {
             {"월", 0}, {"화", 1}, {"수", 2}, {"목", 3}, {"금", 4}}
         Dim has1 As Boolean = False
-        ' Any exception while loading is swallowed. If it happens before a valid 1학기 row is read,
-        ' has1 stays False and the run stops at the check below.
+        ' If an exception happens before a valid 1학기 row is read, has1 stays False and the run
+        ' stops at the check below. A later exception stops the run with a message.
         Try
             ' 연간(hakki="연간")일 때는 '1학기'를 기준으로 찾는다.
             Dim 학기 As String = If(hakki = "연간", "1학기", hakki)
@@ -128,7 +127,12 @@ Namespace Forms
                     Next
                 Next
             End If
-        Catch
+        Catch ex As Exception
+            If has1 Then
+                EduMsg.Show("기본시간표를 불러오지 못했습니다." & ControlChars.CrLf & ex.Message,
+                            "부분정렬", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Exit Sub
+            End If
         End Try
 
         ' has1 reflects only the first table. A missing 2학기 table does not stop the run because
@@ -300,8 +304,8 @@ Namespace Forms
             host._dialogForm.Controls.Add(btn적용)
             host._dialogForm.Controls.Add(btn닫기버튼)
 
-            ' Leaving here still disposes the dialog through Using. The sheet is untouched, though
-            ' the undo list was already emptied at the start of the run.
+            ' Leaving here still disposes the dialog through Using. The sheet and the undo list
+            ' are left untouched.
             If host._dialogForm.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
         End Using
         If cfg._selectionKind = "기간별" Then
@@ -317,6 +321,8 @@ Namespace Forms
         Else
             If cfg._weekdayStart < 0 Then Exit Sub
         End If
+
+        되살리기비우기()
 
         ' pd(부분정렬에서 실제 손댈) 행·요일 목록
         ' ----------------------------------------

@@ -468,11 +468,14 @@ Namespace Forms
                 '  한글/HWP 둥근단추: 단추 크기에 맞춘 타원 모양
                 Try
                     If btnHwp IsNot Nothing Then
-                        Dim gp As New System.Drawing.Drawing2D.GraphicsPath()
+                        Using gp As New System.Drawing.Drawing2D.GraphicsPath()
                         ' The ellipse is rebuilt from the current size, giving a circle in the
                         ' square compact size and an oval when restored.
                         gp.AddEllipse(0, 0, btnHwp.Width, btnHwp.Height)
+                        Dim oldRegion As Region = btnHwp.Region
                         btnHwp.Region = New Region(gp)
+                        If oldRegion IsNot Nothing Then oldRegion.Dispose()
+                        End Using
                     End If
                 Catch
                 End Try

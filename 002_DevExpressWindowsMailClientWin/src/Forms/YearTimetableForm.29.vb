@@ -32,11 +32,15 @@ Partial Public Class YearTimetableForm
             dt.Columns.Add("요일", GetType(String))
             dt.Columns.Add("교시", GetType(Integer))
             dt.Columns.Add("과목명", GetType(String))
+            ' 2학기 구분행 이후는 2학기 (불러오기 BuildSemWeekRowMap 과 같은 기준)
+            Dim dt2 As DataTable = dt.Clone()
+            Dim semDt As DataTable = dt
 
             For gr As Integer = 2 To s.RowCount - 1
-                Dim wText As String = SafeGetText(s, gr, 0)
+                If If(s.Cells(gr, 0).Tag, "").ToString() = "sem2_separator" Then semDt = dt2
+                Dim wText As String = SafeGetText(s, gr, 1)
                 Dim week As Integer = 0 : Integer.TryParse(wText, week)
-                ' A missing or non-positive week in column 0 falls back to row position: row 2 is
+                ' A missing or non-positive week in column 1 falls back to row position: row 2 is
                 ' week 1, row 5 is week 4.
                 If week <= 0 Then week = gr - 2 + 1
 
@@ -46,17 +50,18 @@ Partial Public Class YearTimetableForm
                         If gc >= s.ColumnCount Then Continue For
                         Dim val As String = CleanCellValue(s, gr, gc)
                         If val = "" Then Continue For
-                        Dim nr As DataRow = dt.NewRow()
+                        Dim nr As DataRow = semDt.NewRow()
                         nr("주차") = week
                         nr("요일") = dayNames6(di)
                         nr("교시") = pi + 1
                         nr("과목명") = val
-                        dt.Rows.Add(nr)
+                        semDt.Rows.Add(nr)
                     Next
                 Next
             Next
 
             EasyEduDb.Save연간시간표(thak, tban, "1학기", AppSettings.gYear, dt)
+            EasyEduDb.Save연간시간표(thak, tban, "2학기", AppSettings.gYear, dt2)
 
             ' ── 2. 그리드 → JSON (행사 정보 + 그리드 구조 보존, 연간으로 저장) ──
             Dim json As String = GridToJson()

@@ -575,9 +575,9 @@ Namespace Forms
                 ' The text-cell count is only reported. The owned-cell check rests on the
                 ' signature comparison above.
                 sb.AppendLine("글자 든 칸: 앞=" & beforeCount & " 뒤=" & countText.Invoke() & " (⑤·⑨·⑩에서 지운 만큼만 줄어야 한다 — 임자 있는 칸은 위 전수 대조로 확인)")
-                ' The dirty flag is cleared after the test even though cells were written during
+                ' The dirty flag is set after the test because cells were written during
                 ' it.
-                isDirty = False
+                isDirty = True
             Catch ex As Exception
                 ' Any exception not caught by a step ends the run. Its full text goes into the
                 ' report, and the partial report is still returned.

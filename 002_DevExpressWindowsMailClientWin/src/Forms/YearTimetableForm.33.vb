@@ -23,6 +23,7 @@ Namespace Forms
             찍기문맥._owner = Me
             찍기문맥._outputFolder = outDir
             Dim 모임 As New System.Text.StringBuilder()
+            Dim 처음변경 = isDirty
             Try
                 드라이버 = New DragShowDriver(드라이버)
                 드라이버._target = 찍기문맥
@@ -175,11 +176,13 @@ Namespace Forms
                 Else
                     모임.AppendLine("⑤ 격자 사진을 못 찍어 픽셀 대조를 건너뜀")
                 End If
+                If 검은격자 IsNot Nothing Then 검은격자.Dispose()
+                If 뒤격자 IsNot Nothing Then 뒤격자.Dispose()
                 모임.AppendLine("fp1.Paint 발화 = " & _끌기페인트봄)
 
-                ' Clears the changed flag after the simulated drags. This happens only when no
+                ' Restores the changed flag to its value before the simulated drags. This happens only when no
                 ' exception was thrown.
-                isDirty = False
+                isDirty = 처음변경
             Catch ex As Exception
                 모임.AppendLine(ex.ToString())
             End Try

@@ -444,14 +444,15 @@ Partial Public Class YearTimetableForm
             ' with a minimum of 2. For example, radius 8 on an 80x30 button gives 16, and on an
             ' 80x10 button it gives 9.
             Dim r As Integer = Math.Max(2, Math.Min(radius * 2, Math.Min(b.Width, b.Height) - 1))
-            Dim gp As New Drawing2D.GraphicsPath()
-            gp.AddArc(0, 0, r, r, 180, 90)
-            ' The -1 offsets keep the right and bottom arcs inside the last pixel column and row.
-            gp.AddArc(b.Width - r - 1, 0, r, r, 270, 90)
-            gp.AddArc(b.Width - r - 1, b.Height - r - 1, r, r, 0, 90)
-            gp.AddArc(0, b.Height - r - 1, r, r, 90, 90)
-            gp.CloseFigure()
-            b.Region = New Region(gp)
+            Using gp As New Drawing2D.GraphicsPath()
+                gp.AddArc(0, 0, r, r, 180, 90)
+                ' The -1 offsets keep the right and bottom arcs inside the last pixel column and row.
+                gp.AddArc(b.Width - r - 1, 0, r, r, 270, 90)
+                gp.AddArc(b.Width - r - 1, b.Height - r - 1, r, r, 0, 90)
+                gp.AddArc(0, b.Height - r - 1, r, r, 90, 90)
+                gp.CloseFigure()
+                b.Region = New Region(gp)
+            End Using
         Catch
         End Try
     End Sub

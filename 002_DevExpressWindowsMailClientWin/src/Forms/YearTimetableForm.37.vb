@@ -282,7 +282,7 @@ Partial Public Class YearTimetableForm
             For r As Integer = 2 To s.RowCount - 1
                 ' A row that is missing from the snapshot is treated as visible.
                 Dim prev As Boolean = True
-                _rowVisSnapshot.TryGetValue(r, prev)
+                If Not _rowVisSnapshot.TryGetValue(r, prev) Then prev = True
                 ' A row that was hidden before focusing stays hidden whatever the month.
                 s.Rows(r).Visible = prev AndAlso WeekInMonth(s, r, m)
             Next
@@ -381,6 +381,18 @@ Partial Public Class YearTimetableForm
         End Select
     End Function
 
+    ''' <summary>Disposes the child controls of parent and the fonts they own.</summary>
+    Private Sub DisposeWeeklyCardControls(parent As Control)
+        For i As Integer = parent.Controls.Count - 1 To 0 Step -1
+            Dim c As Control = parent.Controls(i)
+            DisposeWeeklyCardControls(c)
+            Dim f As Font = c.Font
+            Dim ownFont As Boolean = f IsNot parent.Font
+            c.Dispose()
+            If ownFont AndAlso f IsNot Nothing Then f.Dispose()
+        Next
+    End Sub
+
     ''' <summary>지정 월의 주마다 카드 한 장을 그린다.
     ''' highlightDate 가 속한 주의 카드는 강조하고 스크롤해 보인다.</summary>
     Private Sub BuildWeeklyCards(m As Integer, Optional highlightDate As Date? = Nothing)
@@ -395,6 +407,7 @@ Partial Public Class YearTimetableForm
                 weeklyCardsPanel.AutoScroll = True
                 host.Controls.Add(weeklyCardsPanel)
             End If
+            DisposeWeeklyCardControls(weeklyCardsPanel)
             weeklyCardsPanel.Controls.Clear()
             weeklyCardsPanel.Visible = True
             weeklyCardsPanel.BringToFront()

@@ -245,8 +245,8 @@ Namespace Forms
                     ' px above the cursor.
                     Dim dr As New Rectangle(mvDragPt.X - COL_FRI, mvDragPt.Y - 되살리기최대, 96, 26)
                     FillRound(g, dr, 5, cc(0), cc(2))
-                    Using bb As New SolidBrush(cc(1))
-                        g.DrawString(SubjFull(mvDragVal), New Font("맑은 고딕", 10, FontStyle.Bold), bb, New RectangleF(dr.X, dr.Y, dr.Width, dr.Height), New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center})
+                    Using bb As New SolidBrush(cc(1)), df As New Font("맑은 고딕", 10, FontStyle.Bold), dsf As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
+                        g.DrawString(SubjFull(mvDragVal), df, bb, New RectangleF(dr.X, dr.Y, dr.Width, dr.Height), dsf)
                     End Using
                 End If
             Catch ex As Exception
@@ -265,9 +265,11 @@ Namespace Forms
                 mvNextRect = New Rectangle(CW_자 + total - 34, 8, 34, 되살리기최대)
                 Dim textRect As New RectangleF(mvPrevRect.Right, 6, mvNextRect.Left - mvPrevRect.Right, 32)
                 Using sf As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
-                    g.DrawString("◀", New Font("맑은 고딕", 13, FontStyle.Bold), Brushes.Gray, mvPrevRect.Location)
-                    g.DrawString(label, f, New SolidBrush(Color.FromArgb(40, 60, 90)), textRect, sf)
-                    g.DrawString("▶", New Font("맑은 고딕", 13, FontStyle.Bold), Brushes.Gray, mvNextRect.Location)
+                    Using af As New Font("맑은 고딕", 13, FontStyle.Bold), tb As New SolidBrush(Color.FromArgb(40, 60, 90))
+                        g.DrawString("◀", af, Brushes.Gray, mvPrevRect.Location)
+                        g.DrawString(label, f, tb, textRect, sf)
+                        g.DrawString("▶", af, Brushes.Gray, mvNextRect.Location)
+                    End Using
                 End Using
             End Using
             ' Always reports 46 px used, whatever the label size.

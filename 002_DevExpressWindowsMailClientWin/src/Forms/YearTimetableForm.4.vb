@@ -202,7 +202,7 @@ Partial Public Class YearTimetableForm
                     r.Row, r.Column, r.RowCount, r.ColumnCount)
             Next
         End If
-        Text = _msg
+        System.Diagnostics.Debug.WriteLine(_msg)
         If isMulti Then
             ' ★ 마우스로 선택된 멀티셀만 채움.
             For Each selRange In lastSelections

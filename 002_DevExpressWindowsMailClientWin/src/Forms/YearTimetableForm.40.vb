@@ -151,9 +151,9 @@ Namespace Forms
                                     dpn2.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
                                     g.DrawPath(dpn2, MvRoundPath(chipRect, 4))
                                 End Using
-                                Using px3L As New SolidBrush(Color.FromArgb(190, 196, 206))
+                                Using px3L As New SolidBrush(Color.FromArgb(190, 196, 206)), emptyF As New Font("맑은 고딕", 8.5F)
                                     g.DrawString((p + 1).ToString() & "교시",
-                                                 New Font("맑은 고딕", 8.5F),
+                                                 emptyF,
                                                  px3L,
                                                  New RectangleF(cx + 8, chipTop, colW - 16, chipH - 2), leftSF)
                                 End Using
@@ -210,6 +210,8 @@ Namespace Forms
                     End If
                 Next
             Next
+            headerFont.Dispose()
+            dateFont.Dispose()
         End Sub
 
         Private Sub DrawWeekView(g As System.Drawing.Graphics)
@@ -243,8 +245,8 @@ Namespace Forms
                 g.FillRectangle(navTop, 0, navH, pColW + dayW * 5, dateH)
             End Using
             Using pf As New Font("맑은 고딕", 10.5F, FontStyle.Bold)
-                Using pBr As New SolidBrush(Color.FromArgb(90, 100, 115))
-                    g.DrawString("교시", New Font("맑은 고딕", 9, FontStyle.Bold), pBr, New RectangleF(0, navH, pColW, dateH), centerSF)
+                Using pBr As New SolidBrush(Color.FromArgb(90, 100, 115)), pHdrF As New Font("맑은 고딕", 9, FontStyle.Bold)
+                    g.DrawString("교시", pHdrF, pBr, New RectangleF(0, navH, pColW, dateH), centerSF)
                 End Using
 
                 For di As Integer = 0 To 4
@@ -268,8 +270,8 @@ Namespace Forms
                 Using socPn As New Pen(Color.FromArgb(222, 228, 236))
                     g.DrawRectangle(socPn, 0, py, pColW, pRowH)
                 End Using
-                Using pnum As New SolidBrush(Color.FromArgb(120, 132, 148))
-                    g.DrawString((p + 1).ToString(), New Font("맑은 고딕", 12, FontStyle.Bold), pnum, New RectangleF(0, py, pColW, pRowH), centerSF)
+                Using pnum As New SolidBrush(Color.FromArgb(120, 132, 148)), pnumF As New Font("맑은 고딕", 12, FontStyle.Bold)
+                    g.DrawString((p + 1).ToString(), pnumF, pnum, New RectangleF(0, py, pColW, pRowH), centerSF)
                 End Using
 
                 For di As Integer = 0 To 4
@@ -397,6 +399,8 @@ Namespace Forms
                 Next
 
             Next
+            monF.Dispose()
+            pSubF.Dispose()
         End Sub
 
 

@@ -77,8 +77,8 @@ Partial Class YearTimetableForm
             Using p As New Pen(clrs(2))
                 g.DrawEllipse(p, x + 26, ry + (rowH - 46) \ 2, 46, 46)
             End Using
-            Using fg As New SolidBrush(clrs(1))
-                g.DrawString((tOffset + 1).ToString(), New Font("맑은 고딕", 17, FontStyle.Bold), fg, New RectangleF(x + 26, ry + (rowH - 46) \ 2, 46, 46), sf)
+            Using fg As New SolidBrush(clrs(1)), fn As New Font("맑은 고딕", 17, FontStyle.Bold)
+                g.DrawString((tOffset + 1).ToString(), fn, fg, New RectangleF(x + 26, ry + (rowH - 46) \ 2, 46, 46), sf)
             End Using
             Dim lsf As New StringFormat With {.Alignment = StringAlignment.Near, .LineAlignment = StringAlignment.Center}
             If v = "" Then
@@ -126,7 +126,7 @@ Partial Class YearTimetableForm
                 End If
                 If txtC <> "" Then
                     Using bl As New SolidBrush(lbl) : g.DrawString("차시", fSmall, bl, cChasi, ctop) : End Using
-                    Using fv As New SolidBrush(Color.FromArgb(70, 90, 120)) : g.DrawString(txtC & " 차시", New Font("맑은 고딕", 11, FontStyle.Bold), fv, cChasi, vtx) : End Using
+                    Using fv As New SolidBrush(Color.FromArgb(70, 90, 120)), fc As New Font("맑은 고딕", 11, FontStyle.Bold) : g.DrawString(txtC & " 차시", fc, fv, cChasi, vtx) : End Using
                 End If
                 If txtCt <> "" Then
                     Using fb As New Font("맑은 고딕", 10.5)
@@ -140,9 +140,10 @@ Partial Class YearTimetableForm
                         End Using
                     End Using
                 End If
+                vft.Dispose()
             End If
             ' 이 칸을 클릭하면 편집.
-            mvChipHit.Add(Tuple.Create(chip, row, tcol)) : t += 1
+            mvChipHit.Add(Tuple.Create(chip, row, tcol)) : t += 1 : lsf.Dispose()
         Next
         ' 맨 아래 — [＋ 교시 추가] 영역.
         Dim ay As Integer = y + 10 + t * (rowH + gap)
@@ -153,6 +154,7 @@ Partial Class YearTimetableForm
         Using br As New SolidBrush(Color.FromArgb(55, 110, 175))
             g.DrawString("＋  교시 추가", New Font("맑은 고딕", 12, FontStyle.Bold), br, New RectangleF(x, ay, w, 40), sf)
         End Using
+        fNum.Dispose() : fSub.Dispose() : fSmall.Dispose() : sf.Dispose()
     End Sub
 
 
@@ -183,7 +185,7 @@ Partial Class YearTimetableForm
 
     ' ★ 끌어서 옮길 수 있는 칸 = 자동 표시 칸(국·행사·고·전 태그)이 아닌 모든 칸 (빈 칸 포함).
     Private Function MvIsEditable(ByVal tag As String) As Boolean
-        Return tag <> "holiday" AndAlso tag <> "vacation" AndAlso tag <> "event" AndAlso tag <> "fixed" AndAlso tag <> "jeondam" AndAlso tag <> "summary" AndAlso tag <> "sem2_separator"
+        Return tag <> "holiday" AndAlso tag <> "eventday" AndAlso tag <> "vacation" AndAlso tag <> "event" AndAlso tag <> "fixed" AndAlso tag <> "jeondam" AndAlso tag <> "summary" AndAlso tag <> "sem2_separator"
     End Function
 
     ' [보기 전용 패널] 과목 끌어옮기기 완료. 과목 칸에서 끌기 시작했고 같은 칸이 아니면 옮기고, 아니면 평소 클릭(편집기/팔레트).

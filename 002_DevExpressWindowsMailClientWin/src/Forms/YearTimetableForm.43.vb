@@ -17,6 +17,9 @@ Partial Public Class YearTimetableForm
 
     ' 변경 감지
 
+    ' 마지막 비고채우기에서 난 오류 (없으면 Nothing)
+    Private _비고채우기오류 As Exception
+
 #End Region
 #Region "자료복원 3단계 자가검증(무인 테스트)"
     ''' <summary>자료복원 1~3단계를 사람 간섭 없이 돌려 결과 로그를 남긴다.
@@ -157,6 +160,7 @@ Partial Public Class YearTimetableForm
             _bigoSavedPeriods.Clear()
             비고채우기(True, False)
             Spread.Refresh()
+            If _비고채우기오류 IsNot Nothing Then Throw New InvalidOperationException(_비고채우기오류.Message, _비고채우기오류)
             ' The whole column was rewritten, so the sheet counts as changed.
             isDirty = True
             EduMsg.Show(String.Format("비고란을 다시 채웠습니다 (학년행사 {0}건 · 공휴일 {1}건)", _비고학년행사수, _비고공휴일수),
@@ -223,7 +227,11 @@ Partial Public Class YearTimetableForm
         If ks.ColumnCount <= COL_BIGO Then Exit Sub ' 비고란이 없으면 불가능
         _비고학년행사수 = 0
         _비고공휴일수 = 0
+        _비고채우기오류 = Nothing
         Try
+            ' The grade-event read comes before the column is cleared. Unlike holidays, this read
+            ' has no inner Try. A failure here jumps to the outer Catch before any cell is touched.
+            Dim dt = EasyEduDb.Get학년행사(thak)
             ' 정렬 과정이면 기존 비고란을 미리 비운다
             If 비우고시작 Then
                 For r As Integer = 2 To ks.RowCount - 1
@@ -280,9 +288,6 @@ Partial Public Class YearTimetableForm
 
             ' ② 학년행사 — 당해학년
             Dim 행사수 As Integer = 0
-            ' Unlike holidays, this read has no inner Try. A failure here jumps to the outer Catch
-            ' and skips sorting, row heights and the counters.
-            Dim dt = EasyEduDb.Get학년행사(thak)
             If dt IsNot Nothing Then
                 For Each dr As DataRow In dt.Rows
                     Dim 날 = dr("날짜").ToString().Trim()
@@ -312,8 +317,9 @@ Partial Public Class YearTimetableForm
             ' cells may already be written.
             _비고학년행사수 = 행사수
             _비고공휴일수 = 공휴일수
-        Catch
+        Catch ex As Exception
             ' 비고란 채우기 실패는 치명적이지 않음
+            _비고채우기오류 = ex
         End Try
     End Sub
 

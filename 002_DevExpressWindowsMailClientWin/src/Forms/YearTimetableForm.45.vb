@@ -443,7 +443,8 @@ Namespace Forms
                     If removeCell Is Nothing Then Exit Do
                     plan.Add(New AiFitMove() With {.Row = removeCell(0), .Col = removeCell(1), .Week = AiFitWeekLabel(sheet, removeCell(0)), .DayName = AiFitDayNames(removeCell(2)), .Period = removeCell(3) + 1, .Before = cellWork($"{removeCell(0)},{removeCell(1)}"), .After = "", .Note = "★연간보정", .Why = $"학기 안에서는 못 풀어 연간으로 맞췄습니다 — {yearSubject}이(가) 한 학기에 남고 다른 학기에 모자랍니다"})
                     cellWork($"{removeCell(0)},{removeCell(1)}") = ""
-                    surplus0(AiFitRowSem(sheet, removeCell(0)) & "|" & yearSubject) -= 1
+                    Dim yearRemoveKey As String = AiFitRowSem(sheet, removeCell(0)) & "|" & yearSubject
+                    surplus0(yearRemoveKey) = If(surplus0.ContainsKey(yearRemoveKey), surplus0(yearRemoveKey), 0) - 1
                     netSurplus -= 1
                 Loop
                 Do While netSurplus < 0
@@ -475,7 +476,8 @@ Namespace Forms
                     If weekFillCount(fillCell(0)) > AiFitWeekFillCap(sheet, fillCell(0)) Then overflowWeekCount += 1
                     plan.Add(New AiFitMove() With {.Row = fillCell(0), .Col = fillCell(1), .Week = AiFitWeekLabel(sheet, fillCell(0)), .DayName = AiFitDayNames(fillCell(2)), .Period = fillCell(3) + 1, .Before = "", .After = yearSubject, .Note = "★연간보정", .Why = $"학기 안에서는 못 풀어 연간으로 맞췄습니다 — {yearSubject}이(가) 이 학기에 모자랍니다"})
                     cellWork($"{fillCell(0)},{fillCell(1)}") = yearSubject
-                    surplus0(AiFitRowSem(sheet, fillCell(0)) & "|" & yearSubject) += 1
+                    Dim yearFillKey As String = AiFitRowSem(sheet, fillCell(0)) & "|" & yearSubject
+                    surplus0(yearFillKey) = If(surplus0.ContainsKey(yearFillKey), surplus0(yearFillKey), 0) + 1
                     netSurplus += 1
                 Loop
                 firstSurplus = If(surplus0.ContainsKey(firstKey), surplus0(firstKey), 0)

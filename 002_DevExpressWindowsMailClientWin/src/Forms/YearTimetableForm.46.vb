@@ -53,7 +53,7 @@ Partial Public Class YearTimetableForm
             Dim sheet As SheetView = Spread.ActiveSheet
             If sheet Is Nothing Then
                 report.AppendLine("시트 없음")
-                Return
+                Exit Try
             End If
             Dim sepRow As Integer = FindSem2SeparatorRow(sheet)
             Dim lastRow As Integer = AiFitLastDataRow(sheet)

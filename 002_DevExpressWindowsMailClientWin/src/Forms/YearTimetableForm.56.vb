@@ -47,17 +47,19 @@ Namespace Forms
         End Class
 
         Private Function CaptureSpreadImage() As System.Drawing.Bitmap
+            Dim bmp As System.Drawing.Bitmap = Nothing
             Try
                 ' CopyFromScreen copies the pixels currently on screen, so the spread must be
                 ' visible and unobscured. Anything overlapping it, such as the tool panel or
                 ' another window, ends up in the image.
                 Dim pt = Spread.PointToScreen(System.Drawing.Point.Empty)
-                Dim bmp As New System.Drawing.Bitmap(Spread.Width, Spread.Height)
+                bmp = New System.Drawing.Bitmap(Spread.Width, Spread.Height)
                 Using g = System.Drawing.Graphics.FromImage(bmp)
                     g.CopyFromScreen(pt.X, pt.Y, 0, 0, New System.Drawing.Size(Spread.Width, Spread.Height))
                 End Using
                 Return bmp
             Catch
+                If bmp IsNot Nothing Then bmp.Dispose()
                 Return Nothing
             End Try
         End Function

@@ -136,7 +136,8 @@ Partial Public Class YearTimetableForm
                 ' report as grid-only.
                 Try
                     db = EasyEduDb.Get연간시간표(thak, tban, sem & "학기", AppSettings.gYear)
-                Catch
+                Catch exDb As Exception
+                    sb.AppendLine($"  {sem}학기 DB 조회 실패: " & exDb.Message)
                 End Try
                 If db Is Nothing Then Continue For
                 For Each dr2 As DataRow In db.Rows
@@ -462,8 +463,8 @@ Partial Public Class YearTimetableForm
                 ' 1학기, "8.1" → 8 → 2학기. A value with no dot, or 0, falls in neither semester.
                 If dotIdx > 0 Then Integer.TryParse(periodStr.Substring(0, dotIdx).Trim(), pdNum)
             End If
-            Dim isSem1 As Boolean = (pdNum > 0 AndAlso pdNum <= 7)
-            Dim isSem2 As Boolean = (pdNum >= 8)
+            Dim isSem1 As Boolean = (pdNum >= 3 AndAlso pdNum <= 7)
+            Dim isSem2 As Boolean = (pdNum >= 8 OrElse (pdNum > 0 AndAlso pdNum <= 2))
             Dim shouldInclude As Boolean = (semester = "1학기" AndAlso isSem1) OrElse (semester = "2학기" AndAlso isSem2)
 
             If shouldInclude Then

@@ -289,10 +289,9 @@ Partial Public Class YearTimetableForm
         Try : ApplyPeriodVisibility() : Catch : End Try
         Try : PositionToolPanel() : Catch : End Try
         Try
-            ' moves.Count counts every move, including those that failed, so it can be larger than
-            ' the number of yellow cells.
+            ' Failed moves are left out of the count, so it matches the number of yellow cells.
             footerLabel.Text = String.Format(
-                "  인공지능 시수맞춤 적용  |  변경 {0}칸(연노랑)  |  {1:HH:mm:ss}", moves.Count, Date.Now)
+                "  인공지능 시수맞춤 적용  |  변경 {0}칸(연노랑)  |  {1:HH:mm:ss}", moves.Count - fails.Count, Date.Now)
         Catch : End Try
     End Sub
     ''' <summary>인공지능으로 전체 시수 맞추기</summary>

@@ -563,7 +563,7 @@ Partial Public Class YearTimetableForm
 
             ' ══ 학기별 블록 표 ══════════════════════════════════════════════
             Dim spread1 As New FarPoint.Win.Spread.FpSpread()
-            spread1.Dock = DockStyle.Fill : spread1.TabStop = False
+            spread1.Dock = DockStyle.Top : spread1.Height = 216 : spread1.TabStop = False
             Dim sheet1 As New FarPoint.Win.Spread.SheetView()
             spread1.Sheets.Add(sheet1)
             spread1.HorizontalScrollBarPolicy = FarPoint.Win.Spread.ScrollBarPolicy.AsNeeded
@@ -647,6 +647,7 @@ Partial Public Class YearTimetableForm
             Catch
             End Try
             dlg.Controls.Add(spread1)
+            dlg.Controls.SetChildIndex(spread1, dlg.Controls.GetChildIndex(planHead) + 1)
 
             ' ── 1·2학기 합계 블록 표 ──────────────────────────────────────
             Dim spread2 As New FarPoint.Win.Spread.FpSpread()

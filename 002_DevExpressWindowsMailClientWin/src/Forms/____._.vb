@@ -174,13 +174,16 @@ Partial Public Class JeondamTeacherPoolForm
                 ' degenerate shape. With radius 10 each corner uses a 20 px circle.
                 If btn.Width <= 2 OrElse btn.Height <= 2 Then Return
                 Dim d As Integer = radius * 2
-                Dim bgPath As New Drawing2D.GraphicsPath()
+                Using bgPath As New Drawing2D.GraphicsPath()
                 bgPath.AddArc(0, 0, d, d, 180, 90)
                 bgPath.AddArc(btn.Width - d, 0, d, d, 270, 90)
                 bgPath.AddArc(btn.Width - d, btn.Height - d, d, d, 0, 90)
                 bgPath.AddArc(0, btn.Height - d, d, d, 90, 90)
                 bgPath.CloseFigure()
+                Dim oldRegion As Region = btn.Region
                 btn.Region = New Region(bgPath)
+                If oldRegion IsNot Nothing Then oldRegion.Dispose()
+                End Using
             End Sub
         ' Apply once now, then again on every Resize. The Region is cut from the current Width and
         ' Height, so without the handler a later SetBounds would keep the old clipping.
@@ -273,9 +276,13 @@ Partial Public Class JeondamTeacherPoolForm
     Private Sub 미리그리기(teachers As List(Of JeondamHoursCalc.TeacherAlloc))
         For Each t In teachers
             If String.IsNullOrEmpty(t.Slot) Then Continue For
-            ' BanMap is only replaced when it is non-empty, so an empty map leaves the old ban
-            ' hours in place. An empty HoursMap instead removes the slot from _subjHours.
-            If t.BanMap IsNot Nothing AndAlso t.BanMap.Count > 0 Then _banHours(t.Slot) = t.BanMap
+            ' BanMap is replaced when it is non-empty, and an empty map removes the slot from
+            ' _banHours. An empty HoursMap likewise removes the slot from _subjHours.
+            If t.BanMap IsNot Nothing AndAlso t.BanMap.Count > 0 Then
+                _banHours(t.Slot) = t.BanMap
+            ElseIf _banHours.ContainsKey(t.Slot) Then
+                _banHours.Remove(t.Slot)
+            End If
             If t.HoursMap IsNot Nothing AndAlso t.HoursMap.Count > 0 Then
                 _subjHours(t.Slot) = t.HoursMap
             ElseIf _subjHours.ContainsKey(t.Slot) Then
@@ -292,10 +299,11 @@ Partial Public Class JeondamTeacherPoolForm
         미리그리기(teachers)
         Try
             ' Save the grid snapshot taken after the redraw, so the stored plan matches what the
-            ' grid shows. A save failure is swallowed, and the look update and gap still run.
+            ' grid shows. A save failure is passed on to the caller, which reports it.
             JeondamPlanStore.Save안(_sel안, SnapshotFromGrid())
             JeondamPlanStore.Set정본안(_sel안)
         Catch
+            Throw
         End Try
         UpdateSelAnLook()
         ' The gap is computed from the result list passed in, not from the grid.
@@ -483,7 +491,8 @@ Partial Public Class JeondamTeacherPoolForm
         If root.TryGetProperty("understood", el2) AndAlso el2.ValueKind = JsonValueKind.Array Then
             For Each u In el2.EnumerateArray() : 풀이.Add("· " & u.GetString()) : Next
         End If
-        Return $"다시 맞췄습니다 — 편차 {관철.ToString("0.0")}"
+        Return $"다시 맞췄습니다 — 편차 {관철.ToString("0.0")}" &
+               If(풀이.Count > 0, vbCrLf & String.Join(vbCrLf, 풀이), "")
     End Function
 
 #End Region

@@ -14,6 +14,7 @@ Public Module LegacyWebDb
     Private Const ConnDead As String = "server=127.0.0.1;port=9;database=off;uid=off;pwd=off;Connection Timeout=1"
 
     Private _ini As Dictionary(Of String, String) = Nothing
+    Private ReadOnly _iniLock As New Object()
     ''' <summary>
     ''' -1 means not read yet, 0 means off, 1 means on. The registry is read once per process,
     ''' so changing the flag needs a restart.
@@ -24,6 +25,7 @@ Public Module LegacyWebDb
     Private Function 직결설정() As Dictionary(Of String, String)
         ' The file is read once. A missing file or a read error leaves the table empty, so
         ' every address falls back to ConnDead.
+        SyncLock _iniLock
         If _ini IsNot Nothing Then Return _ini
         _ini = New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         Try
@@ -41,6 +43,7 @@ Public Module LegacyWebDb
         Catch
         End Try
         Return _ini
+        End SyncLock
     End Function
 
     Private Function 직결주소(이름 As String) As String
@@ -53,12 +56,13 @@ Public Module LegacyWebDb
 
     Public Function 직결허용() As Boolean
         If _allow < 0 Then
-            _allow = 0
+            Dim a As Integer = 0
             Try
                 Dim v As Object = Registry.GetValue("HKEY_CURRENT_USER\Software\LanleNix\Main", "DirectDb", "")
-                If v IsNot Nothing AndAlso v.ToString() = "1" Then _allow = 1
+                If v IsNot Nothing AndAlso v.ToString() = "1" Then a = 1
             Catch
             End Try
+            _allow = a
         End If
         Return _allow = 1
     End Function

@@ -311,6 +311,8 @@ Public Module Module_App
                 End If
             Catch
                 ShowMessage("알림", "서버 포트 조회중 오류가 발생했습니다.")
+            Finally
+                tSocket.Close()
             End Try
         End If
 

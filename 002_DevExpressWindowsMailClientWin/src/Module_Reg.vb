@@ -8,14 +8,16 @@ Module Module_Reg
 
     Public Function ReadData(ByVal Key As String, ByVal Name As String, ByVal Value As Object) As Object
         Try
-            Dim Data As Object = Registry.CurrentUser.CreateSubKey(Key).GetValue(Name)
-            If Data Is Nothing Then
-                Registry.CurrentUser.CreateSubKey(Key).SetValue(Name, Value)
-                Return Value
-            Else
-                Registry.CurrentUser.Close()
-                Return Data
-            End If
+            Using SubKey As RegistryKey = Registry.CurrentUser.CreateSubKey(Key)
+                Dim Data As Object = SubKey.GetValue(Name)
+                If Data Is Nothing Then
+                    SubKey.SetValue(Name, Value)
+                    Return Value
+                Else
+                    Registry.CurrentUser.Close()
+                    Return Data
+                End If
+            End Using
         Catch
             Return Value
         End Try
@@ -27,7 +29,9 @@ Module Module_Reg
 
     Public Function WriteData(ByVal Key As String, ByVal Name As String, ByVal Value As Object) As Boolean
         Try
-            Registry.CurrentUser.CreateSubKey(Key).SetValue(Name, Value)
+            Using SubKey As RegistryKey = Registry.CurrentUser.CreateSubKey(Key)
+                SubKey.SetValue(Name, Value)
+            End Using
             Registry.CurrentUser.Close()
             Return True
         Catch
@@ -40,7 +44,9 @@ Module Module_Reg
 #Region "레지스트리 삭제"
     Public Function DeleteData(ByVal Key As String, ByVal Name As String) As Boolean
         Try
-            Registry.CurrentUser.OpenSubKey(Key, True).DeleteValue(Name)
+            Using SubKey As RegistryKey = Registry.CurrentUser.OpenSubKey(Key, True)
+                SubKey.DeleteValue(Name)
+            End Using
             Registry.CurrentUser.Close()
             Return True
         Catch

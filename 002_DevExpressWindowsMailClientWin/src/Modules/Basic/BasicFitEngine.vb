@@ -171,6 +171,7 @@ Public Module BasicFitEngine
                 Next
             End If
         Catch
+            Throw
         End Try
 
         Return 결과

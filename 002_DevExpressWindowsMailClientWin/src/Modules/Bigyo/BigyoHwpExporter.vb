@@ -97,6 +97,8 @@ Namespace Modules.Bigyo
                 If Not isOpen Then
                     ' This Return skips the later close, so the wait form is closed here first.
                     Try : DevExpress.XtraSplashScreen.SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
                     Warn("HWP 템플릿 열기 실패: " & templatePath, "비교과 행사 한글변환")
                     Return
                 End If
@@ -172,6 +174,10 @@ Namespace Modules.Bigyo
             Catch ex As Exception
                 Try : DevExpress.XtraSplashScreen.SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
                 Log("[예외] " & ex.Message & " | " & ex.StackTrace)
+                If hwp IsNot Nothing Then
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
+                End If
                 If Not AutoTestMode Then
                     EduMsg.Show("한글 변환 오류: " & ex.Message, "비교과 행사 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If

@@ -520,6 +520,7 @@ Partial Public Module CurriculumSeedBuilder
                 End Try
             Catch ex As Exception
                 ' 단일 교과의 부분적인 실패가 전체 동기화를 멈추게 하지 않음
+                System.Diagnostics.Trace.TraceError("SyncRelatedAreasToCurri2ByIds [" & kvp.Key & "] " & ex.ToString())
             End Try
         Next
 

@@ -127,6 +127,7 @@ Namespace Modules
                     dt.Rows.Add(newRow)
                 Next
             Catch
+                Throw
             Finally
                 Try
                     If fp IsNot Nothing Then fp.Dispose()
@@ -238,8 +239,11 @@ Namespace Modules
                 Try
                     rdt = DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetAll교육과정2목록(학년, 해당학기, 연도)
                 Catch
+                    If fpChee IsNot Nothing Then fpChee.Dispose()
+                    If fpChang IsNot Nothing Then fpChang.Dispose()
+                    Throw
                 End Try
-                ' If the query fails or returns nothing, that semester is skipped and the build
+                ' If the query returns nothing, that semester is skipped and the build
                 ' continues with the other one.
                 If rdt Is Nothing Then Continue For
 
@@ -272,9 +276,9 @@ Namespace Modules
                             fp = New FpSpread()
                             fp.Visible = False
                             fp.Size = New Size(100, 100)
+                            If isChangche Then fpChang = fp Else fpChee = fp
                             fp.Open(tpl.Item1)
                             openCount += 1
-                            If isChangche Then fpChang = fp Else fpChee = fp
                         Else
                             reuseCount += 1
                         End If
@@ -333,6 +337,9 @@ Namespace Modules
                         Finally
                         End Try
                     Catch
+                        If fpChee IsNot Nothing Then fpChee.Dispose()
+                        If fpChang IsNot Nothing Then fpChang.Dispose()
+                        Throw
                     End Try
                 Next
             Next
@@ -505,6 +512,7 @@ Namespace Modules
                         End Try
 
                     Catch
+                        Throw
                     End Try
                 Next
             Finally

@@ -351,6 +351,8 @@ Namespace Modules.SchoolClass
                 If Not hwp.Open(outPath, "HTML", "") Then
                     Try : DevExpress.XtraSplashScreen.SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
                     If showViewer Then DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show("한글 문서 만들기에 실패했어요.", "학반 편성표", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
                     Return ""
                 End If
 
@@ -373,6 +375,7 @@ Namespace Modules.SchoolClass
                         viewer.OpenFile(savePath)
                         viewer.Show()
                     Catch
+                        Try : hwp.Quit() : Catch : End Try
                     End Try
                 Else
                     ' Without a viewer the instance is quit here. With a viewer, the viewer keeps
@@ -387,6 +390,8 @@ Namespace Modules.SchoolClass
             Catch ex As System.Exception
                 Try : DevExpress.XtraSplashScreen.SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
                 If showViewer Then DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show("한글 만들기 중 문제가 생겼어요." & vbCrLf & ex.Message, "학반 편성표", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Try : hwp.Quit() : Catch : End Try
+                hwp = Nothing
                 Return ""
             End Try
         End Function

@@ -13,8 +13,8 @@ Public Module HakkiNow
             ' semester.
             If s1.HasValue AndAlso 오늘 < s1.Value.Date Then Return "2학기"
             If s2.HasValue AndAlso 오늘 >= s2.Value.Date Then Return "2학기"
-            ' Either date alone decides; with neither, the month rule below applies.
-            If s1.HasValue OrElse s2.HasValue Then Return "1학기"
+            ' Both dates together decide; otherwise the month rule below applies.
+            If s1.HasValue AndAlso s2.HasValue Then Return "1학기"
         Catch
         End Try
         Return 달로판정()

@@ -120,7 +120,7 @@ Namespace Modules.Haksa
                 ' below.
                 If Not TryParseYmd(r("날짜"), dt) Then Continue For
                 If hD.Length > 0 Then hD.Append("," & vbCrLf)
-                hD.Append("    [" & J(label) & "," & J(Ymd(dt)) & "," & J(r("요일")) & "," & J(r("비고")) & "]")
+                hD.Append("    [" & J(label) & "," & J(Ymd(dt)) & "," & J(Convert.ToString(r("요일"))) & "," & J(Convert.ToString(r("비고"))) & "]")
                 Select Case label
                     Case "시업식" : d35 = dt
                     Case "1학기종료일" : sem1EndD = dt
@@ -160,7 +160,7 @@ Namespace Modules.Haksa
                 If Not TryParseYmd(r("날짜"), dt) Then Continue For
                 ' Without a 비고 column every note is empty and no events are output. Rows with a
                 ' blank note are always skipped.
-                Dim note As String = If(교행.Columns.Contains("비고"), CStr(r("비고")), "")
+                Dim note As String = If(교행.Columns.Contains("비고"), Convert.ToString(r("비고")), "")
                 If note.Trim() = "" Then Continue For
                 If evD.Length > 0 Then evD.Append("," & vbCrLf)
                 evD.Append("    [" & J(Ymd(dt)) & "," & J(note) & "]")

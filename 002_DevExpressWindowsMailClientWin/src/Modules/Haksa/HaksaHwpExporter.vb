@@ -73,6 +73,9 @@ Namespace Modules.Haksa
                 ' showing at this point.
                 Dim opened As Boolean = hwp.Open(hwpTemplateFile, "", "versionwarning:false")
                 If Not opened Then
+                    Try : SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
                     EduMsg.Show("HWP 템플릿 열기 실패: " + hwpTemplateFile, "학사일정 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Exit Sub
                 End If
@@ -131,6 +134,10 @@ Namespace Modules.Haksa
 
             Catch ex As Exception
                 Try : SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
+                If hwp IsNot Nothing Then
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
+                End If
                 EduMsg.Show("한글 변환 오류: " + ex.Message, "학사일정 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
@@ -155,15 +162,18 @@ Namespace Modules.Haksa
         ''' <summary>양식 2 전용 — 1학기 종료월/2학기 시작월 기준 분기</summary>
         Private Function SelectTemplate2() As String
             Dim sh As SheetView = fpHaksa.ActiveSheet
-            Dim endDateStr As String = GetCellText(sh, 0, 2) ' 1학기 종료일
+            Dim endDateStr As String = GetCellText(sh, 4, 2) ' 1학기 종료일
             Dim startDateStr As String = GetCellText(sh, 3, 2) ' 2학기 시작일
 
             Dim month1 As Integer = 0, month2 As Integer = 0
-            ' The month is read from characters 6–7, so it needs a zero-padded "yyyy.MM" or
-            ' "yyyy-MM" prefix. "2025.8.29" yields "8." and fails to parse, so the month stays 0
-            ' and the plain 학사일정2 template is chosen.
+            ' The month is read from characters 6–7 of a zero-padded "yyyy.MM" or "yyyy-MM"
+            ' prefix. If that fails, as with "2025.8.29", the whole date is parsed; a month that
+            ' stays 0 picks the plain 학사일정2 template.
             If endDateStr.Length >= 7 Then Integer.TryParse(endDateStr.Substring(5, 2), month1)
             If startDateStr.Length >= 7 Then Integer.TryParse(startDateStr.Substring(5, 2), month2)
+            Dim parsedDate As Date
+            If month1 = 0 AndAlso TryParseDate(endDateStr, parsedDate) Then month1 = parsedDate.Month
+            If month2 = 0 AndAlso TryParseDate(startDateStr, parsedDate) Then month2 = parsedDate.Month
 
             Dim fileName As String
             ' The branch order matters. Both months in August wins first, then exactly September,
@@ -284,9 +294,14 @@ Namespace Modules.Haksa
                             Dim dayNum As Integer = 0
                             Integer.TryParse(cellText, dayNum)
                             If mon1 > 0 AndAlso dayNum > 0 Then
+                                Dim startPart As String = period.Split("~"c)(0)
+                                Dim startDay As Integer = 0
+                                Integer.TryParse(startPart.Substring(startPart.IndexOf(".") + 1).Trim(), startDay)
+                                If dayNum < startDay Then mon1 = If(mon1 = 12, 1, mon1 + 1)
                                 Dim yearNum As Integer = CInt(tyear)
-                                ' The cell holds only a day number, and the month comes from the
-                                ' start of the period. Months 1 and 2 belong to the calendar year
+                                ' The cell holds only a day number. The month comes from the start
+                                ' of the period, or is the next month when the day is below the
+                                ' start day. Months 1 and 2 belong to the calendar year
                                 ' after tyear. For example, period "2.3~2.7" with day 5 in tyear
                                 ' 2025 looks up 2026-02-05. A non-numeric tyear makes CInt throw,
                                 ' and Export's Catch handles that.
@@ -423,7 +438,7 @@ Namespace Modules.Haksa
             SafePutField("제목", tyear + "학년도 주요 학사일정")
             SafePutField("학년도", tyear + "학년도")
             If yangsik.StartsWith("1") Then
-                SafePutField("학반이름", schoolName + "초등학교 ")
+                If yangsik <> "1_2" Then SafePutField("학반이름", schoolName + "초등학교 ")
             Else
                 SafePutField("학교명", schoolName & "초등학교 " & thak & "학년")
                 SafePutField("학반이름", schoolName & "초등학교 " & thak & "학년")

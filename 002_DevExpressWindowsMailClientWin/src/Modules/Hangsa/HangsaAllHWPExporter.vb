@@ -91,6 +91,8 @@ Namespace Modules.Hangsa
                     Try : SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
                     EduMsg.Show("HWP 템플릿 열기 실패: " & templatePath, "학교행사 한글변환",
                                 Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
                     Return
                 End If
 
@@ -167,6 +169,10 @@ Namespace Modules.Hangsa
                 End Try
                 EduMsg.Show("한글 변환 오류: " & ex.Message, "학교행사 한글변환",
                             Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
+                If hwp IsNot Nothing Then
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
+                End If
             End Try
         End Sub
 

@@ -96,6 +96,8 @@ Namespace Modules.Hangsa
                 If Not okOpen Then
                     ' The wait form is closed first so it does not stay over the error message.
                     Try : SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
                     Utils.EduMsg.Show("HWP 템플릿 열기 실패: " & template,
                             "학년행사 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return
@@ -181,6 +183,10 @@ Namespace Modules.Hangsa
                 ' Any exception in the steps above ends here, so a failure after Open leaves no
                 ' saved files beyond those already written.
                 Try : SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
+                If hwp IsNot Nothing Then
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
+                End If
                 Utils.EduMsg.Show("한글 변환 오류: " & ex.Message,
                         "학년행사 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try

@@ -69,12 +69,12 @@ Public Module HomeAlerts
             Dim 조정표 = Data.EasyEduDb.Get시수조정(학년, 연도)
             If 조정표 Is Nothing OrElse 조정표.Rows.Count = 0 Then Return 결과
             For Each 조정행 As DataRow In 조정표.Rows
-                If CStr(조정행("학기구분")).Trim() <> 이학년학기 Then Continue For
+                If Convert.ToString(조정행("학기구분")).Trim() <> 이학년학기 Then Continue For
                 Dim 교과명 = CStr(조정행("교과명")).Trim()
                 Dim 교과약자 = 약자(교과명)
                 If 교과약자 = "" Then Continue For
                 Dim 목표값 As Integer = 0
-                Integer.TryParse(CStr(조정행("편성시수")).Trim(), 목표값) '숫자로 못 바뀌는 칸은 여기서 빠진다
+                Integer.TryParse(Convert.ToString(조정행("편성시수")).Trim(), 목표값) '숫자로 못 바뀌는 칸은 여기서 빠진다
                 If 목표값 <= 0 Then Continue For
                 If 목표.ContainsKey(교과약자) Then
                     목표(교과약자) += 목표값

@@ -129,13 +129,13 @@ Namespace Modules.Jeondam
                 Next
                 Dim 몸 As New List(Of Dictionary(Of String, String))
                 ' The save overwrites the whole table, so every row from 3 up to the highest
-                ' server or new row is sent. Rows with no new line keep the server's sisu but are
-                ' sent with empty id, name, subject and grade.
+                ' server or new row is sent. Rows with no new line keep every field the server has.
                 For s = 3 To 마지막줄
                     Dim ssisu As String = If(답줄.ContainsKey(s), 답줄(s),
                                     If(서버줄.ContainsKey(s), 값(서버줄(s), "sisu"), ""))
-                    Dim 슬 = ""
-                    Dim jname As String = "", sN As String = "", gN As String = "", tN As String = "", desc As String = ""
+                    Dim 옛 As Dictionary(Of String, String) = If(서버줄.ContainsKey(s) AndAlso Not 슬롯줄맵.ContainsKey(s), 서버줄(s), Nothing)
+                    Dim 슬 = 값(옛, "id")
+                    Dim jname As String = 값(옛, "jname"), sN As String = 값(옛, "sCount"), gN As String = 값(옛, "grade"), tN As String = 값(옛, "subject"), desc As String = 값(옛, "desc")
                     If 슬롯줄맵.ContainsKey(s) AndAlso s <= 22 Then   ' 22행 뒤는 id 칸들을 비운다
                         Dim 긁 = 슬롯줄맵(s)
                         슬 = 긁.교사id
@@ -145,8 +145,8 @@ Namespace Modules.Jeondam
                         gN = String.Join(", ", 담은학년(답줄(s), 반목록).Select(Function(g) $"{g}학년"))
                     End If
                     몸.Add(New Dictionary(Of String, String) From {
-                        {"num", s.ToString()}, {"id", 슬}, {"jname", jname}, {"sCount", ""},
-                        {"subject", tN}, {"gCount", ""}, {"grade", gN}, {"timeNum", ""},
+                        {"num", s.ToString()}, {"id", 슬}, {"jname", jname}, {"sCount", sN},
+                        {"subject", tN}, {"gCount", 값(옛, "gCount")}, {"grade", gN}, {"timeNum", 값(옛, "timeNum")},
                         {"desc", desc}, {"makeName", 처리자}, {"makeTime", 처리일},
                         {"sisu", ssisu}
                     })

@@ -147,7 +147,8 @@ Public Module JeondamLinkAudit
                             Dim rows = CurriculumRowsReader.Load(gr, term, JSUBJECTS(si), gYear)
                             found.Add($"{JNAMES(si)}({rows.Count}행)")
                         End If
-                    Catch
+                    Catch ex4 As Exception
+                        found.Add($"{JNAMES(si)}(조회 오류: {ex4.Message})")
                     End Try
                 Next
                 ' A grade and term with no curriculum at all prints no line.

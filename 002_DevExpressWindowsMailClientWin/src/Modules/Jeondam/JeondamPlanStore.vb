@@ -124,6 +124,7 @@ Namespace Modules.Jeondam
             Try
                 EasyEduDb.SetSetting(정본키(), n.ToString())
             Catch
+                Throw
             End Try
         End Sub
 
@@ -165,6 +166,7 @@ Namespace Modules.Jeondam
                 ' Saving Nothing or an empty list stores "", which makes Has안 False for this plan.
                 EasyEduDb.SetSetting(Key(n), sb.ToString())
             Catch
+                Throw
             End Try
         End Sub
 

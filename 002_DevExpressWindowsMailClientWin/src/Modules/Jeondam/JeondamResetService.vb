@@ -156,9 +156,9 @@ Public Module JeondamResetService
     ''' <summary> [1단계] 실제 DB를 읽어 탭구분 백업 파일을 쓴다. 파일 경로를 돌려준다(실패 시 빈 문자열). </summary>
     Public Function 백업(ByVal sido As String, ByVal school As String, ByVal year As String, _
                   ByVal 학기들 As List(Of String), ByVal 머리 As String) As String
-        ' Only a failure outside the section Try blocks, such as creating the folder or writing
-        ' the file, returns "". A failed section just leaves its lines out of a file that is
-        ' otherwise written.
+        ' A failure in the T2 or plan section, in creating the folder or in writing the file
+        ' returns "". A failed year section just leaves its lines out of a file that is otherwise
+        ' written.
         Try
             Dim dir As String = IO.Path.Combine(Application.StartupPath, "백업")
             IO.Directory.CreateDirectory(dir)
@@ -175,7 +175,10 @@ Public Module JeondamResetService
             ' 전담(0~54) + 비교과(55~79, 빈줄 쪽) — Tuk조회 줄을 있는 그대로 적는다.
             Dim hk As String
             For Each hk In 학기들
-                Dim rows As List(Of Dictionary(Of String, String)) = T2그학기(sido, school, year, hk)
+                Dim t2 As Tuple(Of String, List(Of Dictionary(Of String, String))) = _
+                    EduApiClient.TukTeacher2Load(sido, school, year, hk)
+                If t2 Is Nothing OrElse (If(t2.Item1, "") <> hk) Then Continue For
+                Dim rows As List(Of Dictionary(Of String, String)) = t2.Item2
                 If rows Is Nothing Then Continue For
                 Dim r As Dictionary(Of String, String)
                 For Each r In rows
@@ -211,8 +214,7 @@ Public Module JeondamResetService
                         Dim rr As Dictionary(Of String, String)
                         For Each rr In rows
                             ' These keys are read without checks. If one is missing, the exception
-                            ' ends the whole plan section through the Catch below, and the file is
-                            ' written without the rest of it.
+                            ' is passed on by the Catch below, and no file is written.
                             sb.AppendLine("[PLAN]" & vbTab & h & vbTab & tc & vbTab & tn & vbTab & _
                                 rr("day") & vbTab & rr("time") & vbTab & rr("subject") & vbTab & _
                                 rr("grade") & vbTab & rr("cls") & vbTab & rr("room"))
@@ -220,6 +222,7 @@ Public Module JeondamResetService
                     Next
                 End If
             Catch
+                Throw
             End Try
 
             ' [연간시간표] LoadJeondamYear — 값 문자열 그대로.
@@ -313,7 +316,7 @@ Public Module JeondamResetService
                         If 전담줄인가(num) Then
                             ' 비운줄 counts only rows that held data, matching 세기. Rows that were
                             ' already empty are still rewritten.
-                            If 값있음(rr("sisu")) OrElse rr("subject").Trim() <> "" Then 비운줄 += 1
+                            If 값있음(rr("sisu")) OrElse If(rr("subject"), "").Trim() <> "" Then 비운줄 += 1
                             rr("sisu") = blank95
                             rr("subject") = ""
                             rr("grade") = ""
@@ -502,9 +505,13 @@ Public Function 복원(ByVal sido As String, ByVal school As String, ByVal year 
         Dim i As Integer
         For i = 0 To lines.Length - 1
             Dim parts As String() = lines(i).Split(ControlChars.Tab)
-            ' Only the three tags are acted on and the [HDR] line is skipped. The target sido,
-            ' school and year therefore come from the arguments, not from the file.
+            ' The target sido, school and year come from the arguments. The [HDR] line must match
+            ' them, and only the three other tags are acted on.
             Select Case parts(0)
+                Case "[HDR]"
+                    If parts.Length >= 4 AndAlso (parts(1) <> sido OrElse parts(2) <> school OrElse parts(3) <> year) Then
+                        Return "복원 중 오류: 백업의 학교·연도가 현재와 다릅니다."
+                    End If
                 Case "[T2]"
                     ' [T2] 학기 num id jname subject grade timeNum makeName makeTime sisu...
                     If parts.Length < 11 Then Continue For

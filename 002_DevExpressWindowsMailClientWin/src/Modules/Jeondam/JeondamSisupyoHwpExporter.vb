@@ -101,7 +101,7 @@ Namespace Modules.Jeondam
             ' 과 헤더 F1~F30
             For i = 0 To 29
                 Dim cap = If(i < r.Slots.Count, r.Slots(i).Caption, "")
-                If cap.Length > 5 Then PutField("과" & (i + 1), cap)
+                PutField("과" & (i + 1), cap)
             Next
 
             ' 월~합계 행

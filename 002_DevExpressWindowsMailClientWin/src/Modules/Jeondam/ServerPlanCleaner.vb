@@ -59,6 +59,7 @@ Namespace Modules.Jeondam
             If teachers Is Nothing Then Return sb.ToString() & "교사 목록 조회 실패"
 
             Dim totalRemoved As Integer = 0
+            Dim failedRemoved As Integer = 0
             For Each tc In teachers
                 Dim tid = If(tc.ContainsKey("id"), tc("id"), "").Trim()
                 Dim tname = If(tc.ContainsKey("name"), tc("name"), "").Trim()
@@ -85,8 +86,8 @@ Namespace Modules.Jeondam
                     ' A semester with nothing to remove is never saved back.
                     If removed.Count = 0 Then Continue For
 
-                    ' The count is added before saving, so the final total includes cells whose
-                    ' save later failed.
+                    ' The count is added before saving. Cells whose save fails are taken off the
+                    ' final total.
                     totalRemoved += removed.Count
                     sb.AppendLine($"[{tname}({tid}) {hak}] 배정 {cells.Count}칸 중 명부에 없는 {removed.Count}칸")
                     For Each r In removed
@@ -111,9 +112,11 @@ Namespace Modules.Jeondam
                             ' the removed cells. A failure here is logged and the loop moves on.
                             Dim savedN = EduApiClient.TukPlanSave(city, school, year, hak, tid, tname, _
                                 (If(AppSettings.gTeacher, "")), Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), keptPayload)
+                            If savedN < 0 Then Throw New Exception("서버 저장 실패(" & savedN & ")")
                             sb.AppendLine($"    → 저장 {savedN}칸 (남긴 칸 {keptPayload.Count})")
                         Catch ex As Exception
                             sb.AppendLine("    → 저장 실패: " & ex.Message)
+                            failedRemoved += removed.Count
                         End Try
                     End If
                 Next
@@ -124,7 +127,8 @@ Namespace Modules.Jeondam
                 sb.AppendLine("명부에 없는 배정이 없다 — 정리할 것 없음.")
             Else
                 If applyIt Then
-                    sb.AppendLine($"정리 끝 — 모두 {totalRemoved}칸 뺐다.")
+                    sb.AppendLine($"정리 끝 — 모두 {totalRemoved - failedRemoved}칸 뺐다.")
+                    If failedRemoved > 0 Then sb.AppendLine($"저장 실패로 빼지 못한 칸 {failedRemoved}개.")
                 Else
                     sb.AppendLine($"미리보기 — 실제로는 아무것도 바꾸지 않았다. 뺄 칸 {totalRemoved}개.")
                     sb.AppendLine("실제로 정리하려면: EasyEdu2026.exe 1 1 serverclean apply")

@@ -43,7 +43,7 @@ Public Class BigyoHangsaDoc
                 Dim 반 = GetCellText(row, "대상반")
                 ' For example, grade "2" and class "3" give "2학년 3반". A blank or "0" grade gives
                 ' "전학년".
-                Dim 대상 = (If(대상학년 <> "" AndAlso 대상학년 <> "0", 대상학년 & "학년", "전학년") & If(반 <> "" AndAlso 반 <> "0", " " & 반 & "반", "")).Trim()
+                Dim 대상 = (If(대상학년 <> "" AndAlso 대상학년 <> "0", 대상학년 & If(대상학년.EndsWith("학년"), "", "학년"), "전학년") & If(반 <> "" AndAlso 반 <> "0", " " & 반 & "반", "")).Trim()
                 Dim 시작 = GetCellText(row, "시작시간") : Dim 끝 = GetCellText(row, "종료시간")
                 ' With only a start time no "~" is added. With both times blank the cell is empty.
                 Dim 시각 = If(시작 = "" AndAlso 끝 = "", "", 시작 & If(끝 = "", "", "~" & 끝))

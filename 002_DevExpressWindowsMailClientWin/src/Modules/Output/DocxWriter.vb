@@ -55,7 +55,8 @@ Namespace Modules.Output
                 ' w:sz is in half-points, so 20 makes the default 10pt.
                 Dim styles As String = "<?xml version=""1.0"" encoding=""UTF-8"" standalone=""yes""?><w:styles xmlns:w=""http://schemas.openxmlformats.org/wordprocessingml/2006/main""><w:docDefaults><w:rPrDefault><w:rPr><w:rFonts w:ascii=""맑은 고딕"" w:eastAsia=""맑은 고딕""/><w:sz w:val=""20""/></w:rPr></w:rPrDefault></w:docDefaults></w:styles>"
                 Dim docRels As String = "<?xml version=""1.0"" encoding=""UTF-8"" standalone=""yes""?><Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/styles"" Target=""styles.xml""/></Relationships>"
-                Directory.CreateDirectory(Path.GetDirectoryName(저장경로))
+                Dim 폴더 As String = Path.GetDirectoryName(저장경로)
+                If Not String.IsNullOrEmpty(폴더) Then Directory.CreateDirectory(폴더)
                 ' FileMode.Create overwrites an existing file at the path.
                 Using fs As New FileStream(저장경로, FileMode.Create, FileAccess.Write)
                     Using za As New ZipArchive(fs, ZipArchiveMode.Create)
@@ -87,13 +88,14 @@ Namespace Modules.Output
             Dim sb As New StringBuilder()
             sb.Append("<w:r><w:rPr><w:rFonts w:ascii=""맑은 고딕"" w:hAnsi=""맑은 고딕"" w:eastAsia=""맑은 고딕""/>")
             If bold Then sb.Append("<w:b/>")
-            ' Underlined text always gets a double underline.
-            If underline Then sb.Append("<w:u w:val=""double""/>")
             sb.Append("<w:color w:val=""" & 색(color) & """/>")
             ' 글자 폭 95% + 자간 -6(1/20pt)
-            sb.Append("<w:w w:val=""95""/><w:spacing w:val=""-6""/>")
+            sb.Append("<w:spacing w:val=""-6""/><w:w w:val=""95""/>")
             ' Half-point units: 10.5pt → 21.
-            sb.Append("<w:sz w:val=""" & CInt(sizePt * 2) & """/></w:rPr>")
+            sb.Append("<w:sz w:val=""" & CInt(sizePt * 2) & """/>")
+            ' Underlined text always gets a double underline.
+            If underline Then sb.Append("<w:u w:val=""double""/>")
+            sb.Append("</w:rPr>")
             ' preserve keeps leading and trailing spaces that Word would otherwise drop.
             sb.Append("<w:t xml:space=""preserve"">" & Esc(text) & "</w:t></w:r>")
             Return sb.ToString()

@@ -121,7 +121,7 @@ Public NotInheritable Class HaksaDocCommon
                 Dim d As Date
                 If Not Date.TryParse(CStr(r("날짜")).Trim(), d) Then Continue For
                 Dim nm = If(r.Table.Columns.Contains("휴일명"),
-                            CStr(If(r("휴일명"), "")).Trim(), "")
+                            Convert.ToString(r("휴일명")).Trim(), "")
                 If nm = "" Then Continue For
                 ' A holiday counts as discretionary when its name contains 재량 or 학교장.
                 Dim isRest = nm.Contains("재량") OrElse nm.Contains("학교장")
@@ -157,8 +157,8 @@ Public NotInheritable Class HaksaDocCommon
                 If dt IsNot Nothing Then
                     For Each r As DataRow In dt.Rows
                         Dim dv As Date
-                        If Date.TryParse(CStr(If(r("날짜"), "")).Trim(), dv) Then
-                            더하기(dv.Date, CStr(If(r("행사명"), "")).Trim())
+                        If Date.TryParse(Convert.ToString(r("날짜")).Trim(), dv) Then
+                            더하기(dv.Date, Convert.ToString(r("행사명")).Trim())
                         End If
                     Next
                 End If
@@ -168,8 +168,8 @@ Public NotInheritable Class HaksaDocCommon
                 If dt IsNot Nothing Then
                     For Each r As DataRow In dt.Rows
                         Dim dv As Date
-                        If Date.TryParse(CStr(If(r("날짜"), "")).Trim(), dv) Then
-                            더하기(dv.Date, CStr(If(r("행사명"), "")).Trim())
+                        If Date.TryParse(Convert.ToString(r("날짜")).Trim(), dv) Then
+                            더하기(dv.Date, Convert.ToString(r("행사명")).Trim())
                         End If
                     Next
                 End If

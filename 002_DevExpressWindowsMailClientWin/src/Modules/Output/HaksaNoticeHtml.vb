@@ -420,8 +420,8 @@ Namespace Modules.Output
                 ' content cells of those rows fill the other two columns.
                 sb.AppendLine("<div class='tm' style='grid-row: span " & 묶음.Count & "'>" & 이달 & "월</div>")
                 For Each x In 묶음
-                    ' Only day numbers are shown here; the month comes from the spanning cell.
-                    Dim 날자 = If(x.날짜.Date = x.끝날.Date, x.날짜.Day & "일 (" & 요일(x.날짜) & ")", x.날짜.Day & "일 ~ " & x.끝날.Day & "일")
+                    ' Day numbers are shown here; the month comes from the spanning cell, except for an end in another month.
+                    Dim 날자 = If(x.날짜.Date = x.끝날.Date, x.날짜.Day & "일 (" & 요일(x.날짜) & ")", x.날짜.Day & "일 ~ " & If(x.끝날.Month <> x.날짜.Month, x.끝날.Month & "월 ", "") & x.끝날.Day & "일")
                     ' Anything that is neither 일정 nor 행사 gets the holiday mark.
                     Dim 표식 = If(x.갈래 = 갈래_일정, "<b class='sj'>★</b>", If(x.갈래 = 갈래_행사, "<b class='se'>■</b>", "<b class='sh'>●</b>"))
                     Dim 굵게 = If(x.갈래 = 갈래_일정, " bold", "")
@@ -519,7 +519,7 @@ Namespace Modules.Output
             Return _
         vbLf &
         ".hk{padding:10px 0 22px}" & vbLf &
-        ".hk-card{max-width:900px;margin:0 auto;padding:26px 30px 20px;background:#fff;" & vbLf &
+        ".hk > .hk-card{max-width:900px;margin:0 auto;padding:26px 30px 20px;background:#fff;" & vbLf &
         "  border:1px solid #D7DFE8;border-radius:14px;box-sizing:border-box}" & vbLf &
         ".hk-title{margin:0 0 4px;font-size:28px;font-weight:800;color:#1F2A3A;letter-spacing:-.5px}" & vbLf &
         ".hk-title.ctr{text-align:center}" & vbLf &

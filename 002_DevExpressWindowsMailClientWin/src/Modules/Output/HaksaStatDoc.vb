@@ -224,7 +224,7 @@ Public Class HaksaStatDoc
         Dim 월폭 As Integer = (지면.본문폭 - 1750 - 4300 - 2600) \ 12, 열폭s(14) As Integer
         열폭s(0) = 1750 : 열폭s(1) = 4300
         For i = 2 To 13 : 열폭s(i) = 월폭 : Next
-        열폭s(14) = 지면.본문폭 - 1750 - 3650 - 월폭 * 12
+        열폭s(14) = 지면.본문폭 - 1750 - 4300 - 월폭 * 12
         Dim 줄수 As Integer = 5 + 자료.참고.Count, 몸통 As Integer = HaksaDocCommon.몸통예산(지면, 0, 0, 1100, 4050) - 600
         Dim 비고칸줄 As Integer = HaksaDocCommon.칸줄수({자료.공휴메모}, 지면.본문폭 - 2550, 지면.목록pt)
         ' The divisor is the 10 grid rows plus the note rows, minus the holiday row, whose height

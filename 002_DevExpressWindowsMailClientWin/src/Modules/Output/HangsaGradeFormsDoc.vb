@@ -152,7 +152,7 @@ Namespace Modules.Output
 
         Private Shared Function 자료(hak As Integer, 적용과목없으면제외 As Boolean, Optional 학교 As Boolean = False) As List(Of 행)
             Dim L As New List(Of 행)
-            ' Any exception ends reading. The rows gathered up to that point are still sorted and
+            ' Any exception ends reading and is passed on to the caller, so no partial list is
             ' returned.
             Try
                 Dim t = If(학교, DevExpress.WindowsMailClient.Win.Data.EasyEduDb.Get학교행사(),
@@ -190,6 +190,7 @@ Namespace Modules.Output
                     L.Add(r)
                 Next
             Catch
+                Throw
             End Try
             ' Rows without a period (시작 0) sort first within their day. 묶기 and the LastOrDefault
             ' period lookup both depend on this order.

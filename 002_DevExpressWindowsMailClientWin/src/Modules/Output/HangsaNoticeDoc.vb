@@ -332,7 +332,7 @@ Namespace Modules.Output
             End If
 
             '그 밖의 행사: 학교 전체 | 우리 학년 두 줄 기록
-            Dim rest = src.Where(Function(x) Not x.참여).ToList()
+            Dim rest = src.Where(Function(x) Not parts.Contains(x)).ToList()
             문서.블록들.Add(P("그 밖의 행사", 11, True, 본글, "LEFT"))
             Dim 학교 = rest.Where(Function(x) x.학교냐).OrderBy(Function(x) x.날짜).ToList()
             Dim 학년행사 = If(학년쓰나, rest.Where(Function(x) Not x.학교냐).OrderBy(Function(x) x.날짜).ToList(), New List(Of 행사)())

@@ -248,8 +248,8 @@ Public NotInheritable Class HangsaNoticeHtml
             sb.AppendLine("</div>")
         End If
 
-        ' Every participation event is excluded here, including any past the first three.
-        Dim 나머지 As List(Of 행사) = src.Where(Function(x) Not x.참여).ToList
+        ' Only the participation events shown as cards are excluded here; any past the first three stay in the lists.
+        Dim 나머지 As List(Of 행사) = src.Where(Function(x) Not 참여들.Contains(x)).ToList
         sb.AppendLine("<h2 class='hs-h2 sub'>그 밖의 행사</h2>")
         sb.AppendLine("<div class='hs-two'>")
         칸하나2(sb, 나머지.Where(Function(x) x.학교냐).ToList, "■ 학교 전체 행사", "col-s")
@@ -260,8 +260,8 @@ Public NotInheritable Class HangsaNoticeHtml
 
     Private Shared Sub 칸하나2(ByVal sb As System.Text.StringBuilder, ByVal L As List(Of 행사), ByVal 머리 As String, ByVal cls As String)
         sb.AppendLine("<div class='col " & cls & "'><div class='col-h'>" & H(머리) & "</div><div class='col-b'>")
-        ' Unlike 칸하나, there are no month labels and no ★ here, because participation events were
-        ' already removed.
+        ' Unlike 칸하나, there are no month labels and no ★ here. Participation events beyond the
+        ' three cards are listed plainly.
         For Each e In L.OrderBy(Function(x) x.날짜)
             sb.AppendLine("<div class='li'><span class='dt'>" & 날글(e, e.학교냐) & "</span><span class='nm'>" & H(e.이름) & If(e.대상 & "" <> "", "<i>" & H(e.대상) & "</i>", "") & "</span></div>")
         Next

@@ -58,8 +58,9 @@ Namespace Modules.Output
                         .메모 = g(row, "비고")})
                 Next
             Catch
+                Throw
             End Try
-            ' If any exception occurs, the rows read so far are still returned. The sort is
+            ' If any exception occurs, it is passed on to the caller. The sort is
             ' stable, so events on the same date keep their database order.
             Return ls.OrderBy(Function(z) z.날짜).ToList()
         End Function
@@ -86,6 +87,7 @@ Namespace Modules.Output
                         .메모 = 메모})
                 Next
             Catch
+                Throw
             End Try
             Return ls.OrderBy(Function(z) z.날짜).ToList()
         End Function

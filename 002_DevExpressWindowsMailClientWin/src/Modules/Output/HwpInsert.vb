@@ -337,7 +337,7 @@ exit 4
                 File.WriteAllText(scriptFile, 헬퍼스크립트, System.Text.Encoding.ASCII)
                 Dim argsFile As String = System.IO.Path.Combine(baseDir, "hwpins_args.txt")
                 File.WriteAllLines(argsFile, {mode, 파일 & "", 필드 & ""}, New System.Text.UTF8Encoding(True))
-                Dim p As New Process()
+                Using p As New Process()
                 p.StartInfo.FileName = "powershell.exe"
                 ' Paths are quoted so spaces survive. -NoProfile keeps profile scripts from
                 ' running.
@@ -347,8 +347,8 @@ exit 4
                 p.StartInfo.RedirectStandardOutput = True
                 p.StartInfo.StandardOutputEncoding = System.Text.Encoding.UTF8
                 p.Start()
-                ' ReadToEnd를 WaitForExit 전에 호출 (출력 파이프 버퍼 교착 방지)
-                outText = p.StandardOutput.ReadToEnd()
+                ' ReadToEnd를 WaitForExit 전에 비동기로 시작 (출력 파이프 버퍼 교착 방지)
+                Dim readTask = p.StandardOutput.ReadToEndAsync()
                 ' 60000 ms is 60 seconds. A helper still running then is killed and reported as a
                 ' timeout, not as an exit code.
                 If Not p.WaitForExit(60000) Then
@@ -356,12 +356,14 @@ exit 4
                     LastError = "헬퍼 시간 초과"
                     Return False
                 End If
+                outText = readTask.Result
                 ' Helper exit codes: 0 done, 1 InsertFile failed, 2 no Hangul object in the ROT, 3
                 ' field, heading or table not found, 4 unknown mode, 5 structure text could not be
                 ' read or was empty.
                 If p.ExitCode = 0 Then Return True
                 LastError = "헬퍼 종료코드 " & p.ExitCode
                 Return False
+                End Using
             Catch ex As Exception
                 LastError = ex.Message
                 Return False

@@ -13,6 +13,7 @@ Public Shared Function Convert(hwpPath As String) As String
 	If String.IsNullOrEmpty(hwpPath) OrElse Not File.Exists(hwpPath) Then Return ""
 
 	Dim docxPath As String = Path.ChangeExtension(hwpPath, ".docx")
+	Dim previousWrite As DateTime = If(File.Exists(docxPath), File.GetLastWriteTime(docxPath), DateTime.MinValue)
 
 	' ── HWP 조판 엔진 직접 사용 ──────────────────────────
 	For attempt As Integer = 1 To 3
@@ -44,9 +45,9 @@ Public Shared Function Convert(hwpPath As String) As String
 			Try : hwp.Quit() : Catch : End Try
 		End Try
 
-		' Success is judged only by a non-empty file on disk, since Open and SaveAs errors are
-		' swallowed.
-		If File.Exists(docxPath) AndAlso New FileInfo(docxPath).Length > 0 Then
+		' Success is judged only by a non-empty file on disk written during this call, since Open
+		' and SaveAs errors are swallowed.
+		If File.Exists(docxPath) AndAlso New FileInfo(docxPath).Length > 0 AndAlso File.GetLastWriteTime(docxPath) <> previousWrite Then
 			Return docxPath
 		End If
 	Next

@@ -116,7 +116,7 @@ Namespace Modules.Output
                         If 표 Is Nothing Then Continue For
                         등록테두리("", 표.바깥테두리색, False, True, "")
                         Dim rowCnt As Integer = 표.줄들.Count
-                        Dim colCnt As Integer = 표.열폭.Length
+                        Dim colCnt As Integer = If(표.열폭 Is Nothing, 0, 표.열폭.Length)
                         Dim headCnt As Integer = 0
                         ' Only leading consecutive 머리행 rows count. A header-flagged row after a
                         ' normal row does not extend the head.

@@ -133,9 +133,9 @@ Public Class JindoDoc
         Select Case 갈래
             Case "전과목"
                 Dim cs As New List(Of String) From {"주", "기 간", "수업일수", "수업시간"}
-                ' Headers are taken from at most the first three subjects, each followed by a 시수
+                ' Headers are taken from at most the first 한장과목 subjects, each followed by a 시수
                 ' column.
-                For Each s In 전과목목록(hak).Take(3)
+                For Each s In 전과목목록(hak).Take(한장과목)
                     cs.Add(정식과목이름(hak, s(0)).Replace(vbLf, " "))
                     cs.Add("시수")
                 Next

@@ -152,6 +152,7 @@ Namespace Modules.Output
                             Next
                         End If
                     Catch
+                        Throw
                     End Try
                     ' ── 직접 배정 ──
                     Try

@@ -309,6 +309,7 @@ Namespace Modules.Output
                     If skip.Contains(r & "," & c) Then Continue For
                     Dim rs As Integer = 1, cs As Integer = 1
                     Dim [partial] As Boolean = False
+                    Dim tr As Integer = r, tc As Integer = c
                     Try
                         Dim sp As CellRange = sheet.GetSpanCell(r, c)
                         If sp IsNot Nothing Then
@@ -322,6 +323,7 @@ Namespace Modules.Output
                                     Continue For
                                 Else
                                     [partial] = True
+                                    tr = sp.Row : tc = sp.Column
                                 End If
                             End If
                             If Not [partial] Then
@@ -353,7 +355,7 @@ Namespace Modules.Output
                     Catch
                     End Try
                     Dim txt As String = ""
-                    Try : txt = If(sheet.Cells(r, c).Text, "") : Catch : End Try
+                    Try : txt = If(sheet.Cells(tr, tc).Text, "") : Catch : End Try
                     sb.Append("<td").Append(SpanAttr(rs, cs)).Append(StyleAttr(sheet, r, c, generalLeft)).Append(">")
                     ' helper 표가 만든 여러 줄(vbLf)·선행공백(공백*n)을 살려서 그대로 냄.
                     ' vbCrLf 는 먼저, 단독 vbLf 도 <br> 로. pre-wrap 이니 연속 공백은 별도 치환 없이 보존됨.
@@ -372,8 +374,11 @@ Namespace Modules.Output
                 For Each c In cols
                     If c <= labelSpanUpTo Then labSpan += 1
                 Next
-                ' The label always takes at least one cell.
-                If labSpan < 1 Then labSpan = 1
+                ' The label always takes at least one cell, in place of the first visible column.
+                If labSpan < 1 Then
+                    labSpan = 1
+                    labelSpanUpTo = cols(0)
+                End If
                 For Each er As AlignedRow In extraRows
                     sb.Append("<tr>")
                     Dim est As String = "background:#f2f6fb;font-size:9.5pt;" &

@@ -385,6 +385,10 @@ Namespace Modules.Output
             If opt.결재란쓰나 AndAlso opt.결재이름 IsNot Nothing AndAlso opt.결재이름.Length > 0 Then
                 doc.블록들.Add(결재표(opt.결재이름, 지면))
             End If
+            Dim 원본본문pt = 지면.본문pt, 원본머리pt = 지면.머리pt, 원본제목pt = 지면.제목pt, 원본부제pt = 지면.부제pt
+            If opt.스타일 IsNot Nothing AndAlso opt.스타일.큰글자 Then
+                지면.본문pt += 1.5 : 지면.머리pt += 1 : 지면.제목pt += 2 : 지면.부제pt += 1     ' 큰 글자
+            End If
             Dim t As String = 제목글(opt.스타일)
             If pal.제목장식 <> "" Then t = pal.제목장식 & " " & t & " " & pal.제목장식 ' 테마 제목 장식
             doc.블록들.Add(New Hwpx문단() With {.Text = t, .SizePt = 지면.제목pt, .Bold = True, .Underline = True, .Color = pal.제목색, .Align = "CENTER"})
@@ -393,9 +397,6 @@ Namespace Modules.Output
             ' ", dropping blank ones.
             Dim sub0 As String = If(opt.스타일 IsNot Nothing AndAlso (opt.스타일.부제 & "").Trim() <> "", opt.스타일.부제.Trim(), String.Join("   |   ", {opt.학반, opt.기간}.Where(Function(x) (x & "").Trim() <> "")))
             If sub0 <> "" Then doc.블록들.Add(New Hwpx문단() With {.Text = sub0, .SizePt = 지면.부제pt, .Align = "CENTER", .Color = pal.부제색})
-            If opt.스타일 IsNot Nothing AndAlso opt.스타일.큰글자 Then
-                지면.본문pt += 1.5 : 지면.머리pt += 1 : 지면.제목pt += 2 : 지면.부제pt += 1     ' 큰 글자
-            End If
 
             Dim cols = 열들(opt.형식 >= 1, opt.스타일)
             Dim tot As Double = cols.Sum(Function(c) c.몫)
@@ -570,6 +571,7 @@ Namespace Modules.Output
                     doc.블록들.Add(tb)
                 End If
             End If
+            지면.본문pt = 원본본문pt : 지면.머리pt = 원본머리pt : 지면.제목pt = 원본제목pt : 지면.부제pt = 원본부제pt
             Return doc
         End Function
 

@@ -166,7 +166,11 @@ Namespace Modules
                 Try
                     ' 요일·교시를 직접 둬서 주 2시간(같은 학년 두 요일)이 한 칸에
                     ' 덮이지 않게 한다 — 겹치면 화면에 1시간만 보인다.
+                    Dim noted As Integer = 0
                     For Each 학기 In {"1학기", "2학기"}
+                        ' 이미 데이터가 있으면 force가 아닌 한 보존.
+                        Dim exist = EasyEduDb.Get전담교사기본시간표(u.Name, 학기, yr)
+                        If Not force AndAlso exist IsNot Nothing AndAlso exist.Rows.Count > 0 Then noted += 1 : Continue For
                         ' Each semester gets a fresh table built from the same plan, so 1학기 and
                         ' 2학기 hold identical slots.
                         Dim dt As New DataTable()
@@ -181,7 +185,8 @@ Namespace Modules
                         EasyEduDb.Save전담교사기본시간표(u.Name, 학기, yr, dt)
                     Next
                     ' Count is every slot across both grades, which is 4 for each sample subject.
-                    sb.AppendLine($"  ✔ {u.Name}({u.Subject}) 주 {JeondamPlan(u).Count}시간 × 1·2학기")
+                    sb.AppendLine($"  ✔ {u.Name}({u.Subject}) 주 {JeondamPlan(u).Count}시간 × 1·2학기" &
+                                  If(noted > 0, $" (이미 있어 건너뛴 학기 {noted})", ""))
                 Catch ex As Exception
                     sb.AppendLine($"  ✘ {u.Name}: {ex.Message}")
                 End Try
@@ -349,16 +354,22 @@ Namespace Modules
                         toDel.Add($"{nm}({id})")
                     Next
                 End If
+                Dim deleted As New List(Of String)
                 For Each item In toDel
                     ' This recovers the id from the "name(id)" report string by taking the text
                     ' after the "(" and stripping the trailing ")". For example, "김철수(전-김철수)"
                     ' gives "전-김철수".
                     Dim id = item.Substring(item.IndexOf("("c) + 1).TrimEnd(")"c)
                     ' An error on one delete is swallowed so the remaining deletions still run.
-                    ' The item still appears in the count reported below.
-                    Try : EasyEduDb.Delete학반ById(id) : Catch : End Try
+                    ' A failed item is reported separately and left out of the count below.
+                    Try
+                        EasyEduDb.Delete학반ById(id)
+                        deleted.Add(item)
+                    Catch delEx As Exception
+                        sb.AppendLine($"  ✘ {item}: {delEx.Message}")
+                    End Try
                 Next
-                sb.AppendLine($"  지움 {toDel.Count}명: " & String.Join(", ", toDel))
+                sb.AppendLine($"  지움 {deleted.Count}명: " & String.Join(", ", deleted))
             Catch ex As Exception
                 sb.AppendLine("  정리 오류: " & ex.Message)
             End Try

@@ -91,10 +91,9 @@ Public Module SijeongBulk
             If 값.Item3 >= 0 AndAlso 값.Item3 < 교시끝 Then _
                 알림들.Add("🔴" & k & " " & (교시 + 1) & "교시(" & 글(값.Item3) & ")가 급식이 끝나기(" & 글(교시끝) & ") 전입니다")
             ' 그 열쇠가 식당에 들어 있는 동안 — 5분 격자로 센다.
-            For t = 값.Item1 To 교시끝 - 1 Step 5
-                ' Slots start at this key's own lunch minute rather than at multiples of five, so
-                ' two keys share a slot only when their starts differ by a multiple of five. A 710
-                ' start lasting 40 minutes fills 710, 715 … 745.
+            For t = (값.Item1 \ 5) * 5 To 교시끝 - 1 Step 5
+                ' Slots start at multiples of five, so every key present in a five-minute span
+                ' counts in the same slot. A 712 start lasting 40 minutes fills 710, 715 … 750.
                 If Not 사람수.ContainsKey(t) Then 사람수(t) = 0
                 사람수(t) += 1
             Next

@@ -118,10 +118,12 @@ Public Module SijeongStore
     Public Function 여러줄저장(list As IEnumerable(Of 학급시정), Optional yr As String = "") As String
         If list Is Nothing Then Return "저장할 것이 없습니다."
         Dim xs = list.ToList()
+        Dim 담음 = 0
         For Each w In xs
-            Try : 저장(w, yr) : Catch : End Try
+            Try : 저장(w, yr) : 담음 += 1 : Catch : End Try
         Next
         Dim 서버 = ""
+        Dim 올림 = False
         Try
             If EduApiClient.UseServerApi() Then
                 Dim rows As New List(Of Dictionary(Of String, String))
@@ -136,6 +138,7 @@ Public Module SijeongStore
                 ' were accepted.
                 Dim n = EduApiClient.SijeongSave(If(AppSettings.gCity, ""), If(AppSettings.gSchool, ""),
                     If(yr = "", AppSettings.gYear, yr), rows)
+                올림 = n >= 0
                 서버 = If(n >= 0, "  ·  학교 전체에 올렸습니다",
                     "  ·  서버에 닿지 않아 이 컴퓨터에만 담았습니다")
             Else
@@ -144,6 +147,10 @@ Public Module SijeongStore
         Catch
             서버 = "  ·  서버에 올리지 못했습니다(이 컴퓨터에는 담겼습니다)"
         End Try
+        If 담음 < xs.Count Then
+            Return "이 컴퓨터에 " & 담음 & "/" & xs.Count & "학급만 저장했습니다(나머지는 저장하지 못했습니다)" &
+                If(올림, "  ·  학교 전체에는 올렸습니다", "")
+        End If
         Return xs.Count & "학급 저장" & 서버
     End Function
 

@@ -338,7 +338,7 @@ Namespace Modules.Sisubaedang
                     Dim 조 As New List(Of String)()
                     For c As Integer = C_FIRST To C_LAST
                         ' '총계' 열은 빼고 본다.
-                        If {"총계", ""}.Contains(블록(c - C_FIRST)) Then Continue For
+                        If {"총계", ""}.Contains(If(블록(c - C_FIRST), "")) Then Continue For
                         Dim key = ri.Row & "," & c
                         Dim v = If(map.ContainsKey(key), 숫자(map(key)), 0)
                         If v <> 0 Then 온전_이번학교 = True

@@ -94,6 +94,9 @@ Namespace Modules.Sisupyo
                 ' opened copy and saved under a new name.
                 If Not hwp.Open(templatePath, "", "versionwarning:false") Then
                     Try : SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
+                    Try : hwp.Clear(1) : Catch : End Try
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
                     EduMsg.Show("HWP 템플릿 열기 실패: " & templatePath,
                            "시수표 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return
@@ -198,6 +201,11 @@ Namespace Modules.Sisupyo
 
             Catch ex As Exception
                 Try : SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
+                If hwp IsNot Nothing Then
+                    Try : hwp.Clear(1) : Catch : End Try
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
+                End If
                 EduMsg.Show("한글 변환 오류: " & ex.Message,
                        "시수표 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try

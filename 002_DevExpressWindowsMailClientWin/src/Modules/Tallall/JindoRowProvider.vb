@@ -258,6 +258,8 @@ Public Module JindoRowProvider
             Next
 
         Catch
+            ' 읽다 만 줄들은 온전한 진도로 보이지 않게 버린다.
+            Return New List(Of 진도행)
         End Try
         Return result
     End Function

@@ -69,7 +69,12 @@ Namespace Modules.Tallall
                 ' Registration failure is ignored and the export goes on.
                 Try : hwp.RegisterModule("FilePathCheckDLL", "FilePathCheckerModuleExample") : Catch : End Try
 
-                If Not hwp.Open(templatePath, "", "versionwarning:false") Then lg.AppendLine("양식 열기 실패") : 쓰기로그(opt, lg) : Return ""
+                If Not hwp.Open(templatePath, "", "versionwarning:false") Then
+                    lg.AppendLine("양식 열기 실패") : 쓰기로그(opt, lg)
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
+                    Return ""
+                End If
                 ' Hiding the window is best effort. A failure leaves it visible but does not stop
                 ' the export.
                 Try : hwp.XHwpWindows.Item(0).Visible = False : Catch : End Try
@@ -570,6 +575,8 @@ Namespace Modules.Tallall
                     SplashScreenManager.CloseDefaultWaitForm()
                     EduMsg.Show("HWP 템플릿 열기 실패: " & hwpTemplateFile,
                                "진도표 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
                     Exit Sub
                 End If
 
@@ -642,6 +649,11 @@ Namespace Modules.Tallall
                 End Try
                 EduMsg.Show("한글 변환 오류: " & ex.Message,
                            "진도표 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Try
+                    If hwp IsNot Nothing Then hwp.Quit()
+                Catch
+                End Try
+                hwp = Nothing
             End Try
         End Sub
 
@@ -724,7 +736,7 @@ Namespace Modules.Tallall
                     End Try
 
                     '템플릿 열기
-                    hwp.Open(templateFile, "", "versionwarning:false")
+                    If Not hwp.Open(templateFile, "", "versionwarning:false") Then Continue For
 
                     '필드 채우기 (뷰어 없이 직접)
                     FillHwpFields(sheet, gcode, gfullName, isChangche)
@@ -741,6 +753,8 @@ Namespace Modules.Tallall
                 If tempFiles.Count = 0 Then
                     SplashScreenManager.CloseDefaultWaitForm()
                     EduMsg.Show("변환할 과목이 없습니다.", "전과목 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
                     Exit Sub
                 End If
 
@@ -802,6 +816,11 @@ Namespace Modules.Tallall
                 End Try
                 EduMsg.Show("전과목 한글 변환 오류: " & ex.Message,
                            "전과목 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Try
+                    If hwp IsNot Nothing Then hwp.Quit()
+                Catch
+                End Try
+                hwp = Nothing
             End Try
 
         End Sub
@@ -1005,9 +1024,8 @@ Namespace Modules.Tallall
         ''' <summary>빈 행 삭제</summary>
         Private Sub DeleteEmptyRows()
             Dim lastUsedRow As Integer = 0
-            ' Only fields 001 to 050 are checked for the last used row, whatever the template
-            ' holds.
-            For i As Integer = 50 To 1 Step -1
+            ' Fields 001 to 199, the largest template size, are checked for the last used row.
+            For i As Integer = 199 To 1 Step -1
                 Try
                     If hwp.FieldExist(i.ToString("D3") & "2") Then
                         lastUsedRow = i

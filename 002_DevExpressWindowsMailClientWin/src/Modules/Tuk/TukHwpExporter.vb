@@ -77,6 +77,11 @@ Namespace Modules.Tuk
                     End Try
                     EduMsg.Show("HWP 템플릿 열기 실패: " & srcFile, "특별실/전담 한글변환",
                                MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Try
+                        hwp.Quit()
+                    Catch
+                    End Try
+                    hwp = Nothing
                     Return ""
                 End If
 
@@ -143,6 +148,13 @@ Namespace Modules.Tuk
                 End Try
                 EduMsg.Show("한글 변환 중 오류가 발생했습니다." & vbCrLf & ex.Message,
                            "특별실/전담 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                If hwp IsNot Nothing Then
+                    Try
+                        hwp.Quit()
+                    Catch
+                    End Try
+                    hwp = Nothing
+                End If
                 Return ""
             End Try
         End Function

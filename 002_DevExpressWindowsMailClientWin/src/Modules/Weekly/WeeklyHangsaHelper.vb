@@ -73,9 +73,8 @@ Public Module WeeklyHangsaHelper
         End Try
 
         For Each row As System.Data.DataRow In allRows
-            ' This date is compared as the raw cell text and is not passed through NormDate,
-            ' unlike in GetHangsaForWeekEx.
-            Dim eventDate As String = Convert.ToString(row("날짜"))
+            ' This date is passed through NormDate before comparing, as in GetHangsaForWeekEx.
+            Dim eventDate As String = NormDate(Convert.ToString(row("날짜")))
             Dim eventName As String = Convert.ToString(row("행사명"))
             If String.IsNullOrEmpty(eventDate) OrElse String.IsNullOrEmpty(eventName) Then Continue For
 

@@ -111,6 +111,8 @@ Namespace Modules.Weekly
                 If Not ok Then
                     Try : SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
                     EduMsg.Show("HWP 템플릿 열기 실패", "주간학습 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
                     Return
                 End If
 
@@ -208,6 +210,11 @@ Namespace Modules.Weekly
 
             Catch ex As Exception
                 Try : SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
+                If hwp IsNot Nothing Then
+                    Try : hwp.XHwpDocuments.Item(0).[Close](False) : Catch : End Try
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
+                End If
                 EduMsg.Show("한글 변환 오류: " & ex.Message, "주간학습 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub

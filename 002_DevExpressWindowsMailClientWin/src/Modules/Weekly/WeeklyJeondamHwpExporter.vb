@@ -97,6 +97,8 @@ Namespace Modules.Weekly
                 Dim ok = hwp.Open(templatePath, "HWP", "versionwarning:false")
                 If Not ok Then
                     Try : SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
                     EduMsg.Show("HWP 템플릿 열기 실패",
                                 "전담 주간학습 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return
@@ -177,6 +179,11 @@ Namespace Modules.Weekly
 
             Catch ex As Exception
                 Try : SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
+                If hwp IsNot Nothing Then
+                    Try : hwp.XHwpDocuments.Item(0).Close(False) : Catch : End Try
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
+                End If
                 EduMsg.Show("한글 변환 오류: " & ex.Message,
                             "전담 주간학습 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try

@@ -265,11 +265,11 @@ Public Module WeeklyPlanService
                         ' Period keeps the 1-based array position.
                         If String.IsNullOrEmpty(subj) Then Continue For
                         Dim jTg = 0, jTb = 0
-                        ParseJeondamClass(subj, jTg, jTb)
+                        Dim jCode = ParseJeondamClass(subj, jTg, jTb)
                         Dim pl As New PeriodLesson With {
                             .DayIndex = di, .DayName = WeeklyPlanData.GetDayName(di),
                             .Period = pi + 1, .SubjectCode = subj,
-                            .SubjectName = ToSubjectName(subj),
+                            .SubjectName = ToSubjectName(jCode),
                             .Tg = jTg, .Tb = jTb
                         }
                         ' tags 배열에서 해당 칸의 태그 복원
@@ -478,9 +478,15 @@ Public Module WeeklyPlanService
                 While idx2 < inner.Length
                     If inner(idx2) = "\"c AndAlso idx2 + 1 < inner.Length Then
                         Dim nx = inner(idx2 + 1)
-                        ' Any escaped character is appended without its backslash here, so \n
-                        ' becomes the letter n. This differs from ExtractJsonString.
-                        sb2.Append(nx) : idx2 += 2
+                        ' \n, \r and \t become control characters; any other escaped character
+                        ' is appended without its backslash.
+                        Select Case nx
+                            Case "n"c : sb2.Append(ChrW(10))
+                            Case "r"c : sb2.Append(ChrW(13))
+                            Case "t"c : sb2.Append(ChrW(9))
+                            Case Else : sb2.Append(nx)
+                        End Select
+                        idx2 += 2
                     ElseIf inner(idx2) = """"c Then
                         idx2 += 1 : Exit While
                     Else

@@ -102,6 +102,8 @@ Namespace Modules.Weekly
                 Dim ok As Boolean = hwp.Open(tmplPath, "HWP", "versionwarning:false")
                 If (Not ok) Then
                     Try : SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
                     EduMsg.Show("HWP 템플릿 열기 실패", "과목형 주간학습 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return
                 End If

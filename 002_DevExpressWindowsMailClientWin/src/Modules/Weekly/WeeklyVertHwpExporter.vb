@@ -139,6 +139,8 @@ Namespace Modules.Weekly
 
                 If Not hwp.Open(tPath, "HWP", "versionwarning:false") Then
                     Try : SplashScreenManager.CloseDefaultWaitForm() : Catch : End Try
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
                     EduMsg.Show("HWP 템플릿 열기 실패", "주간학습(세로) 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error) : Return
                 End If
 
@@ -391,7 +393,7 @@ Namespace Modules.Weekly
                         ' Runs after the unused period rows are deleted, so the block covers
                         ' exactly the period rows. With 6 periods it moves down 17 cells, spanning
                         ' 18 rows from 03 through the last row of period 6.
-                        For i As Integer = 1 To periodsPerDay * 3 - 1
+                        For i As Integer = 1 To Math.Min(periodsPerDay, MAX_TEMPLATE_PERIODS) * 3 - 1
                             lower.Run()
                         Next
                         hwp.CreateAction("CharShapeHeightIncrease").Run()

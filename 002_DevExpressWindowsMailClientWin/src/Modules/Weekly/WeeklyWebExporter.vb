@@ -151,7 +151,7 @@ Namespace Modules.Weekly
             ' arrays. If Days is empty, the range is 0 To -1 and the loop does not run.
             For dd As Integer = 0 To Math.Min(4, d.Days.Count - 1)
                 Dim mats As New List(Of String)
-                For Each L In d.Days(dd)
+                For Each L In If(d.Days(dd), New List(Of WebLesson))
                     Dim m = If(L.Material, "").Trim()
                     ' Materials are trimmed and de-duplicated per day with an exact,
                     ' case-sensitive match, and they keep the order they first appear in.

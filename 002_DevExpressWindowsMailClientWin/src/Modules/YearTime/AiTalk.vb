@@ -165,7 +165,7 @@ Namespace Modules.YearTime
 
             ' Empty names are dropped because t.Contains("") is always true, so an empty subject
             ' would match every segment.
-            Dim 과목긴로그 = 과목들.Where(Function(x) x <> "").Distinct().ToList()
+            Dim 과목긴로그 = 과목들.Where(Function(x) x <> "").Distinct().OrderByDescending(Function(x) x.Length).ToList()
 
             ' 말을 토막 — 한 번에 여럿 말할 수 있다("금요일 5교시 비워, 목요일은 건드리지 마")
             Dim 토막들() As String = 말.Split(New String() {".", ",", vbCrLf, vbLf, "그리고", " 또 "},

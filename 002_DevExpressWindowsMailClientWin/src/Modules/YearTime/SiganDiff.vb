@@ -231,8 +231,8 @@ Namespace Modules.YearTime
                                 Dim 칸 = 요일 & "|" & 교시
                                 Dim 기본 = If(기본계획칸.ContainsKey(칸), 기본계획칸(칸), "")
 
-                                ' 둘 다 빈 칸은 견주지 않는다.
-                                If 기본 = "" AndAlso 연약 = "" Then Continue For
+                                ' 둘 다 빈 칸은 견주지 않는다(연속은 여기서 끊김).
+                                If 기본 = "" AndAlso 연약 = "" Then 이전약칭 = "" : 이전연속 = 0 : Continue For
                                 CellCount += 1
                                 ' 같은 과목이 이어지는 길이를 센다(빈 칸·공휴일·방학·행사일에서 끊김).
                                 If 연약 <> "" AndAlso 태그 <> "holiday" AndAlso 태그 <> "vacation" AndAlso 태그 <> "eventday" Then

@@ -214,10 +214,16 @@ Public NotInheritable Class SiganDiffNation
                 '   《증감시수》 줄 앞의 《구분-과목》 줄을 읽어 줄마다 열-과목 사전을 둔다.
                 Dim 증감줄 As List(Of Integer) = Nothing
                 Dim 줄별열과목 As Dictionary(Of Integer, Dictionary(Of Integer, String)) = Nothing
-                Dim 지도있음 = 증감지도(AppSettings.GetBasePath(), 증감줄, 줄별열과목)
+                Dim 지도있음 As Boolean
+                Dim 지도글 As String
+                SyncLock 지도로그
+                    지도로그.Clear()
+                    지도있음 = 증감지도(AppSettings.GetBasePath(), 증감줄, 줄별열과목)
+                    지도글 = 지도로그.ToString()
+                End SyncLock
                 log.AppendLine("[증감 지도] " & If(지도있음, "증감 줄 " & 증감줄.Count & "개", "못 읽음 — 증감 대조를 건너뜁니다"))
                 If 지도있음 Then
-                    log.Append(지도로그.ToString())
+                    log.Append(지도글)
                     For k = 0 To 증감줄.Count - 1
                         Dim 세기 = 줄별열과목(증감줄(k))
                         log.AppendLine("  " & (k + 1) & "학년(줄 " & 증감줄(k) & ") → " & String.Join(" ", From kv In 세기.OrderBy(Function(x) x.Key) Select kv.Key & "=" & kv.Value))

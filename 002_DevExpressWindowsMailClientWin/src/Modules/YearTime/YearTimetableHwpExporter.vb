@@ -282,6 +282,13 @@ Namespace Modules.YearTime
             Catch ex As Exception
                 CloseSplash()
                 EduMsg.Show("한글 변환 오류: " & ex.Message, "연간시간표 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                ' Not handed to the viewer: close the hidden instance.
+                If hwp IsNot Nothing Then
+                    Try : hwp.Quit() : Catch : End Try
+                    Try : System.Runtime.InteropServices.Marshal.ReleaseComObject(hwp) : Catch : End Try
+                    hwp = Nothing
+                End If
             End Try
         End Sub
 

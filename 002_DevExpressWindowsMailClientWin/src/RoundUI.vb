@@ -32,7 +32,11 @@ Public Module RoundUI
             If r > ctrl.Height \ 2 Then r = ctrl.Height \ 2
             If r < 1 Then r = 1
 
-            ctrl.Region = New Region(RoundRect(ctrl.Width, ctrl.Height, r))
+            Dim oldRegion As Region = ctrl.Region
+            Using path As GraphicsPath = RoundRect(ctrl.Width, ctrl.Height, r)
+                ctrl.Region = New Region(path)
+            End Using
+            If oldRegion IsNot Nothing Then oldRegion.Dispose()
 
             Dim btn As Button = TryCast(ctrl, Button)
             If btn IsNot Nothing Then btn.FlatStyle = FlatStyle.Flat

@@ -79,7 +79,7 @@ Namespace Services
 
             Friend Async Function DownloadAsync() As Task(Of Boolean)
                 ' 1) 응답 헤더만 빠르게
-                Dim Response = Await _fileHttp.GetAsync(Url, HttpCompletionOption.ResponseHeadersRead)
+                Using Response = Await _fileHttp.GetAsync(Url, HttpCompletionOption.ResponseHeadersRead)
 
                 ' Returning here leaves any existing file at FilePath untouched. Only File.Create
                 ' below truncates it.
@@ -110,6 +110,8 @@ Namespace Services
                             Progress?.Invoke(BytesWritten, TotalBytes)
                         Loop
                     End Using
+
+                End Using
 
                 End Using
 

@@ -15,6 +15,7 @@ Namespace Services
         Private ReadOnly _pendingPath As String = Path.Combine(System.AppContext.BaseDirectory, "err_pending.json")
 
         Private _reporting As Integer = 0   ' 재진입 가드
+        Private ReadOnly _pendingLock As New Object()
 
         ''' <summary>화면에 결과를 보여주고 싶을 때 읽는 진단값(UI 없음).</summary>
         Public LastSig As String = ""
@@ -151,11 +152,18 @@ Namespace Services
                 If Not ServerApiClient.ReportError(p) Then remain.Add(p)
             Next
             Try
-                If remain.Count = 0 Then
-                    File.Delete(_pendingPath)
-                Else
-                    File.WriteAllText(_pendingPath, JsonSerializer.Serialize(remain), Encoding.UTF8)
-                End If
+                SyncLock _pendingLock
+                    ' Entries queued after the snapshot was read are kept.
+                    If File.Exists(_pendingPath) Then
+                        Dim cur = JsonSerializer.Deserialize(Of List(Of String))(File.ReadAllText(_pendingPath, Encoding.UTF8))
+                        If cur IsNot Nothing Then remain.AddRange(cur.Where(Function(x) Not list.Contains(x)))
+                    End If
+                    If remain.Count = 0 Then
+                        File.Delete(_pendingPath)
+                    Else
+                        File.WriteAllText(_pendingPath, JsonSerializer.Serialize(remain), Encoding.UTF8)
+                    End If
+                End SyncLock
             Catch
             End Try
         End Sub
@@ -249,6 +257,7 @@ Namespace Services
         ' ===== 보류 재전송 큐 =====
         Private Sub AddPending(payload As String)
             Try
+                SyncLock _pendingLock
                 Dim list As New List(Of String)
                 If File.Exists(_pendingPath) Then
                     ' A corrupt pending file is replaced by a fresh list, and its old entries are
@@ -260,6 +269,7 @@ Namespace Services
                 ' The oldest entries go first, so the 20 newest are kept.
                 While list.Count > 20 : list.RemoveAt(0) : End While   ' 최대 20건
                 File.WriteAllText(_pendingPath, JsonSerializer.Serialize(list), Encoding.UTF8)
+                End SyncLock
             Catch
             End Try
         End Sub

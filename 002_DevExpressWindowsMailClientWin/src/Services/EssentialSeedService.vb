@@ -43,13 +43,16 @@ Namespace Services
                 If DevExpress.WindowsMailClient.Win.Data.EasyEduDb.GetSetting(flag, "") = "1" Then Return added
 
                 ' 각 계열은 서로 독립 — 하나가 실패해도 나머지는 계속 채웁니다.
+                Dim 실패 As Boolean = False
                 Try
                     If Seed학사일정() Then added.Add("학사일정")
                 Catch
+                    실패 = True
                 End Try
                 Try
                     If Seed공휴일() Then added.Add("공휴일")
                 Catch
+                    실패 = True
                 End Try
                 ' The curriculum is seeded only for the current default grade. Hour allotments
                 ' below cover grades 1 to 6.
@@ -57,15 +60,15 @@ Namespace Services
                 Try
                     Dim 교육과정심음 = Seed교육과정IfEmpty(기본학년)
                     If 교육과정심음 > 0 Then added.Add("교육과정 " & 교육과정심음 & "과목")
-                Catch : End Try
+                Catch : 실패 = True : End Try
                 Try
                     ' 시수배당은 1~6학년 전부
                     Dim 시수심음 = Seed시수배당()
                     If 시수심음 > 0 Then added.Add("시수배당 " & 시수심음 & "학년분")
-                Catch : End Try
+                Catch : 실패 = True : End Try
 
-                ' 플래그: 이후로는 다시 검사하지 않습니다
-                EasyEduDb.SetSetting(flag, "1")
+                ' 플래그: 모든 계열이 예외 없이 끝났을 때만 남기고, 이후로는 다시 검사하지 않습니다
+                If Not 실패 Then EasyEduDb.SetSetting(flag, "1")
 
                 ' 무엇이 언제 채워졌는지 seed.log에 남깁니다
                 If added.Count > 0 Then

@@ -181,10 +181,11 @@ Namespace Services
                     Case Else
                         sWhere = String.Format("Delete From TB_ye Where xBigo='{0}'", AddSlash(카테고리))
                 End Select
-                Execute(sWhere)
+                If Not Execute(sWhere) Then Return False
 
                 ' ── 2) 새 데이터 삽입 (VB6: AddSlash 적용) ──
                 Dim rowNum As Integer = 0
+                Dim allSaved As Boolean = True
                 For Each 문자열 As String In 예문들
                     If 문자열 Is Nothing Then Continue For
                     Dim trimmedStr As String = 문자열.Trim()
@@ -204,10 +205,10 @@ Namespace Services
                             sSQL = String.Format("Insert Into TB_ye (xHakki, xJu, xRow, xText, xBigo) Values ('0', '0', '{0}', '{1}', '{2}')", _
                                 yRow, AddSlash(문자열), AddSlash(카테고리))
                     End Select
-                    Execute(sSQL)
+                    If Not Execute(sSQL) Then allSaved = False
                 Next
 
-                Return True
+                Return allSaved
             Catch
                 Return False
             End Try
@@ -330,10 +331,11 @@ Namespace Services
                 Dim sWhere As String = String.Format( _
                     "Delete From TB_{0} Where xSido='{1}' And xSchool='{2}' And xHakki='{3}' And xJu='{4}' And xBigo='{5}'", _
                     년도, AddSlash(시도), AddSlash(학교), AddSlash(학기), 주차, AddSlash(반))
-                Execute(sWhere)
+                If Not Execute(sWhere) Then Return False
 
                 ' ── 2) 새 데이터 삽입 ──
                 Dim rowNum As Integer = 0
+                Dim allSaved As Boolean = True
                 For Each 문자열 As String In 예문들
                     If 문자열 Is Nothing Then Continue For
                     Dim trimmedStr As String = 문자열.Trim()
@@ -344,10 +346,10 @@ Namespace Services
                     Dim sSinx As String = String.Format( _
                         "Insert Into TB_{0} (xSido, xSchool, xHakki, xJu, xRow, XText, xBigo) Values ('{1}', '{2}', '{3}', '{4}', '{5}', '{6}', '{7}')", _
                         년도, AddSlash(시도), AddSlash(학교), AddSlash(학기), 주차, rowNum, AddSlash(문자열), AddSlash(반))
-                    Execute(sSinx)
+                    If Not Execute(sSinx) Then allSaved = False
                 Next
 
-                Return True
+                Return allSaved
             Catch ex As Exception
                 Return False
             End Try

@@ -80,8 +80,8 @@ Public Module GradeAgreement
     ''' <summary>받은 값을 '캐시로' 쓴다(학년과 함께 보관).</summary>
     Public Sub 캐시올리기(ByVal d As Dictionary(Of String, String), ByVal grade As Integer)
         If d Is Nothing Then Return
-        ' The passed dictionary itself is kept, so when SaveBatch later writes to the cache, the
-        ' caller's object changes too.
+        ' The passed dictionary itself is kept; SaveBatch later replaces the cache with an updated
+        ' copy, so the caller's object does not change.
         _캐시 = d
         _캐시학년 = grade
     End Sub
@@ -188,18 +188,19 @@ Public Module GradeAgreement
                                                    ' 검증(덮어쓰기 미리보기): 저장 前 현재 서버값을 읽어 실제로 바뀌는 키만 모은다.
                                                    Dim prev As Dictionary(Of String, String) = EduApiClient.GradeSettingLoad(시도(), 학교(), AppSettings.gYear, g2)
                                                    Dim 바뀐목록 As New List(Of String)
+                                                   Dim 저장된 As New Dictionary(Of String, String)
                                                    Dim ok As Integer = 0, ng As Integer = 0
                                                    For Each kv In 변경
-                                                       If prev IsNot Nothing AndAlso prev.ContainsKey(kv.Key) _
-                                                          AndAlso prev(kv.Key) <> "" AndAlso prev(kv.Key) <> kv.Value Then
-                                                           바뀐목록.Add(String.Format("{0}: {1}", 키이름(kv.Key), 값이름(kv.Key, kv.Value)))
-                                                       End If
+                                                       Dim 바뀜 As Boolean = prev IsNot Nothing AndAlso prev.ContainsKey(kv.Key) _
+                                                          AndAlso prev(kv.Key) <> "" AndAlso prev(kv.Key) <> kv.Value
                                                        ' One request per key, in turn. A Nothing result
                                                        ' counts as a failure, so three keys with one
                                                        ' rejected report (2, 1).
                                                        Dim r = EduApiClient.GradeSettingSave(시도(), 학교(), AppSettings.gYear, g2, kv.Key, kv.Value, 저장한이())
                                                        If r IsNot Nothing AndAlso r.Value Then
                                                            ok += 1
+                                                           저장된(kv.Key) = kv.Value
+                                                           If 바뀜 Then 바뀐목록.Add(String.Format("{0}: {1}", 키이름(kv.Key), 값이름(kv.Key, kv.Value)))
                                                        Else
                                                            ng += 1
                                                        End If
@@ -214,8 +215,11 @@ Public Module GradeAgreement
                                                    Try
                                                        ' Patched only when the cache already holds this
                                                        ' grade; otherwise it is left for the next load.
-                                                       If _캐시 IsNot Nothing AndAlso _캐시학년 = g2 Then
-                                                           For Each kv In 변경 : _캐시(kv.Key) = kv.Value : Next
+                                                       Dim 현캐시 As Dictionary(Of String, String) = _캐시
+                                                       If 현캐시 IsNot Nothing AndAlso _캐시학년 = g2 Then
+                                                           Dim 새캐시 As New Dictionary(Of String, String)(현캐시)
+                                                           For Each kv In 저장된 : 새캐시(kv.Key) = kv.Value : Next
+                                                           _캐시 = 새캐시
                                                        End If
                                                    Catch : End Try
                                                    ' 변경되는 항목이 있으면 학교톡으로 공지.
@@ -279,9 +283,9 @@ Public Module GradeAgreement
                                                        Catch
                                                        End Try
                                                    End If
-                                                   EduApiClient.GradeSettingSave(시도(), 학교(), AppSettings.gYear, _grade, _key, _val, 저장한이())
+                                                   Dim r = EduApiClient.GradeSettingSave(시도(), 학교(), AppSettings.gYear, _grade, _key, _val, 저장한이())
                                                    ' 실제로 바뀌었을 때만 학교톡(설정하려 했는데 값이 그대로면 조용히).
-                                                   If _알림 AndAlso 바뀜 Then 학교방알림(_key, _grade, _val)
+                                                   If _알림 AndAlso 바뀜 AndAlso r IsNot Nothing AndAlso r.Value Then 학교방알림(_key, _grade, _val)
                                                Catch
                                                End Try
                                            End Sub)

@@ -66,6 +66,7 @@ Public Module GyomuRole
             _cacheAt = Date.Now
             Return s
         Catch
+            _failAt = Date.Now
             Return Nothing
         End Try
     End Function
@@ -107,6 +108,7 @@ Public Module GyomuRole
             ' skips the failure back-off.
             Dim s As HashSet(Of String) = 서버목록(True)   ' 강제 조회
             If s Is Nothing Then Return False
+            s = New HashSet(Of String)(s, StringComparer.Ordinal)
             Dim changed As Boolean = If(켜기, s.Add(k), s.Remove(k))
             Dim by As String = k & " " & gTeacher
             ' changed 여부와 무관하게 항상 저장

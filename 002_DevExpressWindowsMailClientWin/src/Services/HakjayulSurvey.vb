@@ -235,6 +235,7 @@ Public NotInheritable Class HakjayulSurvey
             Dim shPath As String = Path.Combine(dir, "종합시수표2-" & yr & ".dat")
             If File.Exists(shPath) Then
                 Dim fp As FarPoint.Win.Spread.FpSpread = Nothing
+                Try
                 Dim sheet As FarPoint.Win.Spread.SheetView = OpenSheet(shPath, fp)
                 If Not sheet Is Nothing Then
                     Dim blk As New DataTable()
@@ -272,7 +273,9 @@ Public NotInheritable Class HakjayulSurvey
                         notes.Add("시수표 내 학년 블록 없음(" & cnt & ")")
                     End If
                 End If
+                Finally
                 CloseSheet(fp)
+                End Try
             Else
                 notes.Add("종합시수표2 없음")
             End If
@@ -333,6 +336,7 @@ Public NotInheritable Class HakjayulSurvey
                 Dim yp As String = Path.Combine(dir, (term + 1) & "학기연간시간표.dat")
                 If Not File.Exists(yp) Then notes.Add((term + 1) & "학기연간시간표 없음") : Continue For
                 Dim fp As FarPoint.Win.Spread.FpSpread = Nothing
+                Try
                 Dim ysheet As FarPoint.Win.Spread.SheetView = OpenSheet(yp, fp)
                 If ysheet Is Nothing Then Continue For
                 ' 원문 글자 분포: 연간시간표에 실제로 무엇이 적혀 있나
@@ -356,7 +360,9 @@ Public NotInheritable Class HakjayulSurvey
                     If Not markHist.ContainsKey(aa.Item4) Then markHist(aa.Item4) = 0
                     markHist(aa.Item4) += 1
                 Next
+                Finally
                 CloseSheet(fp)
+                End Try
             Catch ex As Exception
                 notes.Add((term + 1) & "학기연간 오류:" & ex.Message)
             End Try
@@ -560,8 +566,9 @@ Public NotInheritable Class HakjayulSurvey
     Private Shared Function OpenSheet(path As String, ByRef fp As FarPoint.Win.Spread.FpSpread) As FarPoint.Win.Spread.SheetView
         fp = Nothing
         If Not File.Exists(path) Then Return Nothing
+        Dim f As FarPoint.Win.Spread.FpSpread = Nothing
         Try
-            Dim f As New FarPoint.Win.Spread.FpSpread()
+            f = New FarPoint.Win.Spread.FpSpread()
             f.Size = New Size(10, 10) : f.Visible = False
             f.Open(path)
             ' A file with no sheets is disposed at once, and fp stays Nothing.
@@ -571,6 +578,7 @@ Public NotInheritable Class HakjayulSurvey
             ' control.
             Return f.ActiveSheet
         Catch
+            If fp Is Nothing AndAlso f IsNot Nothing Then f.Dispose()
             Return Nothing
         End Try
     End Function

@@ -428,6 +428,7 @@ Public NotInheritable Class Haksa100Verify
                 Next
             Next
         Catch
+            Throw
         Finally
             Try
                 fp.Dispose()

@@ -45,12 +45,12 @@ Namespace Services
                 Dim ev = 학사행사들()
                 If ev.Count = 0 Then Return ""
                 Dim dt As DataTable = Nothing
-                Try : dt = EasyEduDb.Get학교행사() : Catch : End Try
+                Try : dt = EasyEduDb.Get학교행사() : Catch : Return "" : End Try
                 Dim cols As String() = {"순번", "날짜", "요일", "행사명", "적용학년",
                     "학년1", "학년2", "학년3", "학년4", "학년5", "학년6",
                     "시작시간", "종료시간", "적용과목", "영역", "학습주제",
                     "관련영역1", "관련영역2", "관련영역3", "상세", "업무부서", "비고"}
-                ' Used when the fetch failed or returned no columns. Every column is a string.
+                ' Used when the fetch returned nothing or no columns. Every column is a string.
                 If dt Is Nothing OrElse dt.Columns.Count = 0 Then
                     dt = New DataTable()
                     For Each c In cols : dt.Columns.Add(c, GetType(String)) : Next
@@ -125,7 +125,7 @@ Namespace Services
                 If 맡을것.Count = 0 Then Return ""
 
                 Dim dt As DataTable = Nothing
-                Try : dt = EasyEduDb.Get학년행사(학년) : Catch : End Try
+                Try : dt = EasyEduDb.Get학년행사(학년) : Catch : Return "" : End Try
                 Dim cols As String() = {"순번", "날짜", "요일", "행사명", "시작시간", "종료시간",
                     "적용과목", "영역", "학습주제", "관련영역1", "관련영역2", "관련영역3",
                     "비고", "업무부서", "차시", "쪽수", "준비물", "평가계획", "학습활동"}

@@ -84,7 +84,7 @@ Namespace Services
             ' Load and read errors are added to the report instead of thrown. Any output produced
             ' before the error is kept.
             Try
-                Dim sp As New FarPoint.Win.Spread.FpSpread()
+                Using sp As New FarPoint.Win.Spread.FpSpread()
                 sp.Size = New Size(10, 10) : sp.Visible = False
                 sp.Open(filePath)
 
@@ -115,6 +115,7 @@ Namespace Services
                     Next
                     sb.AppendLine("r" & r & ": " & String.Join(" ", rowParts))
                 Next
+                End Using
             Catch ex As Exception
                 sb.AppendLine("로드 실패: " & ex.Message)
             End Try
@@ -130,7 +131,7 @@ Namespace Services
             sb.AppendLine("파일: " & filePath)
 
             Try
-                Dim sp As New FarPoint.Win.Spread.FpSpread()
+                Using sp As New FarPoint.Win.Spread.FpSpread()
                 sp.Size = New Size(10, 10) : sp.Visible = False
                 sp.Open(filePath)
 
@@ -212,6 +213,7 @@ Namespace Services
                         sb.AppendLine("  " & s2)
                     Next
                 Next
+                End Using
             Catch ex2 As Exception
                 ' ToString is used so the report carries the full exception with its stack trace,
                 ' not only the message.

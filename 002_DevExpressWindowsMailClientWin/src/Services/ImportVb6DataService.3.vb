@@ -380,6 +380,7 @@ Partial Public Class ImportVb6DataService
 
         '── 기본시간표 · 고정시간(.ss7): 그리드 셀 ↔ 기본시간표/고정시간 DB (반 단위) ──
         Try
+            Dim fixDateDone As New HashSet(Of String)   ' 날짜식 고정시간(반=0)은 학기마다 한 번만 대조
             For Each gf In GetClassFolders(hak)
                 Dim danDir As String = gf.Item1 : Dim banNo As Integer = gf.Item2
                 For Each han In New Integer() {1, 2}
@@ -425,7 +426,9 @@ Partial Public Class ImportVb6DataService
                             ' column 1 means the date layout.
                             If System.Text.RegularExpressions.Regex.IsMatch(SafeGet(svF, rq, 1).Trim(), "^\d{4}\.\d{1,2}\.\d{1,2}$") Then fcals = True : Exit For
                         Next
-                        If fcals Then
+                        If fcals AndAlso Not fixDateDone.Add(hakStr) Then
+                            ' 학년 단위 대조는 이 학기에 이미 수행됨
+                        ElseIf fcals Then
                             ' 날짜 행을 교시 범위(시작~끝)만큼 펼쳐 "날짜|교시" 키로. DB 교과고정시간 행(날짜,교시) ↔ 파일.
                             Dim filesP As Integer = 0
                             Dim pairs As New Dictionary(Of String, String())    ' 날짜|교시 → (과목|단원|차시)

@@ -73,8 +73,9 @@ Namespace Services
         ' Spread 파일 로드 (캐시 없이 직접)
         Private Function LoadSpreadFile(filePath As String) As SheetView
             If Not File.Exists(filePath) Then Return Nothing
+            Dim sp As FpSpread = Nothing
             Try
-                Dim sp As New FpSpread()
+                sp = New FpSpread()
                 sp.Size = New Size(10, 10)
                 sp.Visible = False
                 sp.Open(filePath)
@@ -86,6 +87,7 @@ Namespace Services
                 End If
                 Return sp.ActiveSheet
             Catch ex As Exception
+                If sp IsNot Nothing Then sp.Dispose()
                 Log($"  [오류] 파일 로드 실패: {filePath} - {ex.Message}")
                 Return Nothing
             End Try
@@ -247,7 +249,7 @@ Namespace Services
                     For Each row As DataRow In dt.Rows
                         Dim d As Date
                         ' Dotted dates such as "2024.05.05" are read after the dots become dashes.
-                        If Date.TryParse(CStr(If(row("날짜"), "")).Trim().Replace(".", "-"), d) Then _공휴일셋.Add(d.Date)
+                        If Date.TryParse(Convert.ToString(row("날짜")).Trim().Replace(".", "-"), d) Then _공휴일셋.Add(d.Date)
                     Next
                 End If
             Catch

@@ -42,7 +42,7 @@ Namespace Services
 
             ' 1단계: 연도/주 기준선 설정
             Dim baseYear As Integer = 2026
-            Integer.TryParse(tyear, baseYear)
+            If Not Integer.TryParse(tyear, baseYear) Then baseYear = 2026
 
             For i As Integer = 0 To s.RowCount - 1
                 Dim wk As Integer

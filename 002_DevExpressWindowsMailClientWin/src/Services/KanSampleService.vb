@@ -500,7 +500,7 @@ Public Module KanShareUploader
             End If
             Dim payload As String = BuildPayload(hak, 연도)
             r.RawBytes = Encoding.UTF8.GetByteCount(payload)
-            If r.RawBytes < 32 Then
+            If r.RawBytes < 32 OrElse payload.EndsWith(",""subjects"":[]}") Then
                 r.Error = "보낼 자료가 없습니다." : Return r
             End If
             ' 자료 지문(압축 전 JSON)을 로컬 기록과 비교해 같으면 다시 올리지 않는다.

@@ -306,7 +306,7 @@ Namespace Services
             Dim list As New List(Of Tuple(Of String, String))
             ' 숨긴 FpSpread 로 파일을 열어 행 인덱스 32 의 열 인덱스 2부터 빈 칸을 만날 때까지 읽는다(앞 글자 = 학년, 끝 글자 = 과목).
             Try
-                Dim gs As New FarPoint.Win.Spread.FpSpread()
+                Using gs As New FarPoint.Win.Spread.FpSpread()
                 ' The control is never shown. It is used only to open and read the file.
                 gs.Size = New System.Drawing.Size(10, 10) : gs.Visible = False
                 gs.Open(filePath)
@@ -326,7 +326,7 @@ Namespace Services
                     ' gives ("4", "영").
                     If v.Length >= 2 Then list.Add(Tuple.Create(v.Substring(0, 1), v.Substring(v.Length - 1)))
                 Next
-                gs.Dispose()
+                End Using
             Catch ex As Exception
                 ' On failure the entries read so far are still returned.
                 RaiseEvent LogMessage("전담과목 목록 읽기 실패: " & ex.Message)

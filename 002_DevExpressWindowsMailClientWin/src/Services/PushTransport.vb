@@ -38,6 +38,14 @@ Namespace Services
         End Function
 
         ''' <summary>
+        ''' Reconnecting and Closed both mean the hub is unusable until a reconnect succeeds.
+        ''' </summary>
+        Private Function OnHubDisconnected(ex As Exception) As Task
+            connected = False
+            Return Task.CompletedTask
+        End Function
+
+        ''' <summary>
         ''' Does nothing before StartUp has connected. Registration errors are ignored so they never
         ''' abort startup or a reconnect.
         ''' </summary>
@@ -71,6 +79,11 @@ Namespace Services
                     .WithAutomaticReconnect() _
                     .Build()
                 AddHandler hub.Reconnected, AddressOf OnHubReconnected
+                ' A hub replaced by a later StartUp (sleep → wake) may report Closed late; only the current hub clears the flag.
+                Dim h = hub
+                Dim lost As Func(Of Exception, Task) = Function(ex) If(h Is hub, OnHubDisconnected(ex), Task.CompletedTask)
+                AddHandler hub.Reconnecting, lost
+                AddHandler hub.Closed, lost
 
                 ' Handlers are attached before StartAsync so a push arriving right after connect
                 ' is not lost. A single push is wrapped in a one-item list to share

@@ -100,7 +100,7 @@ Namespace Forms
                 Dim pullMsg = RosterLocalSync.PullFromServer(학교바뀜, 학교바뀜)
                 ' A failed pull is detected only by this exact message text. If the message
                 ' wording changes, every pull will count as connected.
-                Dim 서버연결됨 = Not (If(pullMsg, "")).Contains("서버에 연결하지 못해 명부를 가져오지 못했습니다")
+                Dim 서버연결됨 = Not (If(pullMsg, "")).Contains("서버에 연결하지 못해 명부를 가져오지 못했습니다") AndAlso Not (If(pullMsg, "")).Contains("이 PC의 학반 목록을 읽지 못했습니다")
                 ' The synced-school marker is written only when the server was reached. A changed
                 ' school whose pull failed is treated as changed again on the next registration.
                 If 학교바뀜 AndAlso 서버연결됨 Then WriteReg("명부동기화학교", 현재학교)

@@ -83,6 +83,8 @@ Namespace Services
                     localIds.Add(SafeStr(r("아이디")).Trim())
                 Next
             Catch
+                log.AppendLine("이 PC의 학반 목록을 읽지 못했습니다. 이 PC 자료는 그대로 둡니다.")
+                Return log.ToString()
             End Try
 
             Dim added As Integer = 0, skipped As Integer = 0
@@ -138,6 +140,8 @@ Namespace Services
                         Try
                             LanleNixDb.Delete학반ById(id)
                         Catch
+                            log.AppendLine(String.Format("    ! 낡은 전담·비교과 {0} 삭제하지 못함", id))
+                            Continue For
                         End Try
                     End If
                     purged += 1

@@ -69,15 +69,17 @@ Namespace Services
                 Dim verStr As String = wc.DownloadString($"{SERVER_BASE}{적용년도}/{verFile}")
                 If Not String.IsNullOrWhiteSpace(verStr) Then
                     Dim sv As Integer = 0
-                    Integer.TryParse(verStr.Trim(), sv)
-                    info.Server = sv
-                    info.VerOk = True
+                    If Integer.TryParse(verStr.Trim(), sv) Then
+                        info.Server = sv
+                        info.VerOk = True
+                    End If
                 End If
             Catch
             End Try
 
             info.InformDn = TryDownload($"{SERVER_BASE}{적용년도}/informdn_lanlenix.txt", wc)
             info.InformGeneral = TryDownload($"{SERVER_BASE}{적용년도}/inform_lanlenix.txt", wc)
+            wc.Dispose()
             Return info
         End Function
 
@@ -136,8 +138,8 @@ Namespace Services
             End If
 
             If Not silentIfLatest Then
-                If NoticeShowable(info.InformGeneral) Then
-                    EduMsg.Show(info.InformGeneral, "안내사항", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                If NoticeShowable(info.InformDn) Then
+                    EduMsg.Show(info.InformDn, "안내사항", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Else
                     EduMsg.Show("이미 최신입니다.", "업데이트 확인", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
@@ -183,6 +185,7 @@ Namespace Services
             End If
 
             Dim j = TryDownload($"{SERVER_BASE}{적용년도}/inform_lanlenix.txt", wc)
+            wc.Dispose()
             If j.Length > 0 AndAlso Not j.Trim().StartsWith("no") Then
                 EduMsg.Show(j, "공지사항", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If

@@ -41,10 +41,12 @@ Public NotInheritable Class VerifyAll
         sb.AppendLine()
 
         Try
-            ' A failed initialisation is swallowed. Each read below catches its own error and then
+            ' A failed initialisation is counted as a failure. Each read below catches its own error and then
             ' skips that grade or class.
             If EasyEduDb.DbPath = "" Then EasyEduDb.Initialize(AppSettings.GetBasePath())
-        Catch
+        Catch ex As Exception
+            bad += 1
+            sb.AppendLine("초기화 실패: " & ex.Message)
         End Try
 
         Try
@@ -129,7 +131,12 @@ Public NotInheritable Class VerifyAll
             Dim bad2 As Integer = 0, eg As String = ""
             For Each 기 In New String() {"1학기", "2학기"}
                 Dim dt As DataTable = Nothing
-                Try : dt = EasyEduDb.Get교과고정시간(grade, 기, year) : Catch : End Try
+                Try
+                    dt = EasyEduDb.Get교과고정시간(grade, 기, year)
+                Catch
+                    bad2 += 1
+                    If eg = "" Then eg = $"{기} 읽기 실패"
+                End Try
                 If dt Is Nothing Then Continue For
                 For Each row As DataRow In dt.Rows
                     Dim subj As String = Convert.ToString(row("과목")).Trim()
@@ -157,7 +164,12 @@ Public NotInheritable Class VerifyAll
             For c As Integer = 1 To 9
                 For Each 기 In New String() {"1학기", "2학기"}
                     Dim js As String = ""
-                    Try : js = EasyEduDb.Get연간시간표2(grade, c, 기, year) : Catch : End Try
+                    Try
+                        js = EasyEduDb.Get연간시간표2(grade, c, 기, year)
+                    Catch
+                        extra += 1
+                        If eg = "" Then eg = $"{grade}-{c} {기} 읽기 실패"
+                    End Try
                     ' Only a semester row longer than 20 characters counts as left over. The first
                     ' one found is kept as the example.
                     If js IsNot Nothing AndAlso js.Length > 20 Then

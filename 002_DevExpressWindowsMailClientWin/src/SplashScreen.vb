@@ -6,11 +6,18 @@ Imports System.Threading
 Public Module SplashScreen
     Private _thread As Thread
     Private _form As SplashForm
+    Private ReadOnly _sync As New Object()
+    Private _closeRequested As Boolean
+    Private _closePosted As Boolean
 
     Public Sub ShowSplash()
         Try
             ' A second call while the splash thread is still running does nothing.
             If _thread IsNot Nothing AndAlso _thread.IsAlive Then Return
+            SyncLock _sync
+                _closeRequested = False
+                _closePosted = False
+            End SyncLock
             _thread = New Thread(AddressOf RunSplash)
             _thread.SetApartmentState(ApartmentState.STA)
             ' As a background thread it never keeps the process alive after the main thread
@@ -23,13 +30,30 @@ Public Module SplashScreen
 
     Public Sub CloseSplash()
         Try
-            Dim frm = _form
-            If frm Is Nothing OrElse frm.IsDisposed Then Return
+            SyncLock _sync
+                _closeRequested = True
+                Dim frm = _form
+                If frm Is Nothing OrElse frm.IsDisposed Then Return
 
-            If frm.IsHandleCreated Then
+                PostClose(frm)
+            End SyncLock
+        Catch
+        End Try
+    End Sub
+
+    Private Sub PostClose(frm As SplashForm)
+        SyncLock _sync
+            If _closeRequested AndAlso Not _closePosted AndAlso frm.IsHandleCreated Then
+                _closePosted = True
                 ' BeginInvoke runs the fade on the splash thread, which owns the form.
                 frm.BeginInvoke(New MethodInvoker(Sub() frm.FadeOutAndClose()))
             End If
+        End SyncLock
+    End Sub
+
+    Private Sub OnSplashHandleCreated(sender As Object, e As EventArgs)
+        Try
+            PostClose(DirectCast(sender, SplashForm))
         Catch
         End Try
     End Sub
@@ -39,6 +63,7 @@ Public Module SplashScreen
             ' _form is set on the splash thread, so CloseSplash can still see Nothing just
             ' after ShowSplash.
             _form = New SplashForm()
+            AddHandler _form.HandleCreated, AddressOf OnSplashHandleCreated
             Application.Run(_form)
         Catch
         End Try

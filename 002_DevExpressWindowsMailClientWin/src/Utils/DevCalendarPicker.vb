@@ -349,6 +349,11 @@ Namespace Utils
 
                 Dim dayFont As New Font("맑은 고딕", 10.0F)
                 Dim boldFont As New Font("맑은 고딕", 10.0F, FontStyle.Bold)
+                AddHandler f.Disposed,
+                    Sub(se As Object, e As EventArgs)
+                        dayFont.Dispose()
+                        boldFont.Dispose()
+                    End Sub
                 Try
                     nav.CellSize = New Size(32, 30)
                     Dim ap As CalendarAppearances = nav.CalendarAppearance
@@ -465,7 +470,7 @@ Namespace Utils
                     Sub(se As Object, e As PaintEventArgs)
                         Try
                             e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
-                            Dim smallFont As New Font("맑은 고딕", 8.0F)
+                            Using smallFont As New Font("맑은 고딕", 8.0F)
                             Dim px As Single = 2.0F
                             Dim py As Single = 2.0F
                             Dim items As New List(Of Tuple(Of Color, String)) From {
@@ -479,8 +484,8 @@ Namespace Utils
                                 ' The holiday entry is shown as a red digit rather than a dot,
                                 ' matching how holidays are drawn in the cells.
                                 If i = 0 Then
-                                    Using br As New SolidBrush(it.Item1)
-                                        e.Graphics.DrawString("1", New Font("맑은 고딕", 8.0F, FontStyle.Bold), br, px, py)
+                                    Using bf As New Font("맑은 고딕", 8.0F, FontStyle.Bold), br As New SolidBrush(it.Item1)
+                                        e.Graphics.DrawString("1", bf, br, px, py)
                                     End Using
                                     px += 10.0F
                                 Else
@@ -496,6 +501,7 @@ Namespace Utils
                             Next
                             Using br As New SolidBrush(Color.FromArgb(120, 120, 120))
                                 e.Graphics.DrawString(범위글 & " 안에서만", smallFont, br, 2.0F, py + 18.0F)
+                            End Using
                             End Using
                         Catch
                         End Try

@@ -208,7 +208,7 @@ Public NotInheritable Class EduBusy
             If allowCancel Then
                 Dim btnCancel As New Button() With {.Text = "취소", .BackColor = Color.FromArgb(150, 158, 170), .ForeColor = Color.White,
                                                     .FlatStyle = FlatStyle.Flat, .Font = New Font("맑은 고딕", 9, FontStyle.Bold),
-                                                    .Size = New Size(88, 28), .Location = New Point(372, 130),
+                                                    .Size = New Size(88, 28), .Location = New Point(412, 266),
                                                     .TextAlign = ContentAlignment.MiddleCenter, .Cursor = Cursors.Hand}
                 btnCancel.FlatAppearance.BorderSize = 0
                 AddHandler btnCancel.Click, Sub()

@@ -3,7 +3,10 @@ Public Module EduToast
     Public Sub Show(host As Form, msg As String, Optional durationMs As Integer = 1500)
         ' A missing or disposed host shows nothing.
         If host Is Nothing OrElse host.IsDisposed Then Return
-        Dim textW As Integer = TextRenderer.MeasureText(msg, New Font("맑은 고딕", 9.5F)).Width
+        Dim textW As Integer
+        Using measureFont As New Font("맑은 고딕", 9.5F)
+            textW = TextRenderer.MeasureText(msg, measureFont).Width
+        End Using
         ' The width is at least 280 px. Text measuring 300 px gives 370: 40 for the check mark and
         ' 30 of margin.
         Dim w As Integer = Math.Max(280, textW + 70)
@@ -46,6 +49,7 @@ Public Module EduToast
                                           Try
                                               If Not host.IsDisposed Then host.Controls.Remove(ToastPanel)
                                               ToastPanel.Dispose()
+                                              chk.Font.Dispose() : lbl.Font.Dispose()
                                           Catch
                                           End Try
                                       End Sub

@@ -87,7 +87,7 @@ Public Module 창관리
         Catch
         End Try
         ' 자리비우기 uses the built window's own type, not 형. 형 is only the lookup key, and only this
-        ' path frees slots. Errors are swallowed, so the result may be unshown or unregistered.
+        ' path frees slots. Errors reach the caller, and a built window that is not shown is disposed.
         Dim 새창 As Form = Nothing
         Try
             새창 = 만들기()
@@ -98,6 +98,8 @@ Public Module 창관리
             새창.Show()
             등록(새창)
         Catch
+            If 새창 IsNot Nothing AndAlso Not 새창.IsDisposed AndAlso Not 새창.Visible Then 새창.Dispose()
+            Throw
         End Try
         Return 새창
     End Function

@@ -441,8 +441,9 @@ Partial Public Class form_user
     End Sub
 
     Private Sub Label3_Click(sender As Object, e As EventArgs) Handles Label3.Click
-        Dim form As New Form_Sido
-        form.ShowDialog(Me)
+        Using form As New Form_Sido
+            form.ShowDialog(Me)
+        End Using
         Try
             ' Form_Sido sets the region and school globals. The labels are refreshed from them
             ' after the dialog returns.

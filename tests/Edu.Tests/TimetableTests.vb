@@ -491,4 +491,25 @@ Public Class TimetableTests
             Assert.True(f.btnFillGrade.Visible)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub YearTimetable_EachSemestersFixedLesson_GoesOnlyIntoThatSemestersWeeks()
+        재료넣기()
+        Dim 도 = SubjectCatalog.NameToCode("도덕"), 음 = SubjectCatalog.NameToCode("음악")
+        EasyEduDb.Save고정시간(학년, 반, "1학기", AppSettings.gYear, Table("요일,교시,과목코드", {"월", "6", 도}))
+        EasyEduDb.Save고정시간(학년, 반, "2학기", AppSettings.gYear, Table("요일,교시,과목코드", {"월", "6", 음}))
+        Dim f As New YearTimetableForm()
+        Try
+            f.Show()
+            For i = 1 To 20 : Application.DoEvents() : Next
+            Dim s = f.Spread.ActiveSheet
+            Dim 봄 = 주행(s, "3.8-"), 가을 = 주행(s, "9.6-")
+            Assert.True(봄 > 0 AndAlso 가을 > 0)
+            Assert.Equal({도, 음}, {s.Cells(봄, 13).Text, s.Cells(가을, 13).Text})     ' 월요일 6교시
+        Finally
+            f.Dispose()
+            For Each hk In {"1학기", "2학기"} : EasyEduDb.Delete고정시간(학년, 반, hk, AppSettings.gYear) : Next
+            재료빼기()
+        End Try
+    End Sub
 End Class

@@ -237,8 +237,10 @@ Namespace Forms
                     Next
                 Next
             Catch ex As Exception
-                ' Any exception ends the whole load. Cells already painted stay as they are.
+                ' Any exception ends the whole load. Cells already painted stay as they are, and
+                ' the user is told.
                 Debug.WriteLine("LoadEventsFromDb 오류: " & ex.Message)
+                DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show("행사 데이터를 불러오는 중 오류가 발생했습니다." & vbLf & ex.Message, "오류", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
 

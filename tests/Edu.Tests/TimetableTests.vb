@@ -512,4 +512,26 @@ Public Class TimetableTests
             재료빼기()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub YearTimetable_ASemesterStartingMidWeek_KeepsItsDaysInTheirOwnWeekdayColumns()
+        재료넣기()
+        ' 2학기 starts on Wednesday 2027-09-01, so that week's row runs 9.1-9.3 (school-wide, as the 학사일정 screen saves it)
+        Dim 옛학사 = EasyEduDb.Get학사일정(0)
+        EasyEduDb.Save학사일정(0, Table("항목명,날짜,요일,학기", {"시업식", "2027-03-02", "화", "1학기"}, {"여름방학식", "2027-07-16", "금", "1학기"}, {"2학기시작일", "2027-09-01", "수", "2학기"}, {"종업식", "2028-01-06", "목", "2학기"}))
+        Dim f As New YearTimetableForm()
+        Try
+            f.Show()
+            For i = 1 To 20 : Application.DoEvents() : Next
+            Dim s = f.Spread.ActiveSheet
+            Dim 주 = 주행(s, "9.1-")
+            Assert.True(주 > 0)
+            Assert.Equal("vacation", CStr(s.Cells(주, 8).Tag))                  ' 월요일 8/30은 방학
+            Assert.Equal({"국", "국"}, {s.Cells(주, 38).Text, s.Cells(주, 48).Text})   ' 목·금 9/2·9/3은 수업
+        Finally
+            f.Dispose()
+            EasyEduDb.Save학사일정(0, 옛학사)
+            재료빼기()
+        End Try
+    End Sub
 End Class

@@ -534,4 +534,32 @@ Public Class TimetableTests
             재료빼기()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub YearTimetable_SavedRows_ReloadIntoTheirOwnWeeks_WhenThereIsNoJson()
+        재료넣기()
+        Dim 빈표 = Table("주차,요일,교시,과목명")
+        Try
+            Using 닫개 = 대화닫기()
+                Using f As New YearTimetableForm()
+                    f.Show()
+                    For i = 1 To 20 : Application.DoEvents() : Next
+                    Dim s = f.Spread.ActiveSheet
+                    s.Cells(주행(s, "8.23-"), 8).Value = "음"      ' 2학기 둘째 주 월요일 1교시
+                    Assert.True(f.지금저장())
+                End Using
+                EasyEduDb.Delete연간시간표2(학년, 반, "연간", AppSettings.gYear)
+                Using f As New YearTimetableForm()
+                    f.Show()
+                    For i = 1 To 20 : Application.DoEvents() : Next
+                    Dim s = f.Spread.ActiveSheet
+                    Assert.Equal("음", s.Cells(주행(s, "8.23-"), 8).Text)
+                    Assert.Equal("국", s.Cells(주행(s, "3.8-"), 8).Text)
+                End Using
+            End Using
+        Finally
+            For Each hk In {"1학기", "2학기"} : EasyEduDb.Save연간시간표(학년, 반, hk, AppSettings.gYear, 빈표) : Next
+            재료빼기()
+        End Try
+    End Sub
 End Class

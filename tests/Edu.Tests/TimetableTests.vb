@@ -562,4 +562,20 @@ Public Class TimetableTests
             재료빼기()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub YearTimetable_WritingASubject_KeepsTheWindowTitle()
+        재료넣기()
+        Try
+            Using 닫개 = 대화닫기(), f As New YearTimetableForm()
+                f.Show()
+                For i = 1 To 20 : Application.DoEvents() : Next
+                Dim 제목 = f.Text
+                CType(GetType(YearTimetableForm).GetProperty("btn국어", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Button).PerformClick()
+                Assert.Equal(제목, f.Text)
+            End Using
+        Finally
+            재료빼기()
+        End Try
+    End Sub
 End Class

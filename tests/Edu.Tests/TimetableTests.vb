@@ -578,4 +578,32 @@ Public Class TimetableTests
             재료빼기()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub AiSisuFit_PreviewShowsTheSemesterTable_ClearOfThePlanList()
+        재료넣기()
+        Dim 본 As Boolean = False, 겹침 As Boolean = True
+        Dim 닫개 As New Timer With {.Interval = 150}
+        AddHandler 닫개.Tick, Sub()
+                                For Each d In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                    Dim 표 = d.Controls.OfType(Of FarPoint.Win.Spread.FpSpread)().FirstOrDefault(Function(x) x.Visible)
+                                    Dim 목록 = d.Controls.OfType(Of ListView)().FirstOrDefault()
+                                    If 표 IsNot Nothing AndAlso 목록 IsNot Nothing Then 본 = True : 겹침 = 표.Bounds.IntersectsWith(목록.Bounds)
+                                    d.Close()
+                                Next
+                            End Sub
+        Dim f As New YearTimetableForm()
+        Try
+            f.Show()
+            For i = 1 To 10 : Application.DoEvents() : Next
+            닫개.Start()
+            f.btnAiSort.PerformClick()
+        Finally
+            닫개.Dispose()
+            f.Dispose()
+            재료빼기()
+        End Try
+        Assert.True(본)
+        Assert.False(겹침)      ' 학기별 블록 표 is laid out beside the plan list, not behind it
+    End Sub
 End Class

@@ -40,7 +40,7 @@ Public Module EduMsg
                          buttons As MessageBoxButtons,
                          icon As MessageBoxIcon,
                          defaultButton As MessageBoxDefaultButton) As DialogResult
-        Return ShowCore(Nothing, text, caption, buttons)
+        Return ShowCore(Nothing, text, caption, buttons, defaultButton)
     End Function
     Public Function Show(owner As IWin32Window, text As String) As DialogResult
         Return ShowCore(owner, text, "이지에듀", MessageBoxButtons.OK)
@@ -96,6 +96,7 @@ Public Module EduMsg
         ' The region is rebuilt on every resize, so the rounding follows the bounds set later in
         ' ShowCore.
         AddHandler Button.SizeChanged, Sub() ApplyRound(Button, 8)
+        AddHandler Button.Disposed, Sub() Button.Font.Dispose()
         Return Button
     End Function
 
@@ -111,7 +112,8 @@ Public Module EduMsg
 
     ' ── 공통 본체 ─────────────────────────────────────────────
     Private Function ShowCore(owner As IWin32Window, message As String, title As String,
-                              buttons As MessageBoxButtons) As DialogResult
+                              buttons As MessageBoxButtons,
+                              Optional defBtn As MessageBoxDefaultButton = MessageBoxDefaultButton.Button1) As DialogResult
         Const DialogWidth As Integer = 440, PAD As Integer = 28
         Dim bodyFont = MF(10.5F), body = If(message, "")
         ' Text wraps at 440 - 2×28 = 384 px. The 3000 px height only caps the measurement.
@@ -130,6 +132,7 @@ Public Module EduMsg
         ' returns it.
         Select Case buttons
             Case MessageBoxButtons.YesNo : Result = DialogResult.No
+            Case MessageBoxButtons.AbortRetryIgnore : Result = DialogResult.Abort
             Case MessageBoxButtons.OKCancel,
                  MessageBoxButtons.YesNoCancel,
                  MessageBoxButtons.RetryCancel : Result = DialogResult.Cancel
@@ -243,9 +246,10 @@ Public Module EduMsg
         ' Buttons sit 16 px into the 66 px band. At 38 px tall, they leave 12 px below.
         Dim by As Integer = DialogHeight - hBtn + 16
         Dim x As Integer = DialogWidth - PAD
-        ' The last entry of each list is the rightmost, highlighted button and the one Enter
-        ' chooses.
-        Dim DefaultResult As DialogResult = btns(btns.Count - 1).Item2 'Enter 를 누르면 이 결과
+        ' The last entry of each list is the rightmost, highlighted button and, unless another
+        ' default button is asked for, the one Enter chooses.
+        Dim defIndex As Integer = btns.Count - 1 - CInt(defBtn) \ 256
+        Dim DefaultResult As DialogResult = btns(If(defIndex >= 0, defIndex, btns.Count - 1)).Item2 'Enter 를 누르면 이 결과
         ' Layout runs right to left from x = 412. For OKCancel, 확인 spans 308–412 and 취소 spans
         ' 194–298, with a 10 px gap.
         For i As Integer = btns.Count - 1 To 0 Step -1
@@ -284,7 +288,7 @@ Public Module EduMsg
             '주인 못 찾았으면 "지금 열린 폼" 밑에서
             Dim hostah = Form.ActiveForm
             If hostah IsNot Nothing Then
-                Dialog.StartPosition = FormStartPosition.CenterParent
+                If Not at.HasValue Then Dialog.StartPosition = FormStartPosition.CenterParent
                 Dialog.ShowDialog(hostah)
             Else
                 Dialog.ShowDialog()
@@ -292,6 +296,8 @@ Public Module EduMsg
         End If
         ' A form closed from ShowDialog is hidden, not disposed, so it is released here.
         Dialog.Dispose()
+        bodyFont.Dispose()
+        tl.Font.Dispose()
         Return Result
     End Function
 End Module

@@ -606,4 +606,32 @@ Public Class TimetableTests
         Assert.True(본)
         Assert.False(겹침)      ' 학기별 블록 표 is laid out beside the plan list, not behind it
     End Sub
+
+    <Fact>
+    Public Sub TeacherPool_AIPickCancelled_RestoresTheGridWithoutThePreviewedClassHours()
+        EduEnv.Init(학년, 반)
+        Dim 학교 = AppSettings.gSchool
+        AppSettings.gSchool = 새학교("미리보기")
+        Try
+            EduApiClient.GradeClassSave(AppSettings.gCity, AppSettings.gSchool, "t", Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), AppSettings.gYear,
+                                        New List(Of Dictionary(Of String, String)) From {New Dictionary(Of String, String) From {{"grade", "전담"}, {"cls", "전-김과학"}, {"sort", "1"}}})
+            Using 닫개 = 대화닫기(), f As New JeondamTeacherPoolForm()
+                f.Show()
+                For i = 1 To 20 : Application.DoEvents() : Next
+                Dim 스냅 = GetType(JeondamTeacherPoolForm).GetMethod("SnapshotFromGrid", BindingFlags.NonPublic Or BindingFlags.Instance)
+                Dim 그리기 = GetType(JeondamTeacherPoolForm).GetMethod("미리그리기", BindingFlags.NonPublic Or BindingFlags.Instance)
+                Dim 전 = CType(스냅.Invoke(f, Nothing), List(Of JeondamHoursCalc.TeacherAlloc))
+                Assert.Null(전(0).BanMap)
+                ' the pick dialog previews a candidate giving 4학년 1반 과학 2 hours, then the user cancels it (본표복원)
+                Dim 후보 As New JeondamHoursCalc.TeacherAlloc With {.Slot = 전(0).Slot, .Name = 전(0).Name,
+                    .BanMap = New Dictionary(Of String, Dictionary(Of Integer, Dictionary(Of Integer, Integer))) From {
+                        {"과학", New Dictionary(Of Integer, Dictionary(Of Integer, Integer)) From {{4, New Dictionary(Of Integer, Integer) From {{1, 2}}}}}}}
+                그리기.Invoke(f, {New List(Of JeondamHoursCalc.TeacherAlloc) From {후보}})
+                그리기.Invoke(f, {전})
+                Assert.Null(CType(스냅.Invoke(f, Nothing), List(Of JeondamHoursCalc.TeacherAlloc))(0).BanMap)
+            End Using
+        Finally
+            AppSettings.gSchool = 학교
+        End Try
+    End Sub
 End Class

@@ -334,4 +334,30 @@ Public Class CurriculumTests
             CleanUp()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub OtherSchoolSamples_BusyWindowsCancelButton_IsWhatTheUserClicks_AndStopsTheJob()
+        Dim 맞은것 As String = ""
+        Using t As New Timer With {.Interval = 150}
+            AddHandler t.Tick, Sub()
+                                   For Each m In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                       Dim 취소 = m.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = "취소")
+                                       ' the user clicks the middle of the 취소 button
+                                       Dim 맞은 = If(취소 Is Nothing, Nothing, m.GetChildAtPoint(New Point(취소.Left + 취소.Width \ 2, 취소.Top + 취소.Height \ 2)))
+                                       맞은것 = If(맞은 Is Nothing, "(없음)", 맞은.GetType().Name)
+                                       If 맞은 Is 취소 AndAlso 취소 IsNot Nothing Then 취소.PerformClick() Else m.Close()
+                                   Next
+                               End Sub
+            t.Start()
+            ' as RelatedAreaMapperForm runs its 다른학교 샘플 fetch: cancellable, the job checks Cancelled at each step
+            Dim 끝남 = Utils.EduBusy.Run(Nothing, "다른학교 샘플", Sub(ctx)
+                                                          Dim sw = Diagnostics.Stopwatch.StartNew()
+                                                          Do Until ctx.Cancelled OrElse sw.ElapsedMilliseconds > 4000
+                                                              ctx.Step("샘플 받는 중") : Threading.Thread.Sleep(50)
+                                                          Loop
+                                                      End Sub, True)
+            Assert.Equal("Button", 맞은것)
+            Assert.False(끝남)
+        End Using
+    End Sub
 End Class

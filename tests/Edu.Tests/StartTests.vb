@@ -18,4 +18,13 @@ Public Class StartTests
             End Using
         Next
     End Sub
+
+    <Fact>
+    Public Sub Splash_ClosedBeforeItsWindowIsUp_StillCloses()
+        ' a start without arguments shows the splash, and StartForm closes it once loaded, here before the window exists
+        SplashScreen.ShowSplash()
+        SplashScreen.CloseSplash()
+        Dim 줄 = CType(GetType(SplashScreen).GetField("_thread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), Threading.Thread)
+        Assert.True(줄.Join(10000))   ' well before its 40 s safety timer
+    End Sub
 End Class

@@ -353,14 +353,15 @@ Module CurriculumPickers
                                         ' dictionary name shown in the list.
                                         Dim mapped As String = RelatedAreaService.MapDictAreaToSchoolItem(picked, AppSettings.gRelatedAreasWithCode)
                                         Try
-                                            Dim done As Boolean = False
+                                            Dim done As Boolean = Array.Exists(REL_COLS, Function(x) SafeGet(sh, row, x).Trim() = mapped)
                                             ' Columns are tried in REL_COLS order and at most one
                                             ' cell is written. The first empty cell takes the
-                                            ' mapped name. If a cell already holds the mapped
-                                            ' name, the loop stops without writing, so that cell
+                                            ' mapped name. If any cell already holds the mapped
+                                            ' name, nothing is written, so that cell
                                             ' is not repeated. The comparison uses the mapped
                                             ' school item, not the name shown in the list.
                                             For Each c In REL_COLS
+                                                If done Then Exit For
                                                 If c >= sh.ColumnCount Then Continue For
                                                 Dim v As String = SafeGet(sh, row, c).Trim()
                                                 If v = "" Then

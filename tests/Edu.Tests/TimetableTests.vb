@@ -634,4 +634,20 @@ Public Class TimetableTests
             AppSettings.gSchool = 학교
         End Try
     End Sub
+
+    <Fact>
+    Public Sub Allocation_Push_KeepsTheServerRowsItDoesNotPlan()
+        EduEnv.Init(학년, 반)
+        Dim 시도 = "서울", 학교 = 새학교("배당보존"), 해 = AppSettings.gYear
+        Assert.True(EduApiClient.GradeClassSave(시도, 학교, "t", Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), 해, New List(Of Dictionary(Of String, String)) From {New Dictionary(Of String, String) From {{"grade", "3학년"}, {"cls", "3-1"}, {"sort", "1"}}}))
+        Dim 비교과 = 교사("C-박", "박창체", "창체")
+        비교과("num") = "60" : 비교과("makeName") = "t" : 비교과("makeTime") = "" : 비교과("sisu") = "1"
+        Assert.True(EduApiClient.TukTeacher2Save(시도, 학교, 해, "1학기", New List(Of Dictionary(Of String, String)) From {비교과}) > 0)
+        Dim 명부 = New List(Of Dictionary(Of String, String)) From {New Dictionary(Of String, String) From {{"id", "A-김"}, {"name", "김과학"}, {"subjects", "과학"}}}
+        Dim 학년별 = New Dictionary(Of String, Dictionary(Of String, Dictionary(Of Integer, Integer))) From {{"A-김", New Dictionary(Of String, Dictionary(Of Integer, Integer)) From {{"과학", New Dictionary(Of Integer, Integer) From {{3, 2}}}}}}
+        Dim r = JeondamAllocSync.계획을208로(시도, 학교, 해, "1학기", Nothing, 학년별, True, 명부)
+        Assert.True(r.성공, r.오류)
+        Dim 줄 = EduApiClient.TukTeacher2Load(시도, 학교, 해, "1학기").Item2.First(Function(d) d("num") = "60")
+        Assert.Equal({"C-박", "박창체", "창체", "1"}, {줄("id"), 줄("jname"), 줄("subject"), 줄("sisu")})
+    End Sub
 End Class

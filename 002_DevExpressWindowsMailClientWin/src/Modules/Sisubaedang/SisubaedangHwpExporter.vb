@@ -232,7 +232,11 @@ Namespace Modules.Sisubaedang
                 hwp = CType(CreateObject("HWPFrame.HwpObject"), HwpObjectLib.IHwpObject)
                 Try : hwp.RegisterModule("FilePathCheckDLL", "FilePathCheckerModuleExample") : Catch : End Try
                 Try : hwp.SetMessageBoxMode(&H10) : Catch : End Try
-                If Not hwp.Open(양식경로, "", "versionwarning:false") Then Return ""
+                If Not hwp.Open(양식경로, "", "versionwarning:false") Then
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
+                    Return ""
+                End If
                 단계("양식열기")
                 Dim 넣기 = Sub(f As String, v As String)
                              If hwp.FieldExist(f) Then hwp.PutFieldText(f, v)
@@ -277,6 +281,10 @@ Namespace Modules.Sisubaedang
                 Return 저장
             Catch ex As Exception
                 단계("오류 " & ex.Message.Replace(",", " "))
+                If hwp IsNot Nothing Then
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
+                End If
                 If Not 시험 Then EduMsg.Show("한글 변환 오류: " & ex.Message, "시간배당 한글변환", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return ""
             End Try

@@ -650,4 +650,23 @@ Public Class TimetableTests
         Dim 줄 = EduApiClient.TukTeacher2Load(시도, 학교, 해, "1학기").Item2.First(Function(d) d("num") = "60")
         Assert.Equal({"C-박", "박창체", "창체", "1"}, {줄("id"), 줄("jname"), 줄("subject"), 줄("sisu")})
     End Sub
+
+    <Fact>
+    Public Sub ResetBackup_RestoresOnlyIntoTheSchoolItWasTakenFrom()
+        EduEnv.Init(학년, 반)
+        Dim 시도 = "서울", 해 = AppSettings.gYear, 가 = 새학교("백업가"), 나 = 새학교("백업나")
+        For Each 쌍 In {Tuple.Create(가, "과학"), Tuple.Create(나, "음악")}
+            Dim 줄 = 교사("A-김", "김선생", 쌍.Item2)
+            줄("num") = "3" : 줄("makeName") = "t" : 줄("makeTime") = "" : 줄("sisu") = "2"
+            Assert.True(EduApiClient.TukTeacher2Save(시도, 쌍.Item1, 해, "1학기", New List(Of Dictionary(Of String, String)) From {줄}) > 0)
+        Next
+        Dim 파일 = JeondamResetService.백업(시도, 가, 해, New List(Of String) From {"1학기"}, "207시험")
+        Try
+            Assert.NotEqual("", 파일)
+            JeondamResetService.복원(시도, 나, 해, 파일)
+            Assert.Equal("음악", EduApiClient.TukTeacher2Load(시도, 나, 해, "1학기").Item2.First(Function(d) d("num") = "3")("subject"))
+        Finally
+            If 파일 <> "" Then File.Delete(파일)
+        End Try
+    End Sub
 End Class

@@ -261,4 +261,11 @@ Public Class OutputTests
             AppSettings.gSchool = 학교
         End Try
     End Sub
+
+    <Fact>
+    Public Sub 행사안내에_학부모가_오는_행사가_넷이어도_모두_실린다()
+        EasyEduDb.Save학교행사(Table("순번,날짜,요일,행사명,적용학년", {"1", "2027-03-02", "화", "입학식", "1학년"}, {"2", "2027-03-17", "수", "학부모총회", "전학년"},
+                                    {"3", "2027-04-07", "수", "공개수업", "전학년"}, {"4", "2027-04-21", "수", "봄맞이운동회", "전학년"}))
+        담겼다("봄맞이운동회", "hakgyohangsa", 뽑기("hakgyohangsa", ""))
+    End Sub
 End Class

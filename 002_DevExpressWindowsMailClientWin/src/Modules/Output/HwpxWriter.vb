@@ -362,7 +362,8 @@ Namespace Modules.Output
                 파일들("Contents/header.xml") = Encoding.UTF8.GetBytes(header)
                 파일들("Contents/section0.xml") = Encoding.UTF8.GetBytes(section)
 
-                Directory.CreateDirectory(Path.GetDirectoryName(저장경로))
+                Dim 폴더 As String = Path.GetDirectoryName(저장경로)
+                If Not String.IsNullOrEmpty(폴더) Then Directory.CreateDirectory(폴더)
                 Using fs = New FileStream(저장경로, FileMode.Create, FileAccess.Write)
                     Using zs As New ZipArchive(fs, ZipArchiveMode.Create)
                         Dim order As New List(Of String)(파일들.Keys)

@@ -331,7 +331,7 @@ Public NotInheritable Class HaksaNoticeDoc
                 End If
                 Dim 날글 As String = If(x.날짜.Date = x.끝날.Date,
                                        x.날짜.Day & "일 (" & HaksaNoticeHtml.요일(x.날짜) & ")",
-                                       x.날짜.Day & "일 ~ " & x.끝날.Day & "일")
+                                       x.날짜.Day & "일 ~ " & If(x.끝날.Month <> x.날짜.Month, x.끝날.Month & "월 ", "") & x.끝날.Day & "일")
                 줄.칸들.Add(New Hwpx표칸(날글, 10, False, 본글) With {.테두리색 = 연선})
                 Dim 내용 As String, 글색 As String, 굵게 As Boolean
                 If x.갈래 = "일정" Then

@@ -250,10 +250,13 @@ Partial Public Class JeondamYearTimetableForm
                 ap += 1
                 Dim sb As New StringBuilder()
                 Do While ap < arrContent.Length
-                    ' Inside array items a backslash keeps the next character as is, so \n becomes
-                    ' the letter n here, unlike in ExtractJsonString.
+                    ' \n and \t become control characters; any other escaped character is kept as is.
                     If arrContent(ap) = "\"c AndAlso ap + 1 < arrContent.Length Then
-                        sb.Append(arrContent(ap + 1))
+                        Select Case arrContent(ap + 1)
+                            Case "n"c : sb.Append(vbLf)
+                            Case "t"c : sb.Append(vbTab)
+                            Case Else : sb.Append(arrContent(ap + 1))
+                        End Select
                         ap += 2
                     ElseIf arrContent(ap) = """"c Then
                         ap += 1

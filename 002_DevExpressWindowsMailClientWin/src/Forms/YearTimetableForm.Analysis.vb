@@ -387,9 +387,12 @@ Partial Public Class YearTimetableForm
                 Dim sb As New StringBuilder()
                 While pos < arrStr.Length
                     If arrStr(pos) = "\"c AndAlso pos + 1 < arrStr.Length Then
-                        ' The escaped character is taken literally, so "\n" yields "n", unlike
-                        ' ExtractJsonString.
-                        sb.Append(arrStr(pos + 1))
+                        ' \n and \t become control characters; any other escaped character is kept as is.
+                        Select Case arrStr(pos + 1)
+                            Case "n"c : sb.Append(vbLf)
+                            Case "t"c : sb.Append(vbTab)
+                            Case Else : sb.Append(arrStr(pos + 1))
+                        End Select
                         pos += 2
                     ElseIf arrStr(pos) = """"c Then
                         pos += 1

@@ -379,4 +379,15 @@ Public Class CalendarTests
             AppSettings.gYear = 해
         End Try
     End Sub
+
+    <Fact>
+    Public Sub 급식을_몇분씩_어긋나게_셋이_함께_먹으면_식당_자리를_살피라고_알린다()
+        EduEnv.Init(3, 1)
+        Dim 줄들 As New List(Of 학급시정)
+        For b As Integer = 1 To 3 : 줄들.Add(학급시정.표준형(4, b)) : Next
+        ' 4학년 세 반이 12:30 · 12:32 · 12:34에 40분씩 먹는다 — 12:34부터 세 반이 함께 식당에 있다
+        Dim 값들 As New Dictionary(Of String, Tuple(Of Integer, Integer, Integer)) From {
+            {"4-1", Tuple.Create(750, 40, -1)}, {"4-2", Tuple.Create(752, 40, -1)}, {"4-3", Tuple.Create(754, 40, -1)}}
+        Assert.Contains(SijeongBulk.살피기(줄들, True, 값들), Function(s) s.Contains("3개 줄이 함께"))
+    End Sub
 End Class

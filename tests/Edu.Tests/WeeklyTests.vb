@@ -143,4 +143,12 @@ Public Class WeeklyTests
         Assert.Contains(글(1), WisdomProverbs.기본내용전부())
         Assert.NotEqual(글(1), 글(2))                                ' ▶ 는 다음 주차의 글
     End Sub
+
+    <Fact>
+    Public Sub JeondamWeek_ShowsTheSubjectsName_ForACellTaggedWithItsClass()
+        EduEnv.Init()
+        EasyEduDb.SaveJeondamTeacher("주간시험전담", "연간", Yr, "{""weeks"":[{""week"":1,""period"":""3. 3- 3. 7"",""days"":5,""mon"":[""체(5-7)""],""bigo"":""""}],""totalDays"":5}")
+        Dim w = New WeeklyPlanRepository().LoadWeekForJeondam("주간시험전담", 5, 7, "1학기", Yr, 1)
+        Assert.Equal("체육", w.GetLesson(0, 1).SubjectName)
+    End Sub
 End Class

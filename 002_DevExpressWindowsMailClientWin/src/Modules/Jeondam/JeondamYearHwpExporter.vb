@@ -273,6 +273,12 @@ Namespace Modules.Jeondam
                 DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show(
                     "한글 변환 오류: " & ex.Message, "전담연간시간표 한글변환",
                     MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                ' Not handed to the viewer: close the hidden instance.
+                If hwp IsNot Nothing Then
+                    Try : hwp.Quit() : Catch : End Try
+                    hwp = Nothing
+                End If
             End Try
         End Sub
 

@@ -669,4 +669,10 @@ Public Class TimetableTests
             If 파일 <> "" Then File.Delete(파일)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub 말로고치기_실과를_1교시에_두지_말라면_과학이_아니라_실과를_막는다()
+        Dim 들은 = AiTalk.알아듣기("실과는 1교시에 두지 마", {"과", "과학", "실", "실과"})
+        Assert.Equal({"실과"}, 들은.과목금지교시.Keys.ToArray())
+    End Sub
 End Class

@@ -190,4 +190,24 @@ Public Class ChatTests
             fill.Dispose() : f.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub Push_HubClosedGoesBackToPolling_AndAWakeRestartIsPushAgain()
+        Room(1)
+        ' As the chat window sleeps (Shutdown) and wakes (Shutdown, StartUp): IsPush picks the poll interval.
+        Dim t As New PushTransport(HubUrl)
+        Try
+            t.StartUp()
+            Assert.True(t.IsPush)
+            t.Shutdown()
+            Dim t0 = Date.Now
+            While t.IsPush AndAlso (Date.Now - t0).TotalSeconds < 5 : Thread.Sleep(50) : End While
+            Assert.False(t.IsPush)
+            t.Shutdown() : t.StartUp()
+            Thread.Sleep(1000)
+            Assert.True(t.IsPush)
+        Finally
+            t.Shutdown()
+        End Try
+    End Sub
 End Class

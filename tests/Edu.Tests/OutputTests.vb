@@ -250,6 +250,8 @@ Public Class OutputTests
                 {"id", "A-교사"}, {"jname", 교사}, {"sCount", "1과목"}, {"subject", "음악"}, {"gCount", "3학년"}, {"grade", "3학년"}, {"timeNum", "2"}, {"desc", ""}}})
             EduApiClient.TukPlanSave(AppSettings.gCity, AppSettings.gSchool, 해, "1학기", "A-교사", 교사, "t", "", New List(Of Dictionary(Of String, String)) From {
                 New Dictionary(Of String, String) From {{"day", "0"}, {"time", "0"}, {"subject", "음악"}, {"grade", "3"}, {"cls", "1"}, {"room", ""}}})
+            ' no grade events that week (the 학년행사 screens' 학사일정 sync puts 시업식 on 3/2, period 1)
+            EasyEduDb.Save학년행사(학년, Table("순번,날짜,요일,행사명,시작시간,종료시간,적용과목"))
             ' the specialist's annual timetable: 3-1 music twice in the first week
             EasyEduDb.SaveJeondamTeacher(교사, "연간", 해, "{""weeks"":[{""week"":1,""period"":""3. 2- 3. 6"",""days"":5,""mon"":[""음3-1""],""wed"":["""",""음3-1""]}],""totalDays"":5}")
             Dim 파일 = New JeondamSisupyoHwpExporter(AppSettings.GetBasePath(), 교사, 해).Export()

@@ -291,15 +291,8 @@ Partial Public Class YearTimetableForm
     Private Sub OnYearBtnClick(sender As Object, e As EventArgs)
         ' A new menu is built on every click, so the options always appear in the same order.
         Dim cms As New ContextMenuStrip
-        Dim menuFont As New Font("맑은 고딕", 10.0F)
-        cms.Font = menuFont
-        ' 메뉴가 닫히면 항목 클릭 처리 후 메뉴와 글꼴 해제
-        AddHandler cms.Closed, Sub()
-            BeginInvoke(CType(Sub()
-                                  cms.Dispose()
-                                  menuFont.Dispose()
-                              End Sub, MethodInvoker))
-        End Sub
+        메뉴닫히면정리(cms)
+        cms.Font = New Font("맑은 고딕", 10.0F)
 
         For Each opt In {"연간", "1학기", "2학기"}
             ' 람다 캡처용 로컬 변수

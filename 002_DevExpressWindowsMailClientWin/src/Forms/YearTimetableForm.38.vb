@@ -304,7 +304,7 @@ Partial Public Class YearTimetableForm
                     For i As Integer = 0 To cboSemester.Items.Count - 1
                         ' Matches on exact text; with no match the selection is unchanged, but the
                         ' view still switches to mode 0.
-                        If cboSemester.Items(i).Text = capOpt Then
+                        If cboSemester.Items(i).ToString() = capOpt Then
                             cboSemester.SelectedIndex = i
                             Exit For
                         End If

@@ -8,7 +8,7 @@ Imports DevExpress.WindowsMailClient.Win.Modules.Weekly
 Imports DevExpress.WindowsMailClient.Win.Services
 
 ''' <summary>
-''' Curriculum editing and related areas (issue 12), on grade 5 class 2 so no other test's grade is touched;
+''' Curriculum editing and related areas, on grade 5 class 2 so no other test's grade is touched;
 ''' each test removes what it stored.
 ''' </summary>
 Public Class CurriculumTests

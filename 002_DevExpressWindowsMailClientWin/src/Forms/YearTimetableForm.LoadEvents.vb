@@ -115,7 +115,7 @@ Namespace Forms
                                 Dim holChar As String = If(p < dayLabel.Length, dayLabel.Substring(p, 1), "")
                                 점유적기(rowIdx, c, DevExpress.WindowsMailClient.Win.Modules.YearTime.점유주체.공휴일, holChar, "공휴일 " & dayLabel, dateStr, p + 1)
 
-                                ' [CI-20] 보호: 사용자 편집 차단
+                                ' 보호: 사용자 편집 차단
                                 s.Cells(rowIdx, c).Locked = True
                             End If
                         Next
@@ -300,7 +300,7 @@ Namespace Forms
                         ' 점유 기록 (v2.0)
                         점유적기(rowIdx, c, DevExpress.WindowsMailClient.Win.Modules.YearTime.점유주체.행사, showVal, "학년행사 " & evtName, dateStr, p)
 
-                        ' [CI-20] 보호: 사용자 편집 차단
+                        ' 보호: 사용자 편집 차단
                         s.Cells(rowIdx, c).Locked = True
 
                         ' 통합적기 색상: 분리 OFF일 때 통합 스타일

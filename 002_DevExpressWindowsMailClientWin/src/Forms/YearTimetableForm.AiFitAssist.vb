@@ -252,7 +252,7 @@ Partial Public Class YearTimetableForm
 
 
     ''' <summary>요일 균등화 — 평준화 대상 행마다, 채운 칸이 가장 많은 요일(A)의 연속 채움 끝 칸을
-    '''  가장 적은 요일(B)의 연속 채움 다음 빈칸으로 한 칸씩 옮긴다(행당 최대 되살리기최대회).
+    '''  가장 적은 요일(B)의 연속 채움 다음 빈칸으로 한 칸씩 옮긴다(행당 최대 30회).
     '''  요일울타리가 켜져 있으면 요일별 기준 교시 대비 차이로 비교하고, 손댈요일에 지정된 요일만 대상으로 한다.
     '''  받을 요일에 같은 과목이 3칸 이상이 되거나 같은 과목이 연속 3칸이 되는 이동은 하지 않는다.
     '''  옮긴 결과는 [work]·[moves]에 기록한다.</summary>
@@ -262,8 +262,8 @@ Partial Public Class YearTimetableForm
                                levelRows As SortedSet(Of Integer))
         For Each row As Integer In levelRows ' 평준화 대상 행만
             Dim iter As Integer = 0
-            ' Each iteration moves at most one cell, so a row moves at most 되살리기최대 (30) cells.
-            While iter < 되살리기최대
+            ' Each iteration moves at most one cell, so a row moves at most 30 cells.
+            While iter < 30
                 iter += 1
 
                 Dim cnt() As Integer = New Integer(4) {}        ' 요일별 현재 채운 수
@@ -390,7 +390,7 @@ Partial Public Class YearTimetableForm
                 .Location = New Point(d.ClientSize.Width - 116, 9)}
             btnClose.ButtonStyle = DevExpress.XtraEditors.Controls.BorderStyles.HotFlat
             AddHandler btnClose.Click, Sub() d.Close()
-            Dim hint As New Label With {.AutoSize = True, .Location = New Point(CW_진, CW_창), _
+            Dim hint As New Label With {.AutoSize = True, .Location = New Point(16, 17), _
                 .ForeColor = Color.FromArgb(120, 130, 140), _
                 .Text = "짚어 주기만 합니다 — 고치려면 [인공지능 정렬]을 누르세요."}
             bottom.Controls.AddRange(New Control() {hint, btnClose})

@@ -222,10 +222,10 @@ Partial Public Class YearTimetableForm
             Next
         Next
         sb.AppendLine("④ 하루 최소 교시(" & minP & ") 미만인 날 = 전체 " & short4.Count & "일 · 그중 **이번에 우리가 건드린 날** " & shortModified.Count & "일 (이 값이 0이어야 통과)")
-        ' The list stops at 되살리기최대 entries, while the count above it covers all of them.
-        If short4.Count > 0 Then sb.AppendLine("   " & String.Join(", ", short4.Take(되살리기최대)))
+        ' The list stops at 30 entries, while the count above it covers all of them.
+        If short4.Count > 0 Then sb.AppendLine("   " & String.Join(", ", short4.Take(30)))
         sb.AppendLine("⑤ 같은 과목 연속 3교시 = 고치기 전 " & run3Before & "곳 → 후 " & shortNested.Count & "곳 (후가 0이어야 통과)")
-        If shortNested.Count > 0 Then sb.AppendLine("   " & String.Join(", ", shortNested.Take(되살리기최대)))
+        If shortNested.Count > 0 Then sb.AppendLine("   " & String.Join(", ", shortNested.Take(30)))
 
         '⑥ 한 주에 새로 넣은 칸 수 최대
         Dim weekCeilBestRow As Integer = -1

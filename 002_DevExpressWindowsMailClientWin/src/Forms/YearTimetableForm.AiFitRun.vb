@@ -26,7 +26,7 @@ Partial Public Class YearTimetableForm
                     ' Each UI step has its own Try, so a failed restyle does not stop the toast,
                     ' and a failed toast does not stop planning.
                     Try : ApplyCellStyles() : Catch : End Try
-                    Try : EduToast.Show(Me, "학교자율(학) " & samMovedN & "칸의 자리를 먼저 잡았습니다(학기말·한 자리)", MvMaxWidth) : Catch : End Try
+                    Try : EduToast.Show(Me, "학교자율(학) " & samMovedN & "칸의 자리를 먼저 잡았습니다(학기말·한 자리)", 1500) : Catch : End Try
                 End If
             End If
         Catch : End Try
@@ -70,7 +70,7 @@ Partial Public Class YearTimetableForm
             botBar.Dock = DockStyle.Bottom : botBar.Height = 56 : botBar.BackColor = Color.FromArgb(238, 243, 248)
             Dim btnApply As New Button()
             btnApply.Text = "적용" : btnApply.Size = New Size(110, 36)
-            btnApply.FlatStyle = FlatStyle.Flat : btnApply.BackColor = Color.FromArgb(BAND_H_CLOSED, 111, 180)
+            btnApply.FlatStyle = FlatStyle.Flat : btnApply.BackColor = Color.FromArgb(47, 111, 180)
             btnApply.ForeColor = Color.White
             btnApply.Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold)
             btnApply.TextAlign = ContentAlignment.MiddleCenter : btnApply.Cursor = Cursors.Hand
@@ -78,7 +78,7 @@ Partial Public Class YearTimetableForm
             Dim btnClose As New Button()
             btnClose.Text = "닫기" : btnClose.Size = New Size(96, 36)
             btnClose.FlatStyle = FlatStyle.Flat : btnClose.BackColor = Color.White
-            btnClose.ForeColor = Color.FromArgb(COL_WEEKLY_END, COL_WEEKLY_END, COL_WEEKLY_END)
+            btnClose.ForeColor = Color.FromArgb(90, 90, 90)
             btnClose.Font = New Font("맑은 고딕", 9.5F)
             btnClose.TextAlign = ContentAlignment.MiddleCenter : btnClose.Cursor = Cursors.Hand
             btnClose.FlatAppearance.BorderColor = Color.FromArgb(206, 212, 220)
@@ -91,7 +91,7 @@ Partial Public Class YearTimetableForm
             ' 기본시간표 조정 — 목록 손대지 않고 DialogResult.Retry로 창을 닫는다.
             Dim btnTune As New Button()
             btnTune.Text = "🛠 기본시간표 조정" : btnTune.Size = New Size(180, 36)
-            btnTune.FlatStyle = FlatStyle.Flat : btnTune.BackColor = Color.FromArgb(214, COL_WEEKLY_END, 40)
+            btnTune.FlatStyle = FlatStyle.Flat : btnTune.BackColor = Color.FromArgb(214, 90, 40)
             btnTune.ForeColor = Color.White
             btnTune.Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold)
             btnTune.TextAlign = ContentAlignment.MiddleCenter : btnTune.Cursor = Cursors.Hand : btnTune.Visible = False
@@ -106,8 +106,8 @@ Partial Public Class YearTimetableForm
             ' Keeps Close at the right edge and Apply 12px to its left. A second Resize handler
             ' further down positions the detail button.
             AddHandler botBar.Resize, Sub()
-                                          btnClose.Location = New Point(botBar.Width - btnClose.Width - CW_진, CW_즐)
-                                          btnApply.Location = New Point(btnClose.Left - btnApply.Width - 12, CW_즐)
+                                          btnClose.Location = New Point(botBar.Width - btnClose.Width - 16, 12)
+                                          btnApply.Location = New Point(btnClose.Left - btnApply.Width - 12, 12)
                                       End Sub
             botBar.Controls.Add(btnApply) : botBar.Controls.Add(btnClose) : botBar.Controls.Add(btnTune)
 
@@ -133,8 +133,8 @@ Partial Public Class YearTimetableForm
             lblNotice.Text = noticeText
             lblNotice.Visible = noticeText <> ""
             lblNotice.Font = New Font("맑은 고딕", 9.25F)
-            lblNotice.ForeColor = Color.FromArgb(COL_WEEKLY_END, 105, 120)
-            lblNotice.Padding = New Padding(CW_진, 6, CW_즐, 4)
+            lblNotice.ForeColor = Color.FromArgb(90, 105, 120)
+            lblNotice.Padding = New Padding(16, 6, 12, 4)
 
             ' ── 맨 아래줄: 하루 최소 교시. 값을 바꾸면 계획을 다시 짠다.
             Dim minBottomBar As New Panel()
@@ -143,7 +143,7 @@ Partial Public Class YearTimetableForm
             Dim lblMinPer As New Label()
             lblMinPer.Text = "하루 최소 교시" : lblMinPer.AutoSize = True
             lblMinPer.Location = New Point(18, 9) : lblMinPer.Font = New Font("맑은 고딕", 9.5F)
-            lblMinPer.ForeColor = Color.FromArgb(60, 75, COL_WEEKLY_END)
+            lblMinPer.ForeColor = Color.FromArgb(60, 75, 90)
             Dim cmbMinPer As New ComboBox()
             cmbMinPer.DropDownStyle = ComboBoxStyle.DropDownList : cmbMinPer.Width = 78
             cmbMinPer.Location = New Point(126, 5) : cmbMinPer.Font = New Font("맑은 고딕", 9.5F)
@@ -272,7 +272,7 @@ Partial Public Class YearTimetableForm
             lvPlan.Columns.Add("총계", 92, HorizontalAlignment.Right)
 
             Dim bushlCol As Color = Color.FromArgb(200, 60, 40)
-            Dim haksuCol As Color = Color.FromArgb(되살리기최대, 140, COL_WEEKLY_START)
+            Dim haksuCol As Color = Color.FromArgb(30, 140, 70)
             Dim bandBg As Color = Color.FromArgb(255, 251, 214)
             Dim semAnyDiff As Boolean = False
             Dim semUnmet As New List(Of String)
@@ -382,7 +382,7 @@ Partial Public Class YearTimetableForm
                     r5.SubItems(vi + 1).ForeColor = If(adjFrozen(vi) <> 0, AiFitDiffColor(adjFrozen(vi)), haksuCol)
                 Next
                 r5.SubItems(adjFrozen.Count + 1).ForeColor = If(adjSum <> 0, AiFitDiffColor(adjSum), haksuCol)
-                r5.SubItems(0).ForeColor = Color.FromArgb(COL_WEEKLY_END, 105, 120)
+                r5.SubItems(0).ForeColor = Color.FromArgb(90, 105, 120)
                 lvPlan.Items.Add(r1) : lvPlan.Items.Add(r2) : lvPlan.Items.Add(r3) : lvPlan.Items.Add(r4) : lvPlan.Items.Add(r5)
             Next
 
@@ -406,7 +406,7 @@ Partial Public Class YearTimetableForm
                 anDiffs.Add(dY) : anFrozen.Add(dZ)
                 ' The big-gap test uses the current count, not the after-fit count. A subject the
                 ' plan would fix is still flagged, and -3 counts the same as +3.
-                If Math.Abs(dY) >= 되살리기최대 Then bigDiffSubjects.Add(SubjFull(s) & "(" & If(dY > 0, "+", "") & dY.ToString() & ")")
+                If Math.Abs(dY) >= 30 Then bigDiffSubjects.Add(SubjFull(s) & "(" & If(dY > 0, "+", "") & dY.ToString() & ")")
                 anCX.Add(kx.ToString()) : anCY.Add(ky.ToString())
                 anCZ.Add(If(dY <> 0, If(dY > 0, "+", "") & dY.ToString(), "0")) : anCA.Add(kz.ToString())
                 anCB.Add(If(dZ <> 0, If(dZ > 0, "+", "") & dZ.ToString(), "0"))
@@ -433,7 +433,7 @@ Partial Public Class YearTimetableForm
                 amR5.SubItems(ai + 1).ForeColor = If(anFrozen(ai) <> 0, AiFitDiffColor(anFrozen(ai)), haksuCol)
             Next
             amR5.SubItems(anFrozen.Count + 1).ForeColor = If(annAdjSum <> 0, AiFitDiffColor(annAdjSum), haksuCol)
-            amR5.SubItems(0).ForeColor = Color.FromArgb(COL_WEEKLY_END, 105, 120)
+            amR5.SubItems(0).ForeColor = Color.FromArgb(90, 105, 120)
             lvPlan.Items.Add(amR1) : lvPlan.Items.Add(amR2) : lvPlan.Items.Add(amR3) : lvPlan.Items.Add(amR4) : lvPlan.Items.Add(amR5)
 
             ' Widens each column to its widest text, with the header measured in bold, plus 18px.
@@ -476,11 +476,11 @@ Partial Public Class YearTimetableForm
             Dim lvHead As New Label()
             lvHead.Dock = DockStyle.Top : lvHead.Height = 34 : lvHead.Text = "  변경할 칸 (학기말부터)"
             lvHead.Font = New Font("맑은 고딕", fsH) : lvHead.ForeColor = Color.White
-            lvHead.BackColor = Color.FromArgb(BAND_H_CLOSED, 111, 180) : lvHead.TextAlign = ContentAlignment.MiddleLeft
+            lvHead.BackColor = Color.FromArgb(47, 111, 180) : lvHead.TextAlign = ContentAlignment.MiddleLeft
             Dim planHead As New Label()
             planHead.Dock = DockStyle.Top : planHead.Height = 34 : planHead.Text = "  과목별 시수 (기준 · 현재 · 맞춤 후)"
             planHead.Font = New Font("맑은 고딕", fsH) : planHead.ForeColor = Color.White
-            planHead.BackColor = Color.FromArgb(BAND_H_CLOSED, 111, 180) : planHead.TextAlign = ContentAlignment.MiddleLeft
+            planHead.BackColor = Color.FromArgb(47, 111, 180) : planHead.TextAlign = ContentAlignment.MiddleLeft
 
             ' ── 요약·안내 바 ──
             If movePlan.Count = 0 AndAlso tailMoves.Count = 0 Then btnApply.Enabled = False
@@ -496,22 +496,22 @@ Partial Public Class YearTimetableForm
             ' Priority order is big gaps first, then unmet semester values, then a group that is
             ' off only by semester, then all matched.
             If bigDiffSubjects.Count > 0 Then
-                topWarnText = "  ⚠  " & String.Join(", ", bigDiffSubjects) & " — 기준과 " & 되살리기최대 & "시간 이상 차이. 아래 [🛠 기본시간표 조정]을 눌러 주당 배당을 고치세요."
-                topWarnFg = Color.FromArgb(170, 40, 되살리기최대)
+                topWarnText = "  ⚠  " & String.Join(", ", bigDiffSubjects) & " — 기준과 " & 30 & "시간 이상 차이. 아래 [🛠 기본시간표 조정]을 눌러 주당 배당을 고치세요."
+                topWarnFg = Color.FromArgb(170, 40, 30)
                 topWarnBg = Color.FromArgb(253, 236, 232)
             ElseIf semAnyDiff Then
                 topWarnText = "  ⚠  아직 안 맞은 과목: " & String.Join(", ", semUnmet)
-                topWarnFg = Color.FromArgb(170, 40, 되살리기최대)
+                topWarnFg = Color.FromArgb(170, 40, 30)
                 topWarnBg = Color.FromArgb(253, 236, 232)
             ElseIf bsjSemOnly Then
                 ' This branch needs an annual group total of 0, so semester 2 is the mirror of
                 ' semester 1 and one magnitude describes both.
                 topWarnText = "  ✓  시수 맞춤 완료  —  통합(바·슬·즐)은 연간 정확, 학기 배분 ±" & Math.Abs(annCnt(1)) & "는 담임재량이라 정상"
-                topWarnFg = Color.FromArgb(CW_학자시간, 120, COL_WEEKLY_START)
+                topWarnFg = Color.FromArgb(20, 120, 70)
                 topWarnBg = Color.FromArgb(225, 245, 233)
             Else
                 topWarnText = "  ✓  1학기 0 · 2학기 0 · 1·2학기 합계 0  —  전 과목 기준시수 맞춤 완료"
-                topWarnFg = Color.FromArgb(CW_학자시간, 120, COL_WEEKLY_START)
+                topWarnFg = Color.FromArgb(20, 120, 70)
                 topWarnBg = Color.FromArgb(225, 245, 233)
             End If
             Dim lblTopWarn As New Label()
@@ -541,7 +541,7 @@ Partial Public Class YearTimetableForm
             ' "기본시간표 조정" 버튼 — 기준과 크게 어긋난 과목이 있을 때만 보인다.
             btnTune.Visible = bigDiffSubjects.Count > 0
             If btnTune.Visible Then
-                btnTune.Location = New Point(CW_학자시간, 10)
+                btnTune.Location = New Point(20, 10)
                 btnTune.BringToFront()
             End If
             lvHead.Text = "  변경할 칸 (학기말부터 · 참고용)"
@@ -570,8 +570,8 @@ Partial Public Class YearTimetableForm
             spread1.VerticalScrollBarPolicy = FarPoint.Win.Spread.ScrollBarPolicy.Never
             Try
                 Dim lackColor As Color = Color.FromArgb(198, 40, 40)
-                Dim overColor As Color = Color.FromArgb(COL_WEEKLY_MAX, 101, 192)
-                Dim evenColor As Color = Color.FromArgb(COL_WEEKLY_MAX, 115, 71)
+                Dim overColor As Color = Color.FromArgb(21, 101, 192)
+                Dim evenColor As Color = Color.FromArgb(21, 115, 71)
                 sheet1.ColumnCount = subjOrder.Count + 1
                 ' Rows 0–2 hold semester 1 and rows 3–5 semester 2, each as after-fit, baseline
                 ' and difference.
@@ -587,7 +587,7 @@ Partial Public Class YearTimetableForm
                 sheet1.ColumnHeader.Cells(0, subjOrder.Count).Text = "합계"
                 sheet1.Columns(subjOrder.Count).Width = 80
                 For i As Integer = 0 To sheet1.ColumnCount - 1
-                    sheet1.ColumnHeader.Cells(0, i).BackColor = Color.FromArgb(BAND_H_CLOSED, 111, 180)
+                    sheet1.ColumnHeader.Cells(0, i).BackColor = Color.FromArgb(47, 111, 180)
                     sheet1.ColumnHeader.Cells(0, i).ForeColor = Color.White
                     sheet1.ColumnHeader.Cells(0, i).Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold)
                     sheet1.ColumnHeader.Cells(0, i).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
@@ -659,8 +659,8 @@ Partial Public Class YearTimetableForm
             spread2.VerticalScrollBarPolicy = FarPoint.Win.Spread.ScrollBarPolicy.Never
             Try
                 Dim lackColor As Color = Color.FromArgb(198, 40, 40)
-                Dim overColor As Color = Color.FromArgb(COL_WEEKLY_MAX, 101, 192)
-                Dim evenColor As Color = Color.FromArgb(COL_WEEKLY_MAX, 115, 71)
+                Dim overColor As Color = Color.FromArgb(21, 101, 192)
+                Dim evenColor As Color = Color.FromArgb(21, 115, 71)
                 sheet2.ColumnCount = subjOrder.Count + 1
                 sheet2.RowCount = 3
                 sheet2.ColumnHeader.RowCount = 1
@@ -673,7 +673,7 @@ Partial Public Class YearTimetableForm
                 sheet2.ColumnHeader.Cells(0, subjOrder.Count).Text = "합계"
                 sheet2.Columns(subjOrder.Count).Width = 80
                 For i As Integer = 0 To sheet2.ColumnCount - 1
-                    sheet2.ColumnHeader.Cells(0, i).BackColor = Color.FromArgb(BAND_H_CLOSED, 111, 180)
+                    sheet2.ColumnHeader.Cells(0, i).BackColor = Color.FromArgb(47, 111, 180)
                     sheet2.ColumnHeader.Cells(0, i).ForeColor = Color.White
                     sheet2.ColumnHeader.Cells(0, i).Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold)
                     sheet2.ColumnHeader.Cells(0, i).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
@@ -726,12 +726,12 @@ Partial Public Class YearTimetableForm
             Dim btnDetail As New Button()
             btnDetail.Text = "자세히 ▾" : btnDetail.Size = New Size(110, 36)
             btnDetail.FlatStyle = FlatStyle.Flat : btnDetail.BackColor = Color.White
-            btnDetail.ForeColor = Color.FromArgb(60, COL_WEEKLY_END, 130)
+            btnDetail.ForeColor = Color.FromArgb(60, 90, 130)
             btnDetail.Font = New Font("맑은 고딕", 9.5F)
             btnDetail.TextAlign = ContentAlignment.MiddleCenter : btnDetail.Cursor = Cursors.Hand
             btnDetail.FlatAppearance.BorderColor = Color.FromArgb(190, 205, 220)
             botBar.Controls.Add(btnDetail)   ' 버튼은 botBar에
-            Dim positionDetailButton As VoidAction = Sub() btnDetail.Location = New Point(If(btnTune.Visible, btnTune.Right + 12, CW_학자시간), 10)
+            Dim positionDetailButton As VoidAction = Sub() btnDetail.Location = New Point(If(btnTune.Visible, btnTune.Right + 12, 20), 10)
             ' It is assigned just below, before the dialog is shown, so the click handler always
             ' finds it set.
             Dim applyDetailState As VoidAction
@@ -748,11 +748,11 @@ Partial Public Class YearTimetableForm
 
             ' ── 창 높이·위치: 화면 작업 영역 안, 아래쪽에 붙인다 ──
             dlg.Height = 740
-            ' Width is capped to the working area minus CW_진. Left prefers the owner's Left + 8
+            ' Width is capped to the working area minus 16. Left prefers the owner's Left + 8
             ' but is kept at least 8px inside both edges, e.g. a 0–1920 area with owner Left 1000
             ' and width 1140 gives 772.
             Dim fitSa As System.Drawing.Rectangle = Screen.FromControl(Me).WorkingArea
-            dlg.Width = Math.Min(dlg.Width, fitSa.Width - CW_진)
+            dlg.Width = Math.Min(dlg.Width, fitSa.Width - 16)
             dlg.Left = Math.Max(fitSa.Left + 8, Math.Min(Me.Left + 8, fitSa.Right - dlg.Width - 8))
             ' Anchors the dialog 8px above the bottom of the working area.
             dlg.Top = fitSa.Bottom - dlg.Height - 8

@@ -264,7 +264,7 @@ Partial Public Class YearTimetableForm : Inherits EduXtraForm
                         If expected = "창" AndAlso AppSettings.gChangcheSplit Then expected = "자"
                         If nowText <> expected Then
                             reverted += 1
-                            If Not (reverted > CW_학자시간) Then sb.AppendLine(String.Format("[저장검사-칸] r{0} c{1} ({2}주): 옮긴 '{3}' → 다시 읽으니 '{4}' 🔴", mv.Row, mv.Col, mv.Week, mv.After, nowText))
+                            If Not (reverted > 20) Then sb.AppendLine(String.Format("[저장검사-칸] r{0} c{1} ({2}주): 옮긴 '{3}' → 다시 읽으니 '{4}' 🔴", mv.Row, mv.Col, mv.Week, mv.After, nowText))
                         End If
                     Next
                     sb.AppendLine(String.Format("[저장검사-칸] 되돌아간 칸 {0}/{1}", reverted, plan.Count))

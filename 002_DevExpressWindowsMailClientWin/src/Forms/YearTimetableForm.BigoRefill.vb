@@ -409,7 +409,7 @@ Partial Public Class YearTimetableForm
             Dim ptR2 = Me.PointToClient(Spread.PointToScreen(New Point(박스.Right, 임Top)))
             Dim rowH As Integer = ptR2.Y - ptR.Y
             ' Height is rowH minus 5, clamped to 15..24. rowH 26 gives 21, and rowH 12 gives 15.
-            Dim 목표H As Integer = Math.Max(CW_동, Math.Min(24, rowH - 5))
+            Dim 목표H As Integer = Math.Max(15, Math.Min(24, rowH - 5))
             If btnBigoRefill.Height <> 목표H Then
                 btnBigoRefill.Height = 목표H
                 Try

@@ -112,12 +112,12 @@ Namespace Forms
                         If s.Cells(r, targetC).Tag IsNot Nothing Then t = s.Cells(r, targetC).Tag.ToString()
                         If 입학초기보호(t) Then Continue For
 
-                        ' Offsets 0–1 take 자 or 창 until CW_학자시간 cells are used, then cycle 바, 슬,
+                        ' Offsets 0–1 take 자 or 창 until 20 cells are used, then cycle 바, 슬,
                         ' 즐. Both counters run across all days, so the cycle continues from one
                         ' day into the next.
                         If off < 2 Then
                             ' 학자: 20A 고정 (창체변환 제외)
-                            If 학자시간Count < CW_학자시간 Then
+                            If 학자시간Count < 20 Then
                                 s.Cells(r, targetC).Value = If(AppSettings.gChangcheSplit, "자", "창")
                                 학자시간Count += 1
                             Else
@@ -387,7 +387,7 @@ Namespace Forms
                 Dim vBorderBoth  As New ComplexBorder(lineC, noneC, lineC, noneC)
                 ' Day blocks are 10 columns wide starting at 8. COL_BIGO is the last divider and
                 ' also gets a right line.
-                Dim dividerCols  As Integer() = {8, 18, COL_WED, COL_THU, COL_FRI, COL_SAT, COL_WEEKLY_START, 88, COL_BIGO}
+                Dim dividerCols  As Integer() = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI, COL_SAT, COL_WEEKLY_START, 88, COL_BIGO}
                 For Each c As Integer In dividerCols
                     If c < 0 OrElse c >= s.ColumnCount Then Continue For
                     Dim isLast As Boolean = (c = COL_BIGO)
@@ -424,7 +424,7 @@ Namespace Forms
             Dim totalCount As Integer = 0
 
             ' Saturday is not summed. Each summary cell spans that day's 10 columns.
-            For Each startC As Integer In {8, 18, COL_WED, COL_THU, COL_FRI}
+            For Each startC As Integer In {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
                 Try : s.AddSpanCell(summaryRow, startC, 1, 10) : Catch : End Try
                 Dim dayCount As Integer = 0
 

@@ -85,7 +85,7 @@ Namespace Forms
         ''' Index i here is the first grid column for dayNames6(i). Monday starts at column 8 and
         ''' Tuesday at 18.
         ''' </summary>
-        Private dayCols As Integer() = {8, 18, COL_WED, COL_THU, COL_FRI, COL_SAT}
+        Private dayCols As Integer() = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI, COL_SAT}
         Private ReadOnly dayNames6() As String = {"월", "화", "수", "목", "금", "토"}
         Private subjects12 As String() = {"국어", "수학", "바생", "슬생", "즐생", "창체"}
         Private subjects34 As String() = {"국어", "사회", "도덕", "수학", "과학", "체육", "음악", "미술", "영어", "창체"}

@@ -232,19 +232,19 @@ Partial Public Class YearTimetableForm
 
     ' 도구 모드 버튼들을 메뉴에 심는다
     Private Sub AddToolMenuItems(ctx As ContextMenuStrip, Optional includeSpecialGroup As Boolean = True)
-        Dim itSchedule = New ToolStripMenuItem("  학사일정 열기") With {.ForeColor = Color.FromArgb(되살리기최대, 80, 160)}
+        Dim itSchedule = New ToolStripMenuItem("  학사일정 열기") With {.ForeColor = Color.FromArgb(30, 80, 160)}
         AddHandler itSchedule.Click, Sub(sender As Object, ev As EventArgs) Open학사일정폼()
         ctx.Items.Add(itSchedule)
 
-        Dim itHolidays As New ToolStripMenuItem("  공휴일 열기") With {.ForeColor = Color.FromArgb(되살리기최대, 80, 160)}
+        Dim itHolidays As New ToolStripMenuItem("  공휴일 열기") With {.ForeColor = Color.FromArgb(30, 80, 160)}
         AddHandler itHolidays.Click, Sub(sender As Object, ev As EventArgs) Open공휴일폼()
         ctx.Items.Add(itHolidays)
 
-        Dim itHangsa As New ToolStripMenuItem("  행사 열기") With {.ForeColor = Color.FromArgb(되살리기최대, 80, 160)}
+        Dim itHangsa As New ToolStripMenuItem("  행사 열기") With {.ForeColor = Color.FromArgb(30, 80, 160)}
         AddHandler itHangsa.Click, Sub(sender As Object, ev As EventArgs) Open학년행사폼()
         ctx.Items.Add(itHangsa)
 
-        Dim itSiksu As New ToolStripMenuItem("  시간배당 기본설정…") With {.ForeColor = Color.FromArgb(되살리기최대, 80, 160)}
+        Dim itSiksu As New ToolStripMenuItem("  시간배당 기본설정…") With {.ForeColor = Color.FromArgb(30, 80, 160)}
         AddHandler itSiksu.Click, Sub(sender As Object, ev As EventArgs)
                                       Try
                                           Using dlg As New GradePromiseForm()
@@ -263,7 +263,7 @@ Partial Public Class YearTimetableForm
 
         ' The label is fixed when the menu is built: it reads "끄기" if the preview is visible at
         ' that moment.
-        Dim itSisu As New ToolStripMenuItem("  시수 미리보기 " & If(sisuForm IsNot Nothing AndAlso sisuForm.Visible, "끄기", "켜기")) With {.ForeColor = Color.FromArgb(되살리기최대, 80, 160)}
+        Dim itSisu As New ToolStripMenuItem("  시수 미리보기 " & If(sisuForm IsNot Nothing AndAlso sisuForm.Visible, "끄기", "켜기")) With {.ForeColor = Color.FromArgb(30, 80, 160)}
         AddHandler itSisu.Click, Sub(sender As Object, ev As EventArgs)
                                      ToggleSisuForm()
                                      ' 방금 열렸으면 앞으로 가져오고 위치·요약 갱신

@@ -181,7 +181,7 @@ Namespace Forms
                     _끌기대상가능 = True
                     끌기표시갱신(pointB.Y, pointB.X, False, New Point(10, 10))
                     Dim swapMark As String = String.Format("맞바꾸기 출발={0}x{1} 대상={2}x{3} 복사={4}", _끌기그린출발.Width, _끌기그린출발.Height, _끌기그린대상.Width, _끌기그린대상.Height, _끌기복사)
-                    끌기표시갱신(pointB.Y, pointB.X, True, New Point(CW_즐, CW_즐))
+                    끌기표시갱신(pointB.Y, pointB.X, True, New Point(12, 12))
                     ' In copy mode the source rectangle must be 0x0, because only the target is
                     ' outlined.
                     Dim copyMark As String = String.Format("복사 출발={0}x{1}(0이어야) 대상={2}x{3} 복사={4}", _끌기그린출발.Width, _끌기그린출발.Height, _끌기그린대상.Width, _끌기그린대상.Height, _끌기복사)
@@ -190,7 +190,7 @@ Namespace Forms
                         ' Drop permission is worked out from the owner check, so an owned cell
                         ' must give False.
                         _끌기대상가능 = 임자까닭(ctx._sheetView, ownedCells(0).Y, ownedCells(0).X) = ""
-                        끌기표시갱신(ownedCells(0).Y, ownedCells(0).X, False, New Point(CW_자, CW_자))
+                        끌기표시갱신(ownedCells(0).Y, ownedCells(0).X, False, New Point(14, 14))
                         ownedMark = String.Format("임자칸({0},{1}) 대상가능={2}(False여야) 테두리={3}x{4}", ownedCells(0).Y, ownedCells(0).X, _끌기대상가능, _끌기그린대상.Width, _끌기그린대상.Height)
                     End If
                     끌기표시지우기()

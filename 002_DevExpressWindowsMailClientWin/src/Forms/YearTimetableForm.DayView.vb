@@ -30,26 +30,24 @@ Partial Class YearTimetableForm
 
         ' 공휴일 — 크고 눈에 띄는 강조 배너 안내.
         If mvDate.Date >= Date.MinValue AndAlso holMap.ContainsKey(mvDate.Date) Then
-            ' The X and Y offsets here reuse CW_학자시간 (20) and CW_진 (16) as pixel values, so
-            ' changing those column constants also moves this banner and its text.
-            Dim hr As New Rectangle(CW_학자시간, y + 10, cw - 40, 40)
+            Dim hr As New Rectangle(20, y + 10, cw - 40, 40)
             FillRound(g, hr, 8, AppSettings.ClrHolidayBg, Color.FromArgb(238, 205, 205))
             Using fg As New SolidBrush(AppSettings.ClrHolidayFg)
-                g.DrawString("★ " & holMap(mvDate.Date), New Font("맑은 고딕", 13, FontStyle.Bold), fg, hr.X + CW_진, hr.Y + 9)
+                g.DrawString("★ " & holMap(mvDate.Date), New Font("맑은 고딕", 13, FontStyle.Bold), fg, hr.X + 16, hr.Y + 9)
             End Using
             Exit Sub
         End If
         Dim row As Integer = 0, idx As Integer = 0, c1 As Integer = 0
         ' A date with no grid row, such as one outside the school days, only shows a notice and
         ' adds no hit areas.
-        If Not GridLocOf(mvDate, row, idx, c1) Then g.DrawString("이 날짜는 수업일이 아닙니다.", New Font("맑은 고딕", 11), Brushes.Gray, 24, y + CW_진) : Exit Sub
+        If Not GridLocOf(mvDate, row, idx, c1) Then g.DrawString("이 날짜는 수업일이 아닙니다.", New Font("맑은 고딕", 11), Brushes.Gray, 24, y + 16) : Exit Sub
 
-        Dim x As Integer = CW_학자시간, w As Integer = cw - 40
-        ' Row height is the space left under the nav bar, after reserving COL_WEEKLY_START (70)
+        Dim x As Integer = 20, w As Integer = cw - 40
+        ' Row height is the space left under the nav bar, after reserving 70
         ' pixels, shared by _maxPeriods and clamped to 60..96. For example, h=800, y=50 and 6
         ' periods give (800-50-70)\6 = 113, which becomes 96. Max(1, …) keeps a zero period count
         ' from dividing by zero.
-        Dim rowH As Integer = Math.Min(96, Math.Max(60, (h - y - COL_WEEKLY_START) \ Math.Max(1, _maxPeriods))), gap As Integer = 8
+        Dim rowH As Integer = Math.Min(96, Math.Max(60, (h - y - 70) \ Math.Max(1, _maxPeriods))), gap As Integer = 8
         Dim fNum As New Font("맑은 고딕", 18, FontStyle.Bold), fSub As New Font("맑은 고딕", 14, FontStyle.Bold), fSmall As New Font("맑은 고딕", 10)
         Dim sf As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
         Dim t As Integer = 0

@@ -387,7 +387,7 @@ Partial Public Class YearTimetableForm
         Try
             If Spread IsNot Nothing AndAlso Not Spread.IsDisposed AndAlso Spread.EditMode Then Return True
             Dim c As Control = Me.ActiveControl
-            For i = 0 To CW_즐 - 1
+            For i = 0 To 12 - 1
                 If c Is Nothing Then Exit For
                 If TypeOf c Is TextBoxBase Then Return True
                 If TypeOf c Is MemoEdit Then Return True

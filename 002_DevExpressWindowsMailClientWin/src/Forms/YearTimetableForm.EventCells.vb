@@ -108,7 +108,7 @@ Partial Public Class YearTimetableForm
         _겹침알림함 = True
         Try
             Utils.EduMsg.Show(
-                Modules.Hangsa.HangsaBigyoConflict.안내문(_겹침목록, CW_동),
+                Modules.Hangsa.HangsaBigyoConflict.안내문(_겹침목록, 15),
                 "행사와 비교과가 겹칩니다",
                 MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Catch
@@ -123,9 +123,9 @@ Partial Public Class YearTimetableForm
                 Try : 겹침배너Panel.Visible = False : Catch : End Try
                 Return
             End If
-            ' The detail box passes 되살리기최대 where the automatic alert passes CW_동.
+            ' The detail box lists up to 30 overlaps where the automatic alert lists 15.
             Utils.EduMsg.Show(
-                Modules.Hangsa.HangsaBigyoConflict.안내문(_겹침목록, 되살리기최대),
+                Modules.Hangsa.HangsaBigyoConflict.안내문(_겹침목록, 30),
                 "행사와 비교과가 겹칩니다",
                 MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Catch

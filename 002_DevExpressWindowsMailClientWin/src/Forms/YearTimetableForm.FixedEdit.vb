@@ -95,7 +95,7 @@ Partial Public Class YearTimetableForm
             ' ===== 드래그 배너 =====
             Dim banner As New Panel With {.Dock = DockStyle.Top, .Height = 40, .BackColor = clrGreen, .Cursor = Cursors.SizeAll}
             Dim bannerLabel As New Label With {.Text = "전담 수업", .Font = New Font("맑은 고딕", 12, FontStyle.Bold),
-                .ForeColor = Color.White, .Location = New Point(CW_즐, 7), .AutoSize = True, .Cursor = Cursors.SizeAll}
+                .ForeColor = Color.White, .Location = New Point(12, 7), .AutoSize = True, .Cursor = Cursors.SizeAll}
             banner.Controls.Add(bannerLabel)
 
             ' 드래그로 팝업 이동
@@ -126,7 +126,7 @@ Partial Public Class YearTimetableForm
 
             Dim addLabel As Func(Of String, Integer, Label) =
                 Function(txt, ly) New Label With {
-                    .Text = txt, .Location = New Point(CW_학자시간, ly),
+                    .Text = txt, .Location = New Point(20, ly),
                     .AutoSize = False, .Size = New Size(lblW, 25),
                     .TextAlign = ContentAlignment.MiddleLeft
                 }
@@ -144,7 +144,7 @@ Partial Public Class YearTimetableForm
             ' === 날짜/교시 ===
             newEventForm.Controls.Add(New Label With {
                 .Text = "날짜:  " & dateInfo.DateStr & "  " & dateInfo.Period & "교시",
-                .Location = New Point(CW_학자시간, yv), .AutoSize = True,
+                .Location = New Point(20, yv), .AutoSize = True,
                 .Font = New Font("맑은 고딕", 10, FontStyle.Bold)
             })
             yv += 35
@@ -160,7 +160,7 @@ Partial Public Class YearTimetableForm
             yv += 35
             Dim lblInfo As New Label With {
                 .Text = "전담 시간표는 전담 선생님이 관리합니다.",
-                .Location = New Point(CW_학자시간, yv), .AutoSize = False,
+                .Location = New Point(20, yv), .AutoSize = False,
                 .Size = New Size(popW - 40, 24),
                 .TextAlign = ContentAlignment.MiddleLeft,
                 .Font = New Font("맑은 고딕", 9),
@@ -172,7 +172,7 @@ Partial Public Class YearTimetableForm
             ' ===== 하단 버튼 행 (2개) =====
             Dim btnShowFull As New Button With {
                 .Text = "전담연간시간표 보기", .Size = New Size(200, 34),
-                .Location = New Point(CW_학자시간, yv)
+                .Location = New Point(20, yv)
             }
             EasyEduDesign.ApplyBarButton(btnShowFull, clrGreen, Nothing)
             AddHandler btnShowFull.Click, Sub(s, e)
@@ -183,7 +183,7 @@ Partial Public Class YearTimetableForm
 
             Dim btnCanc As New Button With {
                 .Text = "닫  기", .Size = New Size(90, 34),
-                .Location = New Point(popW - 90 - CW_학자시간, yv)
+                .Location = New Point(popW - 90 - 20, yv)
             }
             EasyEduDesign.ApplyBarButton(btnCanc, Color.FromArgb(90, 100, 110), Nothing)
             AddHandler btnCanc.Click, Sub(s, e)
@@ -431,7 +431,7 @@ Partial Public Class YearTimetableForm
             Dim bannerLabel = New Label With {.Text = "고정시간 정보",
                                             .Font = New Font("맑은 고딕", 12, FontStyle.Bold),
                                             .ForeColor = Color.White,
-                .Location = New Point(CW_즐, 7), .AutoSize = True, .Cursor = Cursors.SizeAll}
+                .Location = New Point(12, 7), .AutoSize = True, .Cursor = Cursors.SizeAll}
             Banner.Controls.Add(bannerLabel)
             AddHandler Banner.MouseDown, Sub(s, e)
                                              If e.Button = MouseButtons.Left Then dragPoint = e.Location
@@ -474,13 +474,13 @@ Partial Public Class YearTimetableForm
                                 $"단원명: {matchRow("단원명").ToString()}" & Environment.NewLine &
                                 $"학습내용: {matchRow("학습내용").ToString()}"
             Dim lblInfo = New Label With {.Text = infoTxt,
-                                          .Location = New Point(CW_학자시간, 55),
+                                          .Location = New Point(20, 55),
                                           .AutoSize = True, .MaximumSize = New Size(500, 0),
                                           .Font = New Font("맑은 고딕", 10)}
             infoForm.Controls.Add(lblInfo)
 
             ' "고정 해제" + "닫기" 버튼
-            Dim yB = lblInfo.Bottom + CW_동
+            Dim yB = lblInfo.Bottom + 15
             ' The popup is at least 350 px wide, or 60 px wider than the text, whichever is
             ' larger.
             Dim pW = Math.Max(lblInfo.Right + 60, 350)

@@ -254,7 +254,7 @@ Namespace Forms
                         {System.DayOfWeek.Thursday, 3},
                         {System.DayOfWeek.Friday, 4}
                     }
-                    Dim dayColsDump As Integer() = New Integer() {8, 18, COL_WED, COL_THU, COL_FRI}
+                    Dim dayColsDump As Integer() = New Integer() {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
                     For Each row As DataRow In dt.Rows
                         Dim dateStr As String = row("날짜").ToString()
                         Dim period As Integer = Convert.ToInt32(row("교시"))
@@ -366,13 +366,13 @@ Namespace Forms
             ' 겹친 고정이 비켜난다 — 행사 셀은 덮어쓰지 않는다. 풀기 전에 곳수·내역을 안내하고,
             ' 확인하면 겹친 고정을 풀고, 취소면 중단한다.
             Dim conflictDetail As New StringBuilder()
-            For k As Integer = 0 To Math.Min(conflictCount, CW_즐) - 1
+            For k As Integer = 0 To Math.Min(conflictCount, 12) - 1
                 Dim cfX As EventFixedConflict = eventFixedConflicts(k)
                 conflictDetail.AppendLine("  · " & cfX.LocLabel _
                     & "  행사 「" & cfX.EventText & "」 ↔ 고정 「" & cfX.FixedText & "」")
             Next
-            If conflictCount > CW_즐 Then
-                conflictDetail.AppendLine("  … 외 " & (conflictCount - CW_즐) & "건")
+            If conflictCount > 12 Then
+                conflictDetail.AppendLine("  … 외 " & (conflictCount - 12) & "건")
             End If
             Dim concealLoc As String = If(conflictCount > 0, eventFixedConflicts(0).LocLabel, "")
             Dim konceal As DialogResult = EduMsg.Show(concealLoc & " 등 " & conflictCount & "곳이 학년행사와 겹쳐 고정을 풉니다." & vbCrLf & conflictDetail.ToString(),

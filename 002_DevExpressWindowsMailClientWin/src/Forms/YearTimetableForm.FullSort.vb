@@ -80,7 +80,7 @@ Namespace Forms
                 sortLog.AppendLine($"그리드: {sheet.RowCount}행 x {sheet.ColumnCount}열")
 
                 sortLog.AppendLine($"FrozenRow={sheet.FrozenRowCount} FrozenCol={sheet.FrozenColumnCount}")
-                sortLog.AppendLine($"COL: MON={8} TUE={18} WED={COL_WED} THU={COL_THU} FRI={COL_FRI} BIGO={COL_BIGO}")
+                sortLog.AppendLine($"COL: MON={COL_MON} TUE={COL_TUE} WED={COL_WED} THU={COL_THU} FRI={COL_FRI} BIGO={COL_BIGO}")
                 sortLog.AppendLine()
 
                 PopulateWeeklyDates(sheet)
@@ -397,7 +397,7 @@ Namespace Forms
                     If yr1Start = Date.MinValue Then yr1Start = New Date(defYear, 3, 3)
                     If yr1End = Date.MinValue Then yr1End = New Date(defYear, 7, 23)
                     If yr2Start = Date.MinValue Then yr2Start = New Date(defYear, 8, 18)
-                    If yr2End = Date.MinValue Then yr2End = New Date(defYear + 1, 2, CW_즐)
+                    If yr2End = Date.MinValue Then yr2End = New Date(defYear + 1, 2, 12)
                     If hakki = "연간" Then
                         If weekStart <> Date.MinValue AndAlso weekStart >= yr2Start Then
                             semStartDate = yr2Start : semEndDate = yr2End

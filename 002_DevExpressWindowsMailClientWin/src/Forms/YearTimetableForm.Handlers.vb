@@ -278,7 +278,7 @@ Namespace Forms
                 sb.AppendLine(String.Format("=== 전체정렬 후 3월 덤프  {0:HH:mm:ss}  ({1}학년 {2}반, hakki={3}) ===", DateTime.Now, thak, tban, hakki))
                 ' The day blocks are ten columns wide: Mon 8, Tue 18, Wed 28, Thu 38, Fri 48. Each
                 ' block is read for k = 0 to 9.
-                Dim cols() As Integer = {8, 18, COL_WED, COL_THU, COL_FRI}
+                Dim cols() As Integer = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
                 Dim dayNames() As String = {"월", "화", "수", "목", "금"}
                 ' Only rows 2 to 10 whose date text (column 2) begins with "3." are dumped. Empty
                 ' cells are shown as "·".

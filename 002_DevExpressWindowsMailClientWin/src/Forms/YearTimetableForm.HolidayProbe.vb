@@ -29,10 +29,9 @@ Namespace Forms
                 Dim sh As FarPoint.Win.Spread.SheetView = Spread.ActiveSheet
                 Dim bad As Integer = 0
                 Dim validSet As New HashSet(Of String)(validSubjects)
-                ' Each weekday block is 10 columns wide and the blocks sit 10 apart. The literals
-                ' 8 and 18 follow the same spacing as COL_WED, COL_THU and COL_FRI. For example,
+                ' Each weekday block is 10 columns wide and the blocks sit 10 apart. For example,
                 ' di=2 starts at 28 and covers columns 28 to 37.
-                Dim dayCols() As Integer = {8, 18, COL_WED, COL_THU, COL_FRI}
+                Dim dayCols() As Integer = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
                 Dim dt As DataTable = EasyEduDb.Get공휴일(thak)
                 sb.AppendLine($"공휴일 표 {dt.Rows.Count}건")
                 For Each r As DataRow In dt.Rows

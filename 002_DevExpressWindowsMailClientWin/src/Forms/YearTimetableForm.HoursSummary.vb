@@ -138,7 +138,7 @@ Partial Public Class YearTimetableForm
                         If fr Is Nothing Then fr = fe
                         Dim wE As Integer = TextRenderer.MeasureText(_창체합계병기, fe).Width
                         Dim wR As Integer = TextRenderer.MeasureText("창체(자/동/진)", fr).Width
-                        Dim w As Integer = Math.Max(wE, wR) + CW_자
+                        Dim w As Integer = Math.Max(wE, wR) + 14
                         If sheet.Columns(col).Width < w Then sheet.Columns(col).Width = w
                     Catch : End Try
                 Else
@@ -177,7 +177,7 @@ Partial Public Class YearTimetableForm
                             If fe Is Nothing Then fe = sheet.DefaultStyle.Font
                             If fe Is Nothing Then fe = fpHoursSummary.Font
                             Dim wE As Integer = TextRenderer.MeasureText(_창체기준병기합, fe).Width
-                            Dim w As Integer = wE + CW_자
+                            Dim w As Integer = wE + 14
                             If sheet.Columns(col).Width < w Then sheet.Columns(col).Width = w
                         Catch : End Try
                     End If

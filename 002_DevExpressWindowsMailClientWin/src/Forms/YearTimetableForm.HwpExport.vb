@@ -261,7 +261,7 @@ Namespace Forms
                         Dim 요약 As New List(Of String)
                         ' Day groups start 10 columns apart, and each checks six columns. For
                         ' example, the Wednesday group checks columns 28 to 33.
-                        For Each cc As Integer In New Integer() {8, 18, COL_WED, COL_THU, COL_FRI}
+                        For Each cc As Integer In New Integer() {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
                             Dim 행사 As Boolean = False, 방학 As Boolean = False
                             For d As Integer = 0 To 5
                                 Dim t0 As String = If(sh1.Cells(r, cc + d).Tag, "").ToString()
@@ -454,7 +454,7 @@ Namespace Forms
             colMap.Add("과학", 4) : colMap.Add("실과", 5) : colMap.Add("체육", 6) : colMap.Add("음악", 7)
             colMap.Add("미술", 8) : colMap.Add("영어", 9) : colMap.Add("바생", 10)
             colMap.Add("슬생", CW_슬) : colMap.Add("즐생", CW_즐) : colMap.Add("학자", CW_학자)
-            colMap.Add("통합", CW_통합) : colMap.Add("총계", 18)
+            colMap.Add("통합", CW_통합) : colMap.Add("총계", CW_계)
             ' Row 0 holds the subject names used as column headers, so data starts at row 1.
             For r As Integer = 1 To sh.RowCount - 1
                 Dim 라벨 As String = If(sh.Cells(r, 0).Value, "").ToString().Trim()

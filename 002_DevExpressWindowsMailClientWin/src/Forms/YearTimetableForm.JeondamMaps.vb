@@ -505,7 +505,7 @@ Partial Public Class YearTimetableForm
             '배지 숨김 후 토스트
             lblJeondamChangedBadge.Visible = False
             Try
-                EduToast.Show(Me, "전담 시간표를 반영했습니다 — 시수를 확인하세요", MvMaxWidth)
+                EduToast.Show(Me, "전담 시간표를 반영했습니다 — 시수를 확인하세요", 1500)
             Catch
             End Try
         Catch

@@ -82,7 +82,7 @@ Partial Public Class YearTimetableForm
                     If base(k) <> final(k) Then diffPos = k : Exit For
                 Next
                 If diffPos < 0 Then diffPos = shortLen
-                Dim a = Math.Max(0, diffPos - 되살리기최대)
+                Dim a = Math.Max(0, diffPos - 30)
                 sb.AppendLine("첫 차이 위치=" & diffPos)
                 sb.AppendLine("base: " & base.Substring(a, Math.Min(80, base.Length - a)))
                 sb.AppendLine("aftr: " & final.Substring(a, Math.Min(80, final.Length - a)))

@@ -448,7 +448,7 @@ Partial Public Class YearTimetableForm
             If _끌기칩.Text <> t Then _끌기칩.Text = t
             ' 칩 위치: 마우스에서 오른쪽으로 16, 위로 30.
             Dim p As System.Drawing.Point = box.PointToClient(Spread.PointToScreen(pt))
-            Dim 칩위치 As New System.Drawing.Point(p.X + CW_진, p.Y - 되살리기최대)
+            Dim 칩위치 As New System.Drawing.Point(p.X + 16, p.Y - 30)
             If _끌기칩.Location <> 칩위치 Then _끌기칩.Location = 칩위치
             If Not _끌기칩.Visible Then _끌기칩.Visible = True
             _끌기칩.BringToFront()

@@ -216,7 +216,7 @@ Partial Public Class YearTimetableForm
             sisuForm.AutoFitSize(Nothing)
             PositionSisuOverBand()
             ' 오른쪽 가장자리를 넘으면 폭을 더 줄인다.
-            Dim cap2 As Integer = Me.ClientSize.Width - sisuForm.Left - CW_즐
+            Dim cap2 As Integer = Me.ClientSize.Width - sisuForm.Left - 12
             ' The second pass runs only when more than 100 px remain. Otherwise the first-pass
             ' width stays.
             If cap2 > 100 AndAlso sisuForm.Width > cap2 Then
@@ -241,7 +241,7 @@ Partial Public Class YearTimetableForm
                                                                chkBaSeulJeul.Checked = AppSettings.gBaSeulJeulSplit
                                                            End If
                                                            If keys.Contains("창체분리") Then
-                                                               Win.Utils.EduToast.Show(Me, "창체 약속을 맞췄습니다 — 창을 다시 열면 완전히 적용됩니다", MvMaxWidth)
+                                                               Win.Utils.EduToast.Show(Me, "창체 약속을 맞췄습니다 — 창을 다시 열면 완전히 적용됩니다", 1500)
                                                            End If
                                                        Catch
                                                        End Try
@@ -261,7 +261,7 @@ Partial Public Class YearTimetableForm
                                        "이 단추는 급할 때나 자동 등록이 실패했을 때 쓰십시오.")
         Catch
         End Try
-        Try : Spread.SelectionBlockOptions = CW_자 : Catch : End Try
+        Try : Spread.SelectionBlockOptions = 14 : Catch : End Try
         Try : Spread.AutoClipboard = False : Catch : End Try
 
         Win.Utils.StartupTimer.Log("120 연간시간표", "── 화면에 뜸(Shown 끝)")
@@ -384,7 +384,7 @@ Partial Public Class YearTimetableForm
                     ' belong to the next year. If gYear does not parse, the current year is used.
                     ' An out-of-range month makes DateTime throw, and the inner Catch keeps the
                     ' rest of the calendar setup.
-                    SelectWeekOf(New DateTime(If(_mes >= 3, _ty, _ty + 1), _mes, CW_동))
+                    SelectWeekOf(New DateTime(If(_mes >= 3, _ty, _ty + 1), _mes, 15))
                 End If
                 ' 테스트용: 지정한 달로 주별 창을 연다.
                 Dim _wztest As String = Environment.GetEnvironmentVariable("EASYEDU_WEEKVIEWTEST")
@@ -404,14 +404,14 @@ Partial Public Class YearTimetableForm
 
 #Region "필터 줄 다듬기 + 단추 부드럽게"
     Private Sub TidyFilterBar()
-        Dim btnBG As Color = Color.FromArgb(BAND_H_CLOSED, 111, 180)
+        Dim btnBG As Color = Color.FromArgb(47, 111, 180)
         filterPanel.Height = 42
         For Each c As Control In filterPanel.Controls
             ' Each control has its own Try, so one failure does not stop styling the rest.
             Try
                 Dim b As Button = TryCast(c, Button)
                 If b IsNot Nothing Then
-                    b.Height = COL_WED
+                    b.Height = 28
                     b.Font = New Font("맑은 고딕", 9.0F, FontStyle.Bold)
                     Dim isViewBtn As Boolean = b Is btnViewDay OrElse b Is btnViewWeek OrElse b Is btnViewMonth OrElse b Is btnViewYear
                     ' The day/week/month/year view buttons keep their own colors. Only the other
@@ -424,7 +424,7 @@ Partial Public Class YearTimetableForm
                 ElseIf TypeOf c Is CheckBox Then
                     c.Height = 22
                 ElseIf TypeOf c Is Label Then
-                    c.Height = CW_학자시간
+                    c.Height = 20
                 End If
                 ' Centers each control in the 42 px bar. For example, a 22 px checkbox gets Top
                 ' 10.

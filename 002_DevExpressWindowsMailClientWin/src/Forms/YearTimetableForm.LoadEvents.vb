@@ -160,7 +160,7 @@ Namespace Forms
                 Dim dtEvt As DataTable = EasyEduDb.Get학년행사(thak)
 
                 ' 요일별 열 인덱스 매핑 (공휴일 루트와 동일)
-                Dim eventStartCols() As Integer = {8, 18, COL_WED, COL_THU, COL_FRI}
+                Dim eventStartCols() As Integer = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
                 Dim dowMap As New Dictionary(Of DayOfWeek, Integer) From {
                     {DayOfWeek.Monday, 0},
                     {DayOfWeek.Tuesday, 1},
@@ -353,7 +353,7 @@ Namespace Forms
                             Dim mo As Integer = CInt(m.Groups(1).Value)
                             Dim dd As Integer = CInt(m.Groups(2).Value)
                             ' 1~2월은 학년도 끝으로 보아 12월 뒤에 정렬
-                            Dim adjustedMo As Integer = If(mo <= 2, mo + CW_즐, mo)
+                            Dim adjustedMo As Integer = If(mo <= 2, mo + 12, mo)
                             ' The key is month*100+day, with January and February moved after
                             ' December. For example, 3.15 gives 315, 12.31 gives 1231, and 1.5
                             ' gives (1+12)*100+5 = 1305. Lines without a leading M.D( date get
@@ -536,10 +536,10 @@ Namespace Forms
             s.ColumnCount = 100   ' 열 확장
 
             ' 2행 8열 고정
-            s.FrozenRowCount = 2
+            s.FrozenRowCount = ROW_FROZEN
             ' The frozen area is the two header rows and columns 0 to 7, so period columns scroll
             ' while week labels stay visible.
-            s.FrozenColumnCount = 8
+            s.FrozenColumnCount = COL_FROZEN
 
             ' 열 너비 조절 (헤더 텍스트 표시용)
             s.Columns(0).Width = 35    ' 주

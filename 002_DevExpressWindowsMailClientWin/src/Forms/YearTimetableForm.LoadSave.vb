@@ -238,7 +238,7 @@ Partial Public Class YearTimetableForm
                     Dim sh = Spread.ActiveSheet
                     Dim lastR = sh.RowCount - 1
                     ' Day blocks start 10 columns apart: Monday 8, Tuesday 18, then 28, 38 and 48.
-                    Dim fcols() As Integer = {8, 18, COL_WED, COL_THU, COL_FRI}
+                    Dim fcols() As Integer = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
                     ApplyFixedTimeFromDb(sh, lastR, fcols)
                     ApplySubjectFixedTimeFromDb(sh, lastR, fcols)
                 End If
@@ -509,7 +509,7 @@ Partial Public Class YearTimetableForm
                 Dim 유령칸 As Integer = 유령글자청소(Spread.ActiveSheet)
                 If 유령칸 > 0 Then
                     If thak <= 2 Then Force통다시깔기()
-                    Try : EduToast.Show(Me, "과목이 아닌 글자 " & 유령칸 & "칸을 기본시간표 과목으로 되돌렸습니다", MvMaxWidth) : Catch : End Try
+                    Try : EduToast.Show(Me, "과목이 아닌 글자 " & 유령칸 & "칸을 기본시간표 과목으로 되돌렸습니다", 1500) : Catch : End Try
                 End If
                 안내띠갱신()
             End If

@@ -7,7 +7,7 @@ Namespace Forms
             Dim navH As Integer = DrawNavBar(g, CStr(mvDate.Year) & "년 " & CStr(mvDate.Month) & "월")
             Dim w As Integer = Math.Min(multiHost.ClientSize.Width, MvMaxWidth)
             Dim hTotal As Integer = multiHost.ClientSize.Height
-            Dim labelH As Integer = COL_WED
+            Dim labelH As Integer = 28
             Dim gridY As Integer = navH + labelH
             Dim firstOfMonth As Date = New Date(mvDate.Year, mvDate.Month, 1)
             ' Shifts the weekday so Monday is 0 and Sunday is 6. A Sunday (0) becomes 6 and a
@@ -87,7 +87,7 @@ Namespace Forms
                     ' and no hit regions.
                     If Not curMo Then Continue For
                     ' Chips start 28 px below the cell top so they clear the date label.
-                    Dim chipTop As Integer = cy + COL_WED
+                    Dim chipTop As Integer = cy + 28
                     ' A Saturday shows only its event chip and a holiday only its name. Neither
                     ' gets lesson chips or a day hit region.
                     If isSat Then
@@ -127,7 +127,7 @@ Namespace Forms
                         ' Chip height is the row height minus 30, split across the periods and
                         ' clamped to 15..22. With rowH 150 and 7 periods, 120 \ 7 = 17. Max(1, …)
                         ' avoids dividing by zero when there are no periods.
-                        Dim chipH As Integer = Math.Min(22, Math.Max(CW_동, (rowH - 되살리기최대) \ Math.Max(1, _maxPeriods)))
+                        Dim chipH As Integer = Math.Min(22, Math.Max(15, (rowH - 30) \ Math.Max(1, _maxPeriods)))
                         For p As Integer = 0 To _maxPeriods - 1
                             Dim eC As Integer = dcE + p
                             ' Period columns never run past the sheet's last column or into column
@@ -230,7 +230,7 @@ Namespace Forms
             ' Five day columns share the width left of the 46 px period column. With w 1046, each
             ' day is (1046 − 46) \ 5 = 200. Saturday is never shown here.
             Dim dayW As Integer = (w - pColW) \ 5
-            Dim dateH As Integer = 되살리기최대
+            Dim dateH As Integer = 30
             Dim gridY As Integer = navH + dateH
             ' At least 5 period rows are drawn, even when fewer periods exist.
             Dim pCount As Integer = Math.Max(5, _maxPeriods)
@@ -308,7 +308,7 @@ Namespace Forms
                         Continue For
                     End If
 
-                    Dim wkMetaRect As New Rectangle(chipRect.Right - 24, chipRect.Y + 4, CW_학자시간, CW_학자시간)
+                    Dim wkMetaRect As New Rectangle(chipRect.Right - 24, chipRect.Y + 4, 20, 20)
                     Using wsb As New SolidBrush(cellClr(1))
                         g.DrawString(SubjFull(subName), monF, wsb, chipRect.X + 10, chipRect.Y + 6)
                     End Using
@@ -345,7 +345,7 @@ Namespace Forms
                             ' If space runs short, the memo is dropped first. The lesson label is
                             ' dropped only if it alone cannot fit, so the content line keeps
                             ' priority.
-                            If weeklyTop + CW_학자시간 + lblH + memoH > chipBottom Then memoH = 0
+                            If weeklyTop + 20 + lblH + memoH > chipBottom Then memoH = 0
                             If weeklyTop + lblH + memoH > chipBottom Then lblH = 0
 
                             ' The 2 px gap applies only when both the label and the memo are
@@ -357,7 +357,7 @@ Namespace Forms
 
                             ' Content is drawn only if a 20 px line fits above the footer. After
                             ' drawing, the body moves down 22 px.
-                            If wcCont <> "" AndAlso weeklyTop + CW_학자시간 <= memoBottom Then
+                            If wcCont <> "" AndAlso weeklyTop + 20 <= memoBottom Then
                                 Using mcb As New SolidBrush(Color.FromArgb(60, 72, 88))
                                     g.DrawString(wcCont, pSubF, mcb,
                                                  New RectangleF(chipRect.X + 10, weeklyTop, weeklyTextW, 22), weeklyFmt)
@@ -367,7 +367,7 @@ Namespace Forms
 
                             ' The second text is skipped when it repeats the content or when less
                             ' than 16 px remains.
-                            If wcMemoH <> "" AndAlso wcMemoH <> wcCont AndAlso (memoBottom - weeklyTop) >= CW_진 Then
+                            If wcMemoH <> "" AndAlso wcMemoH <> wcCont AndAlso (memoBottom - weeklyTop) >= 16 Then
                                 Using wmb As New SolidBrush(Color.FromArgb(105, 116, 132))
                                     g.DrawString(wcMemoH, cmFont, wmb,
                                                  New RectangleF(chipRect.X + 10, weeklyTop, weeklyTextW, memoBottom - weeklyTop), weeklyFmt)

@@ -84,7 +84,7 @@ Partial Public Class YearTimetableForm
             ' ── 환경설정 버튼 등 추가 배치 ──
             Try
                 ' ── cboSubject 를 연간 버튼 오른쪽으로 이동 ──
-                cboSubject.Left = btnViewYear.Right + CW_진   ' 연간 버튼 오른쪽
+                cboSubject.Left = btnViewYear.Right + 16   ' 연간 버튼 오른쪽
 
                 ' ── 교과찾기 버튼: 너비 40 으로 고정 ──
                 Dim cx As Integer = cboSubject.Right + 6
@@ -176,7 +176,7 @@ Partial Public Class YearTimetableForm
         ' 타이틀
         Dim lblTitle As New Label With {
             .Text = "환경설정", .Font = New Font("맑은 고딕", 10.5F, FontStyle.Bold),
-            .ForeColor = Color.FromArgb(32, 87, 140), .AutoSize = True, .Location = New Point(CW_자, CW_즐)
+            .ForeColor = Color.FromArgb(32, 87, 140), .AutoSize = True, .Location = New Point(14, 12)
         }
         settingsPanel.Controls.Add(lblTitle)
 
@@ -199,10 +199,10 @@ Partial Public Class YearTimetableForm
             Dim lblNote As New Label With {
                 .Text = "기본시간표에서 정합니다", .AutoSize = True,
                 .Font = New Font("맑은 고딕", 8.5F), .ForeColor = Color.FromArgb(120, 130, 145),
-                .Location = New Point(COL_THU, py - CW_즐)
+                .Location = New Point(38, py - 12)
             }
             settingsPanel.Controls.Add(lblNote)
-            py += CW_자
+            py += 14
         Catch
         End Try
 
@@ -242,9 +242,9 @@ Partial Public Class YearTimetableForm
             Next
             For Each ctrl As Control In {lblEditHint, lblRefHint}
                 If ctrl Is Nothing Then Continue For
-                ' A hint stays visible only if its preferred right edge plus the CW_즐 margin fits
+                ' A hint stays visible only if its preferred right edge plus the 12 px margin fits
                 ' before the limit.
-                ctrl.Visible = ctrl.Left + ctrl.PreferredSize.Width + CW_즐 <= rightLimit
+                ctrl.Visible = ctrl.Left + ctrl.PreferredSize.Width + 12 <= rightLimit
             Next
         Catch
         End Try
@@ -325,8 +325,8 @@ Partial Public Class YearTimetableForm
     Private Function MakeViewBtn(text As String, x As Integer) As Button
         ' 일/주/월/연간 버튼: 모두 고정 너비
         Dim b = MakeFilterBtn(text, x)
-        ' '연간' 은 두 글자라 COL_SAT 너비, '일/주/월' 은 한 글자라 42 로 고정.
-        b.Width = If(text = "연간", COL_SAT, 42)
+        ' '연간' 은 두 글자라 58 너비, '일/주/월' 은 한 글자라 42 로 고정.
+        b.Width = If(text = "연간", 58, 42)
         Return b
     End Function
 
@@ -337,10 +337,10 @@ Partial Public Class YearTimetableForm
                 {0, btnViewYear}, {3, btnViewMonth}, {2, btnViewWeek}, {1, btnViewDay}}
             Dim b = kv.Value : If b Is Nothing Then Continue For
             If kv.Key = multiViewMode Then
-                b.BackColor = Color.FromArgb(COL_WED, 78, 128)
+                b.BackColor = Color.FromArgb(28, 78, 128)
                 b.ForeColor = Color.White
             Else
-                b.BackColor = Color.FromArgb(BAND_H_CLOSED, 111, 180)
+                b.BackColor = Color.FromArgb(47, 111, 180)
                 b.ForeColor = Color.White
             End If
         Next
@@ -378,7 +378,7 @@ Partial Public Class YearTimetableForm
         If vm IsNot Nothing Then
             Dim mi As Integer
             If Integer.TryParse(vm, mi) Then
-                If mi >= 1 AndAlso mi <= CW_즐 Then
+                If mi >= 1 AndAlso mi <= 12 Then
                     ' 3월 이후는 해당 학년 연도, 1월·2월은 다음 연도(연도+1)
                     Dim yYear As Integer = AppSettings.gYearInt
                     ' Months 3 and later fall in the school year Y; months 1 and 2 fall in Y+1.
@@ -521,7 +521,7 @@ Partial Public Class YearTimetableForm
         ElseIf tag = "event" Then
             ' 1,2학년이고 바슬즐 분리가 꺼져 있으면 바/슬/즐/통 은 통합 스타일
             If thak <= 2 AndAlso Not AppSettings.gBaSeulJeulSplit AndAlso (val = "바" OrElse val = "슬" OrElse val = "즐" OrElse val = "통") Then
-                Return {AppSettings.ClrTonghapBg, Color.FromArgb(BAND_H_CLOSED, 111, 180), Color.FromArgb(240, 214, 180)}
+                Return {AppSettings.ClrTonghapBg, Color.FromArgb(47, 111, 180), Color.FromArgb(240, 214, 180)}
             End If
             Return {AppSettings.ClrEventBg, AppSettings.ClrEventFg, Color.FromArgb(196, 220, 246)}
         ElseIf tag = "fixed" Then
@@ -531,9 +531,9 @@ Partial Public Class YearTimetableForm
         Else
             ' 빈셀 - 1,2학년 통합 시 바슬즐 과목은 통합 스타일
             If thak <= 2 AndAlso Not AppSettings.gBaSeulJeulSplit AndAlso (val = "바" OrElse val = "슬" OrElse val = "즐") Then
-                Return {AppSettings.ClrTonghapBg, Color.FromArgb(120, 80, 되살리기최대), Color.FromArgb(240, 214, 180)}
+                Return {AppSettings.ClrTonghapBg, Color.FromArgb(120, 80, 30), Color.FromArgb(240, 214, 180)}
             End If
-            Return {Color.White, Color.FromArgb(55, 60, COL_WEEKLY_START), Color.FromArgb(222, 228, 236)}
+            Return {Color.White, Color.FromArgb(55, 60, 70), Color.FromArgb(222, 228, 236)}
         End If
     End Function
 

@@ -243,7 +243,7 @@ Namespace Forms
                     Dim cc = CalCellColor("", mvDragVal)
                     ' The 96x26 drag chip is drawn with its top-left corner 48 px left of and 30
                     ' px above the cursor.
-                    Dim dr As New Rectangle(mvDragPt.X - COL_FRI, mvDragPt.Y - 되살리기최대, 96, 26)
+                    Dim dr As New Rectangle(mvDragPt.X - 48, mvDragPt.Y - 30, 96, 26)
                     FillRound(g, dr, 5, cc(0), cc(2))
                     Using bb As New SolidBrush(cc(1)), df As New Font("맑은 고딕", 10, FontStyle.Bold), dsf As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
                         g.DrawString(SubjFull(mvDragVal), df, bb, New RectangleF(dr.X, dr.Y, dr.Width, dr.Height), dsf)
@@ -261,8 +261,8 @@ Namespace Forms
                 ' The bar is at least 300 wide. For example, a 200 px label gives 200+68+24 = 292,
                 ' which is raised to 300.
                 Dim total As Integer = Math.Max(300, lw + 34 * 2 + 24)
-                mvPrevRect = New Rectangle(CW_자, 8, 34, 되살리기최대)
-                mvNextRect = New Rectangle(CW_자 + total - 34, 8, 34, 되살리기최대)
+                mvPrevRect = New Rectangle(14, 8, 34, 30)
+                mvNextRect = New Rectangle(14 + total - 34, 8, 34, 30)
                 Dim textRect As New RectangleF(mvPrevRect.Right, 6, mvNextRect.Left - mvPrevRect.Right, 32)
                 Using sf As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
                     Using af As New Font("맑은 고딕", 13, FontStyle.Bold), tb As New SolidBrush(Color.FromArgb(40, 60, 90))

@@ -172,7 +172,7 @@ Namespace Forms
 
             ' --- 기본시간표 미리보기 ---
             Dim lbl기본 As New Label With {
-                .Text = "기본시간표", .Location = New Point(CW_학자시간, CW_즐), .AutoSize = True,
+                .Text = "기본시간표", .Location = New Point(20, 12), .AutoSize = True,
                 .Font = New Font("맑은 고딕", 10.5F, FontStyle.Bold),
                 .ForeColor = Color.FromArgb(32, 87, 140)}
             host._dialogForm.Controls.Add(lbl기본)
@@ -211,12 +211,12 @@ Namespace Forms
             gv.Columns("pd").DefaultCellStyle.Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold)
             gv.Columns("pd").DefaultCellStyle.ForeColor = Color.FromArgb(90, 105, 120)
             gv.GridColor = Color.FromArgb(213, 221, 231)
-            ' 되살리기최대 (30) is used here as the header height and the row height in pixels.
-            gv.ColumnHeadersHeight = 되살리기최대
+            ' The header height and the row height are 30 pixels.
+            gv.ColumnHeadersHeight = 30
             gv.DefaultCellStyle.SelectionBackColor = Color.FromArgb(0, 151, 167)
             gv.DefaultCellStyle.SelectionForeColor = Color.White
             For Each row As DataGridViewRow In gv.Rows
-                row.Height = 되살리기최대
+                row.Height = 30
             Next
             Try
                 gv.ClearSelection()

@@ -187,7 +187,7 @@ Partial Public Class YearTimetableForm
 
         ' Grades 1 and 2 add index 10 plus 슬/즐. Grades 3–4 and 5+ differ only by index 5.
         If thak <= 2 Then
-            For Each idx In {10, CW_슬, CW_즐}
+            For Each idx In {CW_바, CW_슬, CW_즐}
                 Dim c As Integer = COL_WEEKLY_START + idx
                 If c < sv.ColumnCount Then sv.Columns(c).Visible = True
             Next

@@ -108,7 +108,7 @@ Partial Public Class YearTimetableForm
                 .Text = "학년행사 수정",
                 .Font = New Font("맑은 고딕", 12.0F, FontStyle.Bold),
                 .ForeColor = Color.White,
-                .Location = New Point(CW_즐, 7),
+                .Location = New Point(12, 7),
                 .AutoSize = True,
                 .Cursor = Cursors.SizeAll
             }
@@ -336,7 +336,7 @@ Partial Public Class YearTimetableForm
             popup.Controls.Add(btnCancel)
 
             ' 다이얼로그 총 크기 설정
-            popup.ClientSize = New Size(W, py + COL_WEEKLY_START)
+            popup.ClientSize = New Size(W, py + 70)
             ' Chrome and positioning must follow the final ClientSize: the round region is built
             ' from the current size, and the placement uses frm.Width and Height.
             ApplyPopupChrome(popup)
@@ -457,7 +457,7 @@ Partial Public Class YearTimetableForm
                 .Text = "비교과 수업",
                 .Font = New Font("맑은 고딕", 12.0F, FontStyle.Bold),
                 .ForeColor = Color.White,
-                .Location = New Point(CW_즐, 7),
+                .Location = New Point(12, 7),
                 .AutoSize = True,
                 .Cursor = Cursors.SizeAll
             }
@@ -582,7 +582,7 @@ Partial Public Class YearTimetableForm
 
             ' Width 90 with a 20 margin puts the button at x 390, ending at 480, mirroring the 20
             ' left margin of the first button.
-            Dim btnCancel As New Button With {.Text = "닫  기", .Size = New Size(COL_WEEKLY_END, 34), .Location = New Point(W - COL_WEEKLY_END - 20, py)}
+            Dim btnCancel As New Button With {.Text = "닫  기", .Size = New Size(90, 34), .Location = New Point(W - 90 - 20, py)}
             EasyEduDesign.ApplyBarButton(btnCancel, Color.FromArgb(90, 100, 110))
             AddHandler btnCancel.Click, Sub(s, e1args) popup.Close()
             popup.Controls.Add(btnCancel)

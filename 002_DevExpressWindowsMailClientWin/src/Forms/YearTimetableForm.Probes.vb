@@ -154,7 +154,7 @@ Partial Public Class YearTimetableForm
                 ' "8.1" and "8.2" are prefix matches, so rows such as "8.15" or "8.25" are
                 ' included as well.
                 If Not (col2.StartsWith("7.20") OrElse col2.StartsWith("8.1") OrElse col2.StartsWith("8.2")) Then Continue For
-                Dim line As New System.Text.StringBuilder(col2.PadRight(CW_자) & " | ")
+                Dim line As New System.Text.StringBuilder(col2.PadRight(14) & " | ")
                 For d As Integer = 0 To 4
                     ' Only the first six periods of each day are logged, whatever the number of
                     ' visible period columns. A blank cell is shown as "·" so positions stay
@@ -364,7 +364,7 @@ Partial Public Class YearTimetableForm
         If sheet Is Nothing Then Return ""
         ' This local array shadows the dayCols field. Each entry is the first period column of
         ' that weekday, so period k of day d is at dayCols(d) + k.
-        Dim dayCols() As Integer = {8, 18, COL_WED, COL_THU, COL_FRI}
+        Dim dayCols() As Integer = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
         Dim dayVal() As String = {"월", "화", "수", "목", "금"}
         ' The ampersand is replaced first. Otherwise the "&lt;" and "&gt;" produced after it would
         ' turn into "&amp;lt;" and "&amp;gt;". Concatenating with "" turns Nothing into an empty

@@ -114,7 +114,7 @@ Partial Public Class YearTimetableForm
                 Dim h As Integer = CInt(sv.Rows(r).Height)
                 ' 주요 행(0열/주/기간/tag/높이/visible)만 기록 — 관심대상
                 If perTxt = "" AndAlso tag = "" AndAlso v0 = "" AndAlso (Not vis) Then Continue For
-                sb.AppendLine($"r{r} h={h} vis={vis} tag={tag} wk={wkTxt} per={perTxt} v0={If(v0.Length > 되살리기최대, v0.Substring(0, 되살리기최대), v0)}")
+                sb.AppendLine($"r{r} h={h} vis={vis} tag={tag} wk={wkTxt} per={perTxt} v0={If(v0.Length > 30, v0.Substring(0, 30), v0)}")
             Next
             ' One file per source name in the startup folder, overwritten on each call; any error
             ' is swallowed.
@@ -144,7 +144,7 @@ Partial Public Class YearTimetableForm
             Dim minClassDate As Date = New Date(yr, 3, 2)    ' 시업식 (기본 3/2)
             Dim summerEndDate As Date = New Date(yr, 7, 24)   ' 여름방학식 (기본 7/24)
             Dim semester2StartDate As Date = New Date(yr, 8, 18) ' 2학기시작일 (기본 8/18)
-            Dim semester1EndDate As Date = New Date(yr + 1, 2, CW_즐) ' 학년 끝 (학년끝항목/겨울방학식)
+            Dim semester1EndDate As Date = New Date(yr + 1, 2, 12) ' 학년 끝 (학년끝항목/겨울방학식)
             Dim ThakEndDate As String = 학사일정계산기.학년끝항목(thak)
             Dim gradeEndDate As Date = Date.MinValue   '학년끝항목(학년말)
             Dim winterVacationDate As Date = Date.MinValue
@@ -194,7 +194,7 @@ Partial Public Class YearTimetableForm
 
             ' Start column of each weekday block, Monday to Friday; offset 0–4 picks the day, and
             ' each day owns 10 columns from there.
-            Dim sr As Integer() = {8, 18, COL_WED, COL_THU, COL_FRI}
+            Dim sr As Integer() = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
             Dim holidayDict As New Dictionary(Of String, String)
             Try
                 For Each hRow As DataRow In EasyEduDb.Get공휴일(thak).Rows
@@ -468,7 +468,7 @@ Partial Public Class YearTimetableForm
             ' The label spans columns 0–6, ahead of the first Monday cell at column 8.
             Try : s.AddSpanCell(p1, 0, 1, 7) : Catch : End Try
             s.Cells(p1, 0).Value = $"  1학기 수업일수 소계 {s1Days}일"
-            s.Cells(p1, 0).Font = semFont : s.Cells(p1, 0).ForeColor = Color.FromArgb(BAND_H_CLOSED, 111, 180)
+            s.Cells(p1, 0).Font = semFont : s.Cells(p1, 0).ForeColor = Color.FromArgb(47, 111, 180)
             For c1 As Integer = 0 To Math.Min(COL_BIGO, s.ColumnCount - 1)
                 ' Every column up to COL_BIGO gets the tag, but other routines read column 0 to
                 ' recognise and skip these rows.
@@ -500,7 +500,7 @@ Partial Public Class YearTimetableForm
                 s.AddRows(p2, 1)
                 Try : s.AddSpanCell(p2, 0, 1, 7) : Catch : End Try
                 s.Cells(p2, 0).Value = $"  2학기 수업일수 소계 {s2Days}일"
-                s.Cells(p2, 0).Font = semFont : s.Cells(p2, 0).ForeColor = Color.FromArgb(BAND_H_CLOSED, 111, 180)
+                s.Cells(p2, 0).Font = semFont : s.Cells(p2, 0).ForeColor = Color.FromArgb(47, 111, 180)
                 For c4 As Integer = 0 To Math.Min(COL_BIGO, s.ColumnCount - 1)
                     s.Cells(p2, c4).Tag = "summary" : s.Cells(p2, c4).BackColor = semBg
                 Next

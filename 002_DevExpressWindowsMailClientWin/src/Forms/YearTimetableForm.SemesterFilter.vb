@@ -91,7 +91,7 @@ Partial Public Class YearTimetableForm
 
                 s.Cells(insertAt, 0).Value = $"  1학기 수업일수 소계 {sem1Days}일"
                 s.Cells(insertAt, 0).Font = bandFont
-                s.Cells(insertAt, 0).ForeColor = Color.FromArgb(BAND_H_CLOSED, 111, 180)
+                s.Cells(insertAt, 0).ForeColor = Color.FromArgb(47, 111, 180)
                 s.Cells(insertAt, 0).Tag = "summary"
 
                 ' Paints up to COL_BIGO (98) or the last column, whichever is smaller.
@@ -116,7 +116,7 @@ Partial Public Class YearTimetableForm
 
                 s.Cells(insertAt2, 0).Value = $"  2학기 수업일수 소계 {sem2Days}일"
                 s.Cells(insertAt2, 0).Font = bandFont
-                s.Cells(insertAt2, 0).ForeColor = Color.FromArgb(BAND_H_CLOSED, 111, 180)
+                s.Cells(insertAt2, 0).ForeColor = Color.FromArgb(47, 111, 180)
                 s.Cells(insertAt2, 0).Tag = "summary"
 
                 For ci As Integer = 0 To Math.Min(COL_BIGO, s.ColumnCount - 1)
@@ -510,7 +510,7 @@ Partial Public Class YearTimetableForm
 
     ''' <summary>
     ''' 지금 창체 모드와 다른 옛 표기로 남은 칸 수를 센다.
-    ''' EASYEDU_OLDMARK=1이면 처음 CW_학자시간 칸까지 oldmark.log에 기록한다.
+    ''' EASYEDU_OLDMARK=1이면 처음 20칸까지 oldmark.log에 기록한다.
     ''' </summary>
     Private Function Count창체옛표기(s As SheetView) As Integer
         Dim cnt As Integer = 0
@@ -533,9 +533,9 @@ Partial Public Class YearTimetableForm
                         cnt += 1
                         Try
                             ' Logs only when the variable is exactly "1", and only the first
-                            ' CW_학자시간 (20) cells counted. The file is appended to and never
+                            ' 20 cells counted. The file is appended to and never
                             ' trimmed.
-                            If Environment.GetEnvironmentVariable("EASYEDU_OLDMARK") = "1" AndAlso cnt <= CW_학자시간 Then
+                            If Environment.GetEnvironmentVariable("EASYEDU_OLDMARK") = "1" AndAlso cnt <= 20 Then
                                 Dim gradeLabel = SafeGetText(s, ri, 1).Trim()
                                 Dim classLabel = SafeGetText(s, ri, 2).Trim()
                                 ' Columns from 8 are read as blocks of 10. For example, column 23

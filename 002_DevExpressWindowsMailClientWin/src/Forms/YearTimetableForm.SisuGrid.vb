@@ -240,7 +240,7 @@ Partial Public Class YearTimetableForm
         Dim COL_COUNT As Integer = order.Length + 1
         ' item() has exactly 11 entries and rows up to 10 are addressed directly, so this count
         ' must stay 11.
-        Dim ROW_COUNT As Integer = CW_슬
+        Dim ROW_COUNT As Integer = 11
 
         Dim s As New FarPoint.Win.Spread.SheetView
         s.SheetName = "시수보기"
@@ -575,7 +575,7 @@ Partial Public Class YearTimetableForm
                     End Try
                 Next
                 Try
-                    s.Cells(10, 0).ForeColor = Color.FromArgb(CW_동, 92, 142)
+                    s.Cells(10, 0).ForeColor = Color.FromArgb(15, 92, 142)
                 Catch
                 End Try
             End If
@@ -592,7 +592,7 @@ Partial Public Class YearTimetableForm
             If s.RowCount > 10 Then
                 Try
                     ' Set again because the label loop above overwrote row 10's label with gray.
-                    s.Cells(10, 0).ForeColor = Color.FromArgb(CW_동, 92, 142)
+                    s.Cells(10, 0).ForeColor = Color.FromArgb(15, 92, 142)
                 Catch
                 End Try
             End If

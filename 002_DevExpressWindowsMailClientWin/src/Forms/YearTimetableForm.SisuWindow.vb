@@ -378,16 +378,16 @@ Namespace Forms
                 lblShowSisu.Visible = 닫힘
                 If Not 닫힘 Then Exit Sub
 
-                Dim limitX As Integer = headerPanel.Width - CW_학자시간
-                ' For example, with btnHwp.Left 900 and CW_자 14, limitX is 886, and a 150 px label
+                Dim limitX As Integer = headerPanel.Width - 20
+                ' For example, with btnHwp.Left 900 and a 14 px gap, limitX is 886, and a 150 px label
                 ' lands at x = 736.
-                If btnHwp IsNot Nothing AndAlso btnHwp.Visible Then limitX = btnHwp.Left - CW_자
+                If btnHwp IsNot Nothing AndAlso btnHwp.Visible Then limitX = btnHwp.Left - 14
                 ' 신분 배지가 보이면 배지 왼쪽까지
                 Try
                     For Each ctl As Control In headerPanel.Controls
                         ' The badge is found by control name, and the smaller limit of button and
                         ' badge wins.
-                        If ctl.Name = "eduSinbunBadge" AndAlso ctl.Visible Then limitX = Math.Min(limitX, ctl.Left - CW_자) : Exit For
+                        If ctl.Name = "eduSinbunBadge" AndAlso ctl.Visible Then limitX = Math.Min(limitX, ctl.Left - 14) : Exit For
                     Next
                 Catch
                 End Try
@@ -441,19 +441,19 @@ Namespace Forms
                     headerLabel.Font = New System.Drawing.Font("맑은 고딕", 13, FontStyle.Bold)
                     headerLabel.Location = New Point(_hlLoc.X, 4)
                     Dim w As Integer = 300
-                    Try : w = TextRenderer.MeasureText(headerLabel.Text, headerLabel.Font).Width + CW_즐 : Catch : End Try
-                    headerLabel.Size = New Size(Math.Max(120, w), COL_THU)
+                    Try : w = TextRenderer.MeasureText(headerLabel.Text, headerLabel.Font).Width + 12 : Catch : End Try
+                    headerLabel.Size = New Size(Math.Max(120, w), 38)
                     If headerIdentityLabel IsNot Nothing Then
                         headerIdentityLabel.Font = New System.Drawing.Font("맑은 고딕", 9.5!)
                         headerIdentityLabel.Location = New Point(headerLabel.Right + 10, 4)
-                        headerIdentityLabel.Size = New Size(_hiSize.Width, COL_THU)
+                        headerIdentityLabel.Size = New Size(_hiSize.Width, 38)
                     End If
                     If btnHwp IsNot Nothing Then
                         ' The right edge stays fixed. For example, X 900 and width 60 keep the
                         ' edge at 960, so the 38 px square sits at X 922.
                         Dim rightEdge As Integer = _hwpLoc.X + _hwpSize.Width
-                        btnHwp.Size = New Size(COL_THU, COL_THU)
-                        btnHwp.Location = New Point(rightEdge - COL_THU, 4)
+                        btnHwp.Size = New Size(38, 38)
+                        btnHwp.Location = New Point(rightEdge - 38, 4)
                     End If
                 Else
                     '  펼침: 원래 모습으로

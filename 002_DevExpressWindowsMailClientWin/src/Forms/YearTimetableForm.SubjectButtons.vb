@@ -84,7 +84,7 @@ Partial Public Class YearTimetableForm
             ' Only whether note is empty is used. The toast always shows the same fixed text.
             Dim note As String = BsjCurriculumSync.SyncOnModeChange(
                 chkBaSeulJeul.Checked, AppSettings.gYear)
-            If note <> "" Then EduToast.Show(Me, "교육과정 자료를 새 모드에 맞췄습니다 (백업 후 반영)", MvMaxWidth)
+            If note <> "" Then EduToast.Show(Me, "교육과정 자료를 새 모드에 맞췄습니다 (백업 후 반영)", 1500)
         Catch
         End Try
 

@@ -174,8 +174,8 @@ Partial Public Class YearTimetableForm
                     If 교시수 = 0 OrElse 교시수 >= 하루최소 Then Continue For
 
                     Dim 시도 As Integer = 0
-                    ' A day is emptied one tail at a time, with at most CW_학자시간 attempts.
-                    While AiFitDayFilledCount(s, work, 주, 요일) > 0 AndAlso 시도 < CW_학자시간
+                    ' A day is emptied one tail at a time, with at most 20 attempts.
+                    While AiFitDayFilledCount(s, work, 주, 요일) > 0 AndAlso 시도 < 20
                         시도 += 1
                         Dim 끝칸 As Integer() = Nothing
                         For Each 칸 In slots

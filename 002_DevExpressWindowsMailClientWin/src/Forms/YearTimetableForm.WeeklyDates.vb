@@ -44,7 +44,7 @@ Namespace Forms
                         Try : s.RemoveSpanCell(clearRow, 0) : Catch : End Try
 
                         '  요일 헤더 병합 해제
-                        Dim dayCols As Integer() = {8, 18, COL_WED, COL_THU, COL_FRI, COL_SAT}
+                        Dim dayCols As Integer() = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI, COL_SAT}
                         For Each dc As Integer In dayCols
                             Try : s.RemoveSpanCell(clearRow, dc) : Catch : End Try
                         Next

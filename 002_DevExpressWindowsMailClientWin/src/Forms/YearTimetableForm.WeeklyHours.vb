@@ -494,8 +494,8 @@ Namespace Forms
             ' sides and no trailing gap. For example, grades 5–6 with 창체 not split have 13 items,
             ' so 13*34 + 8 - 2 = 448.
             Dim btnW As Integer = allItems.Count * 34 + 8 - 2
-            ' This fits one row of buttons: a 4 px top margin, a button height of 되살리기최대 (30) and
-            ' 4 px below. It does not follow that constant if it changes.
+            ' This fits one row of buttons: a 4 px top margin, a button height of 30 and
+            ' 4 px below.
             Dim btnH As Integer = 32 + 5 + 1  ' 32(버튼) + 1줄 + 여백
 
             ' 판넬 생성
@@ -521,7 +521,7 @@ Namespace Forms
                     btn.TextAlign = ContentAlignment.MiddleCenter
                     btn.Tag = info(1)
                     btn.Text = info(0)
-                    btn.Size = New Size(32, 되살리기최대)
+                    btn.Size = New Size(32, 30)
                     btn.Location = New Point(btnX, btnY)
                     ' 분류별 배경색, 흰 글자
                     Select Case info(2)

@@ -35,7 +35,7 @@ Partial Public Class YearTimetableForm
         b.Text = text
         b.FlatStyle = FlatStyle.Flat
         b.FlatAppearance.BorderSize = 0
-        b.BackColor = Color.FromArgb(BAND_H_CLOSED, 111, 180)
+        b.BackColor = Color.FromArgb(47, 111, 180)
         b.ForeColor = Color.White
         b.Font = New Font("맑은 고딕", 8.5F, FontStyle.Bold)
         b.TextAlign = ContentAlignment.MiddleCenter
@@ -222,11 +222,10 @@ Partial Public Class YearTimetableForm
             If didx <= 4 Then
                 Select Case didx
                     Case 0
-                        ' Monday and Tuesday use the literal columns 8 and 18. These must stay in
-                        ' step with cols in BuildWeeklyCards.
-                        t = 8
+                        ' These must stay in step with cols in BuildWeeklyCards.
+                        t = COL_MON
                     Case 1
-                        t = 18
+                        t = COL_TUE
                     Case 2
                         t = COL_WED
                     Case 3
@@ -318,7 +317,7 @@ Partial Public Class YearTimetableForm
         If _focusMonth > 0 Then
             btnMonthAll.Text = $"{_focusMonth}월만 ✕"
             btnMonthAll.Visible = True
-            btnMonthAll.BackColor = Color.FromArgb(BAND_H_CLOSED, 111, 180)
+            btnMonthAll.BackColor = Color.FromArgb(47, 111, 180)
             btnMonthAll.ForeColor = Color.White
         Else
             btnMonthAll.Visible = False
@@ -449,7 +448,7 @@ Partial Public Class YearTimetableForm
             Dim y As Integer = 10
             ' These are the first period columns for Monday to Friday, the same values
             ' SelectWeekOf uses.
-            Dim cols() As Integer = {8, 18, COL_WED, COL_THU, COL_FRI}
+            Dim cols() As Integer = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
             Dim dayNames() As String = {"월", "화", "수", "목", "금"}
 
             Dim title As New Label

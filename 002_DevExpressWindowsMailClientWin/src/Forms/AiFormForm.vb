@@ -218,18 +218,18 @@ Public Class AiFormForm
         Dim v As New List(Of String)
         ' prev is the first position not yet copied. Text between prev and each image is appended
         ' before that image's marker.
-        Dim prev = CType(doc, SubDocument).Range.Start.ToInt()
+        Dim prev = doc.Range.Start.ToInt()
         For k = 0 To imgs.Count - 1
             Dim at = imgs(k).Range.Start.ToInt()
-            If at > prev Then sb.Append(CType(doc, SubDocument).GetText(CType(doc, SubDocument).CreateRange(prev, at - prev)))
+            If at > prev Then sb.Append(doc.GetText(doc.CreateRange(prev, at - prev)))
             sb.Append(String.Format("[그림{0}]", k + 1))
             ' Max keeps prev from moving backwards if one image range ends before an earlier one.
             prev = System.Math.Max(prev, imgs(k).Range.End.ToInt())
             v.Add(그림base64(imgs(k).Image.NativeImage))
         Next
         ' 본문 끝까지 남은 글을 붙인다.
-        Dim rem2 = CType(doc, SubDocument).Range.End.ToInt() - prev
-        If rem2 > 0 Then sb.Append(CType(doc, SubDocument).GetText(CType(doc, SubDocument).CreateRange(prev, rem2)))
+        Dim rem2 = doc.Range.End.ToInt() - prev
+        If rem2 > 0 Then sb.Append(doc.GetText(doc.CreateRange(prev, rem2)))
         ' For text "글0", an image, then "글1", this returns ("글0[그림1]글1", [png1]). Item2(k) belongs
         ' to marker [그림k+1].
         Return Tuple.Create(sb.ToString().Trim(), v)

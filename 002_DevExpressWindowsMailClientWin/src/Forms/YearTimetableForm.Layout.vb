@@ -60,8 +60,7 @@ Partial Public Class YearTimetableForm
             If pairs.Count = 0 Then Return ""
 
             Dim tmpPath As String = System.IO.Path.Combine(GetBasePath(), "프로그램자료", "Temp", "연간시간표_종합시수표.html")
-            Dim html As String = Win.Modules.Output.SpreadHtmlBuilder.BuildMany(pairs, thak & "학년 " & AppSettings.반라벨(tban) & " 종합시수표", AppSettings.gSchool & "   ·   " & AppSettings.gYear & "학년도   ·   저장된 연간시간표 기준", tmpPath, "", Build양식선택바Html(), Nothing, -1, "")
-            Return html
+            Return Win.Modules.Output.SpreadHtmlBuilder.BuildMany(pairs, thak & "학년 " & AppSettings.반라벨(tban) & " 종합시수표", AppSettings.gSchool & "   ·   " & AppSettings.gYear & "학년도   ·   저장된 연간시간표 기준", tmpPath, "", Build양식선택바Html(), Nothing, -1, "")
         Catch
             Return ""
         End Try

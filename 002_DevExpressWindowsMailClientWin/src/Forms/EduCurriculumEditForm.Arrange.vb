@@ -19,7 +19,7 @@ Partial Public Class EduCurriculumEditForm
 
     ' ═══ 그리드 열 (데이터 컬럼만) ═══
 
-    ' ═══ 행삽입/행삭제 (#32) ═══
+    ' ═══ 행삽입/행삭제 ═══
 
     ''' <summary>
     ''' 2개창: 1학기 왼쪽 / 2학기 오른쪽으로 가로 분할, 3~4개창: 2×2
@@ -286,7 +286,7 @@ Partial Public Class EduCurriculumEditForm
         currentSubject = code
         currentSubjectName = CurriculumSampleMigrator.GetSubjectFullName(code)
 
-        ' ★ 진단 — 과목전환을 구간(load/undo/header)으로 쪼개 로그 + 측정. #61
+        ' ★ 진단 — 과목전환을 구간(load/undo/header)으로 쪼개 로그 + 측정.
         Dim swSw As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
         isLoading = True
         Try
@@ -309,7 +309,7 @@ Partial Public Class EduCurriculumEditForm
                 "ms · 내역: 자료로드 " & lAfterLoad & " · 되살리기준비 " & (lAfterUndo - lAfterLoad) & " · 머리글 " & (swSw.ElapsedMilliseconds - lAfterUndo) & " (ms)" & Environment.NewLine,
                 System.Text.Encoding.UTF8)
         Catch : End Try
-        ' 다른 창에 이 교육과정 바뀜 통보(BUS #130) — 연간시간표 등 교과시수 도우미 BTN 갱신용
+        ' 다른 창에 이 교육과정 바뀜 통보 — 연간시간표 등 교과시수 도우미 BTN 갱신용
         Try : EasyEduDb.Raise교육과정과목Changed(thak, currentSubjectName) : Catch : End Try
     End Sub
 
@@ -404,11 +404,11 @@ Partial Public Class EduCurriculumEditForm
         UpdateHeader()
         UpdateInfoPanel()
 
-        ' 다른 창에 이 교육과정 바뀜 통보(BUS #130) — 연간시간표 등 교과시수 도우미 BTN 갱신용
+        ' 다른 창에 이 교육과정 바뀜 통보 — 연간시간표 등 교과시수 도우미 BTN 갱신용
         Try : EasyEduDb.Raise교육과정과목Changed(thak, currentSubjectName) : Catch : End Try
     End Sub
 
-#Region "행삽입/행삭제 (#32 행삽입 + 행삭제)"
+#Region "행삽입/행삭제"
 
     Private Function CurDataCols() As Integer()
         ' 창체 subjects use a different set of data columns from other subjects.
@@ -487,7 +487,7 @@ Partial Public Class EduCurriculumEditForm
         Return ""
     End Function
 
-    ''' <summary>행 메뉴(행 삽입 위/아래·행삭제) 항목 글자 갱신 (#17).
+    ''' <summary>행 메뉴(행 삽입 위/아래·행삭제) 항목 글자 갱신.
     ''' 여러 줄 고르면 " N줄" 꼬리, 고른 줄이 모두 보호행이면 행삭제 비활성</summary>
     Private Sub 행메뉴글자갱신()
         ' Only _miDelete is checked, so the three menu items are assumed to be created together.
@@ -516,14 +516,14 @@ Partial Public Class EduCurriculumEditForm
         Return " " & rows.Count & "줄"
     End Function
 
-    ''' <summary>줄번호 표시 문자열 — 1열(콘텐츠) 평문값 우선, 비었으면 행번호. #4.1.5</summary>
+    ''' <summary>줄번호 표시 문자열 — 1열(콘텐츠) 평문값 우선, 비었으면 행번호.</summary>
     Private Function 줄표시(s As SheetView, r As Integer) As String
         Dim v = SafeGet(s, r, 0).Trim()
         ' The column 0 text is preferred. Blank text falls back to the row index.
         Return If(v <> "", v, r.ToString())
     End Function
 
-    ''' <summary>이름 받침 보고 "가/이" 조사 고르기. #4.1.8</summary>
+    ''' <summary>이름 받침 보고 "가/이" 조사 고르기.</summary>
     Private Function 조사이가(w As String) As String
         If String.IsNullOrEmpty(w) Then Return "가"
         Dim code As Integer = AscW(w(w.Length - 1))

@@ -145,7 +145,7 @@ Namespace Forms
             End Try
         End Sub
 
-        ''' <summary>#15 저장</summary>
+        ''' <summary>저장</summary>
         Private Function CurriculumGridToJson() As String
             If fpSpread.Sheets.Count = 0 Then Return "{}"
             Try
@@ -154,7 +154,7 @@ Namespace Forms
                 Fill창체영역빈칸()
             Catch
             End Try
-            ' #15 Option B: column mapping centralized in CurriculumGridJson.
+            ' Column mapping centralized in CurriculumGridJson.
             Return CurriculumGridJson.SheetToJson(fpSpread.ActiveSheet, 저장시작행(), -1)
         End Function
 

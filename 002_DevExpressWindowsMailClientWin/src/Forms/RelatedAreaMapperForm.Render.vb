@@ -235,7 +235,7 @@ Namespace Forms
 
                 Dim area As String = rw("관련영역1").ToString.Trim
                 sv.Rows(sheetRow).Visible = True
-                sv.Cells(sheetRow, 1).Value = rw("학기").ToString    ' No 열에 학기값 표시
+                sv.Cells(sheetRow, CH_HAKKI).Value = rw("학기").ToString    ' No 열에 학기값 표시
                 ' 관련영역 행 그루핑: prev 와 다르면 상단 border + 영역명, 같으면 빈 문자열
                 If prevArea Is Nothing OrElse area <> prevArea Then
                     ' 새 구간의 상단 border
@@ -245,36 +245,36 @@ Namespace Forms
                         Next
                     End If
                     If area <> "" Then
-                        sv.Cells(sheetRow, 2).Value = area
-                        sv.Cells(sheetRow, 2).Font = _chuAreaBoldFont
-                        sv.Cells(sheetRow, 2).ForeColor = Color.FromArgb(0, 0, 180)
+                        sv.Cells(sheetRow, CH_AREA).Value = area
+                        sv.Cells(sheetRow, CH_AREA).Font = _chuAreaBoldFont
+                        sv.Cells(sheetRow, CH_AREA).ForeColor = Color.FromArgb(0, 0, 180)
                     Else
-                        sv.Cells(sheetRow, 2).Value = "(미배정)"
-                        sv.Cells(sheetRow, 2).Font = _chuAreaItalicFont
-                        sv.Cells(sheetRow, 2).ForeColor = Color.Gray
+                        sv.Cells(sheetRow, CH_AREA).Value = "(미배정)"
+                        sv.Cells(sheetRow, CH_AREA).Font = _chuAreaItalicFont
+                        sv.Cells(sheetRow, CH_AREA).ForeColor = Color.Gray
                     End If
                     prevArea = area
                 Else
                     ' Repeated area names are blanked here and merged later by ApplyAreaNameSpans.
-                    sv.Cells(sheetRow, 2).Value = ""
+                    sv.Cells(sheetRow, CH_AREA).Value = ""
                 End If
-                sv.Cells(sheetRow, 3).Value = rw("날짜").ToString
+                sv.Cells(sheetRow, CH_DATE).Value = rw("날짜").ToString
                 ' 교과명 → 짧은 과목약식("체육1" → "체육")
-                sv.Cells(sheetRow, 4).Value = Vb6SubjectLabel(rw("교과명").ToString, If(cols Is Nothing OrElse Not cols.Contains("교과코드"), "", rw("교과코드").ToString))
-                sv.Cells(sheetRow, 5).Value = rw("단원명").ToString
-                sv.Cells(sheetRow, 6).Value = rw("차시").ToString
-                sv.Cells(sheetRow, 7).Value = rw("학습주제").ToString
+                sv.Cells(sheetRow, CH_SUBJ).Value = Vb6SubjectLabel(rw("교과명").ToString, If(cols Is Nothing OrElse Not cols.Contains("교과코드"), "", rw("교과코드").ToString))
+                sv.Cells(sheetRow, CH_UNIT).Value = rw("단원명").ToString
+                sv.Cells(sheetRow, CH_CHASI).Value = rw("차시").ToString
+                sv.Cells(sheetRow, CH_TOPIC).Value = rw("학습주제").ToString
                 ' 관련영역 3열
-                sv.Cells(sheetRow, 8).Value = rw("관련영역1").ToString
-                sv.Cells(sheetRow, 9).Value = rw("관련영역2").ToString
-                sv.Cells(sheetRow, 10).Value = rw("관련영역3").ToString
-                sv.Cells(sheetRow, 11).Value = rw("시수").ToString
-                sv.Cells(sheetRow, 12).Value = Convert.ToInt32(rw("id"))
-                sv.Cells(sheetRow, 13).Value = src
+                sv.Cells(sheetRow, CH_R1).Value = rw("관련영역1").ToString
+                sv.Cells(sheetRow, CH_R2).Value = rw("관련영역2").ToString
+                sv.Cells(sheetRow, CH_R3).Value = rw("관련영역3").ToString
+                sv.Cells(sheetRow, CH_SISU).Value = rw("시수").ToString
+                sv.Cells(sheetRow, CH_ID).Value = Convert.ToInt32(rw("id"))
+                sv.Cells(sheetRow, CH_SRC).Value = src
                 ' 핵심역량/활동내용/교과코드 → col 14~16
-                sv.Cells(sheetRow, 14).Value = If(cols Is Nothing OrElse Not cols.Contains("핵심역량"), "", rw("핵심역량").ToString)
-                sv.Cells(sheetRow, 15).Value = If(cols Is Nothing OrElse Not cols.Contains("활동내용"), "", rw("활동내용").ToString)
-                sv.Cells(sheetRow, 16).Value = If(cols Is Nothing OrElse Not cols.Contains("교과코드"), "", rw("교과코드").ToString)
+                sv.Cells(sheetRow, CH_ACH).Value = If(cols Is Nothing OrElse Not cols.Contains("핵심역량"), "", rw("핵심역량").ToString)
+                sv.Cells(sheetRow, CH_ACT).Value = If(cols Is Nothing OrElse Not cols.Contains("활동내용"), "", rw("활동내용").ToString)
+                sv.Cells(sheetRow, CH_CODE).Value = If(cols Is Nothing OrElse Not cols.Contains("교과코드"), "", rw("교과코드").ToString)
                 sv.Cells(sheetRow, ColumnMajorUnit).Value = If(cols Is Nothing OrElse Not cols.Contains("대단원"), "", rw("대단원").ToString)
                 sv.Cells(sheetRow, CH_PAGE).Value = If(cols Is Nothing OrElse Not cols.Contains("쪽수"), "", rw("쪽수").ToString)
                 sv.Cells(sheetRow, CH_MEMO).Value = If(cols Is Nothing OrElse Not cols.Contains("비고"), "", rw("비고").ToString)
@@ -304,9 +304,9 @@ Namespace Forms
                     Dim a3 As String = rw("관련영역3").ToString.Trim
                     ' Only slots equal to another non-empty slot turn red. For example,
                     ' ("A","B","A") colours columns 8 and 10.
-                    If a1 <> "" AndAlso (a1 = a2 OrElse a1 = a3) Then sv.Cells(sheetRow, 8).ForeColor = clrDupFont
-                    If a2 <> "" AndAlso (a2 = a1 OrElse a2 = a3) Then sv.Cells(sheetRow, 9).ForeColor = clrDupFont
-                    If a3 <> "" AndAlso (a3 = a1 OrElse a3 = a2) Then sv.Cells(sheetRow, 10).ForeColor = clrDupFont
+                    If a1 <> "" AndAlso (a1 = a2 OrElse a1 = a3) Then sv.Cells(sheetRow, CH_R1).ForeColor = clrDupFont
+                    If a2 <> "" AndAlso (a2 = a1 OrElse a2 = a3) Then sv.Cells(sheetRow, CH_R2).ForeColor = clrDupFont
+                    If a3 <> "" AndAlso (a3 = a1 OrElse a3 = a2) Then sv.Cells(sheetRow, CH_R3).ForeColor = clrDupFont
                 End If
             Next
 
@@ -377,30 +377,30 @@ Namespace Forms
                 sv.Rows(sheetRow).Height = 26
                 ' 첫 행에 선택된 영역명(nm) 표시, 나머지 행은 빈칸
                 If i = 0 Then
-                    sv.Cells(sheetRow, 2).Value = nm
-                    sv.Cells(sheetRow, 2).Font = _chuAreaBoldFont
-                    sv.Cells(sheetRow, 2).ForeColor = Color.FromArgb(0, 0, 180)
+                    sv.Cells(sheetRow, CH_AREA).Value = nm
+                    sv.Cells(sheetRow, CH_AREA).Font = _chuAreaBoldFont
+                    sv.Cells(sheetRow, CH_AREA).ForeColor = Color.FromArgb(0, 0, 180)
                 Else
-                    sv.Cells(sheetRow, 2).Value = ""
+                    sv.Cells(sheetRow, CH_AREA).Value = ""
                 End If
-                sv.Cells(sheetRow, 1).Value = rw("학기").ToString    ' No에 학기값 표시
-                sv.Cells(sheetRow, 3).Value = rw("날짜").ToString
+                sv.Cells(sheetRow, CH_HAKKI).Value = rw("학기").ToString    ' No에 학기값 표시
+                sv.Cells(sheetRow, CH_DATE).Value = rw("날짜").ToString
                 ' 교과명 → 짧은 과목약식
-                sv.Cells(sheetRow, 4).Value = Vb6SubjectLabel(rw("교과명").ToString, If(cols Is Nothing OrElse Not cols.Contains("교과코드"), "", rw("교과코드").ToString))
-                sv.Cells(sheetRow, 5).Value = rw("단원명").ToString
-                sv.Cells(sheetRow, 6).Value = rw("차시").ToString
-                sv.Cells(sheetRow, 7).Value = rw("학습주제").ToString
+                sv.Cells(sheetRow, CH_SUBJ).Value = Vb6SubjectLabel(rw("교과명").ToString, If(cols Is Nothing OrElse Not cols.Contains("교과코드"), "", rw("교과코드").ToString))
+                sv.Cells(sheetRow, CH_UNIT).Value = rw("단원명").ToString
+                sv.Cells(sheetRow, CH_CHASI).Value = rw("차시").ToString
+                sv.Cells(sheetRow, CH_TOPIC).Value = rw("학습주제").ToString
                 ' 관련영역 3열
-                sv.Cells(sheetRow, 8).Value = rw("관련영역1").ToString
-                sv.Cells(sheetRow, 9).Value = rw("관련영역2").ToString
-                sv.Cells(sheetRow, 10).Value = rw("관련영역3").ToString
-                sv.Cells(sheetRow, 11).Value = rw("시수").ToString
-                sv.Cells(sheetRow, 12).Value = Convert.ToInt32(rw("id"))
-                sv.Cells(sheetRow, 13).Value = rw("출처").ToString
+                sv.Cells(sheetRow, CH_R1).Value = rw("관련영역1").ToString
+                sv.Cells(sheetRow, CH_R2).Value = rw("관련영역2").ToString
+                sv.Cells(sheetRow, CH_R3).Value = rw("관련영역3").ToString
+                sv.Cells(sheetRow, CH_SISU).Value = rw("시수").ToString
+                sv.Cells(sheetRow, CH_ID).Value = Convert.ToInt32(rw("id"))
+                sv.Cells(sheetRow, CH_SRC).Value = rw("출처").ToString
                 ' 핵심역량/활동내용/교과코드 → col 14~16
-                sv.Cells(sheetRow, 14).Value = If(cols Is Nothing OrElse Not cols.Contains("핵심역량"), "", rw("핵심역량").ToString)
-                sv.Cells(sheetRow, 15).Value = If(cols Is Nothing OrElse Not cols.Contains("활동내용"), "", rw("활동내용").ToString)
-                sv.Cells(sheetRow, 16).Value = If(cols Is Nothing OrElse Not cols.Contains("교과코드"), "", rw("교과코드").ToString)
+                sv.Cells(sheetRow, CH_ACH).Value = If(cols Is Nothing OrElse Not cols.Contains("핵심역량"), "", rw("핵심역량").ToString)
+                sv.Cells(sheetRow, CH_ACT).Value = If(cols Is Nothing OrElse Not cols.Contains("활동내용"), "", rw("활동내용").ToString)
+                sv.Cells(sheetRow, CH_CODE).Value = If(cols Is Nothing OrElse Not cols.Contains("교과코드"), "", rw("교과코드").ToString)
                 sv.Cells(sheetRow, ColumnMajorUnit).Value = If(cols Is Nothing OrElse Not cols.Contains("대단원"), "", rw("대단원").ToString)
                 sv.Cells(sheetRow, CH_PAGE).Value = If(cols Is Nothing OrElse Not cols.Contains("쪽수"), "", rw("쪽수").ToString)
                 sv.Cells(sheetRow, CH_MEMO).Value = If(cols Is Nothing OrElse Not cols.Contains("비고"), "", rw("비고").ToString)
@@ -412,9 +412,9 @@ Namespace Forms
 
                 ' Column 8 always matches because of the filter. Columns 9 and 10 turn blue only
                 ' if they also hold the selected area.
-                If NormArea(rw("관련영역1").ToString) = tgtN Then sv.Cells(sheetRow, 8).ForeColor = Color.Blue
-                If NormArea(rw("관련영역2").ToString) = tgtN Then sv.Cells(sheetRow, 9).ForeColor = Color.Blue
-                If NormArea(rw("관련영역3").ToString) = tgtN Then sv.Cells(sheetRow, 10).ForeColor = Color.Blue
+                If NormArea(rw("관련영역1").ToString) = tgtN Then sv.Cells(sheetRow, CH_R1).ForeColor = Color.Blue
+                If NormArea(rw("관련영역2").ToString) = tgtN Then sv.Cells(sheetRow, CH_R2).ForeColor = Color.Blue
+                If NormArea(rw("관련영역3").ToString) = tgtN Then sv.Cells(sheetRow, CH_R3).ForeColor = Color.Blue
             Next
 
             ' ── 같은 영역 행 영역명 셀 병합 ──

@@ -225,7 +225,7 @@ Partial Public Class EduCurriculumEditForm
         AddHandler miMoveUp.Click, Sub() InvokeMoveUp()
         AddHandler miMoveDown.Click, Sub() InvokeMoveDown()
         AddHandler miInsert.Click, Sub() InvokeInsertRow()
-        AddHandler miInsertDown.Click, Sub() InsertRowBelow2()
+        AddHandler miInsertDown.Click, Sub() InvokeInsertRowBelow()
         AddHandler miDelete.Click, Sub() InvokeDeleteRow()
 
         Dim miTabSave As New ToolStripMenuItem("  저장(적용)")

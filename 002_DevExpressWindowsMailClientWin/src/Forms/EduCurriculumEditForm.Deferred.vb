@@ -136,7 +136,7 @@ Partial Public Class EduCurriculumEditForm
         ' This uses the FlushAction delegate rather than MethodInvoker. Like the others, it still
         ' runs the self-test later on the UI thread.
         BeginInvoke(New FlushAction(Sub()
-                                        Run130SelfTest()
+                                        RunSelfTest()
                                     End Sub))
     End Sub
 
@@ -161,7 +161,7 @@ Partial Public Class EduCurriculumEditForm
         OnInsertRow(Nothing, EventArgs.Empty)
     End Sub
 
-    Private Sub InsertRowBelow2()
+    Private Sub InvokeInsertRowBelow()
         InsertRowBelow()
     End Sub
 

@@ -211,7 +211,7 @@ Partial Public Class EduCurriculumEditForm
     End Function
 
     ' 행의 순번 자리 — 행 머리글과 같은 행 번호
-    Private Function __SEQD(row As Integer) As Integer
+    Private Function SeqRow(row As Integer) As Integer
         Return row
     End Function
 
@@ -250,7 +250,7 @@ Partial Public Class EduCurriculumEditForm
 #Region " 자가 점검 (환경변수로만 켜진다) "
 
     ' EASYEDU_130TEST — 과목 점검 결과를 130test.log 에 남긴다
-    Private Sub Run130SelfTest()
+    Private Sub RunSelfTest()
         Dim text As String
         Try
             text = RunSubjectAudit(thak)

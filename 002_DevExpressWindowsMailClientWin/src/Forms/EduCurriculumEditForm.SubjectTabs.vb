@@ -233,7 +233,7 @@ Namespace Forms
                                 ' which columns were painted. Each cell gets the colour of its row
                                 ' kind, taken from the SEQ value, and one colour is applied across
                                 ' the whole row.
-                                __rk = GetRowKind(__SEQD(row))
+                                __rk = GetRowKind(SeqRow(row))
                             Catch
                             End Try
                             For Each kv In bgMap

@@ -49,7 +49,7 @@ Partial Public Class EduCurriculumEditForm
         End Sub
     End Class
 
-    Friend NotInheritable Class DialogCloser2
+    Friend NotInheritable Class PyeongseongDialogCloser
         Public Dialog As Form
 
         Public Context As PyeongseongContext
@@ -57,7 +57,7 @@ Partial Public Class EduCurriculumEditForm
         ''' <summary>
         ''' Only Dialog is copied; Context must be assigned separately.
         ''' </summary>
-        Public Sub New(ByVal arg As DialogCloser2)
+        Public Sub New(ByVal arg As PyeongseongDialogCloser)
             If arg IsNot Nothing Then
                 Dialog = arg.Dialog
             End If

@@ -726,7 +726,7 @@ Namespace Forms
 
             Public Grid As System.Windows.Forms.DataGridView
 
-            Public Context As EduCurriculumEditForm.DialogCloser2
+            Public Context As EduCurriculumEditForm.PyeongseongDialogCloser
 
             Public Sub New(ByVal arg0 As BarPainter)
                 If arg0 IsNot Nothing Then

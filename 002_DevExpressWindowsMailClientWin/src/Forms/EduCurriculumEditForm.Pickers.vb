@@ -114,7 +114,7 @@ Namespace Forms
             ' row i.
             ctx.Rows = staged
 
-            Dim closer As New DialogCloser2(Nothing)
+            Dim closer As New PyeongseongDialogCloser(Nothing)
             closer.Context = ctx
             Using dlg As New Form
                 closer.Dialog = dlg

@@ -305,7 +305,7 @@ Namespace Forms
                     If colDanwon < sheet.ColumnCount Then sheet.Cells(ri, colDanwon).Value = r.MajorUnit
                     If colJuje < sheet.ColumnCount Then sheet.Cells(ri, colJuje).Value = r.Topic
                     If colCha < sheet.ColumnCount Then sheet.Cells(ri, colCha).Value = r.Lesson
-                    If colMok < sheet.ColumnCount Then sheet.Cells(ri, colMok).Value = r.Semester2
+                    If colMok < sheet.ColumnCount Then sheet.Cells(ri, colMok).Value = r.LearningGoal
                     If colHaek < sheet.ColumnCount Then sheet.Cells(ri, colHaek).Value = r.KeyPoint
                     Dim keys = New String() {r.Keyword1, r.Keyword2, r.Keyword3}
                     For k As Integer = 0 To 2

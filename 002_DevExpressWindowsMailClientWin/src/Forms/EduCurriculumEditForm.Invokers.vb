@@ -234,7 +234,7 @@ Partial Public Class EduCurriculumEditForm
         Public Property MajorUnit As String = ""
         Public Property Topic As String = ""
         Public Property Lesson As String = ""
-        Public Property Semester2 As String = ""
+        Public Property LearningGoal As String = ""
         Public Property KeyPoint As String = ""
         Public Property Keyword1 As String = ""
         Public Property Keyword2 As String = ""

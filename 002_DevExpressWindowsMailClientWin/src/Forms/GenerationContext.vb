@@ -486,7 +486,7 @@ Namespace Forms
                         .MajorUnit = row("de").ToString(),
                         .Topic = row("ju").ToString(),
                         .Lesson = row("cha").ToString(),
-                        .Semester2 = row("hal").ToString(),
+                        .LearningGoal = row("hal").ToString(),
                         .KeyPoint = row("haek").ToString(),
                         .Keyword1 = If(LessonGrid.Rows(i).Cells(5).Value, "").ToString().Trim(),
                         .Keyword2 = If(LessonGrid.Rows(i).Cells(6).Value, "").ToString().Trim(),

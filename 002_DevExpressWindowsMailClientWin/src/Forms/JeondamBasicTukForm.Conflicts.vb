@@ -17,7 +17,7 @@ Namespace Forms
             Try
                 Dim sv As SheetView = CType(sender, FpSpread).ActiveSheet
                 If e.KeyCode = Keys.Delete Then
-                    ' v1053 - 미리보기 중이면 막음(실수 방지)
+                    ' 미리보기 중이면 막음(실수 방지)
                     If 미리보기중이면막기() Then Return
                     If Not editAllowed Then
                         Return

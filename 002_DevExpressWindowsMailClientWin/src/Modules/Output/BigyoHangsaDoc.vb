@@ -3,7 +3,7 @@ Imports System.Text
 Imports DevExpress.WindowsMailClient.Win.Data
 
 Namespace Modules.Output
-''' <summary> OUT-50. 비교과 행사 — 학년별 행사. </summary>
+''' <summary> 비교과 행사 — 학년별 행사. </summary>
 Public Class BigyoHangsaDoc
 
     Private Class 줄

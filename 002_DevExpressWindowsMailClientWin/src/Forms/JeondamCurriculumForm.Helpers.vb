@@ -65,8 +65,8 @@ Partial Public Class JeondamCurriculumForm
         ''' <summary>
         ''' Only UnitIndex is copied; Form must be set after construction, or ScrollToUnit2 fails.
         ''' </summary>
-        Public Sub New(ByVal arg0 As ScrollToUnitHandler)
-            If arg0 IsNot Nothing Then UnitIndex = arg0.UnitIndex
+        Public Sub New(ByVal other As ScrollToUnitHandler)
+            If other IsNot Nothing Then UnitIndex = other.UnitIndex
         End Sub
 
         Friend Sub HandleScroll(ByVal sender As Object, ByVal ev As EventArgs)
@@ -105,11 +105,11 @@ Partial Public Class JeondamCurriculumForm
 
         Public Ban2 As Integer
 
-        Public Sub New(ByVal arg0 As AssignMatchState)
-            If arg0 IsNot Nothing Then
-                Code2 = arg0.Code2
-                Grade2 = arg0.Grade2
-                Ban2 = arg0.Ban2
+        Public Sub New(ByVal other As AssignMatchState)
+            If other IsNot Nothing Then
+                Code2 = other.Code2
+                Grade2 = other.Grade2
+                Ban2 = other.Ban2
             End If
         End Sub
 
@@ -128,11 +128,11 @@ Partial Public Class JeondamCurriculumForm
 
         Public Ban3 As Integer
 
-        Public Sub New(ByVal arg0 As AssignRemoveState)
-            If arg0 IsNot Nothing Then
-                Code3 = arg0.Code3
-                Grade3 = arg0.Grade3
-                Ban3 = arg0.Ban3
+        Public Sub New(ByVal other As AssignRemoveState)
+            If other IsNot Nothing Then
+                Code3 = other.Code3
+                Grade3 = other.Grade3
+                Ban3 = other.Ban3
             End If
         End Sub
 
@@ -148,11 +148,11 @@ Partial Public Class JeondamCurriculumForm
 
         Public Ban4 As Integer
 
-        Public Sub New(ByVal arg0 As AssignReplaceState)
-            If arg0 IsNot Nothing Then
-                Code4 = arg0.Code4
-                Grade4 = arg0.Grade4
-                Ban4 = arg0.Ban4
+        Public Sub New(ByVal other As AssignReplaceState)
+            If other IsNot Nothing Then
+                Code4 = other.Code4
+                Grade4 = other.Grade4
+                Ban4 = other.Ban4
             End If
         End Sub
 
@@ -164,8 +164,8 @@ Partial Public Class JeondamCurriculumForm
     Friend NotInheritable Class CodeFilterState
         Public Code5 As String
 
-        Public Sub New(ByVal arg0 As CodeFilterState)
-            If arg0 IsNot Nothing Then Code5 = arg0.Code5
+        Public Sub New(ByVal other As CodeFilterState)
+            If other IsNot Nothing Then Code5 = other.Code5
         End Sub
     End Class
 
@@ -178,8 +178,8 @@ Partial Public Class JeondamCurriculumForm
         ''' Only Grade5 is copied; CodeState must be assigned before Matches runs, since Matches
         ''' reads CodeState.Code5.
         ''' </summary>
-        Public Sub New(ByVal arg0 As CodeGradeFilterState)
-            If arg0 IsNot Nothing Then Grade5 = arg0.Grade5
+        Public Sub New(ByVal other As CodeGradeFilterState)
+            If other IsNot Nothing Then Grade5 = other.Grade5
         End Sub
 
         Private Function Matches(ByVal a As Assign) As Boolean
@@ -237,8 +237,8 @@ Partial Public Class JeondamCurriculumForm
 
         Public Form As JeondamCurriculumForm
 
-        Public Sub New(ByVal arg0 As OriginalPickerContext)
-            If arg0 IsNot Nothing Then SubjectCode = arg0.SubjectCode
+        Public Sub New(ByVal other As OriginalPickerContext)
+            If other IsNot Nothing Then SubjectCode = other.SubjectCode
         End Sub
 
         Friend Sub HandleLoadClick(ByVal a0 As Object, ByVal a1 As EventArgs)
@@ -268,14 +268,14 @@ Partial Public Class JeondamCurriculumForm
         ''' <summary>
         ''' Context is not copied; it must be assigned before painting or any button handler runs.
         ''' </summary>
-        Public Sub New(ByVal arg0 As CurriculumShareState)
-            If arg0 IsNot Nothing Then
-                Panel = arg0.Panel
-                Title = arg0.Title
-                Grid = arg0.Grid
-                StatusLabel = arg0.StatusLabel
-                OwnOnlyCheck = arg0.OwnOnlyCheck
-                OnDone = arg0.OnDone
+        Public Sub New(ByVal other As CurriculumShareState)
+            If other IsNot Nothing Then
+                Panel = other.Panel
+                Title = other.Title
+                Grid = other.Grid
+                StatusLabel = other.StatusLabel
+                OwnOnlyCheck = other.OwnOnlyCheck
+                OnDone = other.OnDone
             End If
         End Sub
 
@@ -537,15 +537,15 @@ Partial Public Class JeondamCurriculumForm
         ''' <summary>
         ''' Host is not copied and must be assigned separately.
         ''' </summary>
-        Public Sub New(ByVal arg0 As ShareRequest)
-            If arg0 IsNot Nothing Then
-                DisplayName = arg0.DisplayName
-                Subject = arg0.Subject
-                Semester = arg0.Semester
-                Region = arg0.Region
-                School = arg0.School
-                SubjectCode = arg0.SubjectCode
-                Publisher = arg0.Publisher
+        Public Sub New(ByVal other As ShareRequest)
+            If other IsNot Nothing Then
+                DisplayName = other.DisplayName
+                Subject = other.Subject
+                Semester = other.Semester
+                Region = other.Region
+                School = other.School
+                SubjectCode = other.SubjectCode
+                Publisher = other.Publisher
             End If
         End Sub
     End Class
@@ -558,8 +558,8 @@ Partial Public Class JeondamCurriculumForm
         ''' <summary>
         ''' Only Owner is copied; Info must be set before any share action reads it.
         ''' </summary>
-        Public Sub New(ByVal arg0 As ShareContext)
-            If arg0 IsNot Nothing Then Owner = arg0.Owner
+        Public Sub New(ByVal other As ShareContext)
+            If other IsNot Nothing Then Owner = other.Owner
         End Sub
     End Class
 
@@ -568,8 +568,8 @@ Partial Public Class JeondamCurriculumForm
 
         Public Panel As CurriculumShareState
 
-        Public Sub New(ByVal arg0 As ShareListFetchState)
-            If arg0 IsNot Nothing Then Result = arg0.Result
+        Public Sub New(ByVal other As ShareListFetchState)
+            If other IsNot Nothing Then Result = other.Result
         End Sub
 
         Friend Sub RunFetch(ByVal cx As EduBusy.Ctx)
@@ -585,10 +585,10 @@ Partial Public Class JeondamCurriculumForm
 
         Public Panel As CurriculumShareState
 
-        Public Sub New(ByVal arg0 As ShareUploadState)
-            If arg0 IsNot Nothing Then
-                Succeeded = arg0.Succeeded
-                UploadRows = arg0.UploadRows
+        Public Sub New(ByVal other As ShareUploadState)
+            If other IsNot Nothing Then
+                Succeeded = other.Succeeded
+                UploadRows = other.UploadRows
             End If
         End Sub
 
@@ -605,10 +605,10 @@ Partial Public Class JeondamCurriculumForm
 
         Public Panel As CurriculumShareState
 
-        Public Sub New(ByVal arg0 As ShareDownloadState)
-            If arg0 IsNot Nothing Then
-                Download = arg0.Download
-                SelectedRow = arg0.SelectedRow
+        Public Sub New(ByVal other As ShareDownloadState)
+            If other IsNot Nothing Then
+                Download = other.Download
+                SelectedRow = other.SelectedRow
             End If
         End Sub
 
@@ -623,8 +623,8 @@ Partial Public Class JeondamCurriculumForm
 
         Public Panel As CurriculumShareState
 
-        Public Sub New(ByVal arg0 As ShareDeleteJob)
-            If arg0 IsNot Nothing Then Removed = arg0.Removed
+        Public Sub New(ByVal other As ShareDeleteJob)
+            If other IsNot Nothing Then Removed = other.Removed
         End Sub
     End Class
 

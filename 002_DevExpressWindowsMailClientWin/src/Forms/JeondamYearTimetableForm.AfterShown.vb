@@ -69,7 +69,7 @@ Partial Public Class JeondamYearTimetableForm
     ''' </summary>
     Private Sub StartTimer2500ClipboardOff(sender As Object, e As EventArgs)
         Try : SpreadView.AutoClipboard = False : Catch : End Try
-        Dim st As New ClipboardDisableState(Nothing) With {.Owner = Me, .WatchTimer = New Timer With {.Interval = 2500}}
+        Dim st As New SisuFormWatch(Nothing) With {.Owner = Me, .WatchTimer = New Timer With {.Interval = 2500}}
         AddHandler st.WatchTimer.Tick, AddressOf st.OnStartTimerTick
         st.WatchTimer.Start()
     End Sub

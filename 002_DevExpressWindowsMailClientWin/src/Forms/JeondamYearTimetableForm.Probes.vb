@@ -561,11 +561,11 @@ Namespace Forms
             End Sub
         End Class
 
-        Partial Friend NotInheritable Class ClipboardDisableState
+        Partial Friend NotInheritable Class SisuFormWatch
             Public WatchTimer As System.Windows.Forms.Timer
             Public Owner As JeondamYearTimetableForm
 
-            Public Sub New(other As ClipboardDisableState)
+            Public Sub New(other As SisuFormWatch)
                 If other IsNot Nothing Then WatchTimer = other.WatchTimer
             End Sub
 

@@ -5,7 +5,7 @@ Namespace Forms
     Partial Public Class JeondamYearTimetableForm
         Inherits EduXtraForm
 
-        Partial Friend NotInheritable Class ClipboardDisableState
+        Partial Friend NotInheritable Class SisuFormWatch
 
             ' 시수표 창이 살아 있는지 점검하고, 무너졌으면 되살린다
             Friend Sub CheckSisuForm()

@@ -379,8 +379,7 @@ Partial Public Class JeondamBasicTukForm
         Dim r = JeondamFitEngine.최적짜기(m, 옵션, 시도수, _재시도씨앗)
         예상연간 = JeondamFitEngine.예상글(m.내기존칸.Concat(r.놓음), m)
         오차합 = r.오차합
-        Dim 결과 As New JeondamAutoPlan.결과 With {.놓음 = r.놓음, .못놓음 = r.못놓음, .채운시수 = r.채운시수}
-        Return 결과
+        Return New JeondamAutoPlan.결과 With {.놓음 = r.놓음, .못놓음 = r.못놓음, .채운시수 = r.채운시수}
     End Function
 
     Private Sub OnAutoPlan(sender As Object, e As EventArgs)

@@ -306,13 +306,11 @@ Public Class HaksaStatDoc
     End Function
 
     Private Shared Function Th(txt As String, cs As Integer, rs As Integer, 지면 As EduDocStyle.지면규격) As Hwpx표칸
-        Dim c As New Hwpx표칸(txt, 지면.머리pt, True, "#1F3864") With {.배경 = "#D9E2F3", .ColSpan = cs, .RowSpan = rs, .테두리색 = "#9FB0C6"}
-        Return c
+        Return New Hwpx표칸(txt, 지면.머리pt, True, "#1F3864") With {.배경 = "#D9E2F3", .ColSpan = cs, .RowSpan = rs, .테두리색 = "#9FB0C6"}
     End Function
 
     Private Shared Function Td(txt As String, 지면 As EduDocStyle.지면규격, Optional color As String = "#000000", Optional bg As String = "", Optional bold As Boolean = False) As Hwpx표칸
-        Dim c As New Hwpx표칸(txt, 지면.본문pt, bold, color) With {.배경 = bg, .가로정렬 = "CENTER", .테두리색 = "#9FB0C6"}
-        Return c
+        Return New Hwpx표칸(txt, 지면.본문pt, bold, color) With {.배경 = bg, .가로정렬 = "CENTER", .테두리색 = "#9FB0C6"}
     End Function
 
 End Class

@@ -238,7 +238,7 @@ Partial Public Class JeondamTeacherPoolForm
                 If sv IsNot Nothing Then
                     ' Slots are numbered 1 to 20 here and in 작년배정담기, so _슬롯줄수 must have an index
                     ' 20. SlotName takes the zero-based index.
-                    For 슬롯번호 As Integer = 1 To 20
+                    For 슬롯번호 As Integer = 1 To SLOT_COUNT
                         ' A slot with no rows is not shown, and its name cell is not read.
                         If _슬롯줄수(슬롯번호) <= 0 Then Continue For
                         Dim nm As String = If(sv.Cells(슬롯첫행(슬롯번호), 2).Value, "").ToString().Trim()
@@ -284,7 +284,7 @@ Partial Public Class JeondamTeacherPoolForm
             If sv Is Nothing OrElse 맞춤 Is Nothing Then Return
             '올해 표의 이름 → 그 이름이 올라 있는 줄 번호
             Dim 줄번호 As New Generic.Dictionary(Of String, String)(System.StringComparer.OrdinalIgnoreCase)
-            For 슬롯번호 As Integer = 1 To 20
+            For 슬롯번호 As Integer = 1 To SLOT_COUNT
                 If _슬롯줄수(슬롯번호) <= 0 Then Continue For
                 Dim 이름 As String = If(sv.Cells(슬롯첫행(슬롯번호), 2).Value, "").ToString().Trim()
                 이름 = JeondamGridStyle.이름만(이름)

@@ -57,7 +57,7 @@ Partial Public Class JeondamTeacherPoolForm
 
             Dim out As New List(Of String)
 
-            For tt = 1 To 20
+            For tt = 1 To SLOT_COUNT
                 Dim slot = SlotName(tt - 1)
                 Dim nm = ((If(sv.Cells(슬롯첫행(tt), 2).Value, "")).ToString()).Trim()
                 If nm = "" Then Continue For
@@ -344,7 +344,7 @@ Partial Public Class JeondamTeacherPoolForm
         Try
             _열때학년.Clear()
             Dim sv = fpTeacher.ActiveSheet
-            For tt = 1 To 20
+            For tt = 1 To SLOT_COUNT
                 Dim eh As New HashSet(Of Integer)
                 For 학년 As Integer = COL_GRADE1 To 18
                     If IsChecked(sv, 슬롯첫행(tt), 학년) Then eh.Add(학년 - COL_GRADE1 + 1)

@@ -240,7 +240,7 @@ Partial Public Class JeondamTeacherPoolForm
         ' Exactly one visible row starting with "학급별" is expected across the sheet from row 2 on.
         If 합줄들.Count <> 1 Then 경고.Add("합 줄이 " & 합줄들.Count & "개(" & String.Join(",", 합줄들) & ")")
         '슬롯n 보이는 줄수
-        For k As Integer = 1 To 20
+        For k As Integer = 1 To SLOT_COUNT
             Dim r0 As Integer = 슬롯첫행(k)
             Dim 보임 As Integer = 0
             For j As Integer = 0 To 3
@@ -261,7 +261,7 @@ Partial Public Class JeondamTeacherPoolForm
     End Sub
 
     Private Sub 슬롯찍기(s As FarPoint.Win.Spread.SheetView)
-        For k As Integer = 1 To 20
+        For k As Integer = 1 To SLOT_COUNT
             Dim r0 As Integer = 슬롯첫행(k)
             Dim 과목들 As New List(Of String)()
             For c As Integer = 6 To 10
@@ -299,7 +299,7 @@ Partial Public Class JeondamTeacherPoolForm
 
             ' ② 시험: 담당학년을 가진 첫 슬롯에서 학년 하나를 뺀다(화면상으로만).
             Dim 뺀슬롯 As String = "", 뺀학년 As Integer = 0
-            For k As Integer = 1 To 20
+            For k As Integer = 1 To SLOT_COUNT
                 If If(s.Cells(슬롯첫행(k), 2).Value, "").ToString().Trim() = "" Then Continue For
                 For c As Integer = COL_GRADE1 To 18
                     If IsChecked(s, 슬롯첫행(k), c) Then

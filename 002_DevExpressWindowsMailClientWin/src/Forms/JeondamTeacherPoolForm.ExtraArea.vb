@@ -413,7 +413,7 @@ Namespace Forms
                 ' Room names are compared ordinally after trimming, so case differences count as
                 ' different rooms.
                 Dim 방별 As New Dictionary(Of String, List(Of Integer))(StringComparer.Ordinal)
-                For slot As Integer = 1 To 20
+                For slot As Integer = 1 To SLOT_COUNT
                     Dim first As Integer = 슬롯첫행(slot)
                     ' Slots whose first row is hidden are skipped entirely.
                     If sh.Rows(first).Visible Then
@@ -456,7 +456,7 @@ Namespace Forms
 
         Private Sub 줄지도만들기()
             _행슬롯.Clear()
-            For slot As Integer = 1 To 20
+            For slot As Integer = 1 To SLOT_COUNT
                 ' Slot s starts at row (s-1)*4+2, so slot 1 starts at row 2 and slot 20 at row 78.
                 Dim first As Integer = (slot - 1) * 4 + 2
                 ' _슬롯첫행 and _슬롯줄수 are indexed by slot number 1..20, so each needs at least 21

@@ -22,7 +22,7 @@ Namespace Forms
             Dim sumRow As Integer
             ' The highest-numbered slot that has lines sets lastRow. For example, if slot 3 starts
             ' at row 10 and has 2 lines, lastRow is 11 and the sum row is 12.
-            For slot As Integer = 1 To 20
+            For slot As Integer = 1 To SLOT_COUNT
                 If _슬롯줄수(slot) > 0 Then lastRow = 슬롯첫행(slot) + _슬롯줄수(slot) - 1
             Next
             If lastRow = 0 Then Return
@@ -93,7 +93,7 @@ Namespace Forms
                         ' whatever sum they had before.
                         If s.GetColumnVisible(banCol) Then
                             Dim total As Integer = 0
-                            For sumSlot As Integer = 1 To 20
+                            For sumSlot As Integer = 1 To SLOT_COUNT
                                 For lineIndex As Integer = 0 To _슬롯줄수(sumSlot) - 1
                                     ' Cells are read by their text through Val, so a blank cell
                                     ' counts as 0 and "2시간" counts as 2. CInt rounds half to even,

@@ -70,7 +70,7 @@ Partial Public Class JeondamTeacherPoolForm
         Try
             Dim sheet = fpTeacher.ActiveSheet
             _suppressGrid = True
-            For n As Integer = 1 To 20
+            For n As Integer = 1 To SLOT_COUNT
                 If Not sheet.Rows(슬롯첫행(n)).Visible Then Continue For
                 Dim slot As String = SlotName(n - 1)
                 Dim hoursMap = If(_subjHours.ContainsKey(slot), _subjHours(slot), Nothing)
@@ -112,7 +112,7 @@ Partial Public Class JeondamTeacherPoolForm
             _suppressGrid = False
             ' 두 칸 지문은 통합이므로 짝을 맞추고, 지문을 배정 시수로 새로 적는다.
             모든슬롯줄맞추기()
-            For n As Integer = 1 To 20
+            For n As Integer = 1 To SLOT_COUNT
                 If sheet.Rows(슬롯첫행(n)).Visible Then RecalcTeacherTime(sheet, 슬롯첫행(n))
             Next
             UpdateBalanceStatus(sheet)
@@ -190,7 +190,7 @@ Partial Public Class JeondamTeacherPoolForm
     Private Function SnapshotFromGrid() As List(Of DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamHoursCalc.TeacherAlloc)
         Dim list As New List(Of DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamHoursCalc.TeacherAlloc)
         Dim s = fpTeacher.ActiveSheet
-        For n = 1 To 20
+        For n = 1 To SLOT_COUNT
             If Not s.Rows(슬롯첫행(n)).Visible Then Continue For
             Dim nm As String = DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamGridStyle.이름만(If(s.Cells(슬롯첫행(n), 2).Value, "").ToString())
             ' A slot without a teacher name is dropped from the snapshot together with any hours
@@ -267,11 +267,11 @@ Partial Public Class JeondamTeacherPoolForm
                 ' Match by slot name first, then fall back to a row with the same teacher name. If
                 ' neither matches, the teacher's cells are skipped, but its hours and rooms above
                 ' are already restored under its slot.
-                For n = 1 To 20
+                For n = 1 To SLOT_COUNT
                     If SlotName(n - 1) = t.Slot Then rowIdx = 슬롯첫행(n) : Exit For
                 Next
                 If rowIdx < 0 Then
-                    For n = 1 To 20
+                    For n = 1 To SLOT_COUNT
                         If DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamGridStyle.이름만(If(s.Cells(슬롯첫행(n), 2).Value, "").ToString()) = t.Name Then rowIdx = 슬롯첫행(n) : Exit For
                     Next
                 End If
@@ -292,7 +292,7 @@ Partial Public Class JeondamTeacherPoolForm
         _suppressGrid = False
         ' 과목을 슬롯 행에 옮겨 기입한 뒤에는 두 칸 지문 짝을 맞추고 지문을 새로 적는다.
         모든슬롯줄맞추기()
-        For n = 1 To 20
+        For n = 1 To SLOT_COUNT
             If s.Rows(슬롯첫행(n)).Visible Then RecalcTeacherTime(s, 슬롯첫행(n))
         Next
         UpdateBalanceStatus(s)

@@ -188,7 +188,7 @@ Namespace Forms
                     ' Clears all assignments and the room column of the four rows in each of slots
                     ' 1 to 20, so the suggestion starts from empty.
                     Context.Host._방배정.Clear()
-                    For slot As Integer = 1 To 20
+                    For slot As Integer = 1 To SLOT_COUNT
                         For offset As Integer = 0 To 3
                             sheet.Cells(Context.Host.슬롯첫행(slot) + offset, COL_ROOM).Value = ""
                         Next
@@ -453,7 +453,7 @@ Namespace Forms
 
             Friend Function BuildRows() As List(Of String)
                 Dim rows As New List(Of String)()
-                For slot As Integer = 1 To 20
+                For slot As Integer = 1 To SLOT_COUNT
                     ' Empty cells hold Nothing and read as "". The subject is trimmed but the
                     ' teacher is not.
                     Dim subject As String = If(Sheet.Cells(Host.슬롯첫행(slot), 2).Value, "").ToString().Trim()

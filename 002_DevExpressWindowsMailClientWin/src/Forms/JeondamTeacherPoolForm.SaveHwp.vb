@@ -23,7 +23,7 @@ Namespace Forms
 
             ' 보이는 슬롯의 첫 행에 81열 값을 비고(COL_DESC)로 옮겨 둔다.
             Try
-                For r = 1 To 20
+                For r = 1 To SLOT_COUNT
                     Dim rr = 슬롯첫행(r)
                     If Not sheet.Rows(rr).Visible Then Continue For
                     ' For each visible slot, column 81 is copied into the note column before it is
@@ -34,7 +34,7 @@ Namespace Forms
             End Try
 
             ' ── 저장 전 검증 — 빈 슬롯(몇교과 없음)은 검사 제외 ──
-            For 슬 = 1 To 20
+            For 슬 = 1 To SLOT_COUNT
                 Dim r1 = 슬롯첫행(슬)
                 Dim 전담명검증 = If(sheet.Cells(r1, 4).Value, "").ToString()   ' 몇교과
                 ' A slot with no subject count skips validation, but the loop below still builds
@@ -61,7 +61,7 @@ Namespace Forms
 
             ' ── 검증 통과 → 슬롯 리스트 구성 ──
             Dim slots As New List(Of Dictionary(Of String, String))
-            For idx = 1 To 20
+            For idx = 1 To SLOT_COUNT
                 Dim r = 슬롯첫행(idx)
                 ' SlotName takes a 0-based index, while slots are numbered from 1.
                 Dim id As String = SlotName(idx - 1)
@@ -95,7 +95,7 @@ Namespace Forms
                 grade = grade.TrimEnd(", ".ToCharArray())
 
                 ' 시간수: 20열 계산값에서 숫자만
-                Dim timeNum As String = CurHoursOf(sheet.Cells(r, 20).Value)
+                Dim timeNum As String = CurHoursOf(sheet.Cells(r, COL_TIME).Value)
 
                 Dim desc = If(sheet.Cells(r, COL_DESC).Value, "").ToString().Trim()
                 Dim 담임들 As New List(Of String)
@@ -282,7 +282,7 @@ Namespace Forms
             ' 각 tuple = (슬롯 id, 전담명, 과목 "국어, 음악", 학년 "3, 4학년", 시간수)
             Dim slots As New List(Of Tuple(Of String, String, String, String, String))
 
-            For idx = 1 To 20
+            For idx = 1 To SLOT_COUNT
                 Dim r = 슬롯첫행(idx)
                 Dim jname = JeondamGridStyle.이름만(If(sheet.Cells(r, 2).Value, "").ToString())   ' 전담명(합친 칸 앞쪽)
                 ' Unlike the save, a slot is skipped here when its name is empty rather than its
@@ -305,7 +305,7 @@ Namespace Forms
                 grade = grade.TrimEnd(", ".ToCharArray())
                 If grade <> "" Then grade = grade & "학년"
 
-                slots.Add(Tuple.Create(SlotName(idx - 1), jname, subject, grade, CurHoursOf(sheet.Cells(r, 20).Value)))
+                slots.Add(Tuple.Create(SlotName(idx - 1), jname, subject, grade, CurHoursOf(sheet.Cells(r, COL_TIME).Value)))
             Next
 
             If slots.Count = 0 Then

@@ -364,7 +364,7 @@ Namespace Forms
                 If s Is Nothing Then Return
 
                 '' 1단계: 슬롯별 줄수 정리
-                For slot As Integer = 1 To 20
+                For slot As Integer = 1 To SLOT_COUNT
                     슬롯줄맞추기(s, slot)
                 Next
 
@@ -415,7 +415,7 @@ Namespace Forms
             Next
 
             '' ── 슬롯 경계선 긋기 ──
-            For slot As Integer = 1 To 20
+            For slot As Integer = 1 To SLOT_COUNT
                 Dim 실제줄수 As Integer = _슬롯줄수(slot)
                 ' Empty slots have no visible rows and get no boundary line.
                 If 실제줄수 < 1 Then Continue For
@@ -484,7 +484,7 @@ Namespace Forms
             Dim 이탤릭 As New Font("맑은 고딕", 10, FontStyle.Italic)
             Dim 굵음 As New Font("맑은 고딕", 10, FontStyle.Bold)
 
-            For slot As Integer = 1 To 20
+            For slot As Integer = 1 To SLOT_COUNT
                 Dim 첫행 As Integer = 슬롯첫행(slot)
                 Dim 슬롯키 As String = SlotName(slot - 1)
 
@@ -598,7 +598,7 @@ Namespace Forms
 
                 '' ── 슬롯 합계와 기준 시간 비교 ──
                 If _슬롯줄수(slot) > 0 Then
-                    s.Cells(첫행, 20).Value = If(슬롯시간합계 > 0, CStr(슬롯시간합계) & "시간", "")
+                    s.Cells(첫행, COL_TIME).Value = If(슬롯시간합계 > 0, CStr(슬롯시간합계) & "시간", "")
 
                     s.Cells(첫행, COL_GRAND).Value = If(슬롯시간합계 > 0, CStr(슬롯시간합계) & "시간", "")
 

@@ -81,7 +81,7 @@ Partial Public Class JeondamTeacherPoolForm
             sheet.Columns(gc).Width = 52
         Next
         sheet.Columns(COL_BASIS).Width = 250
-        sheet.Columns(20).Width = 168
+        sheet.Columns(COL_TIME).Width = 168
         sheet.Columns(COL_DIFF).Width = 96
         sheet.Columns(COL_DESC).Width = 200
 
@@ -105,7 +105,7 @@ Partial Public Class JeondamTeacherPoolForm
         Dim t As Integer
         Dim u As Integer
         Dim v As Integer
-        For q = 1 To 20
+        For q = 1 To SLOT_COUNT
             ' Column 0 shows the 1-based slot number, while SlotName receives the zero-based
             ' index.
             sheet.Cells(슬롯첫행(q), 0).Value = q
@@ -305,7 +305,7 @@ Partial Public Class JeondamTeacherPoolForm
         sheet.Columns(2).Width = 98
         sheet.Columns(5).Width = 108
         sheet.Columns(COL_GRADESEL).Width = 80
-        sheet.Columns(20).Visible = False
+        sheet.Columns(COL_TIME).Visible = False
         sheet.Columns(COL_DESC).Visible = False
         sheet.Columns(3).Visible = False
         sheet.Columns(COL_DIFF).Visible = False

@@ -90,7 +90,7 @@ Partial Public Class JeondamTeacherPoolForm
             Dim sv = fpTeacher.ActiveSheet
             ' Counts slots whose first row has a name in column 2. Slots with no rows are skipped.
             ' An exception part way through returns the count reached so far.
-            For 슬롯 = 1 To 20
+            For 슬롯 = 1 To SLOT_COUNT
                 If _슬롯줄수(슬롯) <= 0 Then Continue For
                 Dim 첫행 = 슬롯첫행(슬롯)
                 Dim 셀 = (If(sv.Cells(첫행, 2).Value, "").ToString()).Trim()
@@ -173,7 +173,7 @@ Partial Public Class JeondamTeacherPoolForm
             If _baseStatus <> "" Then lblStatus.Text = _baseStatus
 
             Dim 인원 = New Integer(2) {}
-            For slot = 1 To 20
+            For slot = 1 To SLOT_COUNT
                 ' Slots whose first row is hidden add nothing.
                 If Not s.Rows(슬롯첫행(slot)).Visible Then Continue For
                 Dim subs As New List(Of String)
@@ -248,7 +248,7 @@ Partial Public Class JeondamTeacherPoolForm
             ' Without class counts, hours cannot be computed, so the row shows "? 시간" and the
             ' basis and difference cells are cleared.
             If cm Is Nothing OrElse cm.Count = 0 Then
-                s.Cells(row, 20).Value = "? 시간" : s.Cells(row, 20).ForeColor = Color.Gray
+                s.Cells(row, COL_TIME).Value = "? 시간" : s.Cells(row, COL_TIME).ForeColor = Color.Gray
                 s.Cells(row, COL_DIFF).Value = "" : s.Cells(row, COL_BASIS).Value = ""
                 Exit Sub
             End If
@@ -304,8 +304,8 @@ Partial Public Class JeondamTeacherPoolForm
             s.Cells(row, COL_BASIS).Value = String.Join(vbLf, 붙이목록)
             ' 근거 줄 수에 맞춰 행 높이(줄당 20, 최소 34).
             Try : s.Rows(row).Height = Math.Max(34, 붙이목록.Count * 20 + 8) : Catch : End Try
-            s.Cells(row, 20).Value = 실제합 & "시간"
-            s.Cells(row, 20).ForeColor = Color.FromArgb(33, 97, 140)
+            s.Cells(row, COL_TIME).Value = 실제합 & "시간"
+            s.Cells(row, COL_TIME).ForeColor = Color.FromArgb(33, 97, 140)
             ' For example, 22 hours against a quota of 20 shows "+2" in red, and 18 shows "-2" in
             ' blue. ToString already supplies the minus sign.
             Dim 차 = 실제합 - 총시수

@@ -87,7 +87,7 @@ Partial Public Class JeondamTeacherPoolForm
                                  " 타합키=" & String.Join(" / ", 타학기전담시수.Keys))
             End If
 
-            For 슬롯 = 1 To 20
+            For 슬롯 = 1 To SLOT_COUNT
                 Dim 첫행 = 슬롯첫행(슬롯)
                 If Not sv.Rows(첫행).Visible Then Continue For
 

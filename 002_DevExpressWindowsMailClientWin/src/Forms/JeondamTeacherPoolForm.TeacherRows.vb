@@ -24,7 +24,7 @@ Partial Public Class JeondamTeacherPoolForm
         _suppressGrid = True
 
         ' 슬롯 20칸 비우기
-        For i As Integer = 1 To 20
+        For i As Integer = 1 To SLOT_COUNT
             sh.Cells(슬롯첫행(i), 2).Value = Nothing
             sh.Cells(슬롯첫행(i), 4).Value = Nothing
             sh.Cells(슬롯첫행(i), 5).Value = Nothing
@@ -74,7 +74,7 @@ Partial Public Class JeondamTeacherPoolForm
 
         ' 이름이 있는 슬롯만 보이기
         Dim 보이는수 As Integer = 0
-        For i As Integer = 1 To 20
+        For i As Integer = 1 To SLOT_COUNT
             Dim 있음 As Boolean = (If(sh.Cells(슬롯첫행(i), 2).Value, "")).ToString().Trim() <> ""
             ' A slot is visible only when its name cell is non-blank, which also limits the
             ' recalculation loop below.
@@ -88,7 +88,7 @@ Partial Public Class JeondamTeacherPoolForm
         ' 외부강사·비교과로 보이는 이름 안내
         Try
             Dim 의심 As New List(Of String)
-            For i As Integer = 1 To 20
+            For i As Integer = 1 To SLOT_COUNT
                 Dim nm As String = (If(sh.Cells(슬롯첫행(i), 2).Value, "")).ToString().Trim()
                 If nm <> "" AndAlso 강사같은이름(nm) Then 의심.Add(nm)
             Next
@@ -111,7 +111,7 @@ Partial Public Class JeondamTeacherPoolForm
         반열학급수맞춤()
 
         Try
-            For i As Integer = 1 To 20
+            For i As Integer = 1 To SLOT_COUNT
                 If sh.Rows(슬롯첫행(i)).Visible Then RecalcTeacherTime(sh, 슬롯첫행(i))
             Next
             UpdateBalanceStatus(sh)
@@ -211,7 +211,7 @@ Partial Public Class JeondamTeacherPoolForm
         Next
         RebuildGradeCombo(rowIdx)
 
-        s.Cells(rowIdx, 20).Value = timeNum
+        s.Cells(rowIdx, COL_TIME).Value = timeNum
         s.Cells(rowIdx, COL_DESC).Value = desc
 
     End Sub
@@ -317,7 +317,7 @@ Partial Public Class JeondamTeacherPoolForm
             ' 화면의 총합시수(슬롯별)를 배당과 비교
             Dim sh = fpTeacher.ActiveSheet
             Dim 어긋난 As Integer = 0
-            For i As Integer = 1 To 20
+            For i As Integer = 1 To SLOT_COUNT
                 Dim r As Integer = 슬롯첫행(i)
                 If Not sh.Rows(r).Visible Then Continue For
                 Dim nm As String = SlotName(i - 1)

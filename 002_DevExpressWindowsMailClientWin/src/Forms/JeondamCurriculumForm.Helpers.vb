@@ -194,7 +194,7 @@ Partial Public Class JeondamCurriculumForm
 
         Public Form As JeondamCurriculumForm
 
-        Friend Sub HandleUnregisterClick(ByVal a0 As Object, ByVal a1 As EventArgs)
+        Friend Sub HandleUnregisterClick(ByVal sender As Object, ByVal e As EventArgs)
             Unregister()
         End Sub
 
@@ -211,7 +211,7 @@ Partial Public Class JeondamCurriculumForm
             End Try
         End Sub
 
-        Friend Sub HandleRegisterClick(ByVal a0 As Object, ByVal a1 As EventArgs)
+        Friend Sub HandleRegisterClick(ByVal sender As Object, ByVal e As EventArgs)
             Register()
         End Sub
 
@@ -241,7 +241,7 @@ Partial Public Class JeondamCurriculumForm
             If other IsNot Nothing Then SubjectCode = other.SubjectCode
         End Sub
 
-        Friend Sub HandleLoadClick(ByVal a0 As Object, ByVal a1 As EventArgs)
+        Friend Sub HandleLoadClick(ByVal sender As Object, ByVal e As EventArgs)
             LoadSample()
         End Sub
 
@@ -346,7 +346,7 @@ Partial Public Class JeondamCurriculumForm
             End Try
         End Sub
 
-        Friend Sub HandleUploadClick(ByVal a0 As Object, ByVal a1 As EventArgs)
+        Friend Sub HandleUploadClick(ByVal sender As Object, ByVal e As EventArgs)
             UploadSelected()
         End Sub
 
@@ -395,7 +395,7 @@ Partial Public Class JeondamCurriculumForm
             End Try
         End Sub
 
-        Friend Sub HandleDownloadClick(ByVal a0 As Object, ByVal a1 As EventArgs)
+        Friend Sub HandleDownloadClick(ByVal sender As Object, ByVal e As EventArgs)
             DownloadSelected()
         End Sub
 
@@ -477,7 +477,7 @@ Partial Public Class JeondamCurriculumForm
             End Try
         End Sub
 
-        Friend Sub HandleRemoveClick(ByVal a0 As Object, ByVal a1 As EventArgs)
+        Friend Sub HandleRemoveClick(ByVal sender As Object, ByVal e As EventArgs)
             RemoveSelected()
         End Sub
 
@@ -500,7 +500,7 @@ Partial Public Class JeondamCurriculumForm
             End Try
         End Sub
 
-        Friend Sub HandleCancelClick(ByVal a0 As Object, ByVal a1 As EventArgs)
+        Friend Sub HandleCancelClick(ByVal sender As Object, ByVal e As EventArgs)
             InvokeCancelAction()
         End Sub
 
@@ -508,7 +508,7 @@ Partial Public Class JeondamCurriculumForm
             OnDone.Invoke()
         End Sub
 
-        Friend Sub HandleCloseClick(ByVal a0 As Object, ByVal a1 As EventArgs)
+        Friend Sub HandleCloseClick(ByVal sender As Object, ByVal e As EventArgs)
             InvokeCloseAction()
         End Sub
 

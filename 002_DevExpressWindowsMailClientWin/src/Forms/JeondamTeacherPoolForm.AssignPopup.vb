@@ -567,7 +567,7 @@ Namespace Forms
                 .Cursor = Cursors.Hand,
                 .TabStop = False}
             닫기.FlatAppearance.BorderSize = 0
-            AddHandler 닫기.Click, Sub(a0 As Object, a1 As EventArgs) DismissPopup()
+            AddHandler 닫기.Click, Sub(sender As Object, e As EventArgs) DismissPopup()
 
             팝업창.Controls.Add(표)
             팝업창.Controls.Add(아래줄)

@@ -142,7 +142,7 @@ Namespace Forms
                 If me2.Button = MouseButtons.Left Then TargetForm.Location = New Point(TargetForm.Left + me2.X - DragStartPoint.X, TargetForm.Top + me2.Y - DragStartPoint.Y)
             End Sub
 
-            Friend Sub HandleApplyMatrixEvent(a0 As Object, a1 As EventArgs)
+            Friend Sub HandleApplyMatrixEvent(sender As Object, e As EventArgs)
                 ApplyMatrixAction()
             End Sub
 
@@ -170,7 +170,7 @@ Namespace Forms
                 TargetForm.Region = New Region(shape)
             End Sub
 
-            Friend Sub HandleCallbackEvent(a0 As Object, a1 As EventArgs)
+            Friend Sub HandleCallbackEvent(sender As Object, e As EventArgs)
                 InvokeCallback()
             End Sub
 
@@ -200,7 +200,7 @@ Namespace Forms
                 If other IsNot Nothing Then DialogForm = other.DialogForm
             End Sub
 
-            Friend Sub HandleCancelEvent(a0 As Object, a1 As EventArgs)
+            Friend Sub HandleCancelEvent(sender As Object, e As EventArgs)
                 CancelAndRestore()
             End Sub
 
@@ -242,7 +242,7 @@ Namespace Forms
                 End If
             End Sub
 
-            Friend Sub HandleClearEvent(a0 As Object, a1 As EventArgs)
+            Friend Sub HandleClearEvent(sender As Object, e As EventArgs)
                 ClearSelectedData()
             End Sub
 
@@ -322,7 +322,7 @@ Namespace Forms
                 If other IsNot Nothing Then BackupListBox = other.BackupListBox
             End Sub
 
-            Friend Sub HandleRestoreEvent(a0 As Object, a1 As EventArgs)
+            Friend Sub HandleRestoreEvent(sender As Object, e As EventArgs)
                 RestoreSelectedBackup()
             End Sub
 
@@ -420,7 +420,7 @@ Namespace Forms
             Public MemoTextBox As TextBox
             Public CloseHandler As FormCloseHandler
 
-            Friend Sub HandleConfirmEvent(a0 As Object, a1 As EventArgs)
+            Friend Sub HandleConfirmEvent(sender As Object, e As EventArgs)
                 ConfirmMemo()
             End Sub
 
@@ -437,7 +437,7 @@ Namespace Forms
             Public TargetForm As Form
             Public Memo As MemoHolder
 
-            Friend Sub HandleCloseEvent(a0 As Object, a1 As EventArgs)
+            Friend Sub HandleCloseEvent(sender As Object, e As EventArgs)
                 CloseTargetForm()
             End Sub
 

@@ -134,15 +134,15 @@ Partial Public Class JeondamTeacherPoolForm
 
     Private Sub RecordSaveAudit()
         Try
-            Dim me15 As String = (MakerId() & " " & AppSettings.gTeacher).Trim()
+            Dim saver As String = (MakerId() & " " & AppSettings.gTeacher).Trim()
             Dim now As String = DateTime.Now.ToString("yyyy-MM-dd HH:mm")
             ' The latest save is also kept under its own key, in "name|time" form, for the footer
             ' label.
-            Data.EasyEduDb.SetSetting("전담저장이력", me15 & "|" & now)
+            Data.EasyEduDb.SetSetting("전담저장이력", saver & "|" & now)
             Try
                 Dim 예전 As String = Data.EasyEduDb.GetSetting("전담저장이력목록", "")
                 Dim 줄들 As New List(Of String)
-                줄들.Add(me15 & "|" & now)
+                줄들.Add(saver & "|" & now)
                 If 예전 <> "" Then
                     For Each r As String In 예전.Replace(vbCrLf, vbLf).Split(CChar(vbLf))
                         ' The newest entry goes first. The list holds at most 30 lines: the new
@@ -169,8 +169,8 @@ Partial Public Class JeondamTeacherPoolForm
                     .Cursor = Cursors.Hand,
                     .Anchor = AnchorStyles.Bottom Or AnchorStyles.Right}
                 AddHandler _lblSave.Click, AddressOf ShowSaveHistory
-                Dim p3 As Control = If(footerPanel, CType(Me, Control))
-                p3.Controls.Add(_lblSave)
+                Dim host As Control = If(footerPanel, CType(Me, Control))
+                host.Controls.Add(_lblSave)
                 _lblSave.BringToFront()
             End If
             Dim last As String = Data.EasyEduDb.GetSetting("전담저장이력", "")
@@ -179,12 +179,12 @@ Partial Public Class JeondamTeacherPoolForm
             Dim tm = If(parts.Length > 1, parts(1), "")
             _lblSave.Text = If(last = "", "아직 저장한 적이 없습니다",
                                "🔒 마지막 저장 : " & nm & " · " & tm)
-            Dim par2 As Control = _lblSave.Parent
-            If par2 IsNot Nothing Then
+            Dim labelParent As Control = _lblSave.Parent
+            If labelParent IsNot Nothing Then
                 ' Keep the label 16 px from the right edge, never left of x=8, and centred
                 ' vertically.
-                _lblSave.Location = New Point(Math.Max(8, par2.ClientSize.Width - _lblSave.Width - 16),
-                                              Math.Max(2, (par2.ClientSize.Height - _lblSave.Height) \ 2))
+                _lblSave.Location = New Point(Math.Max(8, labelParent.ClientSize.Width - _lblSave.Width - 16),
+                                              Math.Max(2, (labelParent.ClientSize.Height - _lblSave.Height) \ 2))
             End If
         Catch
         End Try

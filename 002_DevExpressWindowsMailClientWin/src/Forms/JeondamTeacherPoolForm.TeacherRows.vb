@@ -156,11 +156,11 @@ Partial Public Class JeondamTeacherPoolForm
         Try
             ' Subjects split on ", " and rooms split on "|" are paired by position. A subject with
             ' no room at that position stores nothing, and keys are id & ChrW(2) & subject.
-            Dim sArr0() As String = (If(subjectsCsv, "")).Split(New String() {", "}, StringSplitOptions.RemoveEmptyEntries)
-            Dim rArr0() As String = (If(roomsJoined, "")).Split("|"c)
-            For k As Integer = 0 To sArr0.Length - 1
-                Dim rm As String = 방정본화(If(k < rArr0.Length, rArr0(k), ""))
-                If rm <> "" Then _방배정(xid & ChrW(2) & sArr0(k).Trim()) = rm
+            Dim subjectNames() As String = (If(subjectsCsv, "")).Split(New String() {", "}, StringSplitOptions.RemoveEmptyEntries)
+            Dim roomNames() As String = (If(roomsJoined, "")).Split("|"c)
+            For k As Integer = 0 To subjectNames.Length - 1
+                Dim rm As String = 방정본화(If(k < roomNames.Length, roomNames(k), ""))
+                If rm <> "" Then _방배정(xid & ChrW(2) & subjectNames(k).Trim()) = rm
             Next
         Catch
         End Try

@@ -354,9 +354,9 @@ Partial Public Class JeondamYearTimetableForm
                                                       SaveState()
                                                       LoadGradeTimetable(capturedGrade, hakki)
                                                       ApplySavedState()
-                                                      Dim _dlgMsg19 = New DevExpress.WindowsMailClient.Win.Forms.글꼴QuDialog
-                                                      _addDlg(_dlgMsg19)
-                                                      _dlgMsg19.ShowQu("행사가 수정되었습니다.", "알림", vbOKOnly, vbInformation, Me)
+                                                      Dim doneDialog = New DevExpress.WindowsMailClient.Win.Forms.글꼴QuDialog
+                                                      _addDlg(doneDialog)
+                                                      doneDialog.ShowQu("행사가 수정되었습니다.", "알림", vbOKOnly, vbInformation, Me)
                                                   Catch
                                                   End Try
                                                   ' Reached whether or not the reload and message
@@ -473,28 +473,28 @@ Partial Public Class JeondamYearTimetableForm
                 End Try
 
                 ' --- 타이틀바 ---
-                Dim _dlgDragStart15 As Point = Point.Empty
+                Dim dragStart As Point = Point.Empty
                 Dim titleBar As New Panel With {.Dock = DockStyle.Top, .Height = 40, .BackColor = AppSettings.ClrFixedFg, .Cursor = Cursors.SizeAll}
                 Dim lblTitle As New Label With {.Text = "고정시간 정보", .Font = New Font("맑은 고딕", 12.0F, FontStyle.Bold), .ForeColor = Color.White, .Location = New Point(CW_즐, 7), .AutoSize = True, .Cursor = Cursors.SizeAll}
                 titleBar.Controls.Add(lblTitle)
                 AddHandler titleBar.MouseDown, Sub(s, ev)
-                                                   If ev.Button = MouseButtons.Left Then _dlgDragStart15 = ev.Location
+                                                   If ev.Button = MouseButtons.Left Then dragStart = ev.Location
                                                End Sub
                 AddHandler titleBar.MouseMove, Sub(s, ev)
                                                    If ev.Button = MouseButtons.Left Then
                                                        dlg3.Location = New Point(
-                                                           dlg3.Left + ev.X - _dlgDragStart15.X,
-                                                           dlg3.Top + ev.Y - _dlgDragStart15.Y)
+                                                           dlg3.Left + ev.X - dragStart.X,
+                                                           dlg3.Top + ev.Y - dragStart.Y)
                                                    End If
                                                End Sub
                 AddHandler lblTitle.MouseDown, Sub(s, ev)
-                                                   If ev.Button = MouseButtons.Left Then _dlgDragStart15 = ev.Location
+                                                   If ev.Button = MouseButtons.Left Then dragStart = ev.Location
                                                End Sub
                 AddHandler lblTitle.MouseMove, Sub(s, ev)
                                                    If ev.Button = MouseButtons.Left Then
                                                        dlg3.Location = New Point(
-                                                           dlg3.Left + ev.X - _dlgDragStart15.X,
-                                                           dlg3.Top + ev.Y - _dlgDragStart15.Y)
+                                                           dlg3.Left + ev.X - dragStart.X,
+                                                           dlg3.Top + ev.Y - dragStart.Y)
                                                    End If
                                                End Sub
                 Dim btnX As New Button With {.Text = "X", .Size = New Size(36, 40), .FlatStyle = FlatStyle.Flat, .BackColor = AppSettings.ClrFixedFg, .ForeColor = Color.White, .Dock = DockStyle.Right, .Font = New Font("맑은 고딕", 11, FontStyle.Bold), .Cursor = Cursors.Hand}

@@ -2,7 +2,7 @@ Imports System.Text.Json
 Imports FarPoint.Win.Spread
 Imports DevExpress.WindowsMailClient.Win.Services
 Imports DevExpress.WindowsMailClient.Win.Modules.YearTime
-Imports ADEL = DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamAutoPlan
+Imports JeondamAutoPlan = DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamAutoPlan
 
 Namespace Forms
     Partial Public Class JeondamYearTimetableForm
@@ -212,7 +212,7 @@ Namespace Forms
                 Dim total = 0
                 For sem = 1 To 2
                     Dim map As New Dictionary(Of String, Integer)
-                    Dim mat = ADEL.재료모으기(If(AppSettings.gCity, ""), school, tyear, sem & "학기", False)
+                    Dim mat = JeondamAutoPlan.재료모으기(If(AppSettings.gCity, ""), school, tyear, sem & "학기", False)
                     For Each goal In mat.목표들
                         If goal.줄 Is Nothing OrElse goal.줄.교사id <> tid Then Continue For
                         Dim subj = SubjectToShort(If(goal.줄.과목, "").Trim())
@@ -250,7 +250,7 @@ Namespace Forms
 
         ' 겹침 재료 — 남의 주간 칸, 특별실 수용, 내 방을 서버에서 읽는다.
         Private Sub J겹침재료읽기()
-            _j남의칸 = New Dictionary(Of Integer, List(Of ADEL.칸))
+            _j남의칸 = New Dictionary(Of Integer, List(Of JeondamAutoPlan.칸))
             _j방수용 = New Dictionary(Of String, Integer)
             _j내방 = New Dictionary(Of String, String)
             ' This status stays if the server is not used or no teacher is set. With empty data,
@@ -267,7 +267,7 @@ Namespace Forms
                 If school <> "" AndAlso Not school.EndsWith("초등학교") Then school &= "초등학교"
                 Dim total = 0
                 For sem = 1 To 2
-                    Dim mat = ADEL.재료모으기(If(AppSettings.gCity, ""), school, tyear, sem & "학기", False)
+                    Dim mat = JeondamAutoPlan.재료모으기(If(AppSettings.gCity, ""), school, tyear, sem & "학기", False)
                     ' Only other teachers' cells are kept, so this teacher's own cells never count
                     ' as clashes.
                     Dim others = mat.기존.Where(Function(k) k.교사id <> tid).ToList()

@@ -412,7 +412,7 @@ Partial Public Class JeondamBasicTukForm
             학기 = dlg.고른학기
             과목 = If(dlg.고른과목 <> "", dlg.고른과목, If(dlg.고른행 >= 0 AndAlso dlg.고른행 < teachers.Count, If(teachers(dlg.고른행).Subject, "").Trim(), 처음과목))
         End Using
-        filter.Subject2 = 과목
+        filter.Subject = 과목
         Dim 남은과목 As List(Of String) = 줄들.Select(Function(x) x.Item1).Where(AddressOf filter.IsOtherSubject).ToList()
         Dim 학기들 As String() = If(학기 = "모두", {"1학기", "2학기"}, {학기})
         Dim 처음표 As FpSpread = 활성그리드()

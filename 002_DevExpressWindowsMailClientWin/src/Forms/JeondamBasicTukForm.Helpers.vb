@@ -169,11 +169,11 @@ Namespace Forms
         End Class
 
         Friend NotInheritable Class TeacherSubjectFilter
-            Public Subject2 As String
+            Public Subject As String
             Public TeacherId As String
 
             Friend Function MatchesKey(L2 As Tuple(Of String, String, String(), Integer)) As Boolean
-                Return L2.Item1 = Subject2
+                Return L2.Item1 = Subject
             End Function
 
             Friend Function MatchesTeacher(t As JeondamAutoPlan.목표) As Boolean
@@ -181,13 +181,13 @@ Namespace Forms
             End Function
 
             Friend Function MatchesTeacherAndSubject(t As JeondamAutoPlan.목표) As Boolean
-                ' An empty Subject2 matches every subject of the teacher. A Nothing 과목 counts as
+                ' An empty Subject matches every subject of the teacher. A Nothing 과목 counts as
                 ' "", and it is trimmed before comparing.
-                Return t.줄 IsNot Nothing AndAlso t.줄.교사id = TeacherId AndAlso (Subject2 = "" OrElse If(t.줄.과목, "").Trim() = Subject2)
+                Return t.줄 IsNot Nothing AndAlso t.줄.교사id = TeacherId AndAlso (Subject = "" OrElse If(t.줄.과목, "").Trim() = Subject)
             End Function
 
             Friend Function IsOtherSubject(x As String) As Boolean
-                Return x <> Subject2
+                Return x <> Subject
             End Function
 
             Friend Function IsOtherTeacher(c As JeondamAutoPlan.칸) As Boolean
@@ -196,12 +196,12 @@ Namespace Forms
 
             Friend Function MatchesSubjectOrAll(c As JeondamAutoPlan.칸) As Boolean
                 ' Unlike the line check above, 과목 is compared untrimmed here.
-                Return Subject2 = "" OrElse c.과목 = Subject2
+                Return Subject = "" OrElse c.과목 = Subject
             End Function
 
             Friend Function HasOtherSubject(c As JeondamAutoPlan.칸) As Boolean
-                ' This is always False when Subject2 is empty, which means all subjects.
-                Return Subject2 <> "" AndAlso c.과목 <> Subject2
+                ' This is always False when Subject is empty, which means all subjects.
+                Return Subject <> "" AndAlso c.과목 <> Subject
             End Function
 
             Friend Function IsTeacher(c As JeondamAutoPlan.칸) As Boolean

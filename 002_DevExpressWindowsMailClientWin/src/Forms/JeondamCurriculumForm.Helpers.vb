@@ -63,17 +63,17 @@ Partial Public Class JeondamCurriculumForm
         Public Form As JeondamCurriculumForm
 
         ''' <summary>
-        ''' Only UnitIndex is copied; Form must be set after construction, or ScrollToUnit2 fails.
+        ''' Only UnitIndex is copied; Form must be set after construction, or ScrollFormToUnit fails.
         ''' </summary>
         Public Sub New(ByVal other As ScrollToUnitHandler)
             If other IsNot Nothing Then UnitIndex = other.UnitIndex
         End Sub
 
         Friend Sub HandleScroll(ByVal sender As Object, ByVal ev As EventArgs)
-            ScrollToUnit2()
+            ScrollFormToUnit()
         End Sub
 
-        Friend Sub ScrollToUnit2()
+        Friend Sub ScrollFormToUnit()
             Form.ScrollToUnit(UnitIndex)
         End Sub
     End Class
@@ -99,17 +99,17 @@ Partial Public Class JeondamCurriculumForm
     End Class
 
     Friend NotInheritable Class AssignMatchState
-        Public Code2 As String
+        Public Code As String
 
-        Public Grade2 As Integer
+        Public Grade As Integer
 
-        Public Ban2 As Integer
+        Public Ban As Integer
 
         Public Sub New(ByVal other As AssignMatchState)
             If other IsNot Nothing Then
-                Code2 = other.Code2
-                Grade2 = other.Grade2
-                Ban2 = other.Ban2
+                Code = other.Code
+                Grade = other.Grade
+                Ban = other.Ban
             End If
         End Sub
 
@@ -117,73 +117,73 @@ Partial Public Class JeondamCurriculumForm
         ''' A match needs all three of code, grade and ban to be equal.
         ''' </summary>
         Private Function Matches(ByVal a As Assign) As Boolean
-            Return a.Code = Code2 AndAlso a.Grade = Grade2 AndAlso a.Ban = Ban2
+            Return a.Code = Code AndAlso a.Grade = Grade AndAlso a.Ban = Ban
         End Function
     End Class
 
     Friend NotInheritable Class AssignRemoveState
-        Public Code3 As String
+        Public Code As String
 
-        Public Grade3 As Integer
+        Public Grade As Integer
 
-        Public Ban3 As Integer
+        Public Ban As Integer
 
         Public Sub New(ByVal other As AssignRemoveState)
             If other IsNot Nothing Then
-                Code3 = other.Code3
-                Grade3 = other.Grade3
-                Ban3 = other.Ban3
+                Code = other.Code
+                Grade = other.Grade
+                Ban = other.Ban
             End If
         End Sub
 
         Private Function Matches(ByVal a As Assign) As Boolean
-            Return a.Code = Code3 AndAlso a.Grade = Grade3 AndAlso a.Ban = Ban3
+            Return a.Code = Code AndAlso a.Grade = Grade AndAlso a.Ban = Ban
         End Function
     End Class
 
     Friend NotInheritable Class AssignReplaceState
-        Public Code4 As String
+        Public Code As String
 
-        Public Grade4 As Integer
+        Public Grade As Integer
 
-        Public Ban4 As Integer
+        Public Ban As Integer
 
         Public Sub New(ByVal other As AssignReplaceState)
             If other IsNot Nothing Then
-                Code4 = other.Code4
-                Grade4 = other.Grade4
-                Ban4 = other.Ban4
+                Code = other.Code
+                Grade = other.Grade
+                Ban = other.Ban
             End If
         End Sub
 
         Private Function Matches(ByVal a As Assign) As Boolean
-            Return a.Code = Code4 AndAlso a.Grade = Grade4 AndAlso a.Ban = Ban4
+            Return a.Code = Code AndAlso a.Grade = Grade AndAlso a.Ban = Ban
         End Function
     End Class
 
     Friend NotInheritable Class CodeFilterState
-        Public Code5 As String
+        Public Code As String
 
         Public Sub New(ByVal other As CodeFilterState)
-            If other IsNot Nothing Then Code5 = other.Code5
+            If other IsNot Nothing Then Code = other.Code
         End Sub
     End Class
 
     Friend NotInheritable Class CodeGradeFilterState
-        Public Grade5 As Integer
+        Public Grade As Integer
 
         Public CodeState As CodeFilterState
 
         ''' <summary>
-        ''' Only Grade5 is copied; CodeState must be assigned before Matches runs, since Matches
-        ''' reads CodeState.Code5.
+        ''' Only Grade is copied; CodeState must be assigned before Matches runs, since Matches
+        ''' reads CodeState.Code.
         ''' </summary>
         Public Sub New(ByVal other As CodeGradeFilterState)
-            If other IsNot Nothing Then Grade5 = other.Grade5
+            If other IsNot Nothing Then Grade = other.Grade
         End Sub
 
         Private Function Matches(ByVal a As Assign) As Boolean
-            Return a.Code = CodeState.Code5 AndAlso a.Grade = Grade5
+            Return a.Code = CodeState.Code AndAlso a.Grade = Grade
         End Function
     End Class
 

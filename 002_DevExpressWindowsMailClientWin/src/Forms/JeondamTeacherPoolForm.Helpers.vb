@@ -367,7 +367,7 @@ Namespace Forms
 
         Friend NotInheritable Class RoundButtonContext
             Public CornerRadius As Integer
-            Public RoundButton2 As Button
+            Public TargetButton As Button
             Public Callback As UiCallback
 
             Friend Sub ApplyRoundCorners()
@@ -377,11 +377,11 @@ Namespace Forms
                     ' 16-pixel arcs. Any failure leaves the button's shape unchanged.
                     Dim diameter As Integer = CornerRadius * 2
                     shape.AddArc(0, 0, diameter, diameter, 180.0F, 90.0F)
-                    shape.AddArc(RoundButton2.Width - diameter - 1, 0, diameter, diameter, 270.0F, 90.0F)
-                    shape.AddArc(RoundButton2.Width - diameter - 1, RoundButton2.Height - diameter - 1, diameter, diameter, 0.0F, 90.0F)
-                    shape.AddArc(0, RoundButton2.Height - diameter - 1, diameter, diameter, 90.0F, 90.0F)
+                    shape.AddArc(TargetButton.Width - diameter - 1, 0, diameter, diameter, 270.0F, 90.0F)
+                    shape.AddArc(TargetButton.Width - diameter - 1, TargetButton.Height - diameter - 1, diameter, diameter, 0.0F, 90.0F)
+                    shape.AddArc(0, TargetButton.Height - diameter - 1, diameter, diameter, 90.0F, 90.0F)
                     shape.CloseFigure()
-                    RoundButton2.Region = New Region(shape)
+                    TargetButton.Region = New Region(shape)
                 Catch
                 End Try
             End Sub

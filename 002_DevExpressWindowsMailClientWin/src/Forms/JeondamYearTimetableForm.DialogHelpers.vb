@@ -188,10 +188,10 @@ Partial Public Class JeondamYearTimetableForm
                 EasyEduDb.Delete교과고정시간(Context.Cell.OwnerForm.selectedGrade, Context.SubjectCode, AppSettings.gYear, Context.SlotRow("날짜").ToString(), Convert.ToInt32(Context.SlotRow("교시")), -1)
                 ' Clearing Tag together with the colours and font returns the cell to its unfixed
                 ' look.
-                Context.Cell.Sheet.Cells(Context.Cell.Row2, Context.Cell.Column).Tag = Nothing
-                Context.Cell.Sheet.Cells(Context.Cell.Row2, Context.Cell.Column).ForeColor = AppSettings.ClrNormalFg
-                Context.Cell.Sheet.Cells(Context.Cell.Row2, Context.Cell.Column).BackColor = Color.White
-                Context.Cell.Sheet.Cells(Context.Cell.Row2, Context.Cell.Column).Font = New System.Drawing.Font("맑은 고딕", 10.0F, System.Drawing.FontStyle.Regular)
+                Context.Cell.Sheet.Cells(Context.Cell.Row, Context.Cell.Column).Tag = Nothing
+                Context.Cell.Sheet.Cells(Context.Cell.Row, Context.Cell.Column).ForeColor = AppSettings.ClrNormalFg
+                Context.Cell.Sheet.Cells(Context.Cell.Row, Context.Cell.Column).BackColor = Color.White
+                Context.Cell.Sheet.Cells(Context.Cell.Row, Context.Cell.Column).Font = New System.Drawing.Font("맑은 고딕", 10.0F, System.Drawing.FontStyle.Regular)
                 DialogForm.Close()
                 EduMsg.Show("고정 해제되었습니다.", "완료", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
@@ -231,7 +231,7 @@ Partial Public Class JeondamYearTimetableForm
 
     Friend NotInheritable Class FixedCellContext
         Public Sheet As FarPoint.Win.Spread.SheetView
-        Public Row2 As Integer
+        Public Row As Integer
         Public Column As Integer
         ''' <summary>
         ''' The copy constructor does not copy OwnerForm.
@@ -241,7 +241,7 @@ Partial Public Class JeondamYearTimetableForm
         Public Sub New(other As FixedCellContext)
             If other IsNot Nothing Then
                 Sheet = other.Sheet
-                Row2 = other.Row2
+                Row = other.Row
                 Column = other.Column
             End If
         End Sub
@@ -456,7 +456,7 @@ Partial Public Class JeondamYearTimetableForm
 
     Friend NotInheritable Class HealthDialogCaptureTimer
         Public CaptureTimer As System.Windows.Forms.Timer
-        Public Focus2 As FocusHelper
+        Public DialogFocus As FocusHelper
 
         Friend Sub OnShown(sender As Object, e As EventArgs)
             StartTimer()
@@ -473,10 +473,10 @@ Partial Public Class JeondamYearTimetableForm
         Friend Sub CaptureAndClose()
             CaptureTimer.Stop()
             Try
-                Using bmp As New Bitmap(Math.Max(1, Focus2.DialogHolder.Dialog.Width), Math.Max(1, Focus2.DialogHolder.Dialog.Height))
+                Using bmp As New Bitmap(Math.Max(1, DialogFocus.DialogHolder.Dialog.Width), Math.Max(1, DialogFocus.DialogHolder.Dialog.Height))
                     Using g As Graphics = Graphics.FromImage(bmp)
                         Dim hdc As IntPtr = g.GetHdc()
-                        PrintWindow(Focus2.DialogHolder.Dialog.Handle, hdc, 2)
+                        PrintWindow(DialogFocus.DialogHolder.Dialog.Handle, hdc, 2)
                         g.ReleaseHdc(hdc)
                     End Using
                     bmp.Save(System.IO.Path.Combine(Application.StartupPath, "jaihealth_dlg.png"), System.Drawing.Imaging.ImageFormat.Png)
@@ -484,7 +484,7 @@ Partial Public Class JeondamYearTimetableForm
             Catch ex As Exception
             End Try
             Try
-                Focus2.DialogHolder.Dialog.Close()
+                DialogFocus.DialogHolder.Dialog.Close()
             Catch ex As Exception
             End Try
         End Sub

@@ -82,9 +82,9 @@ Namespace Modules.Output
             Dim 창기준 As Integer = TimePlanHtmlBuilder.창체기준(hak)
             Dim 창여유 As Integer = CInt(Math.Floor(창기준 * 0.2))
             Dim 약 = 약속들(hak)
-            Dim S1 As Integer = 약속수(약, "자시수")
-            Dim S2 As Integer = 약속수(약, "동시수")
-            Dim S3 As Integer = 약속수(약, "진시수")
+            Dim 약속자율 As Integer = 약속수(약, "자시수")
+            Dim 약속동아리 As Integer = 약속수(약, "동시수")
+            Dim 약속진로 As Integer = 약속수(약, "진시수")
 
             Dim sb As New StringBuilder()
             sb.Append(EduDocStyle.문서머리(hak & "학년 창의적 체험활동 운영 계획"))
@@ -94,11 +94,11 @@ Namespace Modules.Output
             ' ① 시간 배당 — 약속(기본설정) vs 실측(연간시간표), 창체 전체 줄로 판정
             sb.AppendLine("<h2>① 시간 배당</h2>")
             sb.AppendLine("<table><tr><th>영역</th><th>시간배당 기본설정</th><th>운영 실측 (연간시간표)</th></tr>")
-            sb.AppendLine($"<tr><td class=""grp"">자율·자치 활동 (입학초 포함)</td><td>{미정(S1)}</td><td class=""cur"">{자치:N0}</td></tr>")
-            sb.AppendLine($"<tr><td class=""grp"">동아리 활동 (봉사 포함)</td><td>{미정(S2)}</td><td class=""cur"">{동아리:N0}</td></tr>")
-            sb.AppendLine($"<tr><td class=""grp"">진로 활동</td><td>{미정(S3)}</td><td class=""cur"">{진로:N0}</td></tr>")
+            sb.AppendLine($"<tr><td class=""grp"">자율·자치 활동 (입학초 포함)</td><td>{미정(약속자율)}</td><td class=""cur"">{자치:N0}</td></tr>")
+            sb.AppendLine($"<tr><td class=""grp"">동아리 활동 (봉사 포함)</td><td>{미정(약속동아리)}</td><td class=""cur"">{동아리:N0}</td></tr>")
+            sb.AppendLine($"<tr><td class=""grp"">진로 활동</td><td>{미정(약속진로)}</td><td class=""cur"">{진로:N0}</td></tr>")
             Dim 창들어맞음 As Boolean = (창운영 >= 창기준 - 창여유) AndAlso (창운영 <= 창기준 + 창여유)
-            sb.AppendLine($"<tr class=""sum""><td>창체 전체 (기준 {창기준} ± {창여유})</td><td>{미정(S1 + S2 + S3)}</td>" _
+            sb.AppendLine($"<tr class=""sum""><td>창체 전체 (기준 {창기준} ± {창여유})</td><td>{미정(약속자율 + 약속동아리 + 약속진로)}</td>" _
                 & $"<td{If(창들어맞음 OrElse 창운영 = 0, "", " class=""warn""")}>{창운영:N0}</td></tr></table>")
 
             ' ② 영역별 활동 — 경기 안내 영역(자율·자치/동아리/진로) + 학년행사 실데이터

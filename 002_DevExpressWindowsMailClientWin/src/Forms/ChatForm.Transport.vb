@@ -30,7 +30,7 @@ Partial Public Class ChatForm
         Return content IsNot Nothing AndAlso content.StartsWith("[[POLL]]" & vbLf)
     End Function
 
-    '1단계: 알림·공지 — "[[ALERT]]\n본문"
+    '알림·공지 — "[[ALERT]]\n본문"
     Private Function IsAlert(ByVal content As String) As Boolean
         Return content IsNot Nothing AndAlso content.StartsWith("[[ALERT]]" & vbLf)
     End Function
@@ -51,7 +51,7 @@ Partial Public Class ChatForm
         Loop
         Return s.TrimStart(ControlChars.Cr, ControlChars.Lf)
     End Function
-    '1단계: 본문에서 첫 http(s):// URL 추출(없으면 "")
+    '본문에서 첫 http(s):// URL 추출(없으면 "")
     Private Function ExtractFirstUrl(ByVal text As String) As String
         If String.IsNullOrEmpty(text) Then Return ""
         Dim m = System.Text.RegularExpressions.Regex.Match(text, "https?://\S+")
@@ -143,7 +143,7 @@ Partial Public Class ChatForm
 
     Private imageCache As New Dictionary(Of Long, Image)
     Private imageRequested As New HashSet(Of Long)
-    ' 1단계: 답장(인용) — 우클릭 메뉴 대상 / 현재 답장 예약 대상
+    ' 답장(인용) — 우클릭 메뉴 대상 / 현재 답장 예약 대상
     Private WithEvents bubbleMenu As ContextMenuStrip
 
     ' 학생 마이홈: 내 속한 그룹방(CT_GROUPS.YN=Y, +전역) | 사이드바에서만 사용

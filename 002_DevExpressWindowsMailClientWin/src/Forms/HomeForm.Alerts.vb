@@ -4,9 +4,9 @@ Namespace Forms
 Partial Public Class HomeForm
     Inherits EduXtraForm
 
-#Region "알리미 1단계―점검사항 "
+#Region "알리미―점검사항 "
 
-    '■■■ 홈으로 돌아오면 새로고침 필요한것들 다시 불러오기 [2단계]
+    '■■■ 홈으로 돌아오면 새로고침 필요한것들 다시 불러오기
     Private Sub 홈으로돌아옴(sender As Object, e As EventArgs) Handles Me.Activated
         Try
             ' Activated also fires after every dialog closes or window switch, so the checks
@@ -19,7 +19,7 @@ Partial Public Class HomeForm
         Catch
         End Try
     End Sub
-    '■■■ 홈으로 돌아오면 새로고침 필요한것들 다시 불러오기 [3단계]
+    '■■■ 홈으로 돌아오면 새로고침 필요한것들 다시 불러오기
     Private Sub 챙길것다시모으기()
         Try
             ' Values are read here, before the task starts, so the background work uses the
@@ -47,7 +47,7 @@ Partial Public Class HomeForm
         End Try
     End Sub
 
-    '■■■ 점검사항 보여주기 [1단계]
+    '■■■ 점검사항 보여주기
     Private Sub FillAlertPanel(items As System.Collections.Generic.List(Of DevExpress.WindowsMailClient.Win.Modules.HomeAlerts.알림))
         ' The panel may not be built yet or may already be gone with the form.
         If alertPanel Is Nothing OrElse alertPanel.IsDisposed Then Exit Sub
@@ -83,7 +83,7 @@ Partial Public Class HomeForm
             ' items(0) ends up first under the heading.
             For i As Integer = items.Count - 1 To 0 Step -1
                 Dim p = items(i)
-                '■■■ 점검사항 보여주기 [2단계]
+                '■■■ 점검사항 보여주기
                 Dim urgent As Boolean = p.급함
                 Dim rowBack As System.Drawing.Color = If(urgent,
                     System.Drawing.Color.FromArgb(255, 235, 233),
@@ -237,7 +237,7 @@ Partial Public Class HomeForm
     End Function
 #End Region
 
-#Region "■■■ 우리학교 상황판 [5단계]"
+#Region "■■■ 우리학교 상황판"
 
     Private Function BuildEduReportActionBar() As Panel
 

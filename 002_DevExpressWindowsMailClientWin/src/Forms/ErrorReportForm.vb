@@ -371,7 +371,7 @@ Public Class ErrorReportForm
       lblAttachList.Text = "📎 " & String.Join("   ", 이름s) & "   (지우려면 누르세요)"
     End If
   End Sub
-  ' [추가 #4] 파일 첨부칸을 누르면 물어본 뒤 첨부한 파일을 모두 뺀다.
+  ' 파일 첨부칸을 누르면 물어본 뒤 첨부한 파일을 모두 뺀다.
   Private Sub lblAttachList_Click(sender As Object, e As EventArgs) Handles lblAttachList.Click
     If _첨부파일들.Count = 0 Then Exit Sub
     If EduMsg.Show("첨부한 파일을 모두 뺄까요?", "파일 첨부",

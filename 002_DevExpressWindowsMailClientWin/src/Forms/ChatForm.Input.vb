@@ -527,7 +527,7 @@ Namespace Forms
                                                 ' WM_NCLBUTTONDOWN with HTCAPTION lets Windows run
                                                 ' its own move loop for the borderless form.
                                                 ReleaseCapture()
-                                                SendMessage(target.Handle, WM_NCLBUTTONDOWN, New IntPtr(2), IntPtr.Zero)  '  HTCAPTION
+                                                SendMessage(target.Handle, WM_NCLBUTTONDOWN, New IntPtr(HTCAPTION), IntPtr.Zero)
                                             End If
                                         End Sub
         End Sub
@@ -564,9 +564,7 @@ Namespace Forms
                     If atBottom AndAlso atRight Then
                         m.Result = New IntPtr(HTBOTTOMRIGHT)
                     ElseIf atBottom AndAlso atLeft Then
-                        ' 16 is the Win32 HTBOTTOMLEFT code, the only corner here without a named
-                        ' constant.
-                        m.Result = New IntPtr(16)
+                        m.Result = New IntPtr(HTBOTTOMLEFT)
                     ElseIf atTop AndAlso atRight Then
                         m.Result = New IntPtr(HTTOPRIGHT)
                     ElseIf atTop AndAlso atLeft Then

@@ -55,10 +55,10 @@ Namespace Forms
             ' and the margin is applied on a later call.
             If txtInput Is Nothing OrElse Not txtInput.IsHandleCreated Then Return
             Dim rightPx As Integer = If(Services.ChatWebApi.IsSchoolSide(currentRoom), 92, 50)
-            ' Wparam 2 selects only the right margin, and the right margin is read from the high
+            ' Wparam EC_RIGHTMARGIN selects only the right margin, and the right margin is read from the high
             ' word of lparam, so the pixel count is shifted left 16 (92 becomes 6029312). The left
             ' margin in the low word stays untouched.
-            SendMessage(txtInput.Handle, EM_SETMARGINS, New IntPtr(2), New IntPtr(rightPx << 16))
+            SendMessage(txtInput.Handle, EM_SETMARGINS, New IntPtr(EC_RIGHTMARGIN), New IntPtr(rightPx << 16))
         End Sub
 
         Private Sub ToggleInputSize()

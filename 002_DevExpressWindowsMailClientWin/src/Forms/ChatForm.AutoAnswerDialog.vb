@@ -40,7 +40,7 @@ Namespace Forms
 
                 Dim allMsgs As List(Of ChatMsg) = Nothing
                 ' If the fetch throws, this falls back to the messages the owner already displays.
-                Try : allMsgs = ServerApiClient.RecentMessages("suggest", "", "", 0, RTB_POOL_MAX) : Catch : End Try
+                Try : allMsgs = ServerApiClient.RecentMessages("suggest", "", "", 0, 80) : Catch : End Try
                 If allMsgs Is Nothing Then allMsgs = New List(Of ChatMsg)(Owner.displayed)
 
                 Dim maxNum As Long = 0
@@ -344,13 +344,13 @@ Namespace Forms
             End Sub
 
             Friend Sub PaintResizeGrip(s2 As Object, pe As PaintEventArgs)
-                Dim dotColor As Color = If(IsDarkTheme, Color.FromArgb(120, WM_NCHITTEST, 158), Color.FromArgb(160, 168, 180))
+                Dim dotColor As Color = If(IsDarkTheme, Color.FromArgb(120, 132, 158), Color.FromArgb(160, 168, 180))
                 Using br As New SolidBrush(dotColor)
                     ' This draws a triangle of 2 px dots on a 4 px pitch, with three, then two,
                     ' then one dot per row.
                     For row As Integer = 0 To 2
                         For col As Integer = 0 To 2 - row
-                            pe.Graphics.FillRectangle(br, HTTOPLEFT - row * 4, HTTOPLEFT - col * 4, 2, 2)
+                            pe.Graphics.FillRectangle(br, 13 - row * 4, 13 - col * 4, 2, 2)
                         Next
                     Next
                 End Using
@@ -378,11 +378,11 @@ Namespace Forms
                 ' The card panel fills the space between the 114 px header and a 62 px footer, and
                 ' never shrinks below 200 by 120.
                 CardPanel.Size = New Size(Math.Max(200, DialogForm.Width - 32), Math.Max(120, DialogForm.Height - 114 - 62))
-                PrimaryButton.Location = New Point(DialogForm.Width - 100 - 24, DialogForm.Height - 38 - HTTOPRIGHT)
-                ClearButton.Location = New Point(DialogForm.Width - 100 - 24 - 108, DialogForm.Height - 38 - HTTOPRIGHT)
-                CloseButton.Location = New Point(DialogForm.Width - DWMWA_TEXT_COLOR - 16, 16)
-                ImportButton.Location = New Point(DialogForm.Width - DWMWA_TEXT_COLOR - 16 - DWMWA_TEXT_COLOR - 6, 16)
-                MaximizeButton.Location = New Point(DialogForm.Width - DWMWA_TEXT_COLOR - 16 - DWMWA_TEXT_COLOR - 6 - RTB_POOL_MAX - HTLEFT, 16)
+                PrimaryButton.Location = New Point(DialogForm.Width - 100 - 24, DialogForm.Height - 38 - 14)
+                ClearButton.Location = New Point(DialogForm.Width - 100 - 24 - 108, DialogForm.Height - 38 - 14)
+                CloseButton.Location = New Point(DialogForm.Width - 36 - 16, 16)
+                ImportButton.Location = New Point(DialogForm.Width - 36 - 16 - 36 - 6, 16)
+                MaximizeButton.Location = New Point(DialogForm.Width - 36 - 16 - 36 - 6 - 80 - 10, 16)
                 FooterPanel.Location = New Point(DialogForm.Width - 20, DialogForm.Height - 20)
                 FooterPanel.BringToFront()
                 DefaultButton.Location = New Point(DialogForm.Width - 126 - 24, 74)
@@ -390,8 +390,8 @@ Namespace Forms
                 Dim checkX As Integer = BranchComboBox.Left - AutoAnswerCheck.PreferredSize.Width - 16
                 ' The check box is shown only when its left edge would land past x = 740.
                 AutoAnswerCheck.Visible = checkX > 740
-                If AutoAnswerCheck.Visible Then AutoAnswerCheck.Location = New Point(checkX, RTB_POOL_MAX)
-                Dim windowRadius As Integer = If(IsBusy, 2, HTTOPRIGHT)
+                If AutoAnswerCheck.Visible Then AutoAnswerCheck.Location = New Point(checkX, 80)
+                Dim windowRadius As Integer = If(IsBusy, 2, 14)
                 ' A new rounded region is built on every layout. The enlarged view uses a radius
                 ' of 2.
                 Using roundPath = ChatForm.RoundedPath(New Rectangle(0, 0, DialogForm.Width, DialogForm.Height), windowRadius)

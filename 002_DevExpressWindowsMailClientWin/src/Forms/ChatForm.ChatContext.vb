@@ -81,7 +81,7 @@ Partial Public Class ChatForm
         Friend Sub PaintThemeToggle(sender As Object, e As PaintEventArgs)
             e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
             Using b As New SolidBrush(If(IsDark, Color.FromArgb(41, 128, 195), Color.FromArgb(205, 210, 218)))
-                e.Graphics.FillPath(b, RoundedPath(New Rectangle(0, 3, 48, 22), HTRIGHT))
+                e.Graphics.FillPath(b, RoundedPath(New Rectangle(0, 3, 48, 22), 11))
             End Using
             Using c As New SolidBrush(Color.White)
                 e.Graphics.FillEllipse(c, If(IsDark, 27, 4), 6, 16, 16)

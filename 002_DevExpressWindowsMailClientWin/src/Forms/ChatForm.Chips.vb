@@ -422,9 +422,9 @@ Namespace Forms
                 roomTitleLabel.BackColor = Color.FromArgb(24, 30, 46)
                 roomTitleLabel.ForeColor = Color.White
                 gradeHeader.BackColor = Color.White
-                gradeHeader.ForeColor = Color.FromArgb(55, 65, RTB_POOL_MAX)
+                gradeHeader.ForeColor = Color.FromArgb(55, 65, 80)
                 workHeader.BackColor = Color.White
-                workHeader.ForeColor = Color.FromArgb(55, 65, RTB_POOL_MAX)
+                workHeader.ForeColor = Color.FromArgb(55, 65, 80)
                 messagesFlow.BackColor = clrFlowBg
                 inputPanel.BackColor = Color.FromArgb(30, 38, 52)
                 txtInput.BackColor = Color.FromArgb(42, 50, 66)
@@ -432,21 +432,21 @@ Namespace Forms
                 txtSearch.BackColor = Color.FromArgb(42, 50, 66)
                 txtSearch.ForeColor = Color.FromArgb(232, 236, 242)
                 btnAttach.BackColor = Color.FromArgb(42, 50, 66)
-                btnAttach.ForeColor = Color.FromArgb(INPUT_H_BIG, 226, 234)
-                btnAttach.FlatAppearance.BorderColor = Color.FromArgb(70, RTB_POOL_MAX, 100)
+                btnAttach.ForeColor = Color.FromArgb(220, 226, 234)
+                btnAttach.FlatAppearance.BorderColor = Color.FromArgb(70, 80, 100)
                 btnCapture.BackColor = Color.FromArgb(42, 50, 66)
-                btnCapture.ForeColor = Color.FromArgb(INPUT_H_BIG, 226, 234)
-                btnCapture.FlatAppearance.BorderColor = Color.FromArgb(70, RTB_POOL_MAX, 100)
+                btnCapture.ForeColor = Color.FromArgb(220, 226, 234)
+                btnCapture.FlatAppearance.BorderColor = Color.FromArgb(70, 80, 100)
                 btnVoice.BackColor = Color.FromArgb(42, 50, 66)
-                btnVoice.ForeColor = Color.FromArgb(INPUT_H_BIG, 226, 234)
-                btnVoice.FlatAppearance.BorderColor = Color.FromArgb(70, RTB_POOL_MAX, 100)
+                btnVoice.ForeColor = Color.FromArgb(220, 226, 234)
+                btnVoice.FlatAppearance.BorderColor = Color.FromArgb(70, 80, 100)
                 UpdateVoiceBtnColor()
                 lblSearchIcon.ForeColor = Color.FromArgb(180, 190, 205)
                 btnSearchPrev.BackColor = Color.FromArgb(42, 50, 66)
-                btnSearchPrev.FlatAppearance.BorderColor = Color.FromArgb(70, RTB_POOL_MAX, 100)
+                btnSearchPrev.FlatAppearance.BorderColor = Color.FromArgb(70, 80, 100)
                 btnSearchPrev.FlatAppearance.MouseOverBackColor = Color.FromArgb(54, 64, 84)
                 btnSearchNext.BackColor = Color.FromArgb(42, 50, 66)
-                btnSearchNext.FlatAppearance.BorderColor = Color.FromArgb(70, RTB_POOL_MAX, 100)
+                btnSearchNext.FlatAppearance.BorderColor = Color.FromArgb(70, 80, 100)
                 btnSearchNext.FlatAppearance.MouseOverBackColor = Color.FromArgb(54, 64, 84)
             Else
                 clrFlowBg = Color.FromArgb(236, 240, 246)
@@ -454,16 +454,16 @@ Namespace Forms
                 clrOtherBubble = Color.White
                 clrDatePill = Color.FromArgb(228, 232, 238)
                 clrBubbleText = Color.Black
-                clrOtherBorder = Color.FromArgb(INPUT_H_BIG, 224, 230)
+                clrOtherBorder = Color.FromArgb(220, 224, 230)
                 clrTimeText = Color.Gray
                 headerPanel.BackColor = Color.FromArgb(47, 111, 180)
                 roomPanel.BackColor = Color.FromArgb(240, 245, 252)
                 roomTitleLabel.BackColor = Color.FromArgb(47, 111, 180)
                 roomTitleLabel.ForeColor = Color.White
                 gradeHeader.BackColor = Color.White
-                gradeHeader.ForeColor = Color.FromArgb(55, 65, RTB_POOL_MAX)
+                gradeHeader.ForeColor = Color.FromArgb(55, 65, 80)
                 workHeader.BackColor = Color.White
-                workHeader.ForeColor = Color.FromArgb(55, 65, RTB_POOL_MAX)
+                workHeader.ForeColor = Color.FromArgb(55, 65, 80)
                 messagesFlow.BackColor = clrFlowBg
                 inputPanel.BackColor = Color.FromArgb(245, 245, 245)
                 txtInput.BackColor = Color.White
@@ -508,7 +508,7 @@ Namespace Forms
             If lblHeaderSettings IsNot Nothing Then
                 lblHeaderSettings.Location = New Point(rx - 64, 18)
                 lblHeaderSettings.BackColor = If(chatDark, Color.FromArgb(54, 66, 92), Color.White)
-                lblHeaderSettings.ForeColor = If(chatDark, Color.FromArgb(INPUT_H_BIG, 228, 240), Color.FromArgb(60, RTB_POOL_MAX, 110))
+                lblHeaderSettings.ForeColor = If(chatDark, Color.FromArgb(220, 228, 240), Color.FromArgb(60, 80, 110))
                 lblHeaderSettings.BringToFront() : rx = lblHeaderSettings.Left - 8
             End If
             If lblLeaveRoom IsNot Nothing Then

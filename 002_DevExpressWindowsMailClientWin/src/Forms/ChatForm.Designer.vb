@@ -317,7 +317,7 @@ Partial Class ChatForm
         Me.lblRoomTitle.ForeColor = System.Drawing.Color.FromArgb(CType(CType(30, Byte), Integer), CType(CType(100, Byte), Integer), CType(CType(155, Byte), Integer))
         Me.lblRoomTitle.Location = New System.Drawing.Point(16, 8)
         Me.lblRoomTitle.Name = "lblRoomTitle"
-        Me.lblRoomTitle.Size = New System.Drawing.Size(RTB_POOL_MAX, 24)
+        Me.lblRoomTitle.Size = New System.Drawing.Size(80, 24)
         Me.lblRoomTitle.TabIndex = 0
         Me.lblRoomTitle.Text = "채팅방"
         '

@@ -12,7 +12,7 @@ Namespace Forms
                 e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
                 Using pen As New Pen(Colors.Background, 1.0F)
                     ' Width - 1 and Height - 1 keep the 1 px pen inside the client area.
-                    Using path As GraphicsPath = ChatForm.RoundedPath(New Rectangle(0, 0, DialogForm.Width - 1, DialogForm.Height - 1), HTTOPRIGHT)
+                    Using path As GraphicsPath = ChatForm.RoundedPath(New Rectangle(0, 0, DialogForm.Width - 1, DialogForm.Height - 1), 14)
                         e.Graphics.DrawPath(pen, path)
                     End Using
                 End Using
@@ -94,7 +94,7 @@ Namespace Forms
                             g.FillPath(fill, path)
                         End Using
                         Using tick As New Pen(Color.White, 2.0F)
-                            g.DrawLines(tick, New Point() {New Point(box.X + 4, box.Y + 9), New Point(box.X + 8, box.Y + HTTOPLEFT), New Point(box.X + HTTOPRIGHT, box.Y + 5)})
+                            g.DrawLines(tick, New Point() {New Point(box.X + 4, box.Y + 9), New Point(box.X + 8, box.Y + 13), New Point(box.X + 14, box.Y + 5)})
                         End Using
                     Else
                         Using outline As New Pen(Frame.Colors.Accent, 1.6F)
@@ -104,14 +104,14 @@ Namespace Forms
                 End Using
                 ' Text starts to the right of the box and is cut with an ellipsis rather than
                 ' wrapped.
-                TextRenderer.DrawText(g, Checklist.Items(e.Index).ToString(), Checklist.Font, New Rectangle(box.Right + HTTOP, e.Bounds.Y, e.Bounds.Width - box.Right - HTTOPRIGHT, e.Bounds.Height), Frame.Colors.Placeholder, TextFormatFlags.EndEllipsis Or TextFormatFlags.VerticalCenter)
+                TextRenderer.DrawText(g, Checklist.Items(e.Index).ToString(), Checklist.Font, New Rectangle(box.Right + 12, e.Bounds.Y, e.Bounds.Width - box.Right - 14, e.Bounds.Height), Frame.Colors.Placeholder, TextFormatFlags.EndEllipsis Or TextFormatFlags.VerticalCenter)
             End Sub
 
             Friend Sub LayoutButtons()
                 ' ConfirmButton is placed first because CancelButton is positioned from its Left.
                 ' Call this again after the panel width changes.
-                ConfirmButton.Location = New Point(ButtonPanel.Width - ConfirmButton.Width - 16, HTLEFT)
-                CancelButton.Location = New Point(ConfirmButton.Left - CancelButton.Width - 8, HTLEFT)
+                ConfirmButton.Location = New Point(ButtonPanel.Width - ConfirmButton.Width - 16, 10)
+                CancelButton.Location = New Point(ConfirmButton.Left - CancelButton.Width - 8, 10)
             End Sub
 
             Friend Sub InvokeCallbackOnClick(s As Object, e As EventArgs)
@@ -254,7 +254,7 @@ Namespace Forms
                 e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
                 ' The darker border is drawn while IsActive is set, and the lighter one otherwise.
                 Using pen As New Pen(If(IsActive, Color.FromArgb(72, 84, 110), Color.FromArgb(208, 215, 226)), 1.0F)
-                    Using path As GraphicsPath = ChatForm.RoundedPath(New Rectangle(0, 0, DialogForm.Width - 1, DialogForm.Height - 1), HTTOPRIGHT)
+                    Using path As GraphicsPath = ChatForm.RoundedPath(New Rectangle(0, 0, DialogForm.Width - 1, DialogForm.Height - 1), 14)
                         e.Graphics.DrawPath(pen, path)
                     End Using
                 End Using
@@ -306,7 +306,7 @@ Namespace Forms
             Friend Sub PaintBorder(s As Object, e As PaintEventArgs)
                 e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
                 Using pen As New Pen(If(IsActive, Color.FromArgb(72, 84, 110), Color.FromArgb(208, 215, 226)), 1.0F)
-                    Using path As GraphicsPath = ChatForm.RoundedPath(New Rectangle(0, 0, DialogForm.Width - 1, DialogForm.Height - 1), HTTOPRIGHT)
+                    Using path As GraphicsPath = ChatForm.RoundedPath(New Rectangle(0, 0, DialogForm.Width - 1, DialogForm.Height - 1), 14)
                         e.Graphics.DrawPath(pen, path)
                     End Using
                 End Using

@@ -65,7 +65,7 @@ Namespace Forms
                 Using borderPen As New Pen(If(IsHighlighted, Color.FromArgb(72, 84, 110), Color.FromArgb(208, 215, 226)), 1.0F)
                     ' The rectangle is one pixel smaller than the form so the 1-pixel pen's right
                     ' and bottom edges stay inside the client area.
-                    Using path As GraphicsPath = ChatForm.RoundedPath(New Rectangle(0, 0, PollForm.Width - 1, PollForm.Height - 1), HTTOPRIGHT)
+                    Using path As GraphicsPath = ChatForm.RoundedPath(New Rectangle(0, 0, PollForm.Width - 1, PollForm.Height - 1), 14)
                         e.Graphics.DrawPath(borderPen, path)
                     End Using
                 End Using
@@ -171,7 +171,7 @@ Namespace Forms
             Friend Sub PaintBorder(ByVal s As Object, ByVal e As PaintEventArgs)
                 e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
                 Using borderPen As New Pen(If(IsHighlighted, Color.FromArgb(72, 84, 110), Color.FromArgb(208, 215, 226)), 1.0F)
-                    Using path As GraphicsPath = ChatForm.RoundedPath(New Rectangle(0, 0, AlertForm.Width - 1, AlertForm.Height - 1), HTTOPRIGHT)
+                    Using path As GraphicsPath = ChatForm.RoundedPath(New Rectangle(0, 0, AlertForm.Width - 1, AlertForm.Height - 1), 14)
                         e.Graphics.DrawPath(borderPen, path)
                     End Using
                 End Using

@@ -165,8 +165,8 @@ Namespace Forms
         Private Sub AddDateSeparator(text As String)
             Dim fw As Integer = FlowWidth()
             Dim pill As New BubbleBox With {.BubbleColor = clrDatePill, .BackColor = clrFlowBg,
-                .TextColor = Color.FromArgb(90, 95, 105), .Font = GFont(8.5F), .PadX = HTTOPRIGHT,
-                .PadY = 5, .Radius = HTTOP, .Text = text}
+                .TextColor = Color.FromArgb(90, 95, 105), .Font = GFont(8.5F), .PadX = 14,
+                .PadY = 5, .Radius = 12, .Text = text}
             Dim ps = TextRenderer.MeasureText(text, pill.Font)
             ' Example: text measured at 60×15 gives a pill of 88×25 (14 px of padding on each
             ' side, 5 px above and below).
@@ -188,8 +188,8 @@ Namespace Forms
             Dim bubBg As Color = clrDatePill
             Dim bubFore As Color = If(chatDark, Color.FromArgb(150, 160, 175), Color.FromArgb(120, 128, 140))
             Dim pill As New BubbleBox With {.BubbleColor = bubBg, .BackColor = clrFlowBg,
-                .TextColor = bubFore, .Font = GFont(8.5F), .PadX = HTTOPRIGHT,
-                .PadY = 5, .Radius = HTTOP, .Text = text}
+                .TextColor = bubFore, .Font = GFont(8.5F), .PadX = 14,
+                .PadY = 5, .Radius = 12, .Text = text}
             Dim ps = TextRenderer.MeasureText(text, pill.Font)
             pill.Size = New Size(ps.Width + pill.PadX * 2, ps.Height + pill.PadY * 2)
             Dim sp As New Panel With {.BackColor = clrFlowBg, .Width = fw - 24,

@@ -142,7 +142,7 @@ Partial Public Class ChatForm
             Using pn As New Pen(If(IsDarkTheme, Color.FromArgb(72, 84, 110), Color.FromArgb(208, 215, 226)), 1.0F)
                 ' The rectangle is one pixel smaller than the form so the 1px stroke on the right
                 ' and bottom edges is not clipped.
-                Using path As GraphicsPath = RoundedPath(New Rectangle(0, 0, PreviewForm.Width - 1, PreviewForm.Height - 1), HTTOPRIGHT)
+                Using path As GraphicsPath = RoundedPath(New Rectangle(0, 0, PreviewForm.Width - 1, PreviewForm.Height - 1), 14)
                     ev.Graphics.DrawPath(pn, path)
                 End Using
             End Using
@@ -274,7 +274,7 @@ Partial Public Class ChatForm
         Friend Sub LayoutButtons()
             ' Buttons are placed right to left in array order with an 8px gap, so Close ends up
             ' rightmost and Prev leftmost.
-            Dim rx As Integer = ViewerForm.ClientSize.Width - HTTOPRIGHT
+            Dim rx As Integer = ViewerForm.ClientSize.Width - 14
             For Each btn As Button In New Button() {CloseButton, ReporterButton, SaveButton, ZoomButton, NextButton, PrevButton}
                 rx -= btn.Width
                 btn.Left = rx
@@ -495,7 +495,7 @@ Partial Public Class ChatForm
 
         Friend Sub PositionConfirmButton()
             ' The button is kept 100px wide plus a 16px margin from the panel's right edge.
-            ConfirmButton.Location = New Point(ContentPanel.Width - 100 - 16, HTLEFT)
+            ConfirmButton.Location = New Point(ContentPanel.Width - 100 - 16, 10)
         End Sub
 
         Friend Sub LoadStatus()
@@ -627,7 +627,7 @@ Partial Public Class ChatForm
         Friend Sub PaintBorder(s As Object, ev As PaintEventArgs)
             ev.Graphics.SmoothingMode = SmoothingMode.AntiAlias
             Using pn As New Pen(If(IsDarkTheme, Color.FromArgb(72, 84, 110), Color.FromArgb(208, 215, 226)), 1.0F)
-                Using path As GraphicsPath = RoundedPath(New Rectangle(0, 0, DialogForm.Width - 1, DialogForm.Height - 1), HTTOPRIGHT)
+                Using path As GraphicsPath = RoundedPath(New Rectangle(0, 0, DialogForm.Width - 1, DialogForm.Height - 1), 14)
                     ev.Graphics.DrawPath(pn, path)
                 End Using
             End Using

@@ -20,9 +20,9 @@ Partial Public Class ChatForm
             ' The track is a 48x22 rounded shape at y=3. The 16-pixel knob at y=6 is centred on it
             ' vertically (both centres are at 14). The knob sits at x=27 when on, reaching x=43,
             ' and at x=4 when off.
-            Dim a As Color = If(IsOn, Color.FromArgb(41, 128, 195), If(Owner.IsDark, Color.FromArgb(70, RTB_POOL_MAX, 100), Color.FromArgb(205, 210, 218)))
+            Dim a As Color = If(IsOn, Color.FromArgb(41, 128, 195), If(Owner.IsDark, Color.FromArgb(70, 80, 100), Color.FromArgb(205, 210, 218)))
             Using b As New SolidBrush(a)
-                e.Graphics.FillPath(b, RoundedPath(New Rectangle(0, 3, 48, 22), HTRIGHT))
+                e.Graphics.FillPath(b, RoundedPath(New Rectangle(0, 3, 48, 22), 11))
             End Using
             Using c As New SolidBrush(Color.White)
                 e.Graphics.FillEllipse(c, If(IsOn, 27, 4), 6, 16, 16)
@@ -378,7 +378,7 @@ Partial Public Class ChatForm
             sweep.RecentMessages = Nothing
             Dim statuses As List(Of ServerApiClient.StatusItem) = Nothing
             Try
-                sweep.RecentMessages = ServerApiClient.RecentMessages("suggest", "", "", 0L, RTB_POOL_MAX)
+                sweep.RecentMessages = ServerApiClient.RecentMessages("suggest", "", "", 0L, 80)
             Catch ex As Exception
             End Try
             Try
@@ -665,7 +665,7 @@ Partial Public Class ChatForm
             Using pen As New Pen(If(IsHovered, Color.FromArgb(72, 84, 110), Color.FromArgb(208, 215, 226)), 1.0F)
                 ' The width and height are reduced by 1 so the right and bottom edges of the
                 ' 1-pixel pen fall inside the dialog.
-                Using path As GraphicsPath = RoundedPath(New Rectangle(0, 0, Dialog.Width - 1, Dialog.Height - 1), HTTOPRIGHT)
+                Using path As GraphicsPath = RoundedPath(New Rectangle(0, 0, Dialog.Width - 1, Dialog.Height - 1), 14)
                     ev.Graphics.DrawPath(pen, path)
                 End Using
             End Using

@@ -35,7 +35,7 @@ Namespace Forms
                 .Anchor = AnchorStyles.Top Or AnchorStyles.Right
             }
             ' The region clips both drawing and the click area to the rounded shape.
-            lblWorkTheme.Region = New Region(RoundedPath(New Rectangle(0, 0, 92, 26), HTTOPLEFT))
+            lblWorkTheme.Region = New Region(RoundedPath(New Rectangle(0, 0, 92, 26), 13))
             AddHandler lblWorkTheme.Click, AddressOf WorkThemeToggle_Click
             headerPanel.Controls.Add(lblWorkTheme) : lblWorkTheme.BringToFront()
 
@@ -44,7 +44,7 @@ Namespace Forms
                 .AutoSize = False, .Size = New Size(28, 26), .Text = "✕", .Font = New Font("맑은 고딕",
                 11.0F, FontStyle.Bold),
                 .TextAlign = ContentAlignment.MiddleCenter, .Cursor = Cursors.Hand, .Visible = True,
-                .ForeColor = Color.FromArgb(230, RTB_POOL_MAX, RTB_POOL_MAX), .BackColor = Color.Transparent,
+                .ForeColor = Color.FromArgb(230, 80, 80), .BackColor = Color.Transparent,
                 .Anchor = AnchorStyles.Top Or AnchorStyles.Right
             }
             AddHandler lblFullExit.Click, AddressOf FullExit_Click
@@ -56,7 +56,7 @@ Namespace Forms
                 .TextAlign = ContentAlignment.MiddleCenter, .Cursor = Cursors.Hand, .Visible = True,
                 .Anchor = AnchorStyles.Top Or AnchorStyles.Right
             }
-            lblHeaderSettings.Region = New Region(RoundedPath(New Rectangle(0, 0, 64, 26), HTTOPLEFT))
+            lblHeaderSettings.Region = New Region(RoundedPath(New Rectangle(0, 0, 64, 26), 13))
             AddHandler lblHeaderSettings.Click, Sub(s, e) ShowSettingsMenu(lblHeaderSettings)
             headerPanel.Controls.Add(lblHeaderSettings) : lblHeaderSettings.BringToFront()
 
@@ -66,7 +66,7 @@ Namespace Forms
                 .TextAlign = ContentAlignment.MiddleCenter, .Cursor = Cursors.Hand, .Visible = False,
                 .Anchor = AnchorStyles.Top Or AnchorStyles.Left
             }
-            lblLeaveRoom.Region = New Region(RoundedPath(New Rectangle(0, 0, 68, 26), HTTOPLEFT))
+            lblLeaveRoom.Region = New Region(RoundedPath(New Rectangle(0, 0, 68, 26), 13))
             AddHandler lblLeaveRoom.Click, AddressOf LeaveRoom_Click
             titlePanel.Controls.Add(lblLeaveRoom)
             AddHandler titlePanel.Resize, AddressOf RepositionLeaveButton
@@ -112,10 +112,10 @@ Namespace Forms
             If lblLeaveRoom Is Nothing OrElse lblRoomTitle Is Nothing Then Return
             Dim w As Integer = TextRenderer.MeasureText(lblRoomTitle.Text, lblRoomTitle.Font).Width
             Dim top As Integer = lblRoomTitle.Top + (lblRoomTitle.Height - lblLeaveRoom.Height) \ 2
-            ' x is the title's left edge plus the measured width plus HTTOPRIGHT; a title at 16
-            ' with 120-pixel text gives 136 + HTTOPRIGHT. y centers the 26-pixel button on the
+            ' x is the title's left edge plus the measured width plus 14; a title at 16
+            ' with 120-pixel text gives 136 + 14. y centers the 26-pixel button on the
             ' title (top 8, height 30 gives 10) and is never less than 6.
-            lblLeaveRoom.Location = New Point(lblRoomTitle.Left + w + HTTOPRIGHT, Math.Max(6, top))
+            lblLeaveRoom.Location = New Point(lblRoomTitle.Left + w + 14, Math.Max(6, top))
         End Sub
 
 
@@ -234,12 +234,12 @@ Namespace Forms
                 BuildChips("grade") : lblRoomTitle.Text = "🎓 학년방" : lblRoomTitle.Font = GFont(13.0F, FontStyle.Bold)
                 lblWorkStar.Visible = False : lblWorkSubtitle.Visible = False
                 chipsPanel.Visible = True : chipsPanel.BringToFront()
-                lblRoomTitle.Location = New Point(16, HTLEFT)
+                lblRoomTitle.Location = New Point(16, 10)
                 ' Chips start at y=44, under the title. FitChipHeader then sets titlePanel's
                 ' height from the number of chip rows.
                 FitChipHeader(44)
                 If chatDark Then
-                    titlePanel.BackColor = Color.FromArgb(28, DWMWA_TEXT_COLOR,
+                    titlePanel.BackColor = Color.FromArgb(28, 36,
                                                           55) : lblRoomTitle.ForeColor = Color.FromArgb(150, 185, 225)
                 Else
                     titlePanel.BackColor = Color.FromArgb(232, 240, 250) : lblRoomTitle.ForeColor = Color.FromArgb(30,
@@ -253,9 +253,9 @@ Namespace Forms
                 BuildChips("dept") : lblRoomTitle.Text = "📋 업무방" : lblRoomTitle.Font = GFont(13.0F, FontStyle.Bold)
                 lblWorkStar.Visible = False : lblWorkSubtitle.Visible = False
                 chipsPanel.Visible = True : chipsPanel.BringToFront()
-                lblRoomTitle.Location = New Point(16, HTLEFT)
+                lblRoomTitle.Location = New Point(16, 10)
                 If chatDark Then
-                    titlePanel.BackColor = Color.FromArgb(28, DWMWA_TEXT_COLOR,
+                    titlePanel.BackColor = Color.FromArgb(28, 36,
                                                           55) : lblRoomTitle.ForeColor = Color.FromArgb(150, 185, 225)
                 Else
                     titlePanel.BackColor = Color.FromArgb(232, 240, 250) : lblRoomTitle.ForeColor = Color.FromArgb(30,
@@ -272,10 +272,10 @@ Namespace Forms
                 lblRoomTitle.Font = GFont(13.0F, FontStyle.Bold)
                 lblWorkStar.Visible = False : lblWorkSubtitle.Visible = False
                 chipsPanel.Visible = True : chipsPanel.BringToFront()
-                lblRoomTitle.Location = New Point(16, HTLEFT)
-                lblWorkStar.Location = New Point(lblRoomTitle.Right + 6, HTBOTTOM)
+                lblRoomTitle.Location = New Point(16, 10)
+                lblWorkStar.Location = New Point(lblRoomTitle.Right + 6, 15)
                 If chatDark Then
-                    titlePanel.BackColor = Color.FromArgb(28, DWMWA_TEXT_COLOR,
+                    titlePanel.BackColor = Color.FromArgb(28, 36,
                                                           55) : lblRoomTitle.ForeColor = Color.FromArgb(150, 185, 225)
                     lblWorkSubtitle.ForeColor = Color.FromArgb(170, 180, 195)
                 Else
@@ -293,10 +293,10 @@ Namespace Forms
                 lblRoomTitle.Font = GFont(13.0F, FontStyle.Bold)
                 lblWorkStar.Visible = False : lblWorkSubtitle.Visible = False
                 chipsPanel.Visible = True : chipsPanel.BringToFront()
-                lblRoomTitle.Location = New Point(16, HTLEFT)
+                lblRoomTitle.Location = New Point(16, 10)
                 FitChipHeader(44)
                 If chatDark Then
-                    titlePanel.BackColor = Color.FromArgb(28, DWMWA_TEXT_COLOR,
+                    titlePanel.BackColor = Color.FromArgb(28, 36,
                                                           55) : lblRoomTitle.ForeColor = Color.FromArgb(150, 185, 225)
                 Else
                     titlePanel.BackColor = Color.FromArgb(232, 240, 250) : lblRoomTitle.ForeColor = Color.FromArgb(30,
@@ -328,7 +328,7 @@ Namespace Forms
             ' On a first call for a room, GroupMemberTip may return empty while the member list is
             ' built in the background.
             SetGroupTooltip(roomId)
-            messagesFlow.BringToFront() : messagesFlow.Padding = New Padding(HTTOP, HTTOP, HTTOP, HTTOP)
+            messagesFlow.BringToFront() : messagesFlow.Padding = New Padding(12, 12, 12, 12)
             ' This lays out mainPanel again so the message area follows the new titlePanel height.
             mainPanel.PerformLayout()
         End Sub
@@ -357,7 +357,7 @@ Namespace Forms
             btnSuggestInbox.ForeColor = Color.White
             ' 제목 바로 뒤
             Dim titleW As Integer = TextRenderer.MeasureText(lblRoomTitle.Text, lblRoomTitle.Font).Width
-            Dim tx As Integer = lblRoomTitle.Left + titleW + HTTOPRIGHT
+            Dim tx As Integer = lblRoomTitle.Left + titleW + 14
             ' The button is centered vertically in titlePanel and kept at least 4 from the top;
             ' with a 44-pixel header, (44-30)\2 = 7.
             btnSuggestInbox.Location = New Point(tx, Math.Max(4, (titlePanel.Height - btnSuggestInbox.Height) \ 2))
@@ -433,7 +433,7 @@ Namespace Forms
             ' The panel width follows titlePanel less 28 and never drops below 200. For example, a
             ' titlePanel 500 wide gives 472.
             Dim w As Integer = Math.Max(200, titlePanel.Width - 28)
-            chipsPanel.Location = New Point(HTTOPRIGHT, top)
+            chipsPanel.Location = New Point(14, top)
             chipsPanel.Width = w
             ' 보이는 행 수 = 칩이 실제로 차지하는 행 수로 맞춘다(최대 3행). 행이 적으면 패널도 그만큼만 키워
             ' 그 아래 메시지영역이 그 높이만큼 당겨 올라온다.
@@ -457,9 +457,9 @@ Namespace Forms
             ' the height is capped.
             If hh > maxH Then hh = maxH : chipsPanel.AutoScroll = True
             chipsPanel.Height = hh
-            ' titlePanel ends at the chips' bottom plus HTTOP, so fewer chip rows pull the message
+            ' titlePanel ends at the chips' bottom plus 12, so fewer chip rows pull the message
             ' area up.
-            titlePanel.Height = top + hh + HTTOP
+            titlePanel.Height = top + hh + 12
         End Sub
         ' ★ titlePanel 크기가 바뀔 때(창 리사이즈 등) 칩 높이·제목 높이를 재계산.
         ' ★ FitChipHeader가 다시 titlePanel 크기를 바꾸므로 재진입 가드가 필요하다.
@@ -484,7 +484,7 @@ Namespace Forms
             Dim bg, fg As Color
             If chatDark Then ' 다크 테마
                 If sel Then
-                    bg = Color.White : fg = Color.FromArgb(28, DWMWA_TEXT_COLOR, 55)
+                    bg = Color.White : fg = Color.FromArgb(28, 36, 55)
                 Else
                     bg = Color.FromArgb(44, 54, 78) : fg = Color.FromArgb(205, 214, 228)
                 End If
@@ -515,11 +515,11 @@ Namespace Forms
             If sub_ Then
                 Dim mark As String = If(joined, "✓", "＋")  ' 가입=✓, 미가입=＋
                 Using mf As New Font("맑은 고딕", 8.0F, FontStyle.Bold)
-                    TextRenderer.DrawText(e.Graphics, mark, mf, New Rectangle(3, 0, HTTOPRIGHT, lb.Height), fg,
+                    TextRenderer.DrawText(e.Graphics, mark, mf, New Rectangle(3, 0, 14, lb.Height), fg,
                                           TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter)
                 End Using
-                ' The text is shifted right by HTTOPRIGHT to leave room for the mark.
-                textRect = New Rectangle(HTTOPRIGHT, 0, lb.Width - HTTOPRIGHT, lb.Height)
+                ' The text is shifted right by 14 to leave room for the mark.
+                textRect = New Rectangle(14, 0, lb.Width - 14, lb.Height)
             End If
             TextRenderer.DrawText(e.Graphics, lb.Text, lb.Font, textRect, fg,
                                   TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter)

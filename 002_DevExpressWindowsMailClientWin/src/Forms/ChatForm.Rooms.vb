@@ -412,13 +412,13 @@ Namespace Forms
 
                 btnGrade.SetBounds(left, y, w, 46)
                 btnGrade.BringToFront()
-                btnGrade.Region = New Region(RoundedPath(New Rectangle(0, 0, btnGrade.Width, btnGrade.Height), HTLEFT))
+                btnGrade.Region = New Region(RoundedPath(New Rectangle(0, 0, btnGrade.Width, btnGrade.Height), 10))
                 y += 44 + 12
 
                 y = RenderGroupSection("crossGrp", "전국 그룹방", cg, y)
                 y = RenderDmSection("crossDm", "전국 1:1", cd, y)
 
-                y += HTTOPRIGHT
+                y += 14
                 roomSeparator.SetBounds(16, y, w - 16, 1)
                 roomSeparator.Visible = True
                 y += 20

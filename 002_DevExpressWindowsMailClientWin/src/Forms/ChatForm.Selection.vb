@@ -46,14 +46,14 @@ Namespace Forms
             selectCancelBtn.Anchor = AnchorStyles.Top Or AnchorStyles.Right
             selectCancelBtn.FlatStyle = FlatStyle.Flat
             selectCancelBtn.FlatAppearance.BorderColor = If(chatDark,
-                Color.FromArgb(RTB_POOL_MAX, 92, 116),
+                Color.FromArgb(80, 92, 116),
                 Color.FromArgb(170, 188, 210))
             selectCancelBtn.Font = New Font("맑은 고딕", 10.0F)
             selectCancelBtn.BackColor = If(chatDark,
-                Color.FromArgb(48, 58, RTB_POOL_MAX),
+                Color.FromArgb(48, 58, 80),
                 Color.White)
             selectCancelBtn.ForeColor = If(chatDark,
-                Color.FromArgb(INPUT_H_BIG, 228, 240),
+                Color.FromArgb(220, 228, 240),
                 Color.FromArgb(60, 68, 84))
             selectCancelBtn.TextAlign = ContentAlignment.MiddleCenter
             selectCancelBtn.Cursor = Cursors.Hand

@@ -16,7 +16,7 @@ Partial Public Class ChatForm
                                      Optional imgs As List(Of ChatMsg) = Nothing,
                                      Optional atts As List(Of ChatMsg) = Nothing) As Panel
         Dim cw As Integer = Math.Max(560, dlg.Width - 56)
-        Dim pad As Integer = HTTOPRIGHT, gap As Integer = 16
+        Dim pad As Integer = 14, gap As Integer = 16
         Dim col As Integer = (cw - pad * 2 - gap) \ 2          ' 좌/우 칼럼 폭 (같음)
         Dim rx As Integer = pad + col + gap                    ' 우측 칼럼 시작 x
         ' Integer division can drop one pixel from the left column, and the right column picks it
@@ -39,8 +39,8 @@ Partial Public Class ChatForm
         ' the textbox border slack.
         Dim oh As Integer = Math.Max(22, origH + 4)
         ' 본문 행(38 + oh) + 이미지 행 + 첨부 행(첨부 있을 때) + 하단 여백까지 합산.
-        Dim imgRowH As Integer = If(imgs IsNot Nothing AndAlso imgs.Count > 0, WM_NCHITTEST, 0)
-        Dim attRowH As Integer = If(atts IsNot Nothing AndAlso atts.Count > 0, atts.Count * DWMWA_TEXT_COLOR + 6, 0)
+        Dim imgRowH As Integer = If(imgs IsNot Nothing AndAlso imgs.Count > 0, 132, 0)
+        Dim attRowH As Integer = If(atts IsNot Nothing AndAlso atts.Count > 0, atts.Count * 36 + 6, 0)
         ' 24 is the label's left inset and 128 is the room for the edit and delete buttons (64 x
         ' 2). These match the button x positions col - 128 and col - 64.
         Dim fAns As New Font("맑은 고딕", 11.5F), answerTextW As Integer = col - 24 - 128 ' 라벨 24 + 수정/삭제 버튼(64 x 2)
@@ -53,17 +53,17 @@ Partial Public Class ChatForm
                                     TextFormatFlags.TextBoxControl Or TextFormatFlags.WordBreak).Height
                 ' Each answer box is at least 26 high, enough for the edit and delete buttons at y
                 ' 4.
-                Dim hh As Integer = Math.Max(26, ah + HTTOP)
+                Dim hh As Integer = Math.Max(26, ah + 12)
                 ansH.Add(hh)
                 ' Each answer adds its box height plus a 6 gap, after a 20 header. The drawing
                 ' loop below advances by the same amounts, so both must change together.
                 ansTopExtra = ansTopExtra + hh + 6
             Next
         End If
-        Dim ansTopY As Integer = 38 + oh + imgRowH + attRowH + HTLEFT ' 본문 → (첨부)이미지 → 보낸 답변(있을 때)
+        Dim ansTopY As Integer = 38 + oh + imgRowH + attRowH + 10 ' 본문 → (첨부)이미지 → 보낸 답변(있을 때)
         Dim contentH As Integer = If(answers IsNot Nothing AndAlso answers.Count > 0,
-                                     ansTopY + ansTopExtra + 6, 38 + oh + imgRowH + attRowH + HTTOP)
-        Dim ansBottom As Integer = contentH + 32 + HTTOP                              ' 액션바에 겹치지 않는 본문 하단
+                                     ansTopY + ansTopExtra + 6, 38 + oh + imgRowH + attRowH + 12)
+        Dim ansBottom As Integer = contentH + 32 + 12                              ' 액션바에 겹치지 않는 본문 하단
         Dim planText As String = SuggestPlanText(m, st, note)
         Dim draftText As String = ParseAnswerDraft(note)
         Dim colW As Integer = rw - 28
@@ -75,7 +75,7 @@ Partial Public Class ChatForm
                                          TextFormatFlags.TextBoxControl Or TextFormatFlags.WordBreak).Height
         ' 우측 칼럼은 라벨·제목·설명·라벨·입력박스(자동확장) + 전송행 순으로 쌓인다.
         Dim yTitle As Integer = 60 + planH                                            ' "처리 예정" 제목
-        Dim yPara As Integer = yTitle + HTTOP                                         ' 안내 문단
+        Dim yPara As Integer = yTitle + 12                                         ' 안내 문단
         Dim yDraftLbl As Integer = yPara + 22                                         ' "답장" 라벨
         ' The box grows with the draft text but stays between 60 and 240. For example, draftH 20
         ' gives 60, 100 gives 128, and 300 gives 240. Anything taller scrolls.
@@ -100,7 +100,7 @@ Partial Public Class ChatForm
         ' The code box takes 150 only when a diff exists. Otherwise no label or box is added and
         ' the stack leaves no room for them.
         Dim codeTA As Integer = If(propDiff <> "", 150, 0)                            ' 제안 코드 텍스트박스(드래그 복사용)
-        Dim yCodeLbl As Integer = sendRowBottom + 32 + HTTOPRIGHT                     ' 그 아래 "코드 제안" 헤더
+        Dim yCodeLbl As Integer = sendRowBottom + 32 + 14                     ' 그 아래 "코드 제안" 헤더
         Dim codeStack As Integer = 0
         If showCodePanel Then                                                         ' 코드 제안 스택 전체 높이
             ' These steps must match the placement code below: a 22 header, then the summary plus
@@ -109,24 +109,24 @@ Partial Public Class ChatForm
             codeStack = 22                                                            ' 헤더 아래부터
             If sumH > 0 Then codeStack = codeStack + (sumH + 8)                       ' 수정 요약 영역+간격
             If codeTA > 0 Then codeStack = codeStack + (18 + codeTA + 8)              ' "제안 코드" 라벨+박스+간격
-            codeStack = codeStack + DWMWA_TEXT_COLOR                                  ' 버튼 줄 + 하단 여백
+            codeStack = codeStack + 36                                  ' 버튼 줄 + 하단 여백
         End If
         Dim suggestBottom As Integer = If(showCodePanel, yCodeLbl + codeStack, sendRowBottom + 32) ' 제안 카드 본문 하단
-        ' The card height is whichever column is taller. The right column is measured with HTTOP
+        ' The card height is whichever column is taller. The right column is measured with 12
         ' above and below the plan panel.
-        Dim ch As Integer = Math.Max(ansBottom, HTTOP + suggestBottom + HTTOP)
+        Dim ch As Integer = Math.Max(ansBottom, 12 + suggestBottom + 12)
 
-        Dim card As New Panel With {.Size = New Size(cw, ch), .Margin = New Padding(0, 0, 0, HTLEFT),
-                               .BackColor = If(dark, Color.FromArgb(48, 56, INPUT_H_SMALL), Color.FromArgb(247, 249, 252))}
+        Dim card As New Panel With {.Size = New Size(cw, ch), .Margin = New Padding(0, 0, 0, 10),
+                               .BackColor = If(dark, Color.FromArgb(48, 56, 76), Color.FromArgb(247, 249, 252))}
         ' The region rounds the corners and also clips any child that reaches past the card
         ' bounds.
         card.Region = New Region(RoundedPath(New Rectangle(0, 0, cw, ch), 8))
 
         ' ── 제안 카드 안의 직접 입력(전송 버튼 위 답변 수정 입력칸) ──
         Dim draftBox As New TextBox With {.Multiline = True, .ScrollBars = ScrollBars.Vertical,
-            .Location = New Point(HTTOPRIGHT, yDraftLbl), .Size = New Size(colW, draftBoxH),
+            .Location = New Point(14, yDraftLbl), .Size = New Size(colW, draftBoxH),
             .Font = New Font("맑은 고딕", 12.0F), .BorderStyle = BorderStyle.FixedSingle,
-            .BackColor = If(dark, Color.FromArgb(30, DWMWA_TEXT_COLOR, 50), Color.White),
+            .BackColor = If(dark, Color.FromArgb(30, 36, 50), Color.White),
             .ForeColor = If(dark, Color.FromArgb(228, 233, 242), Color.FromArgb(40, 45, 55))}
         ' An empty draft leaves the box blank instead of assigning an empty string.
         If draftText <> "" Then draftBox.Text = draftText
@@ -140,7 +140,7 @@ Partial Public Class ChatForm
                                     .ForeColor = Color.White, .Font = New Font("맑은 고딕", 10.0F, FontStyle.Bold),
                                     .Padding = New Padding(5, 2, 5, 2),
                                     .Text = If(hasType, sType & "  ▾", "＋ 유형"),
-                                    .Location = New Point(bxType, HTTOP), .Cursor = Cursors.Hand}
+                                    .Location = New Point(bxType, 12), .Cursor = Cursors.Hand}
         AddHandler typeBadge.Click, Sub() ShowTypePopup(m)
         card.Controls.Add(typeBadge)
         ' PreferredWidth includes the padding, so the status badge sits just after the type badge
@@ -149,18 +149,18 @@ Partial Public Class ChatForm
         ' 상태 배지
         Dim plv As Label = New Label With {.AutoSize = True, .BackColor = StatusBg(sj), .ForeColor = Color.White,
                                            .Font = New Font("맑은 고딕", 10.0F, FontStyle.Bold), .Padding = New Padding(5, 2, 5, 2),
-                                           .Text = sj, .Location = New Point(bxType, HTTOP)}
+                                           .Text = sj, .Location = New Point(bxType, 12)}
         card.Controls.Add(plv)
-        bxType += plv.PreferredWidth + HTLEFT
+        bxType += plv.PreferredWidth + 10
         ' The sender label fills whatever width the two badges leave in the left column.
-        card.Controls.Add(New Label With {.AutoSize = False, .Location = New Point(bxType, HTTOP),
+        card.Controls.Add(New Label With {.AutoSize = False, .Location = New Point(bxType, 12),
             .Size = New Size(pad + col - bxType, 20), .Font = New Font("맑은 고딕", 10.5F),
             .ForeColor = subFg, .BackColor = Color.Transparent,
             .Text = SenderDisplayFor(m, "suggest") & "   ·   " & m.Time, .TextAlign = ContentAlignment.MiddleLeft})
         ' 원문 (왼쪽 칼럼) — 드래그로 선택·블록화 복사 가능(TextBox 읽기전용)
         Dim tb As New TextBox With {.Text = bodyStr, .Multiline = True, .ReadOnly = True, .BorderStyle = BorderStyle.None,
             .Location = New Point(pad, 38), .Size = New Size(col, oh),
-            .Font = fBody, .ForeColor = fg, .BackColor = If(dark, Color.FromArgb(48, 56, INPUT_H_SMALL), Color.FromArgb(247, 249, 252)),
+            .Font = fBody, .ForeColor = fg, .BackColor = If(dark, Color.FromArgb(48, 56, 76), Color.FromArgb(247, 249, 252)),
             .TabStop = False, .Cursor = Cursors.IBeam}
         card.Controls.Add(tb)
         ' 첨부된 이미지 (원문 아래, 작게)
@@ -218,15 +218,15 @@ Partial Public Class ChatForm
                     .Size = New Size(Math.Min(col, 380), 30), .Location = New Point(pad, aty),
                     .FlatStyle = FlatStyle.Flat, .TextAlign = ContentAlignment.MiddleLeft, .Cursor = Cursors.Hand,
                     .BackColor = If(dark, Color.FromArgb(58, 54, 34), Color.FromArgb(255, 248, 225)),
-                    .ForeColor = If(dark, Color.FromArgb(240, INPUT_H_BIG, 150), Color.FromArgb(150, 90, 0)),
+                    .ForeColor = If(dark, Color.FromArgb(240, 220, 150), Color.FromArgb(150, 90, 0)),
                     .Font = New Font("맑은 고딕", 10.5F)}
                 bt.FlatAppearance.BorderColor = If(dark, Color.FromArgb(110, 100, 60), Color.FromArgb(226, 205, 130))
                 bt.FlatAppearance.BorderSize = 1
                 AddHandler bt.Click, Sub() DownloadOrOpenFile(fid, fname)
                 card.Controls.Add(bt)
-                ' The step per file matches the atts.Count * DWMWA_TEXT_COLOR used for attRowH
+                ' The step per file matches the atts.Count * 36 used for attRowH
                 ' above.
-                aty += DWMWA_TEXT_COLOR
+                aty += 36
             Next
         End If
         ' 보낸 답변 박스들 — 있으면 왼쪽 칼럼에 쌓는다.
@@ -241,15 +241,15 @@ Partial Public Class ChatForm
                 Dim pnl As New Panel With {.Location = New Point(pad, ansY), .Size = New Size(col, ansH1),
                     .BackColor = If(dark, Color.FromArgb(34, 66, 50), Color.FromArgb(228, 245, 235))}
                 pnl.Region = New Region(RoundedPath(New Rectangle(0, 0, col, ansH1), 6))
-                ' The label height is ansH1 - HTTOP, the inverse of hh = ah + HTTOP used when
+                ' The label height is ansH1 - 12, the inverse of hh = ah + 12 used when
                 ' measuring.
-                pnl.Controls.Add(New Label With {.Text = StripAnswer(a.Content), .AutoSize = False, .Location = New Point(HTLEFT, 6),
-                    .Size = New Size(answerTextW, ansH1 - HTTOP), .Font = fAns,
+                pnl.Controls.Add(New Label With {.Text = StripAnswer(a.Content), .AutoSize = False, .Location = New Point(10, 6),
+                    .Size = New Size(answerTextW, ansH1 - 12), .Font = fAns,
                     .ForeColor = If(dark, Color.FromArgb(206, 236, 218), Color.FromArgb(30, 95, 60)),
                     .BackColor = Color.Transparent, .TextAlign = ContentAlignment.TopLeft})
                 Dim editBtn As New Button With {.Text = "✏ 수정", .Size = New Size(58, 20), .Location = New Point(col - 128, 4),
                     .FlatStyle = FlatStyle.Flat,
-                    .BackColor = If(dark, Color.FromArgb(46, 84, 66), Color.FromArgb(206, 236, INPUT_H_BIG)),
+                    .BackColor = If(dark, Color.FromArgb(46, 84, 66), Color.FromArgb(206, 236, 220)),
                     .ForeColor = If(dark, Color.FromArgb(200, 235, 214), Color.FromArgb(28, 110, 70)),
                     .Font = New Font("맑은 고딕", 9.5F), .Cursor = Cursors.Hand, .TextAlign = ContentAlignment.MiddleCenter}
                 editBtn.FlatAppearance.BorderSize = 0
@@ -272,31 +272,31 @@ Partial Public Class ChatForm
 
         ' 우측 칼럼 악센트는 상태색
         Dim planColor As Color = StatusBg(sj)
-        ' The plan panel sits at y HTTOP and is 24 shorter than the card. The accent strip and
+        ' The plan panel sits at y 12 and is 24 shorter than the card. The accent strip and
         ' rounded region are sized from it, so they must be set after its size is fixed.
-        Dim plan As New Panel With {.Location = New Point(rx, HTTOP), .Size = New Size(rw, ch - 24),  ' 칼럼 컨테이너(박스형, 상단 정렬)
+        Dim plan As New Panel With {.Location = New Point(rx, 12), .Size = New Size(rw, ch - 24),  ' 칼럼 컨테이너(박스형, 상단 정렬)
             .BackColor = If(dark, Color.FromArgb(40, 47, 64), Color.FromArgb(238, 242, 248))}
         plan.Region = New Region(RoundedPath(New Rectangle(0, 0, plan.Width, plan.Height), 8))
         card.Controls.Add(plan)
         Dim pAcc As New Panel With {.Location = New Point(0, 0), .Size = New Size(4, plan.Height), .BackColor = planColor}
         plan.Controls.Add(pAcc)
         ' 타이틀
-        plan.Controls.Add(New Label With {.Text = If(done, "✅ 처리 내용", "🕒 처리 예정"), .AutoSize = False, .Location = New Point(HTTOPRIGHT, HTTOP),
+        plan.Controls.Add(New Label With {.Text = If(done, "✅ 처리 내용", "🕒 처리 예정"), .AutoSize = False, .Location = New Point(14, 12),
                                 .Size = New Size(colW, 20), .Font = New Font("맑은 고딕", 11.5F, FontStyle.Bold),
                                 .ForeColor = If(dark, Color.FromArgb(178, 190, 208), Color.FromArgb(96, 106, 122)), .BackColor = Color.Transparent})
         ' 상태 — 타이틀 아래 둔다.
-        plan.Controls.Add(New Label With {.Text = sj, .AutoSize = False, .Location = New Point(HTTOPRIGHT, 34), .Size = New Size(colW, 24),
+        plan.Controls.Add(New Label With {.Text = sj, .AutoSize = False, .Location = New Point(14, 34), .Size = New Size(colW, 24),
                                 .Font = New Font("맑은 고딕", 14.0F, FontStyle.Bold), .ForeColor = planColor, .BackColor = Color.Transparent})
-        plan.Controls.Add(New Label With {.Text = planText, .AutoSize = False, .Location = New Point(HTTOPRIGHT, 60), .Size = New Size(colW, planH),
+        plan.Controls.Add(New Label With {.Text = planText, .AutoSize = False, .Location = New Point(14, 60), .Size = New Size(colW, planH),
                                 .Font = fPlan, .ForeColor = fg, .BackColor = Color.Transparent, .TextAlign = ContentAlignment.TopLeft})
         ' 답장(구분된 답장 박스에 직접 입력)
         plan.Controls.Add(New Label With {.Text = "✍ 답장 (작성자에게 'quarivio 답변'으로 전송)",
-            .AutoSize = False, .Location = New Point(HTTOPRIGHT, yPara), .Size = New Size(colW, 18),
+            .AutoSize = False, .Location = New Point(14, yPara), .Size = New Size(colW, 18),
             .Font = New Font("맑은 고딕", 10.5F, FontStyle.Bold),
             .ForeColor = If(dark, Color.FromArgb(150, 185, 225), Color.FromArgb(52, 120, 200)), .BackColor = Color.Transparent})
         plan.Controls.Add(draftBox)
         ' The send button is right-aligned inside the colW content width.
-        Dim draftSendBtn As New Button With {.Text = "📨 답장 전송", .Size = New Size(120, 32), .Location = New Point(HTTOPRIGHT + colW - 120, postY),
+        Dim draftSendBtn As New Button With {.Text = "📨 답장 전송", .Size = New Size(120, 32), .Location = New Point(14 + colW - 120, postY),
             .FlatStyle = FlatStyle.Flat, .BackColor = Color.FromArgb(52, 120, 200), .ForeColor = Color.White,
             .Font = New Font("맑은 고딕", 11.0F, FontStyle.Bold), .Cursor = Cursors.Hand, .TextAlign = ContentAlignment.MiddleCenter}
         draftSendBtn.FlatAppearance.BorderSize = 0
@@ -307,15 +307,15 @@ Partial Public Class ChatForm
         ' ── 제안 코드 패널 (우측 칼럼, 답장 박스 아래): 수정 요약 + 제안 코드, 드래그 복사 ──
         If showCodePanel Then
             Dim accC As Color = Color.FromArgb(120, 90, 200)
-            plan.Controls.Add(New Label With {.Text = "🛠 코드 제안", .AutoSize = False, .Location = New Point(HTTOPRIGHT, yCodeLbl),
+            plan.Controls.Add(New Label With {.Text = "🛠 코드 제안", .AutoSize = False, .Location = New Point(14, yCodeLbl),
                 .Size = New Size(colW, 18), .Font = New Font("맑은 고딕", 10.5F, FontStyle.Bold),
                 .ForeColor = If(dark, Color.FromArgb(190, 170, 235), accC), .BackColor = Color.Transparent})
             Dim curY As Integer = yCodeLbl + 22
             ' ① 수정 요약(맥락)
             If sumH > 0 Then
-                plan.Controls.Add(New Label With {.Text = propSum, .AutoSize = False, .Location = New Point(HTTOPRIGHT, curY),
+                plan.Controls.Add(New Label With {.Text = propSum, .AutoSize = False, .Location = New Point(14, curY),
                     .Size = New Size(colW, sumH), .Font = fAns,
-                    .ForeColor = If(dark, Color.FromArgb(206, 214, 230), Color.FromArgb(70, RTB_POOL_MAX, 95)), .BackColor = Color.Transparent,
+                    .ForeColor = If(dark, Color.FromArgb(206, 214, 230), Color.FromArgb(70, 80, 95)), .BackColor = Color.Transparent,
                     .TextAlign = ContentAlignment.TopLeft})
                 curY = curY + sumH + 8
             End If
@@ -323,10 +323,10 @@ Partial Public Class ChatForm
             Dim codeBox As TextBox = Nothing
             If codeTA > 0 Then
                 plan.Controls.Add(New Label With {.Text = "제안 코드 (드래그로 선택·복사 가능)", .AutoSize = False,
-                    .Location = New Point(HTTOPRIGHT, curY), .Size = New Size(colW, 16),
+                    .Location = New Point(14, curY), .Size = New Size(colW, 16),
                     .Font = New Font("맑은 고딕", 10.0F), .ForeColor = subFg, .BackColor = Color.Transparent})
                 codeBox = New TextBox With {.Multiline = True, .ReadOnly = True, .WordWrap = False, .ScrollBars = ScrollBars.Both,
-                    .Location = New Point(HTTOPRIGHT, curY + 18), .Size = New Size(colW, codeTA),
+                    .Location = New Point(14, curY + 18), .Size = New Size(colW, codeTA),
                     .Font = New Font("Consolas", 9.0F), .BorderStyle = BorderStyle.FixedSingle,
                     .BackColor = If(dark, Color.FromArgb(28, 33, 46), Color.FromArgb(248, 249, 251)),
                     .ForeColor = If(dark, Color.FromArgb(210, 218, 232), Color.FromArgb(40, 45, 55)), .Text = propDiff}
@@ -335,7 +335,7 @@ Partial Public Class ChatForm
             End If
             ' ③ 코드 제안 버튼 — (없으면) 만들기/생성중 | (있으면) 보기·반영 + 다시 만들기 + 전체 복사
             If hasCodeProp Then
-                Dim btnSee As New Button With {.Text = "📄 코드제안 보기·반영", .Size = New Size(160, 30), .Location = New Point(HTTOPRIGHT, curY),
+                Dim btnSee As New Button With {.Text = "📄 코드제안 보기·반영", .Size = New Size(160, 30), .Location = New Point(14, curY),
                     .FlatStyle = FlatStyle.Flat, .BackColor = Color.FromArgb(40, 150, 120), .ForeColor = Color.White,
                     .Font = New Font("맑은 고딕", 11.0F, FontStyle.Bold), .Cursor = Cursors.Hand, .TextAlign = ContentAlignment.MiddleCenter}
                 btnSee.FlatAppearance.BorderSize = 0
@@ -358,7 +358,7 @@ Partial Public Class ChatForm
                 plan.Controls.Add(btnRegen)
                 Dim btnCopy As New Button With {.Text = "📋 전체 복사", .Size = New Size(96, 30), .Location = New Point(302, curY),
                     .FlatStyle = FlatStyle.Flat, .BackColor = If(dark, Color.FromArgb(56, 66, 88), Color.FromArgb(236, 240, 246)),
-                    .ForeColor = If(dark, Color.FromArgb(205, 214, 230), Color.FromArgb(70, RTB_POOL_MAX, 95)),
+                    .ForeColor = If(dark, Color.FromArgb(205, 214, 230), Color.FromArgb(70, 80, 95)),
                     .Font = New Font("맑은 고딕", 11.0F), .Cursor = Cursors.Hand, .TextAlign = ContentAlignment.MiddleCenter}
                 btnCopy.FlatAppearance.BorderSize = 0
                 btnCopy.Region = New Region(RoundedPath(New Rectangle(0, 0, 96, 30), 6))
@@ -368,7 +368,7 @@ Partial Public Class ChatForm
                 AddHandler btnCopy.Click, AddressOf OnCopyProposalClick
                 plan.Controls.Add(btnCopy)
             Else
-                Dim btnMake As New Button With {.Text = "🛠 코드제안 만들기", .Size = New Size(200, 30), .Location = New Point(HTTOPRIGHT, curY),
+                Dim btnMake As New Button With {.Text = "🛠 코드제안 만들기", .Size = New Size(200, 30), .Location = New Point(14, curY),
                     .FlatStyle = FlatStyle.Flat, .BackColor = accC, .ForeColor = Color.White,
                     .Font = New Font("맑은 고딕", 11.0F, FontStyle.Bold), .Cursor = Cursors.Hand, .TextAlign = ContentAlignment.MiddleCenter}
                 btnMake.FlatAppearance.BorderSize = 0
@@ -384,7 +384,7 @@ Partial Public Class ChatForm
         ' ── 화면 보기 / 완료 / 확인완료 ──
         Dim colRight As Integer = pad + col
         ' The action row sits right under the left-column content. ansBottom reserves its 32
-        ' height plus HTTOP so the card never cuts it off.
+        ' height plus 12 so the card never cuts it off.
         Dim by As Integer = contentH
         ' The action row is right-aligned to the left column's edge. Done (84) sits at the edge,
         ' Confirm (96) is 8 to its left, and View (116) is 8 further left. With colRight 500, View

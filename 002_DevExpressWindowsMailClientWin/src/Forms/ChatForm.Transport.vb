@@ -212,7 +212,7 @@ Partial Public Class ChatForm
             .Visible = False
         }
         btnSuggest.FlatAppearance.BorderSize = 0
-        btnSuggest.Region = New Region(RoundedPath(New Rectangle(0, 0, 184, 34), HTLEFT))
+        btnSuggest.Region = New Region(RoundedPath(New Rectangle(0, 0, 184, 34), 10))
         AddHandler btnSuggest.Click, AddressOf ShowSuggestRoom
         pollTimer.Interval = 2500
         badgeTimer.Interval = 4000

@@ -71,7 +71,7 @@ Namespace Forms
                     btnVoice.ForeColor = Color.White
                 Else
                     btnVoice.BackColor = If(chatDark, Color.FromArgb(42, 50, 66), Color.White)
-                    btnVoice.ForeColor = If(chatDark, Color.FromArgb(INPUT_H_BIG, 226, 234), Color.Black)
+                    btnVoice.ForeColor = If(chatDark, Color.FromArgb(220, 226, 234), Color.Black)
                 End If
             Catch
             End Try

@@ -148,7 +148,7 @@ Partial Public Class ChatForm
             Else
                 If chatDark Then
                     btn.BackColor = Color.FromArgb(40, 50, 68)
-                    btn.ForeColor = Color.FromArgb(212, INPUT_H_BIG, 232)
+                    btn.ForeColor = Color.FromArgb(212, 220, 232)
                     btn.UseVisualStyleBackColor = False
                     btn.FlatAppearance.BorderSize = 0
                 Else
@@ -175,7 +175,7 @@ Partial Public Class ChatForm
                 btnGrade.ForeColor = Color.White
             ElseIf chatDark Then
                 btnGrade.BackColor = Color.FromArgb(40, 50, 68)
-                btnGrade.ForeColor = Color.FromArgb(212, INPUT_H_BIG, 232)
+                btnGrade.ForeColor = Color.FromArgb(212, 220, 232)
             Else
                 btnGrade.BackColor = Color.White
                 btnGrade.ForeColor = Color.Black
@@ -193,7 +193,7 @@ Partial Public Class ChatForm
                 btnSuggest.ForeColor = Color.White
             ElseIf chatDark Then
                 btnSuggest.BackColor = Color.FromArgb(40, 50, 68)
-                btnSuggest.ForeColor = Color.FromArgb(212, INPUT_H_BIG, 232)
+                btnSuggest.ForeColor = Color.FromArgb(212, 220, 232)
             Else
                 btnSuggest.BackColor = Color.White
                 btnSuggest.ForeColor = Color.Black
@@ -206,16 +206,16 @@ Partial Public Class ChatForm
 
     Private Sub ApplyRoundedButtons()
         Try
-            ' Regions are cut from the current size and do not follow later resizing. HTTOP is 12
-            ' here, so corners use radius 12.
-            SetRoundRegion(btnSend, HTTOP)
-            SetRoundRegion(btnAttach, HTTOP)
-            SetRoundRegion(btnVoice, HTTOP)
-            SetRoundRegion(btnCapture, HTTOP)
+            ' Regions are cut from the current size and do not follow later resizing. Corners use
+            ' radius 12.
+            SetRoundRegion(btnSend, 12)
+            SetRoundRegion(btnAttach, 12)
+            SetRoundRegion(btnVoice, 12)
+            SetRoundRegion(btnCapture, 12)
             btnSend.FlatAppearance.BorderSize = 0
-            btnAttach.FlatAppearance.BorderColor = If(chatDark, Color.FromArgb(70, RTB_POOL_MAX, 100), Color.FromArgb(210, 216, 224))
-            btnVoice.FlatAppearance.BorderColor = If(chatDark, Color.FromArgb(70, RTB_POOL_MAX, 100), Color.FromArgb(210, 216, 224))
-            btnCapture.FlatAppearance.BorderColor = If(chatDark, Color.FromArgb(70, RTB_POOL_MAX, 100), Color.FromArgb(210, 216, 224))
+            btnAttach.FlatAppearance.BorderColor = If(chatDark, Color.FromArgb(70, 80, 100), Color.FromArgb(210, 216, 224))
+            btnVoice.FlatAppearance.BorderColor = If(chatDark, Color.FromArgb(70, 80, 100), Color.FromArgb(210, 216, 224))
+            btnCapture.FlatAppearance.BorderColor = If(chatDark, Color.FromArgb(70, 80, 100), Color.FromArgb(210, 216, 224))
             ' Radius of half the height gives pill ends: a 30-pixel-high button gets radius 15,
             ' diameter 30.
             SetRoundRegion(newMsgButton, newMsgButton.Height \ 2)
@@ -223,8 +223,8 @@ Partial Public Class ChatForm
 
             If roomButtons IsNot Nothing Then
                 For Each roomButton As Button In roomButtons
-                    SetRoundRegion(roomButton, HTLEFT)
-                    roomButton.FlatAppearance.BorderColor = If(chatDark, Color.FromArgb(56, 66, 88), Color.FromArgb(214, INPUT_H_BIG, 228))
+                    SetRoundRegion(roomButton, 10)
+                    roomButton.FlatAppearance.BorderColor = If(chatDark, Color.FromArgb(56, 66, 88), Color.FromArgb(214, 220, 228))
                 Next
             End If
 

@@ -153,9 +153,9 @@ Namespace Forms
         Private Shared Sub 머리시늉(g As Graphics, r As Rectangle)
             ' The band starts at 1/5 of the width and is 60% wide, so it sits centred.
             Dim band = New Rectangle(r.X + r.Width \ 5, r.Y + 2, CInt(r.Width * 0.6), 9)
-            조각(g, band, Color.FromArgb(52, 진도체크내림, 100), rad:=4)
+            조각(g, band, Color.FromArgb(52, 74, 100), rad:=4)
             조각(g, New Rectangle(r.X + r.Width \ 3, r.Y + 16, r.Width \ 3, 4), Color.FromArgb(186, 197, 210))
-            Using pen = New Pen(Color.FromArgb(52, 진도체크내림, 100), 2.0F)
+            Using pen = New Pen(Color.FromArgb(52, 74, 100), 2.0F)
                 ' The rule at r.Y + 27 ends the title area, and the skeletons start their content
                 ' at r.Y + 34 or later.
                 g.DrawLine(pen, r.X, r.Y + 27, r.Right, r.Y + 27)
@@ -176,7 +176,7 @@ Namespace Forms
                 End Using
             End If
             Dim inner As New Rectangle(r.X + 16, r.Y + 16, r.Width - 32, r.Height - 32)
-            Dim bandColor As Color = If(선면, Color.FromArgb(235, 245, 240), Color.FromArgb(52, 진도체크내림, 100))
+            Dim bandColor As Color = If(선면, Color.FromArgb(235, 245, 240), Color.FromArgb(52, 74, 100))
             조각(g, New Rectangle(inner.X + inner.Width \ 4, inner.Y, inner.Width \ 2, 9), bandColor, rad:=4)
             조각(g, New Rectangle(inner.X + inner.Width \ 3, inner.Y + 14, inner.Width \ 3, 4), If(선면, Color.FromArgb(150, 190, 180), Color.FromArgb(180, 192, 206)))
             ' The grid starts 26px under the title band and stops 16px above the bottom line at
@@ -292,7 +292,7 @@ Namespace Forms
                 조각(g, New Rectangle(rx, band, cw - 2, 38), jam(k))
                 rx += cw
             Next
-            조각(g, New Rectangle(r.X, band + 52, CInt(r.Width * 0.55), 9), Color.FromArgb(52, 진도체크내림, 100), rad:=3)
+            조각(g, New Rectangle(r.X, band + 52, CInt(r.Width * 0.55), 9), Color.FromArgb(52, 74, 100), rad:=3)
             For k = 0 To 4
                 Dim y = band + 68 + k * 15
                 조각(g, New Rectangle(r.X, y, CInt(r.Width * 0.24), 13), Color.FromArgb(238, 243, 249))
@@ -362,7 +362,7 @@ Namespace Forms
             Next
             '  아래 목록
             Dim sec As Integer = ty + 130
-            조각(g, New Rectangle(r.X, sec, r.Width \ 3, 8), Color.FromArgb(52, 진도체크내림, 100), rad:=3)
+            조각(g, New Rectangle(r.X, sec, r.Width \ 3, 8), Color.FromArgb(52, 74, 100), rad:=3)
             For k = 0 To 5
                 Dim y As Integer = sec + 16 + k * 13
                 ' The list stops at the first item that would pass r.Bottom - 8. Nothing follows
@@ -380,7 +380,7 @@ Namespace Forms
             Using pen = New Pen(Color.FromArgb(40, 66, 104), 2.0F)
                 g.DrawLine(pen, r.X, r.Y + 19, r.Right, r.Y + 19)
             End Using
-            조각(g, New Rectangle(r.X + r.Width \ 4, r.Y + 28, r.Width \ 2, 10), Color.FromArgb(52, 진도체크내림, 100), rad:=4)
+            조각(g, New Rectangle(r.X + r.Width \ 4, r.Y + 28, r.Width \ 2, 10), Color.FromArgb(52, 74, 100), rad:=4)
             조각(g, New Rectangle(r.X, r.Y + 48, r.Width, 32), Color.FromArgb(243, 247, 251), Color.FromArgb(219, 228, 238), 4)
             글줄(g, r.X + 8, r.Y + 56, r.Width - 18, 2, 11, Color.FromArgb(202, 212, 224), 4)
             '  표: 머리 띠 + 본문 줄무늬 6줄

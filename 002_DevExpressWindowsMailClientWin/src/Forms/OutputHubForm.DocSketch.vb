@@ -96,7 +96,7 @@ Partial Public Class OutputHubForm
                 ' Empty cells get neither a subject nor a unit name, even in two-line mode.
                 If 내용 <> "" Then
                     ' 과목
-                    Using 글 As New Font("맑은 고딕", 9.5F), 글붓 As New SolidBrush(Color.FromArgb(40, 56, 진도체크내림))
+                    Using 글 As New Font("맑은 고딕", 9.5F), 글붓 As New SolidBrush(Color.FromArgb(40, 56, 74))
                         Dim 줄 As New StringFormat() With {.Alignment = StringAlignment.Center,
                                                         .LineAlignment = CType(If(이중줄, StringAlignment.Near, StringAlignment.Center), StringAlignment)}
                         ' 이중줄이면 칸 윗쪽, 아니면 칸 가운데.

@@ -53,7 +53,7 @@ Partial Public Class OutputHubForm
                 End Using
             End If
             ' 은은한 구분선
-            Using ln As New Pen(Color.FromArgb(44, 진도체크내림, 118))
+            Using ln As New Pen(Color.FromArgb(44, 74, 118))
                 g.DrawLine(ln, e.Bounds.X + 10, e.Bounds.Bottom - 1, e.Bounds.Right - 10, e.Bounds.Bottom - 1)
             End Using
 

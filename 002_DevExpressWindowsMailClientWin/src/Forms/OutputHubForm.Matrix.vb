@@ -300,7 +300,7 @@ Partial Public Class OutputHubForm
                     End If
                     Using f As New System.Drawing.Font("맑은 고딕", 7.5!)
                         Using wbr As New System.Drawing.SolidBrush(System.Drawing.Color.FromArgb(48, 62, 78))
-                            Using sf As New System.Drawing.StringFormat() With {.Alignment = If(hd.Item2 > 진도체크내림, System.Drawing.StringAlignment.Near, System.Drawing.StringAlignment.Center), .LineAlignment = System.Drawing.StringAlignment.Center, .Trimming = System.Drawing.StringTrimming.EllipsisCharacter}
+                            Using sf As New System.Drawing.StringFormat() With {.Alignment = If(hd.Item2 > 74, System.Drawing.StringAlignment.Near, System.Drawing.StringAlignment.Center), .LineAlignment = System.Drawing.StringAlignment.Center, .Trimming = System.Drawing.StringTrimming.EllipsisCharacter}
                                 g.DrawString(txt, f, wbr, New System.Drawing.RectangleF(rc.X + 3, rc.Y, rc.Width - 6, rc.Height), sf)
                             End Using
                         End Using

@@ -28,12 +28,12 @@ Partial Public Class OutputHubForm
                 옛.Dispose()
                 옛글꼴.Dispose()
             Next
-            Dim 이름표 As New Label() With {.Text = "넣을 과목:", .AutoSize = False, .Size = New Size(진도체크내림, 24), .Font = New Font("맑은 고딕", 9.0!, FontStyle.Bold), .ForeColor = Color.FromArgb(40, 60, 90), .TextAlign = ContentAlignment.MiddleLeft, .BackColor = Color.Transparent}
+            Dim 이름표 As New Label() With {.Text = "넣을 과목:", .AutoSize = False, .Size = New Size(74, 24), .Font = New Font("맑은 고딕", 9.0!, FontStyle.Bold), .ForeColor = Color.FromArgb(40, 60, 90), .TextAlign = ContentAlignment.MiddleLeft, .BackColor = Color.Transparent}
             pnl과목열.Controls.Add(이름표)
             For Each b In TallallForm.SubjectListFor(고른학년())
-                ' Width grows with the name but never drops below 진도체크내림. For example, a
+                ' Width grows with the name but never drops below 74. For example, a
                 ' 4-character name gives 22 + 4*13 = 74.
-                Dim k As CheckBox = New CheckBox() With {.Text = b(1), .Tag = b(0), .AutoSize = False, .Size = New Size(Math.Max(진도체크내림, 22 + b(1).Length * 13), 24), .Font = New Font("맑은 고딕", 9.0!), .ForeColor = Color.FromArgb(44, 58, 73), .BackColor = Color.Transparent}
+                Dim k As CheckBox = New CheckBox() With {.Text = b(1), .Tag = b(0), .AutoSize = False, .Size = New Size(Math.Max(74, 22 + b(1).Length * 13), 24), .Font = New Font("맑은 고딕", 9.0!), .ForeColor = Color.FromArgb(44, 58, 73), .BackColor = Color.Transparent}
                 ' If no subject was checked before, every subject is checked again, so the row is
                 ' never left empty.
                 k.Checked = If(처음 OrElse 고른.Count = 0, True, 고른.Contains(b(0)))

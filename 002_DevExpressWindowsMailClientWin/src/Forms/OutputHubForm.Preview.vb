@@ -73,7 +73,7 @@ Partial Public Class OutputHubForm
         Dim 칸폭 = r.Width / 3.0F
         For n = 0 To 2
             Dim x = CInt(r.X + n * 칸폭) + 2
-            조각(g, New Rectangle(x, 본Y, CInt(칸폭) - 4, 진도체크내림), Color.FromArgb(255, 250, 236), Color.FromArgb(226, 196, 120), 5)
+            조각(g, New Rectangle(x, 본Y, CInt(칸폭) - 4, 74), Color.FromArgb(255, 250, 236), Color.FromArgb(226, 196, 120), 5)
             조각(g, New Rectangle(x + CInt(칸폭 / 2) - 6, 본Y + 8, 11, 11), Color.FromArgb(226, 176, 60), Nothing, 5)
             조각(g, New Rectangle(x + 9, 본Y + 26, CInt(칸폭) - 22, 8), Color.FromArgb(60, 84, 118), Nothing, 3)
             글줄(g, x + 9, 본Y + 42, CInt(칸폭) - 22, 2, 11, Color.FromArgb(208, 216, 226), 4, True)

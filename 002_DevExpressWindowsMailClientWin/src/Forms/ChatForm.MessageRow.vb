@@ -189,7 +189,7 @@ Partial Public Class ChatForm
             ' Adds bottom slack plus up to one extra line (a sixth of the measured height), so the
             ' last line of a long body is not clipped.
             rethREaster += Math.Max(5, CInt(rtb.Font.GetHeight() * 0.45)) + Math.Min(lineH, rethREaster \ 6)
-            Dim maxTotalH As Integer = lineH * 16
+            Dim maxTotalH As Integer = lineH * COLLAPSE_LINES
             ' Show more appears only past 19 lines (16 plus 3), so a body just over the cap is
             ' never folded to hide a line or two. With lineH 20, the cap is 320 and the link shows
             ' above 380.

@@ -499,7 +499,7 @@ Namespace Forms
                 Dim items = BuildHistoryElements()
 
                 ' 최대 7번째 위치에 차례대로 삽입
-                Dim recentCount = Math.Min(7, accSide.Elements.Count)
+                Dim recentCount = Math.Min(FIXED_TOP_COUNT, accSide.Elements.Count)
                 For i As Integer = items.Count - 1 To 0 Step -1
                     ' Inserting in reverse at the same index keeps the original order. For
                     ' example, A, B, C at index 7 end up as A, B, C at 7, 8, 9. With fewer than

@@ -403,7 +403,7 @@ Namespace Forms
                 End If
             Else
                 ' Only the first five notices are drawn unless the list is expanded.
-                Dim shownCount As Integer = If(showAll, items.Count, Math.Min(5, items.Count))
+                Dim shownCount As Integer = If(showAll, items.Count, Math.Min(NoticePreviewCount, items.Count))
                 For i As Integer = 0 To shownCount - 1
                     Dim notice As String() = items(i)
                     Dim urgent As Boolean = notice.Length > 4 AndAlso notice(4).Trim() = "1"
@@ -414,8 +414,8 @@ Namespace Forms
                 Next
                 ' The fold link only appears when there are more than five notices. For example, 8
                 ' notices read "지난 공지 3건 더보기" while folded.
-                If items.Count > 5 AndAlso host IsNot Nothing Then
-                    Dim hiddenCount As Integer = items.Count - 5
+                If items.Count > NoticePreviewCount AndAlso host IsNot Nothing Then
+                    Dim hiddenCount As Integer = items.Count - NoticePreviewCount
                     Dim linkText As String = If(showAll, "접기 ▲", "지난 공지 " & CStr(hiddenCount) & "건 더보기 ▾")
                     Dim morePanel As New Panel()
                     morePanel.Dock = DockStyle.Top

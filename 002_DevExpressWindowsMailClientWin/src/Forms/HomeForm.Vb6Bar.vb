@@ -291,7 +291,7 @@ Namespace Forms
             vb6LastW = bar.Width
             ' The scale is capped at 1.0, so a wide bar never enlarges items beyond their 992-wide
             ' design. `/` is floating division here, not integer division.
-            vb6Scale = Math.Min(1.0, usable / 992)
+            vb6Scale = Math.Min(1.0, usable / Vb6DesignW)
             For Each it In vb6Items
                 ' X 와 폭은 스케일(왼쪽 마진 28 유지), Y 와 높이는 그대로
                 it.Rect = New Rectangle(28 + CInt(it.Design.X * vb6Scale), it.Design.Y, CInt(it.Design.Width * vb6Scale), it.Design.Height)

@@ -185,17 +185,17 @@ Partial Public Class ChatForm
             If bbb IsNot Nothing AndAlso bbb.QuoteHeight > 0 Then replyTopR = 6 + bbb.QuoteHeight + 6
             Dim innerW As Integer = Math.Max(20, content.Width - 26)
             Dim lineH As Integer = Math.Max(1, TextRenderer.MeasureText("가", rtb.Font).Height)
-            Dim rethREaster As Integer = MeasureRichHeight(rtb.Text, rtb.Font, innerW)
+            Dim measuredH As Integer = MeasureRichHeight(rtb.Text, rtb.Font, innerW)
             ' Adds bottom slack plus up to one extra line (a sixth of the measured height), so the
             ' last line of a long body is not clipped.
-            rethREaster += Math.Max(5, CInt(rtb.Font.GetHeight() * 0.45)) + Math.Min(lineH, rethREaster \ 6)
+            measuredH += Math.Max(5, CInt(rtb.Font.GetHeight() * 0.45)) + Math.Min(lineH, measuredH \ 6)
             Dim maxTotalH As Integer = lineH * COLLAPSE_LINES
             ' Show more appears only past 19 lines (16 plus 3), so a body just over the cap is
             ' never folded to hide a line or two. With lineH 20, the cap is 320 and the link shows
             ' above 380.
-            Dim mShowMore As Boolean = rethREaster > maxTotalH + lineH * 3
+            Dim mShowMore As Boolean = measuredH > maxTotalH + lineH * 3
             Dim mExpanded As Boolean = expandedMsgs.Contains(m.Num)
-            Dim bodyH As Integer = rethREaster, moreH As Integer = 0
+            Dim bodyH As Integer = measuredH, moreH As Integer = 0
             If mShowMore Then
                 moreH = lineH + 14
                 If Not mExpanded Then bodyH = maxTotalH

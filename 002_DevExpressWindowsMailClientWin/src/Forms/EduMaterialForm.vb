@@ -376,20 +376,20 @@ Public Class EduMaterialForm
             dt.Columns.Add("학교", GetType(String))
 
             For Each row In rows
-                Dim t001 As String = G(row, "F2") ' 구분 = 학년
+                Dim 구분 As String = G(row, "F2") ' 구분 = 학년
                 Dim sub_ As String = G(row, "F11")
                 ' 구분 is F2, plus "_" and F11 when F11 is set, so "3학년" with "국어" becomes "3학년_국어".
                 ' The "[공지] " prefix is added after this and must stay at the very start, because
                 ' Gv공지배지 matches it with StartsWith.
-                If sub_ <> "" Then t001 &= "_" & sub_
+                If sub_ <> "" Then 구분 &= "_" & sub_
                 ' 공지(F15)이면 구분 앞에 [공지] 표시
-                If G(row, "F15") = "공지" Then t001 = "[공지] " & t001
+                If G(row, "F15") = "공지" Then 구분 = "[공지] " & 구분
                 ' Values must follow the order of the dt.Columns.Add calls above. 비고 takes F10 as
                 ' the school and F9 as the 시도. The hidden 폴더, 시도 and 학교 columns take F4, F9 and
                 ' F10, and the download reads them back by field name.
                 dt.Rows.Add(
                     IntOf(G(row, "ID")),
-                    t001,
+                    구분,
                     G(row, "F3"),
                     G(row, "F5"),
                     G(row, "F7"),

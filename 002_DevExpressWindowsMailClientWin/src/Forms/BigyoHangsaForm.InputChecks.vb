@@ -12,7 +12,7 @@ Namespace Forms
 
         ' 신분: 교사 아이디/이름/구분
 
-        ''' <summary>입력 단계 검사 (패브릭 #5): 학년행사에서 '행사일'로 잡힌 날에 들어간 줄을 찾아 알린다.</summary>
+        ''' <summary>입력 단계 검사: 학년행사에서 '행사일'로 잡힌 날에 들어간 줄을 찾아 알린다.</summary>
         Private Function 행사일겹침줄() As List(Of String)
             Dim lines As New List(Of String)
             Try
@@ -56,7 +56,7 @@ Namespace Forms
             Return lines
         End Function
 
-        ''' <summary>같은 학년·반·날짜·교시에 다른 행사가 2건 잡힌 줄(패브릭 #4)을 찾아 안내문과 겹친 행 번호로 돌려준다.
+        ''' <summary>같은 학년·반·날짜·교시에 다른 행사가 2건 잡힌 줄을 찾아 안내문과 겹친 행 번호로 돌려준다.
         ''' 교시가 안 겹치면(서로 다른 시간에 하는 일) 무시.</summary>
         Private Sub 시간중복줄(mine As List(Of String), others As List(Of String), Optional dupRows As HashSet(Of Integer) = Nothing)
             Try
@@ -151,7 +151,7 @@ Namespace Forms
             End Try
         End Sub
 
-        ''' <summary>학년 과목표에 없는 과목으로 수업한 줄(패브릭 #10) → 안내.</summary>
+        ''' <summary>학년 과목표에 없는 과목으로 수업한 줄 → 안내.</summary>
         Private Function 없는과목줄() As List(Of String)
             Dim lines As New List(Of String)
             Try

@@ -109,7 +109,7 @@ Partial Public Class SiganpyoAdjustForm
 
 #End Region
 
-#Region "[이슈313 진단] Dump실과열 — 5·6학년에서 실과 열이 살아 있는지 센다"
+#Region "[진단] Dump실과열 — 5·6학년에서 실과 열이 살아 있는지 센다"
 
     Friend Function Dump실과열() As List(Of String)
         Dim rows As New List(Of String)
@@ -184,10 +184,10 @@ Partial Public Class SiganpyoAdjustForm
 
 #End Region
 
-#Region "[이슈316 진단] Dump행글꼴 — 했음·번호열 셀에 글꼴이 박혀 있는지 측정"
+#Region "[진단] Dump행글꼴 — 했음·번호열 셀에 글꼴이 박혀 있는지 측정"
     ''' <summary>
     ''' 선생님 화면(fpSpreadAll)의 각 행 셀에
-    ''' 현재 설정된 '글꼴(Font)'을 측정해 준다. 이슈 #316(색 미표시) 가설 검증용.
+    ''' 현재 설정된 '글꼴(Font)'을 측정해 준다. 색 미표시 가설 검증용.
     ''' 반환: C4·C6·C8 각 셀과 행의 글꼴 요약 문자열.
     ''' </summary>
     Friend Function Dump행글꼴() As List(Of String)

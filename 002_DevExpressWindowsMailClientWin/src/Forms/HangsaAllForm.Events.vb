@@ -291,13 +291,13 @@ Namespace Forms
                 _normalizedOldSubj = 0
                 _legacyRelFixed = 0
 
-                '=== 날짜지연 전면+로드경고(v1.12.4, macro 520/1218/1280) ===
+                '=== 날짜지연 전면+로드경고(v1.12.4) ===
                 '로드경고 = 날짜순 뒤죽박죽 감지/보정.
                 Try
                     ' Setting EASYEDU_TESTRUN to "1" skips both the date-order fix and the overlap
                     ' check.
                     If Environment.GetEnvironmentVariable("EASYEDU_TESTRUN") <> "1" Then
-                        '=== 중복일자/월순환 진단 (v1.3.12, macro 568 이득) ====
+                        '=== 중복일자/월순환 진단 (v1.3.12) ====
                         Dim svD As SheetView = SpreadGrid.ActiveSheet()
                         ' Finds whether any dated row has a lower date key than the dated row
                         ' before it. Blank dates and keys equal to 99999999 are skipped and do not
@@ -328,7 +328,7 @@ Namespace Forms
                             isDirty = True
                         End If
 
-                        '=== 시간중복 전면 갱신 (v1.9.1, macro 1327 /1423 이득) ====
+                        '=== 시간중복 전면 갱신 (v1.9.1) ====
                         If Not _시작검증했음 Then
                             ' The overlap check and its message box run at most once per form
                             ' instance, because this flag is never cleared here. A later LoadData

@@ -37,7 +37,7 @@ Partial Public Class HangsaGradeForm
     Private Sub RunInitialLoad()
         SetupLeftCalendar()
 
-        ' [FIX] 아래바 위치 보정: 폼이 완전히 렌더링된 뒤 강제 재계산
+        ' 아래바 위치 보정: 폼이 완전히 렌더링된 뒤 강제 재계산
         ' (비동기 로드 후 아래바와 바둑판 콘트롤 컨테이너 사이 간격 틀어지는 문제)
         BeginInvoke(New DeferredAction(Sub() AlignBottomBarToGrid()))
 

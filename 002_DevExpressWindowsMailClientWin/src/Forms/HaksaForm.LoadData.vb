@@ -441,7 +441,7 @@ Partial Public Class HaksaForm
         PickDateCenter(New DateTime(d0.Year, 월, 15))
     End Sub
 
-    Friend Function Test4388() As List(Of String)
+    Friend Function TestSummerVacationDateChecks() As List(Of String)
         Dim results As New List(Of String)()
         조용히검사 = True
         Try

@@ -207,7 +207,7 @@ Partial Public Class GonghyuForm
         Me.lblVacTitle.AutoSize = True
         Me.lblVacTitle.Font = New System.Drawing.Font("맑은 고딕", 8.5!, System.Drawing.FontStyle.Bold)
         Me.lblVacTitle.ForeColor = System.Drawing.Color.Red
-        Me.lblVacTitle.Location = New System.Drawing.Point(13, ROW_HEIGHT)
+        Me.lblVacTitle.Location = New System.Drawing.Point(13, 36)
         Me.lblVacTitle.Name = "lblVacTitle"
         Me.lblVacTitle.Size = New System.Drawing.Size(78, 23)
         Me.lblVacTitle.TabIndex = 0

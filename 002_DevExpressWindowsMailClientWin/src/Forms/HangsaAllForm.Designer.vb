@@ -90,10 +90,10 @@ Partial Public Class HangsaAllForm
         'btnClose
         '
         Me.btnClose.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnClose.BackColor = System.Drawing.Color.FromArgb(MIN_TRAILING_EMPTY, CType(CType(150, Byte), Integer), CType(CType(220, Byte), Integer))
+        Me.btnClose.BackColor = System.Drawing.Color.FromArgb(30, CType(CType(150, Byte), Integer), CType(CType(220, Byte), Integer))
         Me.btnClose.Cursor = System.Windows.Forms.Cursors.Hand
         Me.btnClose.FlatAppearance.BorderSize = 0
-        Me.btnClose.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(COL_DEPT, CType(CType(130, Byte), Integer), CType(CType(200, Byte), Integer))
+        Me.btnClose.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(20, CType(CType(130, Byte), Integer), CType(CType(200, Byte), Integer))
         Me.btnClose.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnClose.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnClose.ForeColor = System.Drawing.Color.White
@@ -109,7 +109,7 @@ Partial Public Class HangsaAllForm
         Me.headerLabel.BackColor = System.Drawing.Color.Transparent
         Me.headerLabel.Font = New System.Drawing.Font("맑은 고딕", 16.0!, System.Drawing.FontStyle.Bold)
         Me.headerLabel.ForeColor = System.Drawing.Color.White
-        Me.headerLabel.Location = New System.Drawing.Point(COL_REL1, 5)
+        Me.headerLabel.Location = New System.Drawing.Point(16, 5)
         Me.headerLabel.Name = "headerLabel"
         Me.headerLabel.Size = New System.Drawing.Size(220, 52)
         Me.headerLabel.TabIndex = 0
@@ -160,7 +160,7 @@ Partial Public Class HangsaAllForm
         'cboGradeFilter
         '
         Me.cboGradeFilter.EditValue = "전체학년 행사조회"
-        Me.cboGradeFilter.Location = New System.Drawing.Point(COL_END, 6)
+        Me.cboGradeFilter.Location = New System.Drawing.Point(12, 6)
         Me.cboGradeFilter.Name = "cboGradeFilter"
         Me.cboGradeFilter.Properties.Appearance.Font = New System.Drawing.Font("맑은 고딕", 9.5!, System.Drawing.FontStyle.Bold)
         Me.cboGradeFilter.Properties.Appearance.Options.UseFont = True
@@ -188,11 +188,11 @@ Partial Public Class HangsaAllForm
         Me.btnAddRow.BackColor = System.Drawing.Color.FromArgb(CType(CType(47, Byte), Integer), CType(CType(111, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.btnAddRow.Cursor = System.Windows.Forms.Cursors.Hand
         Me.btnAddRow.FlatAppearance.BorderSize = 0
-        Me.btnAddRow.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(MIN_TRAILING_EMPTY, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
+        Me.btnAddRow.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(30, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
         Me.btnAddRow.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnAddRow.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnAddRow.ForeColor = System.Drawing.Color.White
-        Me.btnAddRow.Location = New System.Drawing.Point(COL_END, 5)
+        Me.btnAddRow.Location = New System.Drawing.Point(12, 5)
         Me.btnAddRow.Name = "btnAddRow"
         Me.btnAddRow.Size = New System.Drawing.Size(90, 34)
         Me.btnAddRow.TabIndex = 2
@@ -250,14 +250,14 @@ Partial Public Class HangsaAllForm
         Me.btnUndo.BackColor = System.Drawing.Color.FromArgb(CType(CType(47, Byte), Integer), CType(CType(111, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.btnUndo.Cursor = System.Windows.Forms.Cursors.Hand
         Me.btnUndo.FlatAppearance.BorderSize = 0
-        Me.btnUndo.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(MIN_TRAILING_EMPTY, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
+        Me.btnUndo.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(30, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
         Me.btnUndo.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnUndo.Font = New System.Drawing.Font("맑은 고딕", 12.0!, System.Drawing.FontStyle.Bold)
         Me.btnUndo.ForeColor = System.Drawing.Color.White
         Me.btnUndo.Location = New System.Drawing.Point(220, 5)
         Me.btnUndo.Name = "btnUndo"
         Me.btnUndo.Size = New System.Drawing.Size(42, 34)
-        Me.btnUndo.TabIndex = COL_REL2
+        Me.btnUndo.TabIndex = 17
         Me.btnUndo.Text = "◀"
         Me.btnUndo.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         Me.btnUndo.UseVisualStyleBackColor = False
@@ -274,7 +274,7 @@ Partial Public Class HangsaAllForm
         Me.btnRedo.Location = New System.Drawing.Point(444, 5)
         Me.btnRedo.Name = "btnRedo"
         Me.btnRedo.Size = New System.Drawing.Size(42, 34)
-        Me.btnRedo.TabIndex = COL_REL3
+        Me.btnRedo.TabIndex = 18
         Me.btnRedo.Text = "▶"
         Me.btnRedo.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         Me.btnRedo.UseVisualStyleBackColor = False
@@ -291,7 +291,7 @@ Partial Public Class HangsaAllForm
         Me.btnFontDown.Location = New System.Drawing.Point(510, 5)
         Me.btnFontDown.Name = "btnFontDown"
         Me.btnFontDown.Size = New System.Drawing.Size(48, 34)
-        Me.btnFontDown.TabIndex = COL_DETAIL
+        Me.btnFontDown.TabIndex = 19
         Me.btnFontDown.Text = "가-"
         Me.btnFontDown.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         Me.btnFontDown.UseVisualStyleBackColor = False
@@ -308,7 +308,7 @@ Partial Public Class HangsaAllForm
         Me.btnFontUp.Location = New System.Drawing.Point(562, 5)
         Me.btnFontUp.Name = "btnFontUp"
         Me.btnFontUp.Size = New System.Drawing.Size(48, 34)
-        Me.btnFontUp.TabIndex = COL_DEPT
+        Me.btnFontUp.TabIndex = 20
         Me.btnFontUp.Text = "가+"
         Me.btnFontUp.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         Me.btnFontUp.UseVisualStyleBackColor = False
@@ -324,7 +324,7 @@ Partial Public Class HangsaAllForm
         Me.btnRefOther.Location = New System.Drawing.Point(624, 5)
         Me.btnRefOther.Name = "btnRefOther"
         Me.btnRefOther.Size = New System.Drawing.Size(150, 34)
-        Me.btnRefOther.TabIndex = COL_BIGO
+        Me.btnRefOther.TabIndex = 21
         Me.btnRefOther.Text = "다른학교 참고"
         Me.btnRefOther.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         Me.btnRefOther.UseVisualStyleBackColor = False
@@ -334,14 +334,14 @@ Partial Public Class HangsaAllForm
         Me.btnLastYear.BackColor = System.Drawing.Color.FromArgb(CType(CType(47, Byte), Integer), CType(CType(111, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.btnLastYear.Cursor = System.Windows.Forms.Cursors.Hand
         Me.btnLastYear.FlatAppearance.BorderSize = 0
-        Me.btnLastYear.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(MIN_TRAILING_EMPTY, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
+        Me.btnLastYear.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(30, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
         Me.btnLastYear.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnLastYear.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnLastYear.ForeColor = System.Drawing.Color.White
-        Me.btnLastYear.Location = New System.Drawing.Point(610, COL_AREA)
+        Me.btnLastYear.Location = New System.Drawing.Point(610, 14)
         Me.btnLastYear.Name = "btnLastYear"
         Me.btnLastYear.Size = New System.Drawing.Size(125, 34)
-        Me.btnLastYear.TabIndex = COL_TOPIC
+        Me.btnLastYear.TabIndex = 15
         Me.btnLastYear.Text = "작년자료"
         Me.btnLastYear.UseVisualStyleBackColor = False
         '
@@ -350,14 +350,14 @@ Partial Public Class HangsaAllForm
         Me.btnApplyGrade.BackColor = System.Drawing.Color.FromArgb(CType(CType(47, Byte), Integer), CType(CType(111, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.btnApplyGrade.Cursor = System.Windows.Forms.Cursors.Hand
         Me.btnApplyGrade.FlatAppearance.BorderSize = 0
-        Me.btnApplyGrade.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(MIN_TRAILING_EMPTY, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
+        Me.btnApplyGrade.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(30, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
         Me.btnApplyGrade.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnApplyGrade.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnApplyGrade.ForeColor = System.Drawing.Color.White
-        Me.btnApplyGrade.Location = New System.Drawing.Point(740, COL_AREA)
+        Me.btnApplyGrade.Location = New System.Drawing.Point(740, 14)
         Me.btnApplyGrade.Name = "btnApplyGrade"
         Me.btnApplyGrade.Size = New System.Drawing.Size(170, 34)
-        Me.btnApplyGrade.TabIndex = COL_REL1
+        Me.btnApplyGrade.TabIndex = 16
         Me.btnApplyGrade.Text = "학년 적용"
         Me.btnApplyGrade.UseVisualStyleBackColor = False
         '
@@ -391,7 +391,7 @@ Partial Public Class HangsaAllForm
         Me.btnShareLive.Location = New System.Drawing.Point(1294, 5)
         Me.btnShareLive.Name = "btnShareLive"
         Me.btnShareLive.Size = New System.Drawing.Size(240, 34)
-        Me.btnShareLive.TabIndex = COL_GRADE6
+        Me.btnShareLive.TabIndex = 10
         Me.btnShareLive.Text = "학교 전체 실시간 반영"
         Me.btnShareLive.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         Me.btnShareLive.UseVisualStyleBackColor = False
@@ -399,7 +399,7 @@ Partial Public Class HangsaAllForm
         'infoLabel
         '
         Me.infoLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.infoLabel.BackColor = System.Drawing.Color.FromArgb(INITIAL_DATA_ROWS, INITIAL_DATA_ROWS, CType(CType(55, Byte), Integer))
+        Me.infoLabel.BackColor = System.Drawing.Color.FromArgb(50, 50, CType(CType(55, Byte), Integer))
         Me.infoLabel.Font = New System.Drawing.Font("맑은 고딕", 8.5!)
         Me.infoLabel.ForeColor = System.Drawing.Color.FromArgb(CType(CType(170, Byte), Integer), CType(CType(175, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.infoLabel.Location = New System.Drawing.Point(1600, 4)
@@ -412,7 +412,7 @@ Partial Public Class HangsaAllForm
         '
         'footerPanel
         '
-        Me.footerPanel.BackColor = System.Drawing.Color.FromArgb(INITIAL_DATA_ROWS, INITIAL_DATA_ROWS, CType(CType(55, Byte), Integer))
+        Me.footerPanel.BackColor = System.Drawing.Color.FromArgb(50, 50, CType(CType(55, Byte), Integer))
         Me.footerPanel.Controls.Add(Me.lblGrip)
         Me.footerPanel.Controls.Add(Me.footerLabel)
         Me.footerPanel.Controls.Add(Me.infoLabel)
@@ -429,9 +429,9 @@ Partial Public Class HangsaAllForm
         Me.lblGrip.Cursor = System.Windows.Forms.Cursors.SizeNWSE
         Me.lblGrip.Font = New System.Drawing.Font("Marlett", 12.0!)
         Me.lblGrip.ForeColor = System.Drawing.Color.FromArgb(CType(CType(120, Byte), Integer), CType(CType(125, Byte), Integer), CType(CType(130, Byte), Integer))
-        Me.lblGrip.Location = New System.Drawing.Point(1834, COL_SISU)
+        Me.lblGrip.Location = New System.Drawing.Point(1834, 22)
         Me.lblGrip.Name = "lblGrip"
-        Me.lblGrip.Size = New System.Drawing.Size(COL_SISU, COL_SISU)
+        Me.lblGrip.Size = New System.Drawing.Size(22, 22)
         Me.lblGrip.TabIndex = 1
         Me.lblGrip.Text = "o"
         Me.lblGrip.TextAlign = System.Drawing.ContentAlignment.BottomRight
@@ -527,9 +527,9 @@ Partial Public Class HangsaAllForm
         Me.lblInputDate.AutoSize = True
         Me.lblInputDate.Font = New System.Drawing.Font("맑은 고딕", 9.0!)
         Me.lblInputDate.ForeColor = System.Drawing.Color.FromArgb(CType(CType(110, Byte), Integer), CType(CType(115, Byte), Integer), CType(CType(125, Byte), Integer))
-        Me.lblInputDate.Location = New System.Drawing.Point(COL_REL1, 2)
+        Me.lblInputDate.Location = New System.Drawing.Point(16, 2)
         Me.lblInputDate.Name = "lblInputDate"
-        Me.lblInputDate.Size = New System.Drawing.Size(40, COL_DEPT)
+        Me.lblInputDate.Size = New System.Drawing.Size(40, 20)
         Me.lblInputDate.Text = "날짜"
         '
         'dpInputDate
@@ -537,7 +537,7 @@ Partial Public Class HangsaAllForm
         Me.dpInputDate.Font = New System.Drawing.Font("맑은 고딕", 9.5!)
         Me.dpInputDate.Format = System.Windows.Forms.DateTimePickerFormat.Custom
         Me.dpInputDate.CustomFormat = "yyyy.MM.dd"
-        Me.dpInputDate.Location = New System.Drawing.Point(COL_AREA, 24)
+        Me.dpInputDate.Location = New System.Drawing.Point(14, 24)
         Me.dpInputDate.Name = "dpInputDate"
         Me.dpInputDate.Size = New System.Drawing.Size(165, 31)
         '
@@ -548,7 +548,7 @@ Partial Public Class HangsaAllForm
         Me.lblInputDayCap.ForeColor = System.Drawing.Color.FromArgb(CType(CType(110, Byte), Integer), CType(CType(115, Byte), Integer), CType(CType(125, Byte), Integer))
         Me.lblInputDayCap.Location = New System.Drawing.Point(192, 2)
         Me.lblInputDayCap.Name = "lblInputDayCap"
-        Me.lblInputDayCap.Size = New System.Drawing.Size(40, COL_DEPT)
+        Me.lblInputDayCap.Size = New System.Drawing.Size(40, 20)
         Me.lblInputDayCap.Text = "요일"
         '
         'lblInputDayVal
@@ -672,14 +672,14 @@ Partial Public Class HangsaAllForm
         Me.lblInputTopic.AutoSize = True
         Me.lblInputTopic.Font = New System.Drawing.Font("맑은 고딕", 9.0!)
         Me.lblInputTopic.ForeColor = System.Drawing.Color.FromArgb(CType(CType(110, Byte), Integer), CType(CType(115, Byte), Integer), CType(CType(125, Byte), Integer))
-        Me.lblInputTopic.Location = New System.Drawing.Point(COL_REL1, 58)
+        Me.lblInputTopic.Location = New System.Drawing.Point(16, 58)
         Me.lblInputTopic.Name = "lblInputTopic"
         Me.lblInputTopic.Text = "학습주제"
         '
         'txtInputTopic
         '
         Me.txtInputTopic.Font = New System.Drawing.Font("맑은 고딕", 9.5!)
-        Me.txtInputTopic.Location = New System.Drawing.Point(COL_AREA, 80)
+        Me.txtInputTopic.Location = New System.Drawing.Point(14, 80)
         Me.txtInputTopic.Name = "txtInputTopic"
         Me.txtInputTopic.Size = New System.Drawing.Size(280, 31)
         '
@@ -777,7 +777,7 @@ Partial Public Class HangsaAllForm
         Me.btnToggleDetail.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnToggleDetail.Font = New System.Drawing.Font("맑은 고딕", 9.0!)
         Me.btnToggleDetail.ForeColor = System.Drawing.Color.FromArgb(CType(CType(60, Byte), Integer), CType(CType(70, Byte), Integer), CType(CType(85, Byte), Integer))
-        Me.btnToggleDetail.Location = New System.Drawing.Point(1710, COL_END)
+        Me.btnToggleDetail.Location = New System.Drawing.Point(1710, 12)
         Me.btnToggleDetail.Name = "btnToggleDetail"
         Me.btnToggleDetail.Size = New System.Drawing.Size(130, 38)
         Me.btnToggleDetail.Text = "▼ 상세 입력"
@@ -792,7 +792,7 @@ Partial Public Class HangsaAllForm
         Me.btnInputClear.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnInputClear.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnInputClear.ForeColor = System.Drawing.Color.White
-        Me.btnInputClear.Location = New System.Drawing.Point(1600, COL_END)
+        Me.btnInputClear.Location = New System.Drawing.Point(1600, 12)
         Me.btnInputClear.Name = "btnInputClear"
         Me.btnInputClear.Size = New System.Drawing.Size(100, 38)
         Me.btnInputClear.Text = "초기화"
@@ -807,7 +807,7 @@ Partial Public Class HangsaAllForm
         Me.btnInputAdd.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnInputAdd.Font = New System.Drawing.Font("맑은 고딕", 9.5!, System.Drawing.FontStyle.Bold)
         Me.btnInputAdd.ForeColor = System.Drawing.Color.White
-        Me.btnInputAdd.Location = New System.Drawing.Point(1480, COL_END)
+        Me.btnInputAdd.Location = New System.Drawing.Point(1480, 12)
         Me.btnInputAdd.Name = "btnInputAdd"
         Me.btnInputAdd.Size = New System.Drawing.Size(110, 38)
         Me.btnInputAdd.Text = "입력 추가"

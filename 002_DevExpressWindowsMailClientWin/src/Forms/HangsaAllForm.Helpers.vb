@@ -27,9 +27,9 @@ Partial Public Class HangsaAllForm
             ' 20 px box give y = 10.
             Dim y = (toolPanel.ClientSize.Height - chkSimple60.Height) \ 2
             ' 간단히: btnLastYear 왼쪽
-            chkSimple60.Location = New Point(btnLastYear.Left - COL_AREA - chkSimple60.Width, y)
+            chkSimple60.Location = New Point(btnLastYear.Left - 14 - chkSimple60.Width, y)
             ' 달력: 간단히 왼쪽
-            chk달력60.Location = New Point(chkSimple60.Left - COL_END - chk달력60.Width, y)
+            chk달력60.Location = New Point(chkSimple60.Left - 12 - chk달력60.Width, y)
             ' 저장된 상태 복원
             If EasyEduDb.GetSetting("학교행사_간단히보기", "0") = "1" Then chkSimple60.Checked = True
             If EasyEduDb.GetSetting("학교행사_달력보기", "1") = "0" Then chk달력60.Checked = False

@@ -159,14 +159,14 @@ Namespace Forms
                         SpreadGrid.EditingControl.BackColor = If(ok, Color.White,
                             Color.FromArgb(255, 231, 196))
                         SpreadGrid.EditingControl.ForeColor = If(ok,
-                            Color.FromArgb(INITIAL_DATA_ROWS, INITIAL_DATA_ROWS, INITIAL_DATA_ROWS), Color.FromArgb(175, 90, COL_GRADE6))
+                            Color.FromArgb(50, 50, 50), Color.FromArgb(175, 90, 10))
                         ' The header row is never recoloured. Color.Empty puts the cell back on
                         ' its default colours once the value becomes valid.
                         If ev3.Row >= 1 Then
                             SpreadGrid.ActiveSheet.Cells(ev3.Row, ev3.Column).BackColor =
                                 If(ok, Color.Empty, Color.FromArgb(255, 231, 196))
                             SpreadGrid.ActiveSheet.Cells(ev3.Row, ev3.Column).ForeColor =
-                                If(ok, Color.Empty, Color.FromArgb(175, 90, COL_GRADE6))
+                                If(ok, Color.Empty, Color.FromArgb(175, 90, 10))
                         End If
                     Catch
                     End Try
@@ -299,7 +299,7 @@ Namespace Forms
             ' ★ 한글만들기 버튼 테마 맞추기
             EasyEduDesign.ApplyHwpButton(btnHwpForm1, Nothing)
             ' 한글만들기 버튼을 상단 오른쪽에 배치
-            btnHwpForm1.Location = New Point(headerPanel.ClientSize.Width - btnHwpForm1.Width - COL_DEPT, (headerPanel.Height - btnHwpForm1.Height) \ 2)
+            btnHwpForm1.Location = New Point(headerPanel.ClientSize.Width - btnHwpForm1.Width - 20, (headerPanel.Height - btnHwpForm1.Height) \ 2)
             btnHwpForm1.BringToFront()
 
             ' ■ 상단 툴바 버튼 (이동 전 크기를 먼저 확정)

@@ -65,7 +65,7 @@ Partial Public Class HangsaGradeForm
             btnAddRow.Left = sx
             btnDelRow.Left = btnAddRow.Right + 6
             btnSortDate.Left = btnDelRow.Right + 6
-            btnRowCopy.Left = btnSortDate.Right + COL_BIGO
+            btnRowCopy.Left = btnSortDate.Right + 12
             btnRowPaste.Left = btnRowCopy.Right + 6
             btnRowUp.Left = btnRowPaste.Right + 6
             btnRowDown.Left = btnRowUp.Right + 4

@@ -117,7 +117,7 @@ Partial Public Class HangsaGradeForm
         Me.headerLabel.BackColor = System.Drawing.Color.Transparent
         Me.headerLabel.Font = New System.Drawing.Font("맑은 고딕", 16.0!, System.Drawing.FontStyle.Bold)
         Me.headerLabel.ForeColor = System.Drawing.Color.White
-        Me.headerLabel.Location = New System.Drawing.Point(COL_PREP, 0)
+        Me.headerLabel.Location = New System.Drawing.Point(16, 0)
         Me.headerLabel.Name = "headerLabel"
         Me.headerLabel.Size = New System.Drawing.Size(210, 62)
         Me.headerLabel.TabIndex = 0
@@ -128,7 +128,7 @@ Partial Public Class HangsaGradeForm
         '
         Me.cboGrade.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cboGrade.Font = New System.Drawing.Font("맑은 고딕", 11.0!, System.Drawing.FontStyle.Bold)
-        Me.cboGrade.Location = New System.Drawing.Point(232, COL_CHASI)
+        Me.cboGrade.Location = New System.Drawing.Point(232, 14)
         Me.cboGrade.Name = "cboGrade"
         Me.cboGrade.Size = New System.Drawing.Size(104, 34)
         Me.cboGrade.TabIndex = 99
@@ -140,7 +140,7 @@ Partial Public Class HangsaGradeForm
         Me.filterPanel.Dock = System.Windows.Forms.DockStyle.Top
         Me.filterPanel.Location = New System.Drawing.Point(0, 48)
         Me.filterPanel.Name = "filterPanel"
-        Me.filterPanel.Size = New System.Drawing.Size(1632, DATA_ROWS)
+        Me.filterPanel.Size = New System.Drawing.Size(1632, 50)
         Me.filterPanel.TabIndex = 1
         '
         'btnSisuTable
@@ -152,9 +152,9 @@ Partial Public Class HangsaGradeForm
         Me.btnSisuTable.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnSisuTable.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnSisuTable.ForeColor = System.Drawing.Color.White
-        Me.btnSisuTable.Location = New System.Drawing.Point(COL_BIGO, COL_REL2)
+        Me.btnSisuTable.Location = New System.Drawing.Point(12, 10)
         Me.btnSisuTable.Name = "btnSisuTable"
-        Me.btnSisuTable.Size = New System.Drawing.Size(100, MIN_TRAILING_EMPTY)
+        Me.btnSisuTable.Size = New System.Drawing.Size(100, 30)
         Me.btnSisuTable.TabIndex = 7
         Me.btnSisuTable.Text = "시수배정표"
         Me.btnSisuTable.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
@@ -170,9 +170,9 @@ Partial Public Class HangsaGradeForm
         Me.btn연간시간표.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btn연간시간표.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btn연간시간표.ForeColor = System.Drawing.Color.White
-        Me.btn연간시간표.Location = New System.Drawing.Point(240, COL_PREP)
+        Me.btn연간시간표.Location = New System.Drawing.Point(240, 16)
         Me.btn연간시간표.Name = "btn연간시간표"
-        Me.btn연간시간표.Size = New System.Drawing.Size(110, MIN_TRAILING_EMPTY)
+        Me.btn연간시간표.Size = New System.Drawing.Size(110, 30)
         Me.btn연간시간표.TabIndex = 8
         Me.btn연간시간표.Text = "연간시간표"
         Me.btn연간시간표.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
@@ -187,9 +187,9 @@ Partial Public Class HangsaGradeForm
         Me.btn교육과정편집.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btn교육과정편집.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btn교육과정편집.ForeColor = System.Drawing.Color.White
-        Me.btn교육과정편집.Location = New System.Drawing.Point(360, COL_PREP)
+        Me.btn교육과정편집.Location = New System.Drawing.Point(360, 16)
         Me.btn교육과정편집.Name = "btn교육과정편집"
-        Me.btn교육과정편집.Size = New System.Drawing.Size(110, MIN_TRAILING_EMPTY)
+        Me.btn교육과정편집.Size = New System.Drawing.Size(110, 30)
         Me.btn교육과정편집.TabIndex = 9
         Me.btn교육과정편집.Text = "교육과정편집"
         Me.btn교육과정편집.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
@@ -205,10 +205,10 @@ Partial Public Class HangsaGradeForm
         Me.btnLoadLastYear.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnLoadLastYear.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnLoadLastYear.ForeColor = System.Drawing.Color.White
-        Me.btnLoadLastYear.Location = New System.Drawing.Point(620, COL_PREP)
+        Me.btnLoadLastYear.Location = New System.Drawing.Point(620, 16)
         Me.btnLoadLastYear.Name = "btnLoadLastYear"
-        Me.btnLoadLastYear.Size = New System.Drawing.Size(130, MIN_TRAILING_EMPTY)
-        Me.btnLoadLastYear.TabIndex = COL_REL2
+        Me.btnLoadLastYear.Size = New System.Drawing.Size(130, 30)
+        Me.btnLoadLastYear.TabIndex = 10
         Me.btnLoadLastYear.Text = "전년도 가져오기"
         Me.btnLoadLastYear.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         Me.btnLoadLastYear.UseVisualStyleBackColor = False
@@ -223,10 +223,10 @@ Partial Public Class HangsaGradeForm
         Me.btn관련영역현황.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btn관련영역현황.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btn관련영역현황.ForeColor = System.Drawing.Color.White
-        Me.btn관련영역현황.Location = New System.Drawing.Point(480, COL_PREP)
+        Me.btn관련영역현황.Location = New System.Drawing.Point(480, 16)
         Me.btn관련영역현황.Name = "btn관련영역현황"
-        Me.btn관련영역현황.Size = New System.Drawing.Size(130, MIN_TRAILING_EMPTY)
-        Me.btn관련영역현황.TabIndex = COL_REL3
+        Me.btn관련영역현황.Size = New System.Drawing.Size(130, 30)
+        Me.btn관련영역현황.TabIndex = 11
         Me.btn관련영역현황.Text = "관련영역시수확인"
         Me.btn관련영역현황.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         Me.btn관련영역현황.UseVisualStyleBackColor = False
@@ -276,7 +276,7 @@ Partial Public Class HangsaGradeForm
         Me.lblInputDate.AutoSize = True
         Me.lblInputDate.Font = New System.Drawing.Font("맑은 고딕", 9.0!)
         Me.lblInputDate.ForeColor = System.Drawing.Color.FromArgb(CType(CType(110, Byte), Integer), CType(CType(115, Byte), Integer), CType(CType(125, Byte), Integer))
-        Me.lblInputDate.Location = New System.Drawing.Point(COL_PREP, COL_REL2)
+        Me.lblInputDate.Location = New System.Drawing.Point(16, 10)
         Me.lblInputDate.Name = "lblInputDate"
         Me.lblInputDate.Size = New System.Drawing.Size(40, 20)
         Me.lblInputDate.Text = "날짜"
@@ -293,7 +293,7 @@ Partial Public Class HangsaGradeForm
         Me.dpInputDate.Properties.EditFormat.FormatString = "yyyy.MM.dd"
         Me.dpInputDate.Properties.EditFormat.FormatType = DevExpress.Utils.FormatType.DateTime
         Me.dpInputDate.Properties.Mask.EditMask = "yyyy.MM.dd"
-        Me.dpInputDate.Location = New System.Drawing.Point(COL_CHASI, 44)
+        Me.dpInputDate.Location = New System.Drawing.Point(14, 44)
         Me.dpInputDate.Name = "dpInputDate"
         Me.dpInputDate.Size = New System.Drawing.Size(210, 32)
         '
@@ -302,7 +302,7 @@ Partial Public Class HangsaGradeForm
         Me.lblInputDayCap.AutoSize = True
         Me.lblInputDayCap.Font = New System.Drawing.Font("맑은 고딕", 9.0!)
         Me.lblInputDayCap.ForeColor = System.Drawing.Color.FromArgb(CType(CType(110, Byte), Integer), CType(CType(115, Byte), Integer), CType(CType(125, Byte), Integer))
-        Me.lblInputDayCap.Location = New System.Drawing.Point(237, COL_REL2)
+        Me.lblInputDayCap.Location = New System.Drawing.Point(237, 10)
         Me.lblInputDayCap.Name = "lblInputDayCap"
         Me.lblInputDayCap.Size = New System.Drawing.Size(40, 20)
         Me.lblInputDayCap.Text = "요일"
@@ -322,7 +322,7 @@ Partial Public Class HangsaGradeForm
         Me.lblInputEvent.AutoSize = True
         Me.lblInputEvent.Font = New System.Drawing.Font("맑은 고딕", 9.0!)
         Me.lblInputEvent.ForeColor = System.Drawing.Color.FromArgb(CType(CType(110, Byte), Integer), CType(CType(115, Byte), Integer), CType(CType(125, Byte), Integer))
-        Me.lblInputEvent.Location = New System.Drawing.Point(307, COL_REL2)
+        Me.lblInputEvent.Location = New System.Drawing.Point(307, 10)
         Me.lblInputEvent.Name = "lblInputEvent"
         Me.lblInputEvent.Text = "행사명"
         '
@@ -339,7 +339,7 @@ Partial Public Class HangsaGradeForm
         Me.lblInputStart.AutoSize = True
         Me.lblInputStart.Font = New System.Drawing.Font("맑은 고딕", 9.0!)
         Me.lblInputStart.ForeColor = System.Drawing.Color.FromArgb(CType(CType(110, Byte), Integer), CType(CType(115, Byte), Integer), CType(CType(125, Byte), Integer))
-        Me.lblInputStart.Location = New System.Drawing.Point(597, COL_REL2)
+        Me.lblInputStart.Location = New System.Drawing.Point(597, 10)
         Me.lblInputStart.Name = "lblInputStart"
         Me.lblInputStart.Text = "시작"
         '
@@ -357,7 +357,7 @@ Partial Public Class HangsaGradeForm
         Me.lblInputEnd.AutoSize = True
         Me.lblInputEnd.Font = New System.Drawing.Font("맑은 고딕", 9.0!)
         Me.lblInputEnd.ForeColor = System.Drawing.Color.FromArgb(CType(CType(110, Byte), Integer), CType(CType(115, Byte), Integer), CType(CType(125, Byte), Integer))
-        Me.lblInputEnd.Location = New System.Drawing.Point(712, COL_REL2)
+        Me.lblInputEnd.Location = New System.Drawing.Point(712, 10)
         Me.lblInputEnd.Name = "lblInputEnd"
         Me.lblInputEnd.Text = "종료"
         '
@@ -375,7 +375,7 @@ Partial Public Class HangsaGradeForm
         Me.lblInputSubject.AutoSize = True
         Me.lblInputSubject.Font = New System.Drawing.Font("맑은 고딕", 9.0!)
         Me.lblInputSubject.ForeColor = System.Drawing.Color.FromArgb(CType(CType(110, Byte), Integer), CType(CType(115, Byte), Integer), CType(CType(125, Byte), Integer))
-        Me.lblInputSubject.Location = New System.Drawing.Point(827, COL_REL2)
+        Me.lblInputSubject.Location = New System.Drawing.Point(827, 10)
         Me.lblInputSubject.Name = "lblInputSubject"
         Me.lblInputSubject.Text = "적용과목"
         '
@@ -392,7 +392,7 @@ Partial Public Class HangsaGradeForm
         Me.lblInputArea.AutoSize = True
         Me.lblInputArea.Font = New System.Drawing.Font("맑은 고딕", 9.0!)
         Me.lblInputArea.ForeColor = System.Drawing.Color.FromArgb(CType(CType(110, Byte), Integer), CType(CType(115, Byte), Integer), CType(CType(125, Byte), Integer))
-        Me.lblInputArea.Location = New System.Drawing.Point(997, COL_REL2)
+        Me.lblInputArea.Location = New System.Drawing.Point(997, 10)
         Me.lblInputArea.Name = "lblInputArea"
         Me.lblInputArea.Text = "영역(과목)"
         '
@@ -410,14 +410,14 @@ Partial Public Class HangsaGradeForm
         Me.lblInputTopic.AutoSize = True
         Me.lblInputTopic.Font = New System.Drawing.Font("맑은 고딕", 9.0!)
         Me.lblInputTopic.ForeColor = System.Drawing.Color.FromArgb(CType(CType(110, Byte), Integer), CType(CType(115, Byte), Integer), CType(CType(125, Byte), Integer))
-        Me.lblInputTopic.Location = New System.Drawing.Point(COL_PREP, 92)
+        Me.lblInputTopic.Location = New System.Drawing.Point(16, 92)
         Me.lblInputTopic.Name = "lblInputTopic"
         Me.lblInputTopic.Text = "학습주제"
         '
         'txtInputTopic
         '
         Me.txtInputTopic.Font = New System.Drawing.Font("맑은 고딕", 9.5!)
-        Me.txtInputTopic.Location = New System.Drawing.Point(COL_CHASI, 126)
+        Me.txtInputTopic.Location = New System.Drawing.Point(14, 126)
         Me.txtInputTopic.Name = "txtInputTopic"
         Me.txtInputTopic.Size = New System.Drawing.Size(280, 31)
         '
@@ -607,11 +607,11 @@ Partial Public Class HangsaGradeForm
         Me.btnAddRow.BackColor = System.Drawing.Color.FromArgb(CType(CType(47, Byte), Integer), CType(CType(111, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.btnAddRow.Cursor = System.Windows.Forms.Cursors.Hand
         Me.btnAddRow.FlatAppearance.BorderSize = 0
-        Me.btnAddRow.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(MIN_TRAILING_EMPTY, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
+        Me.btnAddRow.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(30, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
         Me.btnAddRow.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnAddRow.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnAddRow.ForeColor = System.Drawing.Color.White
-        Me.btnAddRow.Location = New System.Drawing.Point(COL_BIGO, 5)
+        Me.btnAddRow.Location = New System.Drawing.Point(12, 5)
         Me.btnAddRow.Name = "btnAddRow"
         Me.btnAddRow.Size = New System.Drawing.Size(90, 34)
         Me.btnAddRow.TabIndex = 1
@@ -641,7 +641,7 @@ Partial Public Class HangsaGradeForm
         Me.btnSortDate.BackColor = System.Drawing.Color.FromArgb(CType(CType(47, Byte), Integer), CType(CType(111, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.btnSortDate.Cursor = System.Windows.Forms.Cursors.Hand
         Me.btnSortDate.FlatAppearance.BorderSize = 0
-        Me.btnSortDate.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(MIN_TRAILING_EMPTY, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
+        Me.btnSortDate.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(30, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
         Me.btnSortDate.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnSortDate.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnSortDate.ForeColor = System.Drawing.Color.White
@@ -658,14 +658,14 @@ Partial Public Class HangsaGradeForm
         Me.btnRowCopy.BackColor = System.Drawing.Color.FromArgb(CType(CType(47, Byte), Integer), CType(CType(111, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.btnRowCopy.Cursor = System.Windows.Forms.Cursors.Hand
         Me.btnRowCopy.FlatAppearance.BorderSize = 0
-        Me.btnRowCopy.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(MIN_TRAILING_EMPTY, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
+        Me.btnRowCopy.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(30, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
         Me.btnRowCopy.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnRowCopy.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnRowCopy.ForeColor = System.Drawing.Color.White
         Me.btnRowCopy.Location = New System.Drawing.Point(300, 5)
         Me.btnRowCopy.Name = "btnRowCopy"
         Me.btnRowCopy.Size = New System.Drawing.Size(82, 34)
-        Me.btnRowCopy.TabIndex = MIN_TRAILING_EMPTY
+        Me.btnRowCopy.TabIndex = 30
         Me.btnRowCopy.Text = "⧉ 행 복사"
         Me.btnRowCopy.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         Me.btnRowCopy.UseVisualStyleBackColor = False
@@ -675,7 +675,7 @@ Partial Public Class HangsaGradeForm
         Me.btnRowPaste.BackColor = System.Drawing.Color.FromArgb(CType(CType(47, Byte), Integer), CType(CType(111, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.btnRowPaste.Cursor = System.Windows.Forms.Cursors.Hand
         Me.btnRowPaste.FlatAppearance.BorderSize = 0
-        Me.btnRowPaste.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(MIN_TRAILING_EMPTY, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
+        Me.btnRowPaste.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(30, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
         Me.btnRowPaste.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnRowPaste.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnRowPaste.ForeColor = System.Drawing.Color.White
@@ -692,7 +692,7 @@ Partial Public Class HangsaGradeForm
         Me.btnRowUp.BackColor = System.Drawing.Color.FromArgb(CType(CType(47, Byte), Integer), CType(CType(111, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.btnRowUp.Cursor = System.Windows.Forms.Cursors.Hand
         Me.btnRowUp.FlatAppearance.BorderSize = 0
-        Me.btnRowUp.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(MIN_TRAILING_EMPTY, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
+        Me.btnRowUp.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(30, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
         Me.btnRowUp.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnRowUp.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnRowUp.ForeColor = System.Drawing.Color.White
@@ -709,7 +709,7 @@ Partial Public Class HangsaGradeForm
         Me.btnRowDown.BackColor = System.Drawing.Color.FromArgb(CType(CType(47, Byte), Integer), CType(CType(111, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.btnRowDown.Cursor = System.Windows.Forms.Cursors.Hand
         Me.btnRowDown.FlatAppearance.BorderSize = 0
-        Me.btnRowDown.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(MIN_TRAILING_EMPTY, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
+        Me.btnRowDown.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(30, CType(CType(110, Byte), Integer), CType(CType(175, Byte), Integer))
         Me.btnRowDown.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnRowDown.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
         Me.btnRowDown.ForeColor = System.Drawing.Color.White
@@ -886,7 +886,7 @@ Partial Public Class HangsaGradeForm
         'btnClose
         '
         Me.btnClose.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnClose.BackColor = System.Drawing.Color.FromArgb(MIN_TRAILING_EMPTY, CType(CType(150, Byte), Integer), CType(CType(220, Byte), Integer))
+        Me.btnClose.BackColor = System.Drawing.Color.FromArgb(30, CType(CType(150, Byte), Integer), CType(CType(220, Byte), Integer))
         Me.btnClose.Cursor = System.Windows.Forms.Cursors.Hand
         Me.btnClose.FlatAppearance.BorderSize = 0
         Me.btnClose.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(CType(CType(20, Byte), Integer), CType(CType(130, Byte), Integer), CType(CType(200, Byte), Integer))
@@ -909,7 +909,7 @@ Partial Public Class HangsaGradeForm
         Me.footerPanel.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.footerPanel.Location = New System.Drawing.Point(0, 1164)
         Me.footerPanel.Name = "footerPanel"
-        Me.footerPanel.Size = New System.Drawing.Size(1632, MIN_TRAILING_EMPTY)
+        Me.footerPanel.Size = New System.Drawing.Size(1632, 30)
         Me.footerPanel.TabIndex = 5
         '
         'lblGrip
@@ -935,7 +935,7 @@ Partial Public Class HangsaGradeForm
         Me.footerLabel.Location = New System.Drawing.Point(0, 0)
         Me.footerLabel.Name = "footerLabel"
         Me.footerLabel.Padding = New System.Windows.Forms.Padding(COL_BIGO, 0, 0, 0)
-        Me.footerLabel.Size = New System.Drawing.Size(1632, MIN_TRAILING_EMPTY)
+        Me.footerLabel.Size = New System.Drawing.Size(1632, 30)
         Me.footerLabel.TabIndex = 0
         Me.footerLabel.Text = "  EASYEDU 교육과정 2026  |  학년 행사"
         Me.footerLabel.TextAlign = System.Drawing.ContentAlignment.MiddleLeft

@@ -473,10 +473,10 @@ Partial Public Class HangsaGradeForm
     End Function
     Private Sub SetupBottomButtons()
         ' 추가~삭제~정렬~복사~붙여넣기~위로~아래로: 좌측 정렬
-        btnAddRow.Location = New Point(COL_BIGO, 5)
+        btnAddRow.Location = New Point(12, 5)
         btnDelRow.Location = New Point(btnAddRow.Right + 6, 5)
         btnSortDate.Location = New Point(btnDelRow.Right + 6, 5)
-        btnRowCopy.Location = New Point(btnSortDate.Right + COL_BIGO, 5)
+        btnRowCopy.Location = New Point(btnSortDate.Right + 12, 5)
         btnRowPaste.Location = New Point(btnRowCopy.Right + 6, 5)
         btnRowUp.Location = New Point(btnRowPaste.Right + 6, 5)
         btnRowDown.Location = New Point(btnRowUp.Right + 4, 5)

@@ -73,7 +73,7 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
     ' ────────────────────────────────────────────────────────────────
     ' 하단 버튼 색상 동적 제어
     ' ────────────────────────────────────────────────────────────────
-    Private ReadOnly activeGradeBtnColor As Color = Color.FromArgb(MIN_TRAILING_EMPTY, 150, 220)
+    Private ReadOnly activeGradeBtnColor As Color = Color.FromArgb(30, 150, 220)
     Private ReadOnly inactiveGradeBtnColor As Color = Color.FromArgb(100, 195, 240)
     Private editBtnColors As New Dictionary(Of System.Windows.Forms.Button, Color())
 
@@ -315,14 +315,14 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                   ' trimming.
                                   Dim isAllow As Boolean = (cur9 = "") OrElse (Me.relatedAreaItems IsNot Nothing AndAlso Array.IndexOf(Me.relatedAreaItems, cur9) >= 0)
                                   Dim bgC As Color = If(isAllow, Color.White, Color.FromArgb(255, 231, 196))
-                                  Dim fgC As Color = If(isAllow, Color.FromArgb(DATA_ROWS, DATA_ROWS, DATA_ROWS), Color.FromArgb(175, 90, COL_REL2))
+                                  Dim fgC As Color = If(isAllow, Color.FromArgb(50, 50, 50), Color.FromArgb(175, 90, 10))
                               Dim evRowE As Integer = ev3.Row
                               Grid.EditingControl.BackColor = bgC
                               Grid.EditingControl.ForeColor = fgC
                               If evRowE >= 1 Then
                                   ' ★ 편집 중에도 셀 서식에 바로 반영
                                   Grid.ActiveSheet.Cells(evRowE, ev3.Column).BackColor = If(isAllow, Color.Empty, Color.FromArgb(255, 231, 196))
-                                  Grid.ActiveSheet.Cells(evRowE, ev3.Column).ForeColor = If(isAllow, Color.Empty, Color.FromArgb(175, 90, COL_REL2))
+                                  Grid.ActiveSheet.Cells(evRowE, ev3.Column).ForeColor = If(isAllow, Color.Empty, Color.FromArgb(175, 90, 10))
                               End If
                               Catch
                               End Try
@@ -650,8 +650,8 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
         Next
         ' 수평 배치: [달력] [간단] [시수] 순서 (오른쪽→왼쪽으로 계산)
         chk시수.Location = New Point(btnLoadLastYear.Left - 24 - chk시수.Width, _btnY + 7)
-        chkSimple.Location = New Point(chk시수.Left - COL_BIGO - chkSimple.Width, _btnY + 7)
-        chk달력.Location = New Point(chkSimple.Left - COL_BIGO - chk달력.Width, _btnY + 7)
+        chkSimple.Location = New Point(chk시수.Left - 12 - chkSimple.Width, _btnY + 7)
+        chk달력.Location = New Point(chkSimple.Left - 12 - chk달력.Width, _btnY + 7)
         For Each _chk As System.Windows.Forms.CheckBox In New System.Windows.Forms.CheckBox() {chk달력, chkSimple, chk시수}
             _chk.Anchor = AnchorStyles.Top Or AnchorStyles.Right
             ' Bringing them to the front keeps them drawn above any overlapping toolPanel control.

@@ -365,7 +365,7 @@ Partial Public Class BasicTimetableForm
     End Function
 #End Region
 
-#Region "「저장」이 부를 대목을 떼어 놓은 것 (업그레이드 2번 마디)"
+#Region "「저장」이 부를 대목을 떼어 놓은 것"
     ''' <summary>저장하지 않은 변경이 있는지 알려 줍니다.</summary>
     Public Overrides Function 미저장있음() As Boolean
         Return isDirty OrElse isDirty2
@@ -398,7 +398,7 @@ Partial Public Class BasicTimetableForm
         End Try
     End Sub
 
-    ''' <summary>기본시간표 2면을 DB·(옛) 웹에 쓰면 끝입니다 (업그레이드 3번 마디).</summary>
+    ''' <summary>기본시간표 2면을 DB·(옛) 웹에 쓰면 끝입니다.</summary>
     Private Function 저장핵심() As Boolean
         Try
             '칸 이름을 한 번 더 맞춥니다.

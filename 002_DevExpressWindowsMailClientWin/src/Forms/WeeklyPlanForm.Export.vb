@@ -416,7 +416,7 @@ Partial Public Class WeeklyPlanForm
 #Region "Footer 및 Context 연동"
 
     Private Sub Apply비교과ToWeek(s As SheetView)
-        ' [FIX] 비교과 일정을 해당 요일·교시 셀에 녹색 글씨/배경으로 표시. 규칙:
+        ' 비교과 일정을 해당 요일·교시 셀에 녹색 글씨/배경으로 표시. 규칙:
         '   - 행사 스케줄이 있는 요일은 비교과로 덮지 않는다 (행사가 우선).
         '   - 교시 첫 행은 비어 있는 경우에 한해 e.Item5 텍스트로 채운다.
         '   - 그 아래 행은 e.Item4 + " (비교과)" 로 채우고 맑은 고딕 9.5 굵게 표시.
@@ -480,7 +480,7 @@ Partial Public Class WeeklyPlanForm
 
         Dim schPart As String = If(schoolName <> "", schoolName & "  |  ", "")  ' 학교명 비면 구분자 생략(앞 두칸 공백 방지)
         Dim t7 = If(teacherName, "").Trim()
-        ' [FIX] 담임이름이 비면 앞의 구분자도 제거
+        ' 담임이름이 비면 앞의 구분자도 제거
         Dim teacherPart As String = If(t7 <> "", "  |  " & t7, "")
         lblDateInfo.Text = $"{schPart}{tyear}학년도 {thak}학년 {tban}반 · {hakki}{teacherPart}"
     End Sub

@@ -528,7 +528,7 @@ Partial Public Class JeondamWeeklyAllocForm
                                            ' Teachers take two rows each from row 3: plan on odd
                                            ' rows, actual on the row below. Step 2 reads only the
                                            ' plan rows, so rows 3 to 41 give at most 20 names.
-                                           For r As Integer = 3 To ROW_T_LAST Step 2
+                                           For r As Integer = ROW_T_FIRST To ROW_T_LAST Step 2
                                                nl.Add(Sheet.Cells(r, 3).Text)
                                            Next
                                            Return nl

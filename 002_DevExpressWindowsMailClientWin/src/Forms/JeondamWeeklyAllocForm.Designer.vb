@@ -45,7 +45,7 @@ Partial Public Class JeondamWeeklyAllocForm
                 End Using
                 log.AppendLine("   파일 속 글 " & texts.Count & "개")
                 Dim fail As Integer = 0
-                For r As Integer = 3 To ROW_T_LAST Step 2
+                For r As Integer = ROW_T_FIRST To ROW_T_LAST Step 2
                     If Not ctx.Sheet.GetRowVisible(r) Then Continue For
                     Dim who = (ctx.Sheet.Cells(r, 3).Text & "").Trim()
                     Dim dsc = (ctx.Sheet.Cells(r, COL_DESC).Text & "").Trim()

@@ -36,7 +36,7 @@ Partial Public Class JeondamWeeklyAllocForm
             ' Every visible row from 3 to ROW_T_LAST is checked, plan rows and the rows under them
             ' alike, so any positive number anywhere blocks auto fill. Val gives 0 for empty and
             ' "." cells, so masked cells count as empty.
-            For row As Integer = 3 To ROW_T_LAST
+            For row As Integer = ROW_T_FIRST To ROW_T_LAST
                 If Not sheet.GetRowVisible(row) Then Continue For
                 For col As Integer = COL_DATA1 To COL_DATA_LAST
                     If sheet.GetColumnVisible(col) AndAlso Val(sheet.Cells(row, col).Text) > 0 Then
@@ -351,7 +351,7 @@ Partial Public Class JeondamWeeklyAllocForm
                 ' Covers the 20 plan rows 3 to 41. The first row found for an "id|subject" key
                 ' wins, and rows with an empty name cell or id are skipped.
                 For i As Integer = 0 To 19
-                    Dim row As Integer = 3 + i * 2
+                    Dim row As Integer = ROW_T_FIRST + i * 2
                     If Not (row < state.Sheet.RowCount) Then
                         Exit For
                     End If
@@ -363,7 +363,7 @@ Partial Public Class JeondamWeeklyAllocForm
                     Dim key As String = id & "|" & subject
                     Dim num As Integer = 0
                     ' Falls back to the sheet row itself when the row has no mapped person number.
-                    If Not _행toNum.TryGetValue(row, num) Then num = 3 + i * 2
+                    If Not _행toNum.TryGetValue(row, num) Then num = ROW_T_FIRST + i * 2
                     If Not rowByKey.ContainsKey(key) Then rowByKey(key) = num
                 Next
                 hasBackground = False
@@ -477,7 +477,7 @@ Partial Public Class JeondamWeeklyAllocForm
         Dim sheet As SheetView = fpAlloc.ActiveSheet
         ' Plan rows are the odd rows 3 to 41, and row + 1 is the real row, so ROW_T_LAST must stay
         ' the real row of the last pair.
-        For row As Integer = 3 To ROW_T_LAST Step 2
+        For row As Integer = ROW_T_FIRST To ROW_T_LAST Step 2
             If Not sheet.GetRowVisible(row) Then Continue For
             For col As Integer = COL_DATA1 To COL_DATA_LAST
                 If Not sheet.GetColumnVisible(col) Then Continue For
@@ -499,7 +499,7 @@ Partial Public Class JeondamWeeklyAllocForm
             For Each sheet As SheetView In sheets
                 If sheet Is Nothing Then Continue For
                 Dim isMain As Boolean = sheet Is mainSheet
-                For row As Integer = 3 To ROW_T_LAST Step 2
+                For row As Integer = ROW_T_FIRST To ROW_T_LAST Step 2
                     If Not sheet.GetRowVisible(row) Then Continue For
                     For col As Integer = COL_DATA1 To COL_DATA_LAST
                         If Not sheet.GetColumnVisible(col) Then Continue For

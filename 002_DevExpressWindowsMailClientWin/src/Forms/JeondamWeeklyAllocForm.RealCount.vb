@@ -15,7 +15,7 @@ Namespace Forms
             Dim groups As New Dictionary(Of String, List(Of Integer))
             ' Each teacher occupies two rows starting at row 3: the plan row r and the given row
             ' r+1. Hidden pairs are skipped.
-            For r = 3 To ROW_T_LAST Step 2
+            For r = ROW_T_FIRST To ROW_T_LAST Step 2
                 If Not s.GetRowVisible(r) Then Continue For
                 Dim nm = If(s.Cells(r, 0).Text, "").Trim()
                 If nm = "" Then Continue For
@@ -182,7 +182,7 @@ Namespace Forms
             Try
                 Cursor = Cursors.WaitCursor
                 Dim s = fpAlloc.ActiveSheet
-                For r = 3 To ROW_T_LAST Step 2
+                For r = ROW_T_FIRST To ROW_T_LAST Step 2
                     If Not s.GetRowVisible(r) Then Continue For
                     Dim slot = If(s.Cells(r, 0).Text, "").Trim()
                     Dim nm = If(s.Cells(r, 1).Text, "").Trim()
@@ -201,7 +201,7 @@ Namespace Forms
                     Next
                     ' 같은 슬롯의 다른 줄 과목 — 그 줄에서 점검하므로 여기서는 건너뜀
                     Dim sibSet As New HashSet(Of String)(StringComparer.Ordinal)
-                    For r2 = 3 To ROW_T_LAST Step 2
+                    For r2 = ROW_T_FIRST To ROW_T_LAST Step 2
                         If r2 = r OrElse Not s.GetRowVisible(r2) Then Continue For
                         If If(s.Cells(r2, 0).Text, "").Trim() <> slot Then Continue For
                         For Each u2 As String In If(s.Cells(r2, 2).Text, "").Replace(" ", "").Split(","c)
@@ -292,7 +292,7 @@ Namespace Forms
             If EduApiClient.UseServerApi() Then
                 ' 서버 API 경로
                 Dim teachers As New HashSet(Of String)
-                For r = 3 To ROW_T_LAST Step 2
+                For r = ROW_T_FIRST To ROW_T_LAST Step 2
                     If Not s.GetRowVisible(r) Then Continue For
                     Dim nm = If(s.Cells(r, 0).Text, "").Trim()
                     If nm <> "" Then teachers.Add(nm)
@@ -386,14 +386,14 @@ Namespace Forms
 
             ' ── 슬롯 기준 칸수 집계 ──
             Dim slotCount As New Dictionary(Of String, Integer)
-            For r = 3 To ROW_T_LAST Step 2
+            For r = ROW_T_FIRST To ROW_T_LAST Step 2
                 If Not s.GetRowVisible(r) Then Continue For
                 Dim nm = If(s.Cells(r, 0).Text, "").Trim()
                 If nm <> "" Then slotCount(nm) = If(slotCount.ContainsKey(nm), slotCount(nm), 0) + 1
             Next
 
             ' ── 시트 채우기 ──
-            For r = 3 To ROW_T_LAST Step 2
+            For r = ROW_T_FIRST To ROW_T_LAST Step 2
                 If Not s.GetRowVisible(r) Then Continue For
                 Dim nm = If(s.Cells(r, 0).Text, "").Trim()
                 Dim subj = If(s.Cells(r, 2).Text, "").Trim()

@@ -28,7 +28,7 @@ Namespace Forms
                 Dim dirty As Integer = 0
                 ' Teacher rows come in pairs from row 3: the odd row r holds the plan and r+1
                 ' holds the actual hours. So r runs 3, 5 … 41, and r+1 reaches ROW_T_LAST.
-                For r = 3 To ROW_T_LAST Step 2
+                For r = ROW_T_FIRST To ROW_T_LAST Step 2
                     If Not sheet.GetRowVisible(r) Then Continue For
                     For c = COL_DATA1 To COL_DATA_LAST
                         If Not sheet.GetColumnVisible(c) Then Continue For
@@ -42,7 +42,7 @@ Namespace Forms
                 Dim planted As Integer = 0
                 ' Plants at most one value per visible row, in its first visible locked cell, so
                 ' planted equals the number of rows that have such a cell.
-                For r = 3 To ROW_T_LAST Step 2
+                For r = ROW_T_FIRST To ROW_T_LAST Step 2
                     If Not sheet.GetRowVisible(r) Then Continue For
                     For c = COL_DATA1 To COL_DATA_LAST
                         If Not sheet.GetColumnVisible(c) Then Continue For
@@ -60,7 +60,7 @@ Namespace Forms
                 Recalc()
 
                 Dim stillLeft As Integer = 0
-                For r = 3 To ROW_T_LAST Step 2
+                For r = ROW_T_FIRST To ROW_T_LAST Step 2
                     If Not sheet.GetRowVisible(r) Then Continue For
                     For c = COL_DATA1 To COL_DATA_LAST
                         If Not sheet.GetColumnVisible(c) Then Continue For
@@ -77,7 +77,7 @@ Namespace Forms
 
                 ' ④ 그리고 정상 담당학년(크림) 칸의 값은 그대로 살아 있나?
                 Dim kept As Integer = 0
-                For r = 3 To ROW_T_LAST Step 2
+                For r = ROW_T_FIRST To ROW_T_LAST Step 2
                     If Not sheet.GetRowVisible(r) Then Continue For
                     For c = COL_DATA1 To COL_DATA_LAST
                         If Not sheet.GetColumnVisible(c) Then Continue For
@@ -98,7 +98,7 @@ Namespace Forms
                 log.AppendLine()
                 log.AppendLine("⑤ 담당학년 밖에 잡힌 [실시] — 어디서 왔는지 가리기")
                 Dim outsExec As Integer = 0
-                For r = 3 To ROW_T_LAST Step 2
+                For r = ROW_T_FIRST To ROW_T_LAST Step 2
                     If Not sheet.GetRowVisible(r) Then Continue For
                     Dim teacher = (sheet.Cells(r, 0).Text & "").Trim
                     Dim grp = (sheet.Cells(r, 1).Text & "").Trim
@@ -132,7 +132,7 @@ Namespace Forms
 
                     ' Makes one TukPlanLoad call per visible teacher row, and only when some
                     ' actual hours fall outside the assigned grades.
-                    For r = 3 To ROW_T_LAST Step 2
+                    For r = ROW_T_FIRST To ROW_T_LAST Step 2
                         If Not sheet.GetRowVisible(r) Then Continue For
                         Dim teacher = (sheet.Cells(r, 0).Text & "").Trim
                         Dim grp = (sheet.Cells(r, 1).Text & "").Trim
@@ -182,7 +182,7 @@ Namespace Forms
             Dim sheet = fpAlloc.ActiveSheet
 
             ' 1) 강사별 계획 합산
-            For r = 3 To ROW_T_LAST Step 2
+            For r = ROW_T_FIRST To ROW_T_LAST Step 2
                 If Not sheet.GetRowVisible(r) Then Continue For
                 Dim sum As Integer = 0
                 For c = COL_DATA1 To COL_DATA_LAST
@@ -237,7 +237,7 @@ Namespace Forms
             For c = COL_DATA1 To COL_DATA_LAST
                 If Not sheet.GetColumnVisible(c) Then Continue For
                 Dim totalPlan As Integer = 0, totalExe As Integer = 0
-                For r = 3 To ROW_T_LAST Step 2
+                For r = ROW_T_FIRST To ROW_T_LAST Step 2
                     If sheet.GetRowVisible(r) Then
                         totalPlan += CInt(Val(sheet.Cells(r, c).Text))     ' 계획
                         totalExe += CInt(Val(sheet.Cells(r + 1, c).Text))  ' 실행
@@ -252,7 +252,7 @@ Namespace Forms
             Next
 
             ' 2-b) 강사 셀(계획행·실행행)도 계획 대비 색
-            For r = 3 To ROW_T_LAST Step 2
+            For r = ROW_T_FIRST To ROW_T_LAST Step 2
                 If sheet.GetRowVisible(r) Then 실시색입히기(sheet, r, r + 1)
             Next
 
@@ -425,10 +425,10 @@ Namespace Forms
             ' Any hakki other than "1학기" is labelled with "1학기" as the other semester.
             sh.Cells(0, COL_SUM_OTHER).Value = "소계" & vbCrLf & "(" & If(hakki = "1학기", "2학기", "1학기") & ")"
             sh.Cells(ROW_FINAL_S1, 0).Value = "최종 담임 주당 실 수업시수 (" & hakki & ")"
-            sh.Cells(70, 0).Value = "최종 담임 주당 실 수업시수 (" & If(hakki = "1학기", "2학기", "1학기") & ")"
+            sh.Cells(ROW_FINAL_S2, 0).Value = "최종 담임 주당 실 수업시수 (" & If(hakki = "1학기", "2학기", "1학기") & ")"
 
             ' 강사 행: 다른 학기 합 → COL_SUM_OTHER, 두 학기 평균, 설명 옮기기
-            For r = 3 To ROW_T_LAST Step 2
+            For r = ROW_T_FIRST To ROW_T_LAST Step 2
                 If Not sh.GetRowVisible(r) Then Continue For
                 Dim dataSum As Integer = 0
                 For c = COL_DATA1 To COL_DATA_LAST
@@ -461,7 +461,7 @@ Namespace Forms
 
                         Dim ocol As Integer = 0
 
-                        For r = 3 To ROW_T_LAST Step 2
+                        For r = ROW_T_FIRST To ROW_T_LAST Step 2
                             If sh.GetRowVisible(r) Then ocol += CInt(Val(hidden.Cells(r, start + j).Text))
                         Next
                         hg += ocol
@@ -479,9 +479,9 @@ Namespace Forms
                 ' standard is used.
                 Dim firstShare As Double = If(cnt > 0 AndAlso hg <> 0, stdWeek - (hg / cnt), stdWeek)
                 Dim bgShare As Double = If(cnt > 0 AndAlso bg <> 0, (bg / cnt) / 34.0, 0)
-                sh.Cells(70, start).Text = Format(firstShare - bgShare, "0.00")
+                sh.Cells(ROW_FINAL_S2, start).Text = Format(firstShare - bgShare, "0.00")
                 Dim r1 As Double = Val(sh.Cells(ROW_FINAL_S1, start).Text)
-                Dim rh As Double = Val(sh.Cells(70, start).Text)
+                Dim rh As Double = Val(sh.Cells(ROW_FINAL_S2, start).Text)
                 ' The annual figure is the mean of rows 69 and 70 as shown. Example: (17.60 +
                 ' 18.20) / 2 = 17.90.
                 sh.Cells(ROW_FINAL_YR, start).Text = Format((r1 + rh) / 2, "0.00")

@@ -215,7 +215,7 @@ Partial Public Class JeondamWeeklyAllocForm
 
             ' Teacher rows are every other row from 3; with ROW_T_LAST = 42 the last one visited
             ' is 41. Hidden rows are left untouched.
-            For r As Integer = 3 To ROW_T_LAST Step 2
+            For r As Integer = ROW_T_FIRST To ROW_T_LAST Step 2
                 If Not s.GetRowVisible(r) Then Continue For
 
                 Dim ID As String = If(s.Cells(r, 0).Value, "").ToString.Trim()

@@ -128,7 +128,7 @@ Partial Public Class JeondamWeeklyAllocForm
         For i As Integer = 0 To 19
             ' Each teacher takes two rows. For example, i=0 gives rows 3 and 4, and i=19 gives
             ' rows 41 and 42. Chr(65 + i) labels them A to T.
-            Dim r0 As Integer = 3 + i * 2
+            Dim r0 As Integer = ROW_T_FIRST + i * 2
             s.Cells(r0, 0).Value = Chr(65 + i) & "-교사"     ' A-교사 ... T-교사
             s.Cells(r0, 10).Value = "계획"
             s.Cells(r0 + 1, 10).Value = "실시"
@@ -181,7 +181,7 @@ Partial Public Class JeondamWeeklyAllocForm
         writeBanner.Invoke(ROW_BG_SUM, "비교과 소계", clrBigyoLabel, dataFont)
         writeBanner.Invoke(ROW_BG_WEEK, "비교과 주당 환산 시수 (소계평균/34주)", clrBigyoLabel, dataFont)
         writeBanner.Invoke(ROW_FINAL_S1, "최종 담임 주당 실 수업시수 (1학기)", clrYellow, dataFont)
-        writeBanner.Invoke(70, "최종 담임 주당 실 수업시수 (2학기)", clrYellow, dataFont)
+        writeBanner.Invoke(ROW_FINAL_S2, "최종 담임 주당 실 수업시수 (2학기)", clrYellow, dataFont)
         writeBanner.Invoke(ROW_FINAL_YR, "최종 담임 주당 실수업시수 (연간평균)", clrYellowBright, bf)
         ' 연간수업시수(34주) 학년별
         For gi As Integer = 0 To 5
@@ -411,7 +411,7 @@ Partial Public Class JeondamWeeklyAllocForm
                     drawLastLine.Invoke(kv.Value.Max() + 1)
                 Next
             Else
-                For r As Integer = 3 To ROW_T_LAST Step 2
+                For r As Integer = ROW_T_FIRST To ROW_T_LAST Step 2
                     If Not s.GetRowVisible(r) Then Continue For
                     drawLastLine.Invoke(r + 1)
                 Next
@@ -432,7 +432,7 @@ Partial Public Class JeondamWeeklyAllocForm
         For Each ClearS As SheetView In New SheetView() {fpAlloc.ActiveSheet, fpHidden.ActiveSheet}
             If ClearS Is Nothing Then Continue For
             Try
-                For r As Integer = 3 To ROW_T_LAST
+                For r As Integer = ROW_T_FIRST To ROW_T_LAST
                     ClearS.Cells(r, 1).Value = ""          ' 전담아이디
                     ClearS.Cells(r, 2).Value = ""          ' 과목
                     ClearS.Cells(r, 3).Value = ""          ' 학년

@@ -30,8 +30,8 @@ Partial Public Class StartForm
                             Using rk = Registry.CurrentUser.OpenSubKey(RegPath)
                                 If rk IsNot Nothing Then
                                     ' The window is never shrunk below its current size here; it
-                                    ' takes the larger of current and saved size before step 38
-                                    ' caps it to the monitor.
+                                    ' takes the larger of current and saved size before the lines below
+                                    ' cap it to the monitor.
                                     w = Math.Max(w, IntOr(rk.GetValue("창너비"), 0))
                                     h = Math.Max(h, IntOr(rk.GetValue("창높이"), 0))
                                 End If

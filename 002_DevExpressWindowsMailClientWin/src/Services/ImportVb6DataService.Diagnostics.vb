@@ -69,7 +69,7 @@ Namespace Services
 
 
 
-#Region "5단계: 진단 유틸리티"
+#Region "진단 유틸리티"
 
         ''' <summary>
         ''' 스프레드 파일의 셀 내용을 텍스트로 덤프 (구조 파악용)

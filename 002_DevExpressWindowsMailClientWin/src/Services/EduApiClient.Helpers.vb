@@ -143,7 +143,7 @@ Namespace Services
 
         End Class
 
-        Friend NotInheritable Class PostRequest2
+        Friend NotInheritable Class PostRequest
             Public Body As String
             Public ContentType As String
             Public Url As String
@@ -154,7 +154,7 @@ Namespace Services
 
             Public StatusCode As Integer
             Public Result As String
-            Public Request As PostRequest2
+            Public Request As PostRequest
 
             Friend Async Function PostTextAsync() As Task(Of Boolean)
                 Dim Content As New StringContent(If(Request.Body, ""), Encoding.UTF8, Request.ContentType)

@@ -295,8 +295,7 @@ Namespace Services
         Private Shared Function Msgs(r As JsonElement?) As List(Of ChatMsg)
             Dim lst = Items(r)
             If lst Is Nothing Then Return Nothing
-            Dim ms = lst.Select(Function(e) EduApiClient.FromJson(Of ChatMsg)(e)).ToList()
-            Return ms
+            Return lst.Select(Function(e) EduApiClient.FromJson(Of ChatMsg)(e)).ToList()
         End Function
 
         Private Shared Function JLong(r As JsonElement?, name As String) As Long

@@ -251,8 +251,7 @@ Partial Public Module EduApiClient
             If resp Is Nothing Then Return -1
             Using doc = JsonDocument.Parse(resp)
                 Dim root = doc.RootElement
-                Dim c = root.GetProperty("count").GetInt32()
-                Return c
+                Return root.GetProperty("count").GetInt32()
             End Using
         Catch
             Return -1

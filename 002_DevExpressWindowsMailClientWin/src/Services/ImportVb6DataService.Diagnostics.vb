@@ -220,8 +220,7 @@ Namespace Services
                 sb.AppendLine("로드 실패: " & ex2.ToString())
             End Try
 
-            Dim fullResultCol As String = sb.ToString()
-            Return fullResultCol
+            Return sb.ToString()
         End Function
 
 

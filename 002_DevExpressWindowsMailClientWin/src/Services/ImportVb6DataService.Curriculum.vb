@@ -175,7 +175,7 @@ Namespace Services
                                     dr("핵심역량") = SafeGet(sheet, r, 9)  ' 마이그 col8 → ss col9
                                     dr("준비물") = SafeGet(sheet, r, 7)  ' 마이그 col6 → ss col7
                                     dr("관련영역1") = SafeGet(sheet, r, 10)  ' 마이그 col9 → ss col10
-                                    dr("관련영역2") = SafeGet(sheet, r, VB6_TIMETABLE_ROW_END)   ' 마이그 col10 → ss col11
+                                    dr("관련영역2") = SafeGet(sheet, r, 11)   ' 마이그 col10 → ss col11
                                     dr("관련영역3") = SafeGet(sheet, r, 12)  ' 마이그 col11 → ss col12
                                     dr("시수") = If(cD <> "", "1", "")
                                     dr("교사명") = ""
@@ -232,7 +232,7 @@ Namespace Services
                                     dr("교과서활용") = If(sheet.ColumnCount > 8, SafeGet(sheet, r, 8), "")
                                     dr("실험실습활용") = If(sheet.ColumnCount > 9, SafeGet(sheet, r, 9), "")
                                     dr("평가활용") = If(sheet.ColumnCount > 10, SafeGet(sheet, r, 10), "")
-                                    dr("핵심역량") = If(sheet.ColumnCount > VB6_TIMETABLE_ROW_END, SafeGet(sheet, r, VB6_TIMETABLE_ROW_END), "")
+                                    dr("핵심역량") = If(sheet.ColumnCount > 11, SafeGet(sheet, r, 11), "")
                                     dr("준비물") = If(sheet.ColumnCount > 12, SafeGet(sheet, r, 12), "")
                                     dr("관련영역1") = If(sheet.ColumnCount > 13, SafeGet(sheet, r, 13), "")
                                     dr("관련영역2") = If(sheet.ColumnCount > 14, SafeGet(sheet, r, 14), "")

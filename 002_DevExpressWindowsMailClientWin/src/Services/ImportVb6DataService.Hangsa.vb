@@ -147,10 +147,10 @@ Partial Public Class ImportVb6DataService
                 DetectHaksaColumns(sv, startLine, col0, col1, col2)
 
                 Dim count = 0
-                ' Reads at most VB6_TIMETABLE_ROW_END rows below the header row, clipped to the
+                ' Reads at most 11 rows below the header row, clipped to the
                 ' sheet. For example, with startLine 0 and RowCount 30 this reads rows 1 to 11;
                 ' with RowCount 5 it reads rows 1 to 4.
-                For r = startLine + 1 To Math.Min(startLine + VB6_TIMETABLE_ROW_END, sv.RowCount - 1)
+                For r = startLine + 1 To Math.Min(startLine + 11, sv.RowCount - 1)
                     Dim check = SafeGet(sv, r, col0)
                     ' A blank or "0" item name marks an unused slot in the old calendar.
                     If String.IsNullOrWhiteSpace(check) OrElse check.Trim() = "0" Then Continue For

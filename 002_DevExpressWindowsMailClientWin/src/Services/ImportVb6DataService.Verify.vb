@@ -33,9 +33,9 @@ Partial Public Class ImportVb6DataService
                 Dim c항목 As Integer = 3, c날짜 As Integer = 1, c요일 As Integer = 2, r헤더 As Integer = 0
                 DetectHaksaColumns(sv, r헤더, c항목, c날짜, c요일)
                 Dim fileRows As Integer = 0
-                ' At most VB6_TIMETABLE_ROW_END rows below the header are scanned, and never past
+                ' At most 11 rows below the header are scanned, and never past
                 ' the last sheet row.
-                For r As Integer = r헤더 + 1 To Math.Min(r헤더 + VB6_TIMETABLE_ROW_END, sv.RowCount - 1)
+                For r As Integer = r헤더 + 1 To Math.Min(r헤더 + 11, sv.RowCount - 1)
                     Dim 항목 = SafeGet(sv, r, c항목)
                     ' Blank items and "0" items are not schedule rows, so they are not counted in
                     ' fileRows.

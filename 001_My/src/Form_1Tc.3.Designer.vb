@@ -1,4 +1,0 @@
-Partial Class Form_1Tc
-    Inherits System.Windows.Forms.Form
-
-End Class

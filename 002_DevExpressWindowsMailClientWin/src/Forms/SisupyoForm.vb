@@ -236,7 +236,7 @@ Namespace Forms
 
             sb.AppendLine($"[{label}]")
             Dim shown As Integer = 0
-            For r As Integer = 2 To sheet.RowCount - 1
+            For r As Integer = FROZEN_ROWS To sheet.RowCount - 1
                 Dim period As String = SS(sheet.Cells(r, 2).Value)
                 ' Rows without a period are skipped, which includes the no-data notice row.
                 If period = "" Then Continue For
@@ -767,7 +767,7 @@ Namespace Forms
         Private Sub ShowNoDataNotice(ByVal sheet As FarPoint.Win.Spread.SheetView, ByVal totalCols As Integer)
             ' Two header rows plus the notice row; this overrides the row count SetupTemplate set.
             sheet.RowCount = 3
-            Dim r As Integer = 2
+            Dim r As Integer = FROZEN_ROWS
 
             sheet.Rows(r).Height = 80.0F
 
@@ -816,9 +816,9 @@ Namespace Forms
             If hakki = "2학기" Then
                 ' The rows are two header rows, one row per week and the 학기 계 row. 2학기 adds the
                 ' 1학기 계 and 합계 rows.
-                sheet.RowCount = 2 + weekCount + 3
+                sheet.RowCount = FROZEN_ROWS + weekCount + 3
             Else
-                sheet.RowCount = 2 + weekCount + 1
+                sheet.RowCount = FROZEN_ROWS + weekCount + 1
             End If
             sheet.FrozenRowCount = FROZEN_ROWS
             sheet.FrozenColumnCount = 1
@@ -1166,7 +1166,7 @@ Namespace Forms
             Dim acc(totalCols - 1) As Integer
 
             For wi As Integer = 0 To weekCount - 1
-                Dim r As Integer = 2 + wi
+                Dim r As Integer = FROZEN_ROWS + wi
                 sheet.Rows(r).Height = 46.0F
 
                 ' Week rows alternate white and a pale tint by their position in the list.
@@ -1179,7 +1179,7 @@ Namespace Forms
                 Next
             Next
 
-            Dim hr As Integer = 2 + weekCount
+            Dim hr As Integer = FROZEN_ROWS + weekCount
             sheet.Rows(hr).Height = 40.0F
             FillTotalRow(sheet, hr, acc, bAll, totalCols, $"{hakki} 계")
 
@@ -1363,8 +1363,8 @@ Namespace Forms
             ' The 2학기 sheet gets two more rows below its own total row at 2 + weekCount: first 1학기
             ' 계, then 합계. SetupTemplate reserves them by giving 2학기 three rows after the weeks, so
             ' the two places must change together.
-            Dim r1Row As Integer = 2 + weekCount + 1
-            Dim r2Row As Integer = 2 + weekCount + 2
+            Dim r1Row As Integer = FROZEN_ROWS + weekCount + 1
+            Dim r2Row As Integer = FROZEN_ROWS + weekCount + 2
 
             Dim acc1hakki(totalCols - 1) As Integer
             Dim weekCount1 As Integer = 0
@@ -1460,7 +1460,7 @@ Namespace Forms
 
                 ' Covers week rows and every total row and replaces the plain borders set earlier,
                 ' so this must run after FillData has drawn them.
-                For r As Integer = 2 To sheet.RowCount - 1
+                For r As Integer = FROZEN_ROWS To sheet.RowCount - 1
                     sheet.Cells(r, colIdx).Border = bigoBorder
                 Next
 
@@ -1503,7 +1503,7 @@ Namespace Forms
 
             If thak < 3 Then
                 For wi As Integer = 0 To weekCount - 1
-                    Dim r As Integer = 2 + wi
+                    Dim r As Integer = FROZEN_ROWS + wi
 
                     Dim vCol7 As Integer = 검증Stats(wi).Ip + 검증Stats(wi).Undecided
                     Dim v자 As Integer = SI(SS(sheet.Cells(r, 15).Value))
@@ -1518,7 +1518,7 @@ Namespace Forms
                 Next
             Else
                 For wi As Integer = 0 To weekCount - 1
-                    Dim r As Integer = 2 + wi
+                    Dim r As Integer = FROZEN_ROWS + wi
 
                     Dim v자_g6 As Integer = SI(SS(sheet.Cells(r, 19).Value))
                     Dim v동_g6 As Integer = SI(SS(sheet.Cells(r, 20).Value))
@@ -1549,9 +1549,9 @@ Namespace Forms
         ''' from row 2, and row 5 stays alone. Blank months never merge.
         ''' </summary>
         Private Sub MergeMonth(ByVal sheet As FarPoint.Win.Spread.SheetView, ByVal lastRow As Integer)
-            If lastRow <= 2 Then Return
+            If lastRow <= FROZEN_ROWS Then Return
 
-            Dim startRow As Integer = 2
+            Dim startRow As Integer = FROZEN_ROWS
             Dim currVal As String = SS(sheet.Cells(startRow, 0).Value)
             Dim cnt As Integer = 1
 

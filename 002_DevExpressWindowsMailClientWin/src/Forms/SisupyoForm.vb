@@ -14,7 +14,7 @@ Namespace Forms
         Dim hakki As String = "1학기"
         Dim tyear As String = AppSettings.gYear
 
-        Const satAddinteger As Integer = 60
+        Const totalTextGrey As Integer = 60
         ReadOnly basePath As String = AppSettings.GetBasePath()
         ''' <summary>
         ''' The two header rows. Data rows start at index 2 everywhere in this form.
@@ -1589,8 +1589,8 @@ Namespace Forms
             If c < 0 OrElse c >= s.ColumnCount Then Return
             With s.Cells(r, c)
                 .Value = v : .BackColor = bg
-                ' satAddinteger is used as every RGB component, giving grey text in total rows.
-                .ForeColor = Color.FromArgb(CType(CType(satAddinteger, Byte), Integer), CType(CType(satAddinteger, Byte), Integer), CType(CType(satAddinteger, Byte), Integer))
+                ' totalTextGrey is used as every RGB component, giving grey text in total rows.
+                .ForeColor = Color.FromArgb(CType(CType(totalTextGrey, Byte), Integer), CType(CType(totalTextGrey, Byte), Integer), CType(CType(totalTextGrey, Byte), Integer))
                 If b Then .Font = New Font("맑은 고딕", 9.0!, FontStyle.Bold)
                 .HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
                 .VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center

@@ -348,7 +348,7 @@ Public Class TextbookSelectForm
         ' 1) 출판사 콤보 ReadOnly
         Try
             For Each kv In allSubjectCombos
-                CType(kv.Value.Properties, DevExpress.XtraEditors.Repository.RepositoryItemComboBox).ReadOnly = Not can編集
+                kv.Value.Properties.ReadOnly = Not can編集
             Next
         Catch
         End Try

@@ -339,29 +339,29 @@ Public Class TextbookSelectForm
     ' 부분 권한 적용: 본인 학년 담임 + 교무/연구 = 편집 / 그 외 = 보기만
     ' 교과서는 담임이 본인 학년 운영 책임 영역이므로 학년별로 편집 권한을 나눔
     Private Sub 편집권한적용()
-        Dim can編集 As Boolean = False
+        Dim canEdit As Boolean = False
         Try
-            can編集 = AppSettings.Is교무연구() OrElse (AppSettings.Is담임() AndAlso AppSettings.gHaknyun = thak)
+            canEdit = AppSettings.Is교무연구() OrElse (AppSettings.Is담임() AndAlso AppSettings.gHaknyun = thak)
         Catch
         End Try
 
         ' 1) 출판사 콤보 ReadOnly
         Try
             For Each kv In allSubjectCombos
-                kv.Value.Properties.ReadOnly = Not can編集
+                kv.Value.Properties.ReadOnly = Not canEdit
             Next
         Catch
         End Try
 
         ' 2) 저장 버튼 숨김
         Try
-            Me.btnSave.Visible = can編集
+            Me.btnSave.Visible = canEdit
         Catch
         End Try
 
         ' 3) 안내 메시지
         Try
-            If Not can編集 Then
+            If Not canEdit Then
                 statusLabel.Text = "  * " & thak & "학년 검인정은 " & thak & "학년 담임 선생님과 교무·연구 담당만 고칠 수 있습니다 (보기만)"
             End If
         Catch

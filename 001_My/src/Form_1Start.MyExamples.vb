@@ -57,23 +57,23 @@ Partial Public Class Form_1Start
             Dim val2 As String = FpMy.ActiveSheet.Cells(i, 1).Text
             Dim val3 As String = FpMy.ActiveSheet.Cells(i, 2).Text
             Dim val4 As String = FpMy.ActiveSheet.Cells(i, 3).Text
-            Dim va5 As String = FpMy.ActiveSheet.Cells(i, 4).Text
+            Dim val5 As String = FpMy.ActiveSheet.Cells(i, 4).Text
 
-            If val4 = "" And va5 = "" Then
+            If val4 = "" And val5 = "" Then
                 Continue For
             End If
 
             val2 = val2.Replace("'", "''")
             val3 = val3.Replace("'", "''")
             val4 = val4.Replace("'", "")
-            va5 = va5.Replace("'", "")
+            val5 = val5.Replace("'", "")
 
             If InStr(val4, "'") > 0 Then
                 MsgBox(val4)
             End If
 
             sql = "Insert into tb_ye (fmail, fyear, fsido, fschool, fhak, fhak2, fhaki, fsun, fsub, fsub2, fsub3, fyoung, fdan, fye, fye2, fshare, lastdate ) Values "
-            sql = sql & "('" & 내메일 & "', '" & 적용년도 & "', '" & 시도명 & "', '" & 학교명 & "', '" & 내학년 & "', '" & value & "', '" & 적용학기 & "', " & i & ", '" & 적용과목 & "', '" & 적용과목2 & "', '" & 대분류 & "', '" & val2 & "', '" & val3 & "', '" & val4 & "', '" & va5 & "', '" & 공유여부 & "', '" & saveDate & "')"
+            sql = sql & "('" & 내메일 & "', '" & 적용년도 & "', '" & 시도명 & "', '" & 학교명 & "', '" & 내학년 & "', '" & value & "', '" & 적용학기 & "', " & i & ", '" & 적용과목 & "', '" & 적용과목2 & "', '" & 대분류 & "', '" & val2 & "', '" & val3 & "', '" & val4 & "', '" & val5 & "', '" & 공유여부 & "', '" & saveDate & "')"
             Class_YeApi.Close()
 
             If Class_YeApi.Execute(sql) Then
@@ -130,9 +130,9 @@ Partial Public Class Form_1Start
             Dim val2 As String = FpMy.ActiveSheet.Cells(i, 1).Text
             Dim val3 As String = FpMy.ActiveSheet.Cells(i, 2).Text
             Dim val4 As String = FpMy.ActiveSheet.Cells(i, 3).Text
-            Dim va5 As String = FpMy.ActiveSheet.Cells(i, 4).Text
+            Dim val5 As String = FpMy.ActiveSheet.Cells(i, 4).Text
 
-            If val4 = "" And va5 = "" Then
+            If val4 = "" And val5 = "" Then
                 Continue For
             End If
 
@@ -140,11 +140,11 @@ Partial Public Class Form_1Start
             val2 = val2.Replace("'", "''")
             val3 = val3.Replace("'", "''")
             val4 = val4.Replace("'", "")
-            va5 = va5.Replace("'", "")
+            val5 = val5.Replace("'", "")
 
 
             sql = "Insert into tb_ye (fmail, fyear, fsido, fschool, fhak, fhaki, fsun, fsub, fsub2, fyoung, fdan, fye, fye2, lastdate ) Values "
-            sql = sql & "('" & 내메일 & "', '" & 적용년도 & "', '" & 시도명 & "', '" & 학교명 & "', '" & 내학년 & "', '" & 적용학기 & "', " & i & ", '" & 적용과목 & "', '" & 적용과목2 & "', '" & val2 & "', '" & val3 & "', '" & val4 & "', '" & va5 & "', '" & saveDate & "')"
+            sql = sql & "('" & 내메일 & "', '" & 적용년도 & "', '" & 시도명 & "', '" & 학교명 & "', '" & 내학년 & "', '" & 적용학기 & "', " & i & ", '" & 적용과목 & "', '" & 적용과목2 & "', '" & val2 & "', '" & val3 & "', '" & val4 & "', '" & val5 & "', '" & saveDate & "')"
             Class_YeApi.Close()
 
             If Class_YeApi.Execute(sql) Then

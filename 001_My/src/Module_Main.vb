@@ -954,9 +954,7 @@ Module Module_Main
 		queryString.Add("email", email)
 
 		' Http요청 및 결과 반환
-		Dim responseText As String = Module_Main.CommonPost(objRequest, queryString, uploadFile)
-
-		Return responseText
+		Return Module_Main.CommonPost(objRequest, queryString, uploadFile)
 
 	End Function
 

@@ -147,7 +147,7 @@ Skip:
 
     End Sub
 
-    Private Sub Form_M_togehwp_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Form_1Start_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
     End Sub
 

@@ -7,19 +7,19 @@ Public Class Form_ConfirmBox
     ''' </summary>
     Public Result As Boolean = False
 
-    Private Sub MiniQuetionBox_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub Form_ConfirmBox_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
 
         ReduceMemory()
     End Sub
 
-    Private Sub MiniQuetionBox_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub Form_ConfirmBox_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         MyBase.Dispose()
     End Sub
 
     ''' <summary>
     ''' KeyPreview is on, so these keys reach the form even while the text box has focus.
     ''' </summary>
-    Private Sub MiniQuetionBox_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub Form_ConfirmBox_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Enter Then
             Result = True
             Close()
@@ -34,7 +34,7 @@ Public Class Form_ConfirmBox
 
     End Sub
 
-    Private Sub MiniQuetionBox_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Form_ConfirmBox_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         '로고와 타이틀이동
         Label_Title.Parent = PictureBox_Title

@@ -138,7 +138,7 @@ Public Class Form_Exception
     End Sub
 
     '폼크기 변화되면
-    Private Sub Form_MemoBox_Resize(sender As Object, e As EventArgs) Handles MyBase.Resize
+    Private Sub Form_Exception_Resize(sender As Object, e As EventArgs) Handles MyBase.Resize
         ' Any resize, including a drag with the grip or a restore, puts the max button back into
         ' its "maximize" look.
         If WindowFormState = True Then

@@ -1,17 +1,17 @@
 Public Class Form_FindId
 
     Public AutoCloseFlag As Boolean = True
-    Private Sub MiniMessageBox_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Form_FindId_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         ReduceMemory()
 
     End Sub
 
-    Private Sub MiniMessageBox_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub Form_FindId_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         MyBase.Dispose()
     End Sub
 
-    Private Sub MiniMessageBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub Form_FindId_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
         If e.KeyCode = Keys.Enter Then
         ElseIf e.KeyCode = Keys.Escape Then
@@ -19,7 +19,7 @@ Public Class Form_FindId
 
     End Sub
 
-    Private Sub MiniMessageBox_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Form_FindId_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         시도명 = CStr(ReadRegKey("Software\LanlenixInfo\LanlenixTogether", ("시도명"), "경기"))
         학교명 = CStr(ReadRegKey("Software\LanlenixInfo\LanlenixTogether", ("학교명"), "투게더초등학교"))
 

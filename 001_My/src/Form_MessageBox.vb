@@ -1,19 +1,19 @@
 Public Class Form_MessageBox
     Public AutoCloseFlag As Boolean = True
 
-    Private Sub MiniMessageBox_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub Form_MessageBox_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         Call ReduceMemory()
         Me.Dispose()
     End Sub
 
-    Private Sub MiniMessageBox_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub Form_MessageBox_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         ' Works whichever control has focus because KeyPreview is on.
         If e.KeyCode = Keys.Enter Or e.KeyCode = Keys.Escape Then
             Me.Close()
         End If
     End Sub
 
-    Private Sub MiniMessageBox_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Form_MessageBox_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Reparent so the transparent title label draws over the title bar image; its location
         ' (30, 4) is unchanged because the picture box sits at (0, 0).
         Label_Title.Parent = PictureBox_Title

@@ -1,19 +1,19 @@
 Public Class Form_MsgBox
     Public AutoCloseFlag As Boolean = False
 
-    Private Sub MiniMessageBox_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Form_MsgBox_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ReduceMemory()
         Me.Dispose()
     End Sub
 
-    Private Sub MiniMessageBox_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub Form_MsgBox_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         ' KeyPreview lets the form see these keys even while the text box has focus.
         If e.KeyCode = Keys.Enter Or e.KeyCode = Keys.Escape Then
             Me.Close()
         End If
     End Sub
 
-    Private Sub MiniMessageBox_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub Form_MsgBox_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
 
         ' The title label's transparent background shows its parent, so it is moved onto the title
         ' bar picture; its (31,4) position stays the same because that picture sits at 0,0.

@@ -2,11 +2,11 @@ Imports MySql.Data.MySqlClient
 
 Public Class Form_MyInfo
     Public AutoCloseFlag As Boolean = False
-    Private Sub MiniMessageBox_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Form_MyInfo_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Call ReduceMemory()
         Me.Dispose()
     End Sub
-    Private Sub MiniMessageBox_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub Form_MyInfo_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Enter Then
         ElseIf e.KeyCode = Keys.Escape Then
         End If

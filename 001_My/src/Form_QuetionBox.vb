@@ -7,11 +7,11 @@ Public Class Form_QuetionBox
     Public Result As Boolean = False
 
 
-    Private Sub MiniQuetionBox_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Form_QuetionBox_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
         Call ReduceMemory()
     End Sub
 
-    Private Sub MiniQuetionBox_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub Form_QuetionBox_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
         Call MyBase.Dispose()
     End Sub
 
@@ -20,7 +20,7 @@ Public Class Form_QuetionBox
     ''' KeyPreview is set in the designer, so these keys reach the form even while a link label has
     ''' focus. Every other key is ignored.
     ''' </summary>
-    Private Sub MiniQuetionBox_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub Form_QuetionBox_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Return Then
             Result = True
             Me.Close()
@@ -34,7 +34,7 @@ Public Class Form_QuetionBox
     End Sub
 
 
-    Private Sub MiniQuetionBox_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub Form_QuetionBox_Load(sender As Object, e As EventArgs) Handles Me.Load
         '생성시 실행 코드()
         Label_Title.Parent = Me.PictureBox_Title
         Ok_Button.Region = GetRegion(Ok_Button.Image, False)

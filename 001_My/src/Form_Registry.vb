@@ -2,18 +2,18 @@ Public Class Form_Registry
 
     Public AutoCloseFlag As Boolean = True
 
-    Private Sub MiniMessageBox_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Form_Registry_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ReduceMemory()
         Me.Dispose()
     End Sub
 
-    Private Sub MiniMessageBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub Form_Registry_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Enter Then
         ElseIf e.KeyCode = Keys.Escape Then
         End If
     End Sub
 
-    Private Sub MiniMessageBox_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Form_Registry_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         시도명 = ReadRegKey("Software\LanlenixInfo\LanlenixTogether", "시도명", "경기")
         학교명 = ReadRegKey("Software\LanlenixInfo\LanlenixTogether", "학교명", "투게더초등학교")
 

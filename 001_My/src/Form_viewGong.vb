@@ -10,7 +10,7 @@ Imports System.Data.SqlClient
 Partial Public Class Form_viewGong
     Inherits System.Windows.Forms.Form
 
-    Private Sub Form_Upload_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Form_viewGong_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Closing disposes the form, while Button16 only hides it.
         Me.Dispose()
     End Sub
@@ -47,7 +47,7 @@ Partial Public Class Form_viewGong
         dbProp.SetValue(Grid, True, Nothing)
     End Sub
 
-    Private Sub Form_Upload_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Form_viewGong_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' The dialog opens offset from the main planner window.
         Me.Top = Form_1Tc.Top + 150

@@ -1,18 +1,18 @@
 Public Class M_MessageBox
   Public AutoCloseFlag As Boolean = True
-  Private Sub MiniMessageBox_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+  Private Sub M_MessageBox_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
     Module_Main.ReduceMemory()
     Dispose()
   End Sub
 
-  Private Sub MiniMessageBox_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+  Private Sub M_MessageBox_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
     ' KeyPreview is on, so these keys close the box even while LinkLabel_Ok has focus.
     If e.KeyCode = Keys.Enter Or e.KeyCode = Keys.Space Or e.KeyCode = Keys.Escape Then
       Close()
     End If
   End Sub
 
-  Private Sub MiniMessageBox_Load(sender As Object, e As System.EventArgs) Handles Me.Load
+  Private Sub M_MessageBox_Load(sender As Object, e As System.EventArgs) Handles Me.Load
 
     ' Reparenting makes the transparent title label paint over the title image instead of the
     ' panel. Its Location is now relative to PictureBox_Title, whose origin is (0, 0), so it stays

@@ -3,13 +3,13 @@ Imports ADODB
 Public Class Mpass1
     Public AutoCloseFlag As Boolean = True
 
-    Private Sub MiniMessageBox_FormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Mpass1_FormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         ReduceMemory()
         MyBase.Dispose()
     End Sub
 
-    Private Sub MiniMessageBox_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub Mpass1_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Enter Then
 
         ElseIf e.KeyCode = Keys.Escape Then
@@ -17,7 +17,7 @@ Public Class Mpass1
         End If
     End Sub
 
-    Private Sub MiniMessageBox_Load(sender As System.Object, e As System.EventArgs) Handles Me.Load
+    Private Sub Mpass1_Load(sender As System.Object, e As System.EventArgs) Handles Me.Load
         Me.Visible = False
         Label_Title.Parent = PictureBox_Title
         My.Computer.Audio.Play(Resource_Messenger.효과음_알림, AudioPlayMode.Background)

@@ -6,12 +6,12 @@ Public Class Msel
 
 #Region " >>>>>>>>>> Form Event <<<<<<<<<<"
 
-    Private Sub MiniMessageBox_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Msel_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ReduceMemory()
         Me.Dispose()
     End Sub
 
-    Private Sub MiniMessageBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub Msel_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
         If e.KeyCode = Windows.Forms.Keys.Enter Then
         ElseIf e.KeyCode = Windows.Forms.Keys.Escape Then
@@ -19,7 +19,7 @@ Public Class Msel
 
     End Sub
 
-    Private Sub MiniMessageBox_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Msel_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The label's Transparent back colour only shows its parent, so reparenting it onto the
         ' title picture lets the bar image show behind the text. Its Location then counts from the
         ' picture box.

@@ -2,12 +2,12 @@ Public Class Pro
 
 	Public AutoCloseFlag As Boolean = True
 
-	Private Sub MiniMessageBox_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+	Private Sub Pro_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 		ReduceMemory()
 		Me.Dispose()
 	End Sub
 
-	Private Sub MiniMessageBox_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+	Private Sub Pro_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
 
 		' KeyPreview is on, so Enter or Escape closes the form even while a child control has
 		' focus.
@@ -17,7 +17,7 @@ Public Class Pro
 
 	End Sub
 
-	Private Sub MiniMessageBox_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+	Private Sub Pro_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
 		' Reparenting onto the title picture lets the Transparent back colour show the title bar
 		' image; its Location (20,5) now counts from that picture.

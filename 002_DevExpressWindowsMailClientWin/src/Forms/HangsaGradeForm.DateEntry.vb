@@ -61,7 +61,7 @@ Partial Public Class HangsaGradeForm
             Dim sx As Integer = pt.X
             ' If the grid's offset is below 12 or above 600 pixels, a fixed start of 346 is used
             ' instead.
-            If sx < COL_BIGO OrElse sx > 600 Then sx = 346
+            If sx < 12 OrElse sx > 600 Then sx = 346
             btnAddRow.Left = sx
             btnDelRow.Left = btnAddRow.Right + 6
             btnSortDate.Left = btnDelRow.Right + 6

@@ -330,7 +330,7 @@ Partial Public Class HangsaGradeForm
         '
         Me.txtInputEvent.Font = New System.Drawing.Font("맑은 고딕", 9.5!)
         Me.txtInputEvent.Location = New System.Drawing.Point(305, 44)
-        Me.txtInputEvent.MaxLength = COL_BIGO
+        Me.txtInputEvent.MaxLength = 12
         Me.txtInputEvent.Name = "txtInputEvent"
         Me.txtInputEvent.Size = New System.Drawing.Size(280, 31)
         '
@@ -934,7 +934,7 @@ Partial Public Class HangsaGradeForm
         Me.footerLabel.ForeColor = System.Drawing.Color.FromArgb(CType(CType(170, Byte), Integer), CType(CType(175, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.footerLabel.Location = New System.Drawing.Point(0, 0)
         Me.footerLabel.Name = "footerLabel"
-        Me.footerLabel.Padding = New System.Windows.Forms.Padding(COL_BIGO, 0, 0, 0)
+        Me.footerLabel.Padding = New System.Windows.Forms.Padding(12, 0, 0, 0)
         Me.footerLabel.Size = New System.Drawing.Size(1632, 30)
         Me.footerLabel.TabIndex = 0
         Me.footerLabel.Text = "  EASYEDU 교육과정 2026  |  학년 행사"

@@ -218,7 +218,7 @@ Partial Public Class HangsaGradeForm
         s.Columns(1).CellType = s날짜
 
         Dim tct As New FarPoint.Win.Spread.CellType.TextCellType()
-        tct.MaxLength = COL_BIGO
+        tct.MaxLength = 12
         s.Columns(3).CellType = tct
 
         Dim ff As New FarPoint.Win.Spread.CellType.TextCellType()

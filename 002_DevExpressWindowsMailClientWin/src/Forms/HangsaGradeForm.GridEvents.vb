@@ -454,7 +454,7 @@ Partial Public Class HangsaGradeForm
             Dim pi = New FarPoint.Win.Spread.PrintInfo()
             pi.Header = $"{AppSettings.gSchool}  {gYear}학년도  {thak}학년 행사 일람"
             pi.Footer = "/p / /pc"
-            pi.Margin = New PrintMargin(DATA_ROWS, DATA_ROWS, DATA_ROWS, DATA_ROWS, MIN_TRAILING_EMPTY, MIN_TRAILING_EMPTY)
+            pi.Margin = New PrintMargin(50, 50, 50, 50, 30, 30)
             pi.Orientation = PrintOrientation.Landscape
             pi.PageOrder = PrintPageOrder.OverThenDown
             pi.ShowGrid = True

@@ -481,8 +481,8 @@ Partial Public Class HangsaGradeForm
         btnRowUp.Location = New Point(btnRowPaste.Right + 6, 5)
         btnRowDown.Location = New Point(btnRowUp.Right + 4, 5)
         Dim w = toolbarPanel.ClientSize.Width
-        btnClose.SetBounds(w - COL_BIGO - 100, 5, 100, 34)
-        btnSave.SetBounds(btnClose.Left - COL_REL2 - 100, 5, 100, 34)
+        btnClose.SetBounds(w - 12 - 100, 5, 100, 34)
+        btnSave.SetBounds(btnClose.Left - 10 - 100, 5, 100, 34)
         ' The anchors keep Save and Close against the right edge when the toolbar is resized.
         btnSave.Anchor = AnchorStyles.Top Or AnchorStyles.Right : btnClose.Anchor = AnchorStyles.Top Or AnchorStyles.Right
     End Sub

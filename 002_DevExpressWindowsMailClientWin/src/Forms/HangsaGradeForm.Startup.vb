@@ -620,7 +620,7 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
         ' This centres the 34-pixel buttons vertically. For example, a 42-pixel client height
         ' gives (42 - 34) \ 2 = 4.
         Dim _btnY As Integer = (toolPanel.ClientSize.Height - 34) \ 2
-        btn연간시간표.SetBounds(COL_BIGO, _btnY, 110, 34)
+        btn연간시간표.SetBounds(12, _btnY, 110, 34)
         btn교육과정편집.SetBounds(btn연간시간표.Right + 8, _btnY, 110, 34)
         btn관련영역현황.Visible = False
         btn관련영역현황.SetBounds(btn교육과정편집.Right + 8, _btnY, 130, 34)
@@ -629,11 +629,11 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
         Dim _toolW As Integer = toolPanel.ClientSize.Width
         ' Right-side positions come from the panel width at construction. The right anchors below
         ' keep the margins after resizes.
-        btnRedo.SetBounds(_toolW - COL_CHASI - 42, _btnY, 42, 34)
+        btnRedo.SetBounds(_toolW - 14 - 42, _btnY, 42, 34)
         lblRestoreCount.SetBounds(btnRedo.Left - 170, _btnY, 170, 34)
         btnUndo.SetBounds(lblRestoreCount.Left - 42, _btnY, 42, 34)
-        btnRefOther.SetBounds(btnUndo.Left - COL_PREP - 150, _btnY, 150, 34)
-        btnLoadLastYear.SetBounds(btnRefOther.Left - COL_REL2 - 130, _btnY, 130, 34)
+        btnRefOther.SetBounds(btnUndo.Left - 16 - 150, _btnY, 150, 34)
+        btnLoadLastYear.SetBounds(btnRefOther.Left - 10 - 130, _btnY, 130, 34)
 
         ' toolPanel 안에서 오른쪽 끝 기준으로 고정 (리사이즈시에도 유지)
         For Each _b As Control In New Control() {btnRedo, lblRestoreCount, btnUndo, btnRefOther, btnLoadLastYear}

@@ -252,7 +252,7 @@ Partial Public Class RelatedAreaMapperForm
                 ' 가변행 높이 (관련영역 셀 중 긴 것 기준 8자 초과 시)
                 Dim maxLen2 As Integer = Math.Max((If(s.Cells(r2, 10).Value, "").ToString()).Length, Math.Max((If(s.Cells(r2, 11).Value, "").ToString()).Length, (If(s.Cells(r2, 12).Value, "").ToString()).Length))
                 ' The length check measures the displayed text, which includes any 부호 prefix.
-                s.Rows(r2).Height = If(maxLen2 > 8, MASTER_SEL_ROW_H, 30)
+                s.Rows(r2).Height = If(maxLen2 > 8, 38, 30)
 
                 ' ★ 배경색: 관련영역1~3 중 내용이 있으면 회색, 없으면 흰색
                 Dim hasArea As Boolean = (a1r.Trim() <> "" OrElse a2r.Trim() <> "" OrElse a3r.Trim() <> "")

@@ -121,7 +121,7 @@ Namespace Forms
             Me.headerCategoryLabel.BackColor = System.Drawing.Color.Transparent
             Me.headerCategoryLabel.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(129, Byte))
             Me.headerCategoryLabel.ForeColor = System.Drawing.Color.FromArgb(210, 232, 252)
-            Me.headerCategoryLabel.Location = New System.Drawing.Point(295, CH_PAGE)
+            Me.headerCategoryLabel.Location = New System.Drawing.Point(295, 18)
             Me.headerCategoryLabel.Name = "headerCategoryLabel"
             Me.headerCategoryLabel.Size = New System.Drawing.Size(540, 28)
             Me.headerCategoryLabel.TabIndex = 2
@@ -191,9 +191,9 @@ Namespace Forms
             Me.filterPanel.TabIndex = 1
             Me.lblHakkiHint.Font = New System.Drawing.Font("맑은 고딕", 9.0!, System.Drawing.FontStyle.Bold)
             Me.lblHakkiHint.ForeColor = System.Drawing.Color.FromArgb(60, 60, 65)
-            Me.lblHakkiHint.Location = New System.Drawing.Point(CH_PAGE, 12)
+            Me.lblHakkiHint.Location = New System.Drawing.Point(18, 12)
             Me.lblHakkiHint.Name = "lblHakkiHint"
-            Me.lblHakkiHint.Size = New System.Drawing.Size(50, MASTER_ROW_H)
+            Me.lblHakkiHint.Size = New System.Drawing.Size(50, 26)
             Me.lblHakkiHint.TabIndex = 0
             Me.lblHakkiHint.Text = "학기"
             Me.lblHakkiHint.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
@@ -207,7 +207,7 @@ Namespace Forms
             Me.lblSubjectHint.ForeColor = System.Drawing.Color.FromArgb(60, 60, 65)
             Me.lblSubjectHint.Location = New System.Drawing.Point(180, 12)
             Me.lblSubjectHint.Name = "lblSubjectHint"
-            Me.lblSubjectHint.Size = New System.Drawing.Size(50, MASTER_ROW_H)
+            Me.lblSubjectHint.Size = New System.Drawing.Size(50, 26)
             Me.lblSubjectHint.TabIndex = 2
             Me.lblSubjectHint.Text = "교과"
             Me.lblSubjectHint.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
@@ -221,7 +221,7 @@ Namespace Forms
             Me.lblAreaHint.ForeColor = System.Drawing.Color.FromArgb(60, 60, 65)
             Me.lblAreaHint.Location = New System.Drawing.Point(392, 12)
             Me.lblAreaHint.Name = "lblAreaHint"
-            Me.lblAreaHint.Size = New System.Drawing.Size(78, MASTER_ROW_H)
+            Me.lblAreaHint.Size = New System.Drawing.Size(78, 26)
             Me.lblAreaHint.TabIndex = 8
             Me.lblAreaHint.Text = "관련영역"
             Me.lblAreaHint.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
@@ -312,7 +312,7 @@ Namespace Forms
             Me.lblUpdateInfo.ForeColor = System.Drawing.Color.FromArgb(100, 100, 100)
             Me.lblUpdateInfo.Location = New System.Drawing.Point(1350, 9)
             Me.lblUpdateInfo.Name = "lblUpdateInfo"
-            Me.lblUpdateInfo.Size = New System.Drawing.Size(230, MASTER_ROW_H)
+            Me.lblUpdateInfo.Size = New System.Drawing.Size(230, 26)
             Me.lblUpdateInfo.TabIndex = 6
             Me.lblUpdateInfo.TextAlign = System.Drawing.ContentAlignment.MiddleRight
 
@@ -499,7 +499,7 @@ Namespace Forms
             Me.btnSearch.ForeColor = System.Drawing.Color.White
             Me.btnSearch.Location = New System.Drawing.Point(665, 3)
             Me.btnSearch.Name = "btnSearch"
-            Me.btnSearch.Size = New System.Drawing.Size(70, MASTER_ROW_H)
+            Me.btnSearch.Size = New System.Drawing.Size(70, 26)
             Me.btnSearch.TabIndex = 3
             Me.btnSearch.Text = "조 회"
             Me.btnSearch.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
@@ -540,7 +540,7 @@ Namespace Forms
             Me.btnAddBatch.ForeColor = System.Drawing.Color.White
             Me.btnAddBatch.Location = New System.Drawing.Point(388, 3)
             Me.btnAddBatch.Name = "btnAddBatch"
-            Me.btnAddBatch.Size = New System.Drawing.Size(132, MASTER_ROW_H)
+            Me.btnAddBatch.Size = New System.Drawing.Size(132, 26)
             Me.btnAddBatch.TabIndex = 6
             Me.btnAddBatch.Text = "선택행 추가"
             Me.btnAddBatch.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
@@ -555,7 +555,7 @@ Namespace Forms
             Me.btnAddPanelClose.ForeColor = System.Drawing.Color.White
             Me.btnAddPanelClose.Location = New System.Drawing.Point(1000, 3)
             Me.btnAddPanelClose.Name = "btnAddPanelClose"
-            Me.btnAddPanelClose.Size = New System.Drawing.Size(90, MASTER_ROW_H)
+            Me.btnAddPanelClose.Size = New System.Drawing.Size(90, 26)
             Me.btnAddPanelClose.TabIndex = 1
             Me.btnAddPanelClose.Text = "닫 기"
             Me.btnAddPanelClose.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
@@ -596,7 +596,7 @@ Namespace Forms
             Me.btnUnsetFix.ForeColor = System.Drawing.Color.White
             Me.btnUnsetFix.Location = New System.Drawing.Point(984, 3)
             Me.btnUnsetFix.Name = "btnUnsetFix"
-            Me.btnUnsetFix.Size = New System.Drawing.Size(104, MASTER_ROW_H)
+            Me.btnUnsetFix.Size = New System.Drawing.Size(104, 26)
             Me.btnUnsetFix.TabIndex = 4
             Me.btnUnsetFix.Text = "미설정 정리"
             Me.btnUnsetFix.TextAlign = System.Drawing.ContentAlignment.MiddleCenter

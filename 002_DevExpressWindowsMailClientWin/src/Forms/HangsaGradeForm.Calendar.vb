@@ -62,8 +62,8 @@ Partial Public Class HangsaGradeForm
                 End Try
             Next
 
-            ' 열 9, COL_REL2, COL_REL3은 왼쪽 정렬
-            Dim 왼쪽정렬 As Boolean = col = 9 OrElse col = COL_REL2 OrElse col = COL_REL3
+            ' COL_REL1, COL_REL2, COL_REL3 열은 왼쪽 정렬
+            Dim 왼쪽정렬 As Boolean = col = COL_REL1 OrElse col = COL_REL2 OrElse col = COL_REL3
 
             ' Each button takes 34 px of the 30 px height plus a 4 px gap. Height is capped at
             ' 500, so 20 items (690 px) scroll.

@@ -76,7 +76,7 @@ Partial Public Class HangsaGradeForm
         ss.Columns(7).Width = 105.0F  ' 영역(과목, 숨김)
         ss.Columns(7).Visible = False  ' 데이터용 숨김
         ss.Columns(8).Width = 200.0F  ' 학습주제
-        ss.Columns(9).Width = 136.0F  ' 관련영역1
+        ss.Columns(COL_REL1).Width = 136.0F  ' 관련영역1
         ss.Columns(COL_REL2).Width = 136.0F
         ss.Columns(COL_REL3).Width = 136.0F
         ss.Columns(COL_BIGO).Width = 100.0F
@@ -189,7 +189,7 @@ Partial Public Class HangsaGradeForm
         relatedAreaItems = lstArea.ToArray()
 
         ' 관련영역 열(9~11): 말줄임 표시 TextCellType (TextTipPolicy 로 전문 툴팁)
-        For Each relIdx As Integer In {9, COL_REL2, COL_REL3}
+        For Each relIdx As Integer In {COL_REL1, COL_REL2, COL_REL3}
             s.Columns(relIdx).CellType = New 말줄임TextCellType()
         Next
 
@@ -235,7 +235,7 @@ Partial Public Class HangsaGradeForm
 
     ''' <summary>관련영역 힌트 색 적용 (목록에 없으면 희미한 주황색)</summary>
     Private Sub Apply관련영역힌트(sv As SheetView, r As Integer)
-        Dim relIdxs() As Integer = {9, COL_REL2, COL_REL3}
+        Dim relIdxs() As Integer = {COL_REL1, COL_REL2, COL_REL3}
         For Each relIdx As Integer In relIdxs
             Dim val As String = SafeGetText(sv, r, relIdx).Trim()
             ' An empty cell counts as listed. A value must match an item exactly after trimming;

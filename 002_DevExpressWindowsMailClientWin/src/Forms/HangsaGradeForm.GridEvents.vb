@@ -129,10 +129,10 @@ Partial Public Class HangsaGradeForm
 
     Private Sub SetupCellTypesForRow(s As SheetView, r As Integer)
 
-        For Each c In {4, 5, 6, COL_DEPT}
+        For Each c In {COL_START, COL_END, COL_SUBJECT, COL_DEPT}
             s.Cells(r, c).CellType = New TextCellType()
         Next
-        For Each c In {9, COL_REL2, COL_REL3}
+        For Each c In {COL_REL1, COL_REL2, COL_REL3}
             s.Cells(r, c).CellType = New 말줄임TextCellType()
         Next
         ' 날짜요일 열(7) 잠금 유지
@@ -230,7 +230,7 @@ Partial Public Class HangsaGradeForm
                 Dim en As String = SafeGetText(s, row, 5)
                 s.Cells(row, 4).Value = en
             End If
-        ElseIf col = 9 OrElse col = COL_REL2 OrElse col = COL_REL3 Then
+        ElseIf col = COL_REL1 OrElse col = COL_REL2 OrElse col = COL_REL3 Then
             '  관계영역 콤보 확정 → 관계영역 힌트 즉시 갱신
             Try
                 If Me.IsHandleCreated Then Me.BeginInvoke(CType(Sub() Apply관련영역힌트(Grid.ActiveSheet, row), MethodInvoker)) Else Apply관련영역힌트(s, row)
@@ -275,7 +275,7 @@ Partial Public Class HangsaGradeForm
         End If
 
         '  관계영역 변경 → 관계영역 힌트 갱신
-        If e.Column = 9 OrElse e.Column = COL_REL2 OrElse e.Column = COL_REL3 Then
+        If e.Column = COL_REL1 OrElse e.Column = COL_REL2 OrElse e.Column = COL_REL3 Then
             Dim rowNow As Integer = e.Row
             Try
                 If Me.IsHandleCreated Then Me.BeginInvoke(CType(Sub() Apply관련영역힌트(Grid.ActiveSheet, rowNow), MethodInvoker)) Else Apply관련영역힌트(s, rowNow)

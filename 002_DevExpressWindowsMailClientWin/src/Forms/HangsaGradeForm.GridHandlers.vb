@@ -176,7 +176,7 @@ Partial Public Class HangsaGradeForm
 
     ' 관련영역 편집 중: 목록에 없는 값이면 주황색으로 표시
     Private Sub OnEditorNotify(s3 As Object, ev3 As FarPoint.Win.Spread.EditorNotifyEventArgs)
-        If ev3.Column <> 9 AndAlso ev3.Column <> COL_REL2 AndAlso ev3.Column <> COL_REL3 Then Return
+        If ev3.Column <> COL_REL1 AndAlso ev3.Column <> COL_REL2 AndAlso ev3.Column <> COL_REL3 Then Return
         Try
             If Grid.EditingControl Is Nothing Then Return
             Dim txt As String = If(Grid.EditingControl.Text, "").Trim()
@@ -283,7 +283,7 @@ Partial Public Class HangsaGradeForm
         If Not isLoading AndAlso ev2.Row >= 1 AndAlso (ev2.Column = 1 OrElse ev2.Column = 4 OrElse ev2.Column = 5 OrElse ev2.Column = 6) Then 겹침색갱신()
 
         ' 관련영역: 블록이 있으면 블록 전체에 일괄 입력 → 블록 해제
-        If ev2.Row >= 1 AndAlso (ev2.Column = 9 OrElse ev2.Column = COL_REL2 OrElse ev2.Column = COL_REL3) Then
+        If ev2.Row >= 1 AndAlso (ev2.Column = COL_REL1 OrElse ev2.Column = COL_REL2 OrElse ev2.Column = COL_REL3) Then
             Try
                 Dim sheet As FarPoint.Win.Spread.SheetView = Grid.ActiveSheet
                 Dim areaText As String = SafeGetText(sheet, ev2.Row, ev2.Column).Trim()
@@ -301,7 +301,7 @@ Partial Public Class HangsaGradeForm
                     isLoading = True
                     For r As Integer = block.Row To Math.Min(block.Row + block.RowCount - 1, sheet.RowCount - 1)
                         For c As Integer = block.Column To block.Column + block.ColumnCount - 1
-                            If c <> 9 AndAlso c <> COL_REL2 AndAlso c <> COL_REL3 Then Continue For
+                            If c <> COL_REL1 AndAlso c <> COL_REL2 AndAlso c <> COL_REL3 Then Continue For
                             ' The edited cell already holds the typed value, so it is skipped.
                             ' Columns in the block that are not related-area columns are left
                             ' untouched.

@@ -450,8 +450,8 @@ Partial Public Class HangsaGradeForm
                     Catch ex As Exception
                     End Try
                 End If
-                ' The related-area columns are 9, COL_REL2 and COL_REL3.
-                If position._column = 9 OrElse position._column = COL_REL2 OrElse position._column = COL_REL3 Then
+                ' The related-area columns are COL_REL1, COL_REL2 and COL_REL3.
+                If position._column = COL_REL1 OrElse position._column = COL_REL2 OrElse position._column = COL_REL3 Then
                     Dim block As CellRange = If(sheet.SelectionCount > 0, sheet.GetSelection(0), Nothing)
                     ' Show행사팝업 is opened after the selection is cleared, so a one-cell or empty
                     ' selection falls back to the block stored in _relLastBlock.
@@ -465,9 +465,9 @@ Partial Public Class HangsaGradeForm
                         ' on a 4-row sheet, only rows 2 and 3 are written.
                         For r As Integer = block.Row To Math.Min(block.Row + block.RowCount - 1, sheet.RowCount - 1)
                             For c As Integer = block.Column To block.Column + block.ColumnCount - 1
-                                ' Only columns 9, 10 and COL_REL3 are written inside the block.
+                                ' Only columns COL_REL1, COL_REL2 and COL_REL3 are written inside the block.
                                 ' Any other column in the block keeps its value.
-                                If c <> 9 AndAlso c <> 10 AndAlso c <> COL_REL3 Then Continue For
+                                If c <> COL_REL1 AndAlso c <> COL_REL2 AndAlso c <> COL_REL3 Then Continue For
                                 sheet.Cells(r, c).Value = newValue
                             Next
                             position._ownerForm.Apply관련영역힌트(sheet, r)

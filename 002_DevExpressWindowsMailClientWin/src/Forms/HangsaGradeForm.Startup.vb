@@ -303,8 +303,8 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
 
         ' 관련영역 열 편집 중 허용목록 여부를 배경색/글자색으로 표시
         AddHandler Grid.EditChange, Sub(s3, ev3)
-                              ' col9 / COL_REL2 / COL_REL3 편집 변경
-                              If ev3.Column <> 9 AndAlso ev3.Column <> COL_REL2 AndAlso ev3.Column <> COL_REL3 Then Return
+                              ' COL_REL1 / COL_REL2 / COL_REL3 편집 변경
+                              If ev3.Column <> COL_REL1 AndAlso ev3.Column <> COL_REL2 AndAlso ev3.Column <> COL_REL3 Then Return
                               ' 허용목록 외 값 → 베이지색(경고), 허용목록 내 값 → 흰색
                               Try
                                   ' The editor can already be gone when the event arrives.
@@ -427,7 +427,7 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                    End If
 
                                    ' 관련영역 열 변경 → 선택 영역 전파
-                                   If ev2.Row >= 1 AndAlso (ev2.Column = 9 OrElse ev2.Column = COL_REL2 OrElse ev2.Column = COL_REL3) Then
+                                   If ev2.Row >= 1 AndAlso (ev2.Column = COL_REL1 OrElse ev2.Column = COL_REL2 OrElse ev2.Column = COL_REL3) Then
                                        Try
                                            Dim sv3 = Grid.ActiveSheet
                                            Dim newVal As String = SafeGetText(sv3, ev2.Row, ev2.Column).Trim()
@@ -455,10 +455,10 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                                        ' 연동열에만 값 전파
                                                        Dim _sk As Boolean
                                                        Select Case bc9
-                                                           ' Only columns 9, 10 and COL_REL3 receive the value.
+                                                           ' Only columns COL_REL1, COL_REL2 and COL_REL3 receive the value.
                                                            ' Any other columns in the block are left untouched,
                                                            ' and the cell that raised the event is skipped.
-                                                           Case 9, 10, COL_REL3
+                                                           Case COL_REL1, COL_REL2, COL_REL3
                                                                _sk = False
                                                            Case Else
                                                                _sk = True

@@ -484,7 +484,7 @@ Partial Public Class RelatedAreaMapperForm
             ' Only data rows 1..RowCount-2 are restyled. _selMasterRow is reset to -1 even if this
             ' fails.
             If _selMasterRow <= sF.RowCount - 2 Then
-                sF.Rows(_selMasterRow).Height = 26
+                sF.Rows(_selMasterRow).Height = MASTER_ROW_H
                 Dim wht As Color = Color.White
                 For c As Integer = 0 To sF.ColumnCount - 1
                     sF.Cells(_selMasterRow, c).Font = BaseMasterFont(c)
@@ -512,8 +512,8 @@ Partial Public Class RelatedAreaMapperForm
             If targetRow = _selMasterRow Then Return
             RestoreMasterRowStyle()
             If targetRow < 1 Then Return
-            ' 38 matches MASTER_SEL_ROW_H, and RestoreMasterRowStyle resets the row to 26.
-            sF.Rows(targetRow).Height = 38
+            ' RestoreMasterRowStyle resets the row to MASTER_ROW_H.
+            sF.Rows(targetRow).Height = MASTER_SEL_ROW_H
             For c As Integer = 0 To sF.ColumnCount - 1
                 sF.Cells(targetRow, c).Font = fontSelRow
                 sF.Cells(targetRow, c).BackColor = clrHighlight

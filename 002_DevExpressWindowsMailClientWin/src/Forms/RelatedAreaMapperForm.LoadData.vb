@@ -201,7 +201,7 @@ Partial Public Class RelatedAreaMapperForm
                 sheetF1.Cells(rowIdx, 5).Value = sem2Val
                 sheetF1.Cells(rowIdx, 6).Value = sumAll
                 SetBigoCell(sheetF1, rowIdx, vLeftCalc)
-                sheetF1.Rows(rowIdx).Height = 26.0F
+                sheetF1.Rows(rowIdx).Height = MASTER_ROW_H
 
                 Dim clrRow As Color = Color.White
                 For k As Integer = 0 To sheetF1.ColumnCount - 1

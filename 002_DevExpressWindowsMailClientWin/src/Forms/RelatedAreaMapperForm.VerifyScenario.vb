@@ -302,9 +302,7 @@ Namespace Forms
                 If smRow > 0 AndAlso otherRow > 0 Then
                     SelectMasterRow(smRow) : Application.DoEvents()
                     Dim fSel = sM.Cells(smRow, 0).Font
-                    ' The check uses the literal 38 while the log prints MASTER_SEL_ROW_H, so both
-                    ' must stay equal.
-                    Dim selStyleOk As Boolean = (Math.Abs(sM.Rows(smRow).Height - 38.0F) < 0.5) AndAlso (fSel IsNot Nothing AndAlso fSel.Bold)
+                    Dim selStyleOk As Boolean = (Math.Abs(sM.Rows(smRow).Height - MASTER_SEL_ROW_H) < 0.5) AndAlso (fSel IsNot Nothing AndAlso fSel.Bold)
                     Dim filtered As Boolean = rightCountLabel.Text.Contains("매칭")
                     If Not selStyleOk OrElse Not filtered Then ok = False
                     Dim hSel As Single = sM.Rows(smRow).Height

@@ -175,7 +175,7 @@ Public Class SchoolClassForm
 
     Private Sub SetupGrid()
         Dim ws As SheetView = fp1.ActiveSheet
-        ws.ColumnCount = 9
+        ws.ColumnCount = TOTAL_COLS
         ws.RowCount = 22
         ws.ColumnHeader.Visible = False
         ws.RowHeader.Visible = False

@@ -182,10 +182,10 @@ Partial Public Class SiganpyoAdjustForm
 
     Private Sub LoadSchoolDays()
         Try
-            Const schoolYear As Integer = 1
+            Const grade As Integer = 1
 
             ' 학사일정에서 1학기 시작/끝, 2학기 시작/끝 읽기
-            Dim dt As DataTable = LanleNixDb.Get학사일정(schoolYear)
+            Dim dt As DataTable = LanleNixDb.Get학사일정(grade)
             ' With fewer than four calendar rows this returns before the counts are reset, so
             ' earlier day counts stay in place.
             If dt Is Nothing OrElse dt.Rows.Count < 4 Then Return
@@ -204,7 +204,7 @@ Partial Public Class SiganpyoAdjustForm
             Next
 
             ' 공휴일 목록 (중복 제거: 같은 날짜가 여러 줄이면 1번만 카운트)
-            Dim holidayDt As DataTable = LanleNixDb.Get공휴일(schoolYear)
+            Dim holidayDt As DataTable = LanleNixDb.Get공휴일(grade)
             Dim holidaySet As New HashSet(Of Date)
             If holidayDt IsNot Nothing Then
                 For Each row As DataRow In holidayDt.Rows

@@ -362,7 +362,7 @@ Partial Public Class BigyoHangsaForm
             For k = If(ps >= 1, ps, 1) To 8
                 items.Add(k & "교시")
             Next
-            Dim cbo As New ComboBoxCellType With {.Items = items.ToArray(), .Editable = True, .MaxDrop = COL_END}
+            Dim cbo As New ComboBoxCellType With {.Items = items.ToArray(), .Editable = True, .MaxDrop = 10}
             s.Cells(r, COL_END).CellType = cbo
             If ps >= 1 Then s.Cells(r, COL_END).Value = ps & "교시"
         Catch

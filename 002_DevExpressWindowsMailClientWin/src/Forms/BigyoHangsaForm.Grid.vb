@@ -101,9 +101,8 @@ Partial Public Class BigyoHangsaForm
         sh.Columns(COL_TOPIC).HorizontalAlignment = CellHorizontalAlignment.Left
 
         Dim dateText As TextCellType = New TextCellType()
-        ' COL_END is 10 here, so a date cell accepts at most 10 characters; the drop-down limits
-        ' below also use COL_END (10) and TOTAL_COLS (18).
-        dateText.MaxLength = COL_END
+        ' A date cell accepts at most 10 characters.
+        dateText.MaxLength = 10
         sh.Columns(2).CellType = dateText   '날짜
 
         Dim cboGrade As ComboBoxCellType = New ComboBoxCellType()
@@ -138,7 +137,7 @@ Partial Public Class BigyoHangsaForm
         Dim cboSubject As ComboBoxCellType = New ComboBoxCellType()
         cboSubject.Items = 과목목록(0)
         cboSubject.Editable = False
-        cboSubject.MaxDrop = TOTAL_COLS
+        cboSubject.MaxDrop = 18
         sh.Columns(8).CellType = cboSubject
 
         Dim cboTimeStart As ComboBoxCellType = New ComboBoxCellType()
@@ -146,13 +145,13 @@ Partial Public Class BigyoHangsaForm
         ' list.
         cboTimeStart.Items = {"", "1교시", "2교시", "3교시", "4교시", "5교시", "6교시", "7교시", "8교시"}
         cboTimeStart.Editable = True
-        cboTimeStart.MaxDrop = COL_END
+        cboTimeStart.MaxDrop = 10
         sh.Columns(9).CellType = cboTimeStart
 
         Dim cboTimeEnd As ComboBoxCellType = New ComboBoxCellType()
         cboTimeEnd.Items = {"", "1교시", "2교시", "3교시", "4교시", "5교시", "6교시", "7교시", "8교시"}
         cboTimeEnd.Editable = True
-        cboTimeEnd.MaxDrop = COL_END
+        cboTimeEnd.MaxDrop = 10
         sh.Columns(COL_END).CellType = cboTimeEnd
 
         Dim ht As TextCellType = New TextCellType()

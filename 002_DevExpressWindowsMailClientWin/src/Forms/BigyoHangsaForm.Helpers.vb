@@ -251,7 +251,7 @@ Partial Public Class BigyoHangsaForm
         End Sub
 
         Friend Sub LayoutCloseButton()
-            ' COL_BIGO serves as the right margin in pixels. The top is centred with integer
+            ' The right margin is 16 pixels. The top is centred with integer
             ' division: a panel height of 40 and a button height of 23 give 8.
             CloseButton.Left = ButtonPanel.ClientSize.Width - CloseButton.Width - 16
             CloseButton.Top = (ButtonPanel.ClientSize.Height - CloseButton.Height) \ 2

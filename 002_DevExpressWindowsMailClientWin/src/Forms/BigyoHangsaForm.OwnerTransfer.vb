@@ -133,7 +133,7 @@ Namespace Forms
                     For Each r2 As Dictionary(Of String, String) In raw
                         Dim cells As New List(Of String)
                         cells.Add(If(r2.ContainsKey("owner"), r2("owner"), ""))
-                        For i As Integer = 1 To COL_BIGO
+                        For i As Integer = 1 To 16
                             cells.Add(If(r2.ContainsKey("x" & i), r2("x" & i), ""))
                         Next
                         sb.AppendLine(String.Join(vbTab, cells))
@@ -155,7 +155,7 @@ Namespace Forms
                     '   새 담당의 줄이거나 옛 담당의 줄만 옮긴다 (다른 담당의 줄은 건드리지 않는다).
                     If ownerName = 새이름 OrElse ownerKey = 옛키 Then
                         Dim 한줄 As New Dictionary(Of String, String)
-                        For i As Integer = 1 To COL_BIGO
+                        For i As Integer = 1 To 16
                             한줄("x" & i) = If(r2.ContainsKey("x" & i), r2("x" & i), "")
                         Next
                         한줄("x15") = 새이름.Replace("비-", "")    '  "비-" 접두사를 제거한 이름으로 저장

@@ -499,7 +499,7 @@ Partial Public Class BigyoHangsaForm
         Dim ct As New ComboBoxCellType()
         ct.Items = items.ToArray()
         ct.Editable = False
-        ct.MaxDrop = TOTAL_COLS
+        ct.MaxDrop = 18
         s.Cells(r, 8).CellType = ct
         Try
             ' Such a subject is shown in red only when the grade is known; otherwise the colors

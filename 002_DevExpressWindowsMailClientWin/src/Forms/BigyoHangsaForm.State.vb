@@ -223,17 +223,14 @@ Partial Public Class BigyoHangsaForm
                 row("START") = SafeRead(maria, 7)
                 row("END") = SafeRead(maria, 8)
                 row("TOPIC") = SafeRead(maria, 9)
-                ' The reader index equals the sheet column constant here, so COL_END..COL_BIGO
-                ' must keep the values 10..16. Renumbering a sheet column would silently shift
-                ' which x column lands in REL1..SUBJECT.
-                row("REL1") = SafeRead(maria, COL_END)
-                row("REL2") = SafeRead(maria, COL_TOPIC)
-                row("REL3") = SafeRead(maria, COL_REL1)
-                row("SISU") = SafeRead(maria, COL_REL2)
-                row("BIGO") = SafeRead(maria, COL_REL3)
+                row("REL1") = SafeRead(maria, 10)
+                row("REL2") = SafeRead(maria, 11)
+                row("REL3") = SafeRead(maria, 12)
+                row("SISU") = SafeRead(maria, 13)
+                row("BIGO") = SafeRead(maria, 14)
                 ' x15 = 담당 텍스트
-                row("DAMDANG") = OwnerName(SafeRead(maria, 0), SafeRead(maria, COL_SISU))
-                row("SUBJECT") = SafeRead(maria, COL_BIGO)   ' 인덱스 16 = x16 (적용과목)
+                row("DAMDANG") = OwnerName(SafeRead(maria, 0), SafeRead(maria, 15))
+                row("SUBJECT") = SafeRead(maria, 16)   ' 인덱스 16 = x16 (적용과목)
                 allRows.Rows.Add(row)
             End While
             maria.Close()

@@ -273,9 +273,9 @@ Namespace Forms
 
                 '' 로드: D열(3)의 가정통신 행들을 줄 단위로 모은다
                 Dim ssRows As New List(Of String)
-                ' Reads the 13 notice rows 0 to COL_NOTE, the same span the double-click range
+                ' Reads the 13 notice rows 0 to 12, the same span the double-click range
                 ' FOOT_GAJEONG + 13 covers.
-                For rn = 0 To COL_NOTE
+                For rn = 0 To 12
                     ' Line breaks inside a cell become LF so the CRLF join and split below keep
                     ' one entry per grid row.
                     ssRows.Add(SafeCellText(s, FOOT_TOP + FOOT_GAJEONG + rn, 3).Replace(vbCrLf, vbLf))
@@ -285,7 +285,7 @@ Namespace Forms
                 If editForm.ShowDialog(Me) = DialogResult.OK Then
                     '' D열(3) 쓰기: 순수 content
                     Dim exLines = (If(editForm.Content, "")).Split(New String() {vbCrLf}, StringSplitOptions.None)
-                    For rn = 0 To COL_NOTE
+                    For rn = 0 To 12
                         ' Lines past the 13th are dropped and rows without a line are cleared.
                         s.Cells(FOOT_TOP + FOOT_GAJEONG + rn, 3).Value = If(rn < exLines.Length, exLines(rn), "")
                     Next
@@ -344,7 +344,7 @@ Namespace Forms
                 Next
                 '' ★ 전달사항 저장 전 끝줄 공백 제거
                 Dim gajeongLines As New List(Of String)
-                For rn2 = 0 To COL_NOTE
+                For rn2 = 0 To 12
                     gajeongLines.Add(SafeCellText(s, FpT + FOOT_GAJEONG + rn2, 3).Replace(vbCrLf, vbLf))
                 Next
                 ' Trailing blank rows are dropped so empty notice rows are not stored as extra

@@ -89,7 +89,7 @@ Namespace Forms
                             tokens.Add(subj & marks & If(fc <> "", "(" & fc & If(room <> "", " " & room, "") & ")", ""))
                         Next
                         sb.AppendLine("   " & DayNames(d) & "  " _
-                                     & dateStr.PadRight(COL_NOTE) & verdict.PadRight(14) _
+                                     & dateStr.PadRight(12) & verdict.PadRight(14) _
                                      & String.Join(" ", tokens))
                     Next
 

@@ -207,7 +207,7 @@ Namespace Forms
             Dim lines = 가정통신.Split(New String() {vbCrLf}, StringSplitOptions.None)
             ' Writes 13 rows (0 to 12), the same rows AdjustGajeongRows sizes; lines past the 13th
             ' are dropped.
-            For i = 0 To COL_NOTE : s.Cells(fs + FOOT_GAJEONG + i, 3).Value = If(i < lines.Length, lines(i), "") : Next
+            For i = 0 To 12 : s.Cells(fs + FOOT_GAJEONG + i, 3).Value = If(i < lines.Length, lines(i), "") : Next
             AdjustGajeongRows(s, fs, 가정통신)
 
             ' ── 시수표 채우기 ───────────────────────────────────────────────

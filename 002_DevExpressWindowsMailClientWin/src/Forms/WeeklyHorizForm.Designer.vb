@@ -92,7 +92,7 @@ Partial Class WeeklyHorizForm
         Me.btnWebCircle.Location = New System.Drawing.Point(1184, 10)
         Me.btnWebCircle.Name = "btnWebCircle"
         Me.btnWebCircle.Size = New System.Drawing.Size(42, 42)
-        Me.btnWebCircle.TabIndex = COL_RELATED
+        Me.btnWebCircle.TabIndex = 11
         Me.btnWebCircle.Text = "WEB"
         '
         'menuPanel

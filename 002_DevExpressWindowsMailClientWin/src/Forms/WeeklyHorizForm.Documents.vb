@@ -71,7 +71,7 @@ Namespace Forms
             End If
             If c.스타일.가정통신 AndAlso shown(fs + FOOT_GAJEONG) Then
                 Dim 통신들 As New List(Of String)
-                For k As Integer = 0 To COL_NOTE
+                For k As Integer = 0 To 12
                     Dim v = SafeCellText(sv, fs + FOOT_GAJEONG + k, 3).Replace(vbCrLf, vbLf)
                     If v.Trim() <> "" Then 통신들.Add(v)
                 Next

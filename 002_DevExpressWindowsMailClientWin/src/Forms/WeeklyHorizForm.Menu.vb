@@ -204,9 +204,9 @@ Partial Public Class WeeklyHorizForm
             ' Only controls not anchored to the right count as occupying the left side.
             If (ctl.Anchor And AnchorStyles.Right) = 0 Then leftMax = Math.Max(leftMax, ctl.Right)
         Next
-        ' The label is shown only when it starts at least COL_NOTE (12) pixels to the right of
+        ' The label is shown only when it starts at least 12 pixels to the right of
         ' those controls.
-        lblWeekInfo.Visible = (lblWeekInfo.Left >= leftMax + COL_NOTE)
+        lblWeekInfo.Visible = (lblWeekInfo.Left >= leftMax + 12)
     End Sub
 
     Private Sub headerPanel_Resize(sender As Object, e As EventArgs) Handles headerPanel.Resize

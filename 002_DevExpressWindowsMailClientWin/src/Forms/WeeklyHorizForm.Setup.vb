@@ -210,9 +210,9 @@ Partial Public Class WeeklyHorizForm
         Dim gajeongTc As New FarPoint.Win.Spread.CellType.TextCellType
         gajeongTc.WordWrap = True
         gajeongTc.Multiline = True
-        ' The loop runs 0 To COL_NOTE, so the home-notice block has 13 rows to match the 13-row
-        ' label span above. Changing COL_NOTE changes this row count.
-        For gi As Integer = 0 To COL_NOTE
+        ' The loop runs 0 To 12, so the home-notice block has 13 rows to match the 13-row
+        ' label span above.
+        For gi As Integer = 0 To 12
             Dim gc = footerRow + gi
             s.AddSpanCell(gc, 3, 1, 10)
             s.Cells(gc, 3).CellType = gajeongTc

@@ -104,7 +104,7 @@ Namespace Forms
             ' This is the first footer row, the same value as footerStart in BuildGrid. With 6
             ' periods it is 2 + 30 = 32.
             Dim af0 As Integer = 2 + periodsPerDay * 5
-            For r = 0 To COL_NOTE
+            For r = 0 To 12
                 Dim gt = SafeCellText(sv, af0 + FOOT_GAJEONG + r, 3)
                 ' Line breaks are normalised to LF so the page output sees a single line-break
                 ' form.
@@ -297,9 +297,9 @@ Namespace Forms
             Try
                 If fpHeader.Sheets.Count = 0 Then Return
                 Dim sv = fpHeader.ActiveSheet
-                ' BuildHeaderGrid creates exactly COL_NOTE columns, so COL_RELATED is the last
-                ' column and holds the picture.
-                If sv.ColumnCount < COL_NOTE Then Return
+                ' BuildHeaderGrid creates exactly 12 columns, so column 11 is the last column and
+                ' holds the picture.
+                If sv.ColumnCount < 12 Then Return
 
                 Dim h머리그림 As String = ""
                 ' DB에서 머리글 데이터 로드
@@ -311,7 +311,7 @@ Namespace Forms
 
                 If h머리그림 = "" Then
                     ' With no picture name, any image left from an earlier load is cleared.
-                    sv.Cells(0, COL_RELATED).Value = Nothing
+                    sv.Cells(0, 11).Value = Nothing
                     Return
                 End If
 
@@ -321,7 +321,7 @@ Namespace Forms
                 If File.Exists(picPath) Then
                     Using fs = New FileStream(picPath, FileMode.Open, FileAccess.Read)
                         Using img = Image.FromStream(fs)
-                            sv.Cells(0, COL_RELATED).Value = New Bitmap(img)
+                            sv.Cells(0, 11).Value = New Bitmap(img)
                         End Using
                     End Using
                     fpHeader.Visible = True
@@ -339,8 +339,8 @@ Namespace Forms
             Dim sv = fpHeader.ActiveSheet
 
             sv.RowCount = 4
-            ' COL_NOTE is used here as a count, giving columns 0 to 11.
-            sv.ColumnCount = COL_NOTE
+            ' 12 columns, 0 to 11.
+            sv.ColumnCount = 12
             sv.ColumnHeader.Visible = False
             sv.RowHeader.Visible = False
             CType(sv.DefaultStyle, BaseStyleInfo).Font = fontGridBold
@@ -377,13 +377,13 @@ Namespace Forms
             sv.AddSpanCell(3, 0, 1, 3) : sv.Cells(3, 0).Value = ""
 
             ' 우측 0~3행 세로병합 + Image셀 → LoadHeaderPicture에서 채움
-            sv.Columns(COL_RELATED).Width = 150
+            sv.Columns(11).Width = 150
             ' The picture cell spans all four header rows.
-            sv.AddSpanCell(0, COL_RELATED, 4, 1)
+            sv.AddSpanCell(0, 11, 4, 1)
             Dim imgCT As New FarPoint.Win.Spread.CellType.ImageCellType()
             imgCT.Style = FarPoint.Win.RenderStyle.Stretch
-            sv.Cells(0, COL_RELATED).CellType = imgCT
-            sv.Cells(0, COL_RELATED).BackColor = Color.White
+            sv.Cells(0, 11).CellType = imgCT
+            sv.Cells(0, 11).BackColor = Color.White
 
             ' 머리글 그리드 전체 잠금
             For r = 0 To sv.RowCount - 1

@@ -60,13 +60,13 @@ Partial Public Class SijeongForm
 
             Dim 꼭대기 = New System.Windows.Forms.Label With {
                 .Text = If(첫물음, "급식이 몇 시에 시작합니까?", "급식시간 입력"),
-                .Font = New Font("맑은 고딕", 13.0F, FontStyle.Bold), .ForeColor = Color.FromArgb(150, 95, 위여백),
+                .Font = New Font("맑은 고딕", 13.0F, FontStyle.Bold), .ForeColor = Color.FromArgb(150, 95, 10),
                 .Location = New Point(20, 18), .AutoSize = False, .Size = New Size(840, 30)}
             Dim 부림 = New System.Windows.Forms.Label With {
                 .Text = If(첫물음, "이 학교는 아직 급식 시각이 없습니다. 여기서 한 번만 넣으면 시정표가 다 만들어집니다.",
                            "다음 교시 칸을 비워 두면 급식이 끝나는 때가 곧 그 교시 시작이 됩니다."),
                 .ForeColor = Color.FromArgb(106, 122, 139),
-                .Location = New Point(20, 50), .AutoSize = False, .Size = New Size(840, 위여백 + 10 + 2)}
+                .Location = New Point(20, 50), .AutoSize = False, .Size = New Size(840, 22)}
 
             Dim 단위라디오 = New System.Windows.Forms.RadioButton With {
                 .Text = "학년마다", .Checked = Not 반별, .Location = New Point(20, 80), .AutoSize = True}
@@ -76,7 +76,7 @@ Partial Public Class SijeongForm
             Dim 일괄판 = New System.Windows.Forms.Panel With {
                 .Location = New Point(20, 110), .Size = New Size(840, 66), .BackColor = Color.FromArgb(252, 246, 236)}
             Dim 일괄표 = New System.Windows.Forms.Label With {
-                .Text = "일괄입력", .Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold), .ForeColor = Color.FromArgb(150, 95, 위여백),
+                .Text = "일괄입력", .Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold), .ForeColor = Color.FromArgb(150, 95, 10),
                 .Location = New Point(왼여백, 8), .AutoSize = True}
             Dim 첫줄라벨 = New System.Windows.Forms.Label With {.Text = "첫 줄 급식", .Location = New Point(왼여백, 36), .AutoSize = True}
             Dim 일괄시간 = New DevExpress.XtraEditors.TextEdit With {.Location = New Point(92, 33), .Width = 80}

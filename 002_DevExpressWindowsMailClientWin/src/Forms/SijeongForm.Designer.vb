@@ -183,7 +183,7 @@ Partial Public Class SijeongForm
         Me.numSwim.Minimum = New Decimal(New Integer() {0, 0, 0, 0})
         Me.numSwim.Name = "numSwim"
         Me.numSwim.Size = New System.Drawing.Size(48, 25)
-        Me.numSwim.Value = New Decimal(New Integer() {위여백, 0, 0, 0})
+        Me.numSwim.Value = New Decimal(New Integer() {10, 0, 0, 0})
         '
         'lblNoli
         '
@@ -219,7 +219,7 @@ Partial Public Class SijeongForm
         '
         'btnBulk
         '
-        Me.btnBulk.BackColor = System.Drawing.Color.FromArgb(CType(CType(196, Byte), Integer), CType(CType(COL몇, Byte), Integer), CType(CType(36, Byte), Integer))
+        Me.btnBulk.BackColor = System.Drawing.Color.FromArgb(CType(CType(196, Byte), Integer), CType(CType(106, Byte), Integer), CType(CType(36, Byte), Integer))
         Me.btnBulk.Cursor = System.Windows.Forms.Cursors.Hand
         Me.btnBulk.FlatAppearance.BorderSize = 0
         Me.btnBulk.FlatStyle = System.Windows.Forms.FlatStyle.Flat
@@ -347,7 +347,7 @@ Partial Public Class SijeongForm
         '
         Me.lblWarn.AutoSize = False
         Me.lblWarn.Font = New System.Drawing.Font("맑은 고딕", 9.5!, System.Drawing.FontStyle.Bold)
-        Me.lblWarn.ForeColor = System.Drawing.Color.FromArgb(CType(CType(150, Byte), Integer), CType(CType(95, Byte), Integer), CType(CType(위여백, Byte), Integer))
+        Me.lblWarn.ForeColor = System.Drawing.Color.FromArgb(CType(CType(150, Byte), Integer), CType(CType(95, Byte), Integer), CType(CType(10, Byte), Integer))
         Me.lblWarn.Location = New System.Drawing.Point(18, 6)
         Me.lblWarn.Name = "lblWarn"
         Me.lblWarn.Size = New System.Drawing.Size(1000, 34)
@@ -415,7 +415,7 @@ Partial Public Class SijeongForm
         Me.lblMine.ForeColor = System.Drawing.Color.FromArgb(CType(CType(138, Byte), Integer), CType(CType(90, Byte), Integer), CType(CType(16, Byte), Integer))
         Me.lblMine.Location = New System.Drawing.Point(12, 12)
         Me.lblMine.Name = "lblMine"
-        Me.lblMine.Padding = New System.Windows.Forms.Padding(왼여백, 위여백, 왼여백, 8)
+        Me.lblMine.Padding = New System.Windows.Forms.Padding(14, 10, 14, 8)
         Me.lblMine.Size = New System.Drawing.Size(276, 66)
         Me.lblMine.Text = "우리 반"
         '
@@ -426,7 +426,7 @@ Partial Public Class SijeongForm
         Me.lblInfo.ForeColor = System.Drawing.Color.FromArgb(CType(CType(58, Byte), Integer), CType(CType(74, Byte), Integer), CType(CType(92, Byte), Integer))
         Me.lblInfo.Location = New System.Drawing.Point(12, 74)
         Me.lblInfo.Name = "lblInfo"
-        Me.lblInfo.Padding = New System.Windows.Forms.Padding(왼여백, 왼여백, 6, 6)
+        Me.lblInfo.Padding = New System.Windows.Forms.Padding(14, 14, 6, 6)
         Me.lblInfo.Size = New System.Drawing.Size(276, 610)
         '
         'pnlFooter
@@ -446,7 +446,7 @@ Partial Public Class SijeongForm
         Me.lblFoot.AutoSize = True
         Me.lblFoot.Font = New System.Drawing.Font("맑은 고딕", 9.0!)
         Me.lblFoot.ForeColor = System.Drawing.Color.FromArgb(CType(CType(90, Byte), Integer), CType(CType(107, Byte), Integer), CType(CType(125, Byte), Integer))
-        Me.lblFoot.Location = New System.Drawing.Point(18, 왼여백)
+        Me.lblFoot.Location = New System.Drawing.Point(18, 14)
         Me.lblFoot.Name = "lblFoot"
         Me.lblFoot.Text = "비어 있는 학급은 학년 → 학교 → 표준형을 따릅니다"
         '
@@ -459,7 +459,7 @@ Partial Public Class SijeongForm
         Me.btnHwp.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnHwp.Font = New System.Drawing.Font("맑은 고딕", 10.0!, System.Drawing.FontStyle.Bold)
         Me.btnHwp.ForeColor = System.Drawing.Color.White
-        Me.btnHwp.Location = New System.Drawing.Point(1364, 위여백)
+        Me.btnHwp.Location = New System.Drawing.Point(1364, 10)
         Me.btnHwp.Name = "btnHwp"
         Me.btnHwp.Size = New System.Drawing.Size(116, 34)
         Me.btnHwp.Text = "한글 변환"

@@ -145,7 +145,7 @@ Namespace Forms
                     줄.LunchStartBox = New TextEdit() With {.Location = New Point(COL시작, 윗자리), .Width = 88}
                     ConfigureEdit.Invoke(줄.LunchStartBox)
                     줄.LunchStartBox.EditValue = 학급시정.보기(학급.급식시작)
-                    Dim 안내 As New Label() With {.Text = "부터 급식", .Location = New Point(294, 윗자리 + 5), .AutoSize = True, .ForeColor = Color.FromArgb(COL몇, 122, 139)}
+                    Dim 안내 As New Label() With {.Text = "부터 급식", .Location = New Point(294, 윗자리 + 5), .AutoSize = True, .ForeColor = Color.FromArgb(106, 122, 139)}
                     줄.StartPeriodLabel = New Label() With {.Text = CStr(Math.Min(Math.Max(1, 학급.최대교시), 학급.급식앞교시 + 1)) & "교시 시작", .Location = New Point(380, 윗자리 + 5), .AutoSize = True, .ForeColor = Color.FromArgb(28, 79, 128)}
                     Dim 끝칸 As New TextEdit() With {.Location = New Point(COL오, 윗자리), .Width = 100}
                     ConfigureEdit.Invoke(끝칸)

@@ -171,7 +171,7 @@ Namespace Forms
                                     End If
                                     Dim 바탕색 As Color = Color.White
                                     If 이급식 OrElse 뒤칸 Then 바탕색 = 짙기색(반시정, If(이급식, "급 식", "뒤첫"), 내것)
-                                    If 이급식 AndAlso 내것 Then 바탕색 = Color.FromArgb(236, 176, COL몇)
+                                    If 이급식 AndAlso 내것 Then 바탕색 = Color.FromArgb(236, 176, 106)
                                     If 내것 AndAlso Not 이급식 Then 바탕색 = Color.FromArgb(255, 246, 224)
                                     Dim 글색 As Color
                                     Using 바탕 = New SolidBrush(바탕색)
@@ -191,7 +191,7 @@ Namespace Forms
                                     If 큰칸 AndAlso 칸텍스트 <> "—" Then 순서막대(g, 열x, 칸조각.Row + 칸조각.높이 - 15, _열폭, If(이급식, "급 식", "뒤첫"), 반시정)
                                     g.DrawRectangle(선, 열x, 칸조각.Row, _열폭, 칸조각.높이)
                                     If (이급식 OrElse 뒤칸 OrElse 칸조각.구분 = "1교시") AndAlso 칸텍스트 <> "—" Then
-                                        Using 점선 = New Pen(If(이급식, Color.FromArgb(COL시작, 110, 30), If(뒤칸, Color.FromArgb(120, 160, COL시작), Color.FromArgb(150, 165, 182))), 1.0F)
+                                        Using 점선 = New Pen(If(이급식, Color.FromArgb(200, 110, 30), If(뒤칸, Color.FromArgb(120, 160, 200), Color.FromArgb(150, 165, 182))), 1.0F)
                                             점선.DashStyle = System.Drawing.Drawing2D.DashStyle.Dot
                                             g.DrawRectangle(점선, 열x + 1, 칸조각.Row + 1, _열폭 - 2, 칸조각.높이 - 2)
                                         End Using
@@ -278,15 +278,15 @@ Namespace Forms
                 Dim 높음 = 모음.Max()
                 Dim 내것 = 글수(v)
                 If 내것 <= 0 Then Return   '' ▶ 글 없는 반 — 막대 없이
-                Dim 막대폭 = w - 위여백
-                Dim 막대y = 위여백
+                Dim 막대폭 = w - 10
+                Dim 막대y = 10
                 Using 바탕 = New SolidBrush(Color.FromArgb(236, 241, 247))
                     g.FillRectangle(바탕, cx + 5, y, 막대폭, 막대y)
                 End Using
                 Dim 비 As Double = If(높음 > 낮음, (내것 - 낮음) / (높음 - 낮음), 0)
                 Dim 밚 = Math.Max(8, CInt(막대폭 * (0.16 + 0.84 * 비)))  '' ▶ 가장 적은 반도 조금은 채워 둬요
                 Dim 짙음 = If(구분 = "급 식", Color.FromArgb(224, 138, 60), Color.FromArgb(91, 155, 213))
-                Dim 옅음 = If(구분 = "급 식", Color.FromArgb(246, COL시작, 150), Color.FromArgb(178, 208, 235))
+                Dim 옅음 = If(구분 = "급 식", Color.FromArgb(246, 200, 150), Color.FromArgb(178, 208, 235))
                 '' ▶ 옅은 트랙 위로 짙은 색을 비율만큼
                 Using brk = New SolidBrush(옅음)
                     g.FillRectangle(brk, cx + 5, y, 막대폭, 막대y)

@@ -13,10 +13,7 @@ Partial Public Class SijeongForm
     Private 줄높이 As Integer = 26
     Private 줄새 As Integer = 3
     Private 머리높이 As Integer = 26
-    ''' <summary>
-    ''' 위여백 is a constant, so this reads 10 even though it is declared further down.
-    ''' </summary>
-    Private 무리새 As Integer = 위여백
+    Private 무리새 As Integer = 10
     Private Const 왼여백 As Integer = 14
     Private Const 위여백 As Integer = 10
     ''' <summary>
@@ -127,7 +124,7 @@ Partial Public Class SijeongForm
         ' position, so the order matters.
         btnBulk.Location = New Point(rdoByClass.Right + 24, btnBulk.Top)
         btnStd.Anchor = AnchorStyles.Top Or AnchorStyles.Left
-        btnStd.Location = New Point(btnBulk.Right + 위여백, btnBulk.Top)
+        btnStd.Location = New Point(btnBulk.Right + 10, btnBulk.Top)
 
         ' Save moves to the footer left of Close, and btnToRoom is then placed from Save's new
         ' Left, so these steps must keep this order.
@@ -135,8 +132,8 @@ Partial Public Class SijeongForm
         pnlFooter.Controls.Add(btnSave)
         btnSave.Anchor = AnchorStyles.Top Or AnchorStyles.Right
         btnSave.Size = New Size(100, btnClose.Height)
-        btnSave.Location = New Point(btnClose.Left - btnSave.Width - 위여백, btnClose.Top)
-        btnToRoom.Location = New Point(btnSave.Left - btnToRoom.Width - 위여백, btnToRoom.Top)
+        btnSave.Location = New Point(btnClose.Left - btnSave.Width - 10, btnClose.Top)
+        btnToRoom.Location = New Point(btnSave.Left - btnToRoom.Width - 10, btnToRoom.Top)
         lblFoot.Visible = False
 
         EasyEduDesign.ApplyHwpButton(btnHwp, Nothing)
@@ -211,11 +208,10 @@ Partial Public Class SijeongForm
             앞 = 520
             뒤 = 900
         End If
-        ' The step is 위여백 (10), so changing that margin changes the axis rounding too. Example: 앞
-        ' 520 gives 500, and 뒤 900 gives 930. 뒤 is the start of the last entry, so the +39 leaves
-        ' room for its length.
-        _시작분 = (앞 - 20) \ 위여백 * 위여백
-        _끝분 = (뒤 + 39) \ 위여백 * 위여백
+        ' The axis is rounded to 10-minute steps. Example: 앞 520 gives 500, and 뒤 900 gives 930.
+        ' 뒤 is the start of the last entry, so the +39 leaves room for its length.
+        _시작분 = (앞 - 20) \ 10 * 10
+        _끝분 = (뒤 + 39) \ 10 * 10
     End Sub
 
     Private Sub 도구줄값넣기()

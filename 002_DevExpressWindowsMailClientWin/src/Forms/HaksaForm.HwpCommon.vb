@@ -194,7 +194,7 @@ Partial Public Class HaksaForm
 
         ' Semester 1 fills the calendar block based at 100, and semester 2 the block based at 200.
         ' Each returns four totals, and the yearly fields are their sums.
-        Dim tot1 = MatchAndFillHaksa(hwp, CAL_COL2_WIDTH, gonghyuMap, rowsEventList, weeks1, _holidays)
+        Dim tot1 = MatchAndFillHaksa(hwp, 100, gonghyuMap, rowsEventList, weeks1, _holidays)
         Dim tot2 = MatchAndFillHaksa(hwp, 200, gonghyuMap, rowsEventList, weeks2, _holidays)
 
         TryPutField(hwp, "휴1계", tot1.Item1.ToString())
@@ -336,7 +336,7 @@ Partial Public Class HaksaForm
         ' This field gets a sentence rather than a bare number.
         TryPutField(hwp, "연간수업일수", $"※ 수업일수 : 1학기 {s1Sum}일, 2학기 {s2Sum}일  계:{s1Sum + s2Sum}일")
 
-        Dim calCols() As Integer = {CAL_COL2_WIDTH, 200}
+        Dim calCols() As Integer = {100, 200}
         For Each calStartCol In calCols
             For rr = 1 To 39
                 ' Rows 1 to 39 give names "기101" to "기139" and "기201" to "기239", each also tried

@@ -654,13 +654,12 @@ Public Class JeondamBasicTimetableForm
 
             ' EDU2024 CellChanged 로직
             Dim ck = col - 1
-            ' Column-to-slot mapping hardcodes 4, so it holds only while SLOT_WIDTH is 4. For
-            ' example, column 10 gives ck 9, day 2, offset 1 (grade) and slot base column 9.
-            Dim day = ck \ 4
-            Dim off = ck Mod 4
-            Dim baseCol = 1 + day * 4
+            ' For example, column 10 gives ck 9, day 2, offset 1 (grade) and slot base column 9.
+            Dim day = ck \ SLOT_WIDTH
+            Dim off = ck Mod SLOT_WIDTH
+            Dim baseCol = 1 + day * SLOT_WIDTH
 
-            If off = 0 Then
+            If off = OFF_SUBJECT Then
                 Dim s = TryCast(sheet.Cells(row, col).Text, String)
                 If s Is Nothing Then s = ""
                 ' Choosing "삭제" clears all four cells of that day's slot, including the subject
@@ -672,12 +671,12 @@ Public Class JeondamBasicTimetableForm
                     Next
                 ElseIf Not String.IsNullOrWhiteSpace(s) Then
                     ' 원본: 빈칸이면 현재 학년/반 자동 입력
-                    With sheet.Cells(row, baseCol + 1)   ' 학년
+                    With sheet.Cells(row, baseCol + OFF_GRADE)   ' 학년
                         If String.IsNullOrWhiteSpace(.Text) Then
                             .Text = currentGrade & "학년"
                         End If
                     End With
-                    With sheet.Cells(row, baseCol + 2)   ' 반
+                    With sheet.Cells(row, baseCol + OFF_BAN)   ' 반
                         If String.IsNullOrWhiteSpace(.Text) Then
                             ' The class falls back to 1 unless the session class is within 1..10,
                             ' the range banList offers.
@@ -686,13 +685,13 @@ Public Class JeondamBasicTimetableForm
                         End If
                     End With
                 End If
-            ElseIf off = 1 Then
+            ElseIf off = OFF_GRADE Then
                 ' 원본: 학년 선택 시 빈 반이면 현재 반 자동 입력
                 Dim gv = TryCast(sheet.Cells(row, col).Text, String)
                 ' Only a non-empty grade triggers filling the class; clearing a grade leaves the
                 ' class untouched.
                 If Not String.IsNullOrWhiteSpace(gv) Then
-                    With sheet.Cells(row, baseCol + 2)   ' 반
+                    With sheet.Cells(row, baseCol + OFF_BAN)   ' 반
                         If String.IsNullOrWhiteSpace(.Text) Then
                             Dim ban As Integer = If(AppSettings.gBan >= 1 AndAlso AppSettings.gBan <= 10, AppSettings.gBan, 1)
                             .Text = ban & "반"

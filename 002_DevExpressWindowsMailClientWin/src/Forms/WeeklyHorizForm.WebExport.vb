@@ -411,7 +411,7 @@ Namespace Forms
             sv.RowCount = totalRows
             ' There are 13 columns, 0 to COL_NOTE. The header labels array must keep the same
             ' count.
-            sv.ColumnCount = 13
+            sv.ColumnCount = TOTAL_COLS
             ' Freezing the two header rows keeps the column titles in view while scrolling.
             sv.FrozenRowCount = 2   ' 두 헤더 행
             sv.FrozenColumnCount = 1

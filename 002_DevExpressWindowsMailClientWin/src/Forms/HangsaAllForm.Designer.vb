@@ -404,7 +404,7 @@ Partial Public Class HangsaAllForm
         Me.infoLabel.ForeColor = System.Drawing.Color.FromArgb(CType(CType(170, Byte), Integer), CType(CType(175, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.infoLabel.Location = New System.Drawing.Point(1600, 4)
         Me.infoLabel.Name = "infoLabel"
-        Me.infoLabel.Padding = New System.Windows.Forms.Padding(0, 0, COL_REL1, 0)
+        Me.infoLabel.Padding = New System.Windows.Forms.Padding(0, 0, 16, 0)
         Me.infoLabel.Size = New System.Drawing.Size(240, 24)
         Me.infoLabel.TabIndex = 8
         Me.infoLabel.Text = "0건 · 2026"
@@ -444,7 +444,7 @@ Partial Public Class HangsaAllForm
         Me.footerLabel.ForeColor = System.Drawing.Color.FromArgb(CType(CType(170, Byte), Integer), CType(CType(175, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.footerLabel.Location = New System.Drawing.Point(0, 0)
         Me.footerLabel.Name = "footerLabel"
-        Me.footerLabel.Padding = New System.Windows.Forms.Padding(COL_END, 0, 0, 0)
+        Me.footerLabel.Padding = New System.Windows.Forms.Padding(12, 0, 0, 0)
         Me.footerLabel.Size = New System.Drawing.Size(1856, 32)
         Me.footerLabel.TabIndex = 0
         Me.footerLabel.Text = "  EASYEDU 교육과정 2026  |  학교전체행사 편집"

@@ -570,7 +570,7 @@ Namespace Forms
                 ' 현재 맨 윗행 높이로 몇 행 위로 올릴지 계산
                 Dim curR = SpreadGrid.GetCellRectangle(0, 0, curTop, 3)
                 Dim rowPitch As Integer = curR.Height
-                If rowPitch <= 0 Then rowPitch = MIN_TRAILING_EMPTY
+                If rowPitch <= 0 Then rowPitch = 30
                 ' Counts how many row heights lie between the current top row and the clicked
                 ' height. For example, topY 300, curR.Top 120 and a pitch of 30 give rowsUp 6, so
                 ' target row 20 gets top row 14.

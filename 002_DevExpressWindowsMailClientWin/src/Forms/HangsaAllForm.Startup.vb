@@ -323,11 +323,11 @@ Namespace Forms
             ' ■ 자료복원 / 되돌리기 / 다시실행 / 타학년참고 / 전년도 → 툴바 우측 정렬
             Dim rx As Integer = toolPanel.ClientSize.Width
             Dim ry As Integer = (toolPanel.ClientSize.Height - 34) \ 2
-            btnRedo.SetBounds(rx - COL_AREA - 42, ry, 42, 34)
+            btnRedo.SetBounds(rx - 14 - 42, ry, 42, 34)
             lblRestoreCount.SetBounds(btnRedo.Left - 170, ry, 170, 34)
             btnUndo.SetBounds(lblRestoreCount.Left - 42, ry, 42, 34)
-            btnRefOther.SetBounds(btnUndo.Left - COL_REL1 - 150, ry, 150, 34)
-            btnLastYear.SetBounds(btnRefOther.Left - COL_GRADE6 - 100, ry, 100, 34)
+            btnRefOther.SetBounds(btnUndo.Left - 16 - 150, ry, 150, 34)
+            btnLastYear.SetBounds(btnRefOther.Left - 10 - 100, ry, 100, 34)
 
             ' ★ 자료복원 ▾ 텍스트 링크 (btnUndo/btnRedo 숨김 + lblRestoreCount 클릭 → 팝업 메뉴)
             Try
@@ -352,7 +352,7 @@ Namespace Forms
             Next
 
             ' ■ 학년행사 적용 → 헤더 [저장] 버튼 왼쪽으로
-            btnApplyGrade.SetBounds(btnSave.Left - COL_GRADE6 - 150, 5, 150, 34)
+            btnApplyGrade.SetBounds(btnSave.Left - 10 - 150, 5, 150, 34)
             btnApplyGrade.Anchor = AnchorStyles.Top Or AnchorStyles.Right
             ' 버튼 색: 삭제·저장 제외 전부 스카이블루 / 삭제 = 빨강 / 저장 = 골드
             For Each bb As System.Windows.Forms.Button In New System.Windows.Forms.Button() {
@@ -420,10 +420,10 @@ Namespace Forms
             ' 하단 버튼들도 그리드 왼쪽 경계에 맞춤
             Try
                 ' The grid's origin is converted into toolbarPanel coordinates. Values outside
-                ' COL_END to 600 fall back to 244.
+                ' 12 to 600 fall back to 244.
                 Dim origin = toolbarPanel.PointToClient(SpreadGrid.PointToScreen(System.Drawing.Point.Empty))
                 Dim x0 = origin.X
-                If x0 < COL_END OrElse x0 > 600 Then x0 = 244   ' 디자이너 값
+                If x0 < 12 OrElse x0 > 600 Then x0 = 244   ' 디자이너 값
                 btnAddRow.Left = x0
                 btnDelRow.Left = btnAddRow.Right + 6
                 btnFontDown.Left = btnDelRow.Right + 24
@@ -474,7 +474,7 @@ Namespace Forms
                     ' column hides its input even when positioning is skipped.
                     ctrls(i).Visible = vis
                     caps(i).Visible = vis
-                    If r.Width <= COL_GRADE6 Then Continue For   ' 너무 좁으면 패스
+                    If r.Width <= 10 Then Continue For   ' 너무 좁으면 패스
                     Dim x = inputFormPanel.PointToClient(SpreadGrid.PointToScreen(New Point(r.X, 0))).X
                     ' A negative x means the column has scrolled off the left edge. The control
                     ' keeps its last position instead of moving outside the panel.

@@ -47,7 +47,7 @@ Namespace Forms
             End If
 
             ' 관련영역 변경
-            If c = 16 OrElse c = 17 OrElse c = COL_REL3 Then
+            If c = COL_REL1 OrElse c = COL_REL2 OrElse c = COL_REL3 Then
                 Dim capR As Integer = r, capC As Integer = c
                 Try
                     If IsHandleCreated Then
@@ -262,7 +262,7 @@ Namespace Forms
             End If
 
             ' 관련영역 변경
-            If c = 16 OrElse c = 17 OrElse c = COL_REL3 Then
+            If c = COL_REL1 OrElse c = COL_REL2 OrElse c = COL_REL3 Then
                 Dim capR2 As Integer = r
                 Try
                     If IsHandleCreated Then

@@ -374,9 +374,9 @@ Namespace Forms
                 For rr As Integer = 1 To s.RowCount - 1
                     For c As Integer = 1 To COL_SISU
                         Try
-                            ' Grade columns 5 to COL_GRADE6 are reset to False and the other
+                            ' Grade columns COL_GRADE1 to COL_GRADE6 are reset to False and the other
                             ' columns to Nothing. Column 0 is recolored but not cleared.
-                            If c >= 5 AndAlso c <= COL_GRADE6 Then s.Cells(rr, c).Value = False Else s.Cells(rr, c).Value = Nothing
+                            If c >= COL_GRADE1 AndAlso c <= COL_GRADE6 Then s.Cells(rr, c).Value = False Else s.Cells(rr, c).Value = Nothing
                         Catch
                         End Try
                     Next

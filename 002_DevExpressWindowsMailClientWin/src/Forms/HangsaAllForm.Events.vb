@@ -480,16 +480,16 @@ Namespace Forms
                 sv.Cells(gridRow, COL_REL1).Value = rel(0)   'v9.2 영역1
                 sv.Cells(gridRow, COL_REL2).Value = rel(1)   'v9.2 영역2
                 sv.Cells(gridRow, COL_REL3).Value = rel(2)   'v9.2 영역3
-                SetGradeCheck(sv, gridRow, 5, SafeCol(dr, "학년1"))
-                SetGradeCheck(sv, gridRow, 6, SafeCol(dr, "학년2"))
-                SetGradeCheck(sv, gridRow, 7, SafeCol(dr, "학년3"))
-                SetGradeCheck(sv, gridRow, 8, SafeCol(dr, "학년4"))
-                SetGradeCheck(sv, gridRow, 9, SafeCol(dr, "학년5"))
+                SetGradeCheck(sv, gridRow, COL_GRADE1, SafeCol(dr, "학년1"))
+                SetGradeCheck(sv, gridRow, COL_GRADE2, SafeCol(dr, "학년2"))
+                SetGradeCheck(sv, gridRow, COL_GRADE3, SafeCol(dr, "학년3"))
+                SetGradeCheck(sv, gridRow, COL_GRADE4, SafeCol(dr, "학년4"))
+                SetGradeCheck(sv, gridRow, COL_GRADE5, SafeCol(dr, "학년5"))
                 SetGradeCheck(sv, gridRow, COL_GRADE6, SafeCol(dr, "학년6"))
 
                 '=== v1.13.43: 적용학년 단일텍스트 → 체크셀 역변환 ===
                 Dim anyChecked As Boolean = False
-                ' Grade columns 5 to COL_GRADE6 stand for grades 1 to 6. When no 학년N field is "1"
+                ' Grade columns COL_GRADE1 to COL_GRADE6 stand for grades 1 to 6. When no 학년N field is "1"
                 ' or "True", the checks are rebuilt from the 적용학년 text. This overwrites what
                 ' SetGradeCheck set above.
                 For g = 1 To 6

@@ -110,11 +110,11 @@ Namespace Forms
             '   TextTrue/TextFalse/TextIndeterminate 모두 학년 번호로 지정
             Dim gCIdx As Integer
             Dim gNum As String
-            For gCIdx = 5 To COL_GRADE6
+            For gCIdx = COL_GRADE1 To COL_GRADE6
                 Dim gChk As New FarPoint.Win.Spread.CellType.CheckBoxCellType()
-                ' Column 5 shows "1" and column COL_GRADE6 (10) shows "6". All three state texts
+                ' Column COL_GRADE1 (5) shows "1" and column COL_GRADE6 (10) shows "6". All three state texts
                 ' are the grade number, so the label is the same whether checked or not.
-                gNum = (gCIdx - 5 + 1).ToString()
+                gNum = (gCIdx - COL_GRADE1 + 1).ToString()
                 gChk.TextTrue = gNum
                 gChk.TextFalse = gNum
                 gChk.TextIndeterminate = gNum
@@ -123,10 +123,10 @@ Namespace Forms
                 sheet.Columns(gCIdx).VerticalAlignment = CellVerticalAlignment.Center
             Next
             ' 헤더 "1"~"6"은 텍스트 셀 — 텍스트 = 학년 번호
-            For gCIdx = 5 To COL_GRADE6
+            For gCIdx = COL_GRADE1 To COL_GRADE6
                 ' The header row overrides the column checkbox type with plain text.
                 sheet.Cells(0, gCIdx).CellType = New FarPoint.Win.Spread.CellType.TextCellType()
-                sheet.Cells(0, gCIdx).Value = (gCIdx - 5 + 1).ToString()
+                sheet.Cells(0, gCIdx).Value = (gCIdx - COL_GRADE1 + 1).ToString()
             Next
 
             ' ── 적용학년열(4), 날짜(1) = TextCellType ──
@@ -333,7 +333,7 @@ Namespace Forms
 
                 ' 날짜/시간/적용과목 열 변경 시 겹침 색상 갱신
                 If Not isLoading AndAlso e.Row >= 1 AndAlso
-                   (e.Column = 1 OrElse e.Column = COL_START OrElse e.Column = COL_END OrElse
+                   (e.Column = COL_DATE OrElse e.Column = COL_START OrElse e.Column = COL_END OrElse
                     e.Column = COL_SUBJECT) Then
                     겹침색갱신()
                 End If
@@ -453,7 +453,7 @@ Namespace Forms
             s.Cells(r, 0).BackColor = seqColBg
             s.Cells(r, 0).ForeColor = Color.FromArgb(100, 110, 120)
             ' 적용학년 1~6 열 배경색
-            For c As Integer = 5 To COL_GRADE6
+            For c As Integer = COL_GRADE1 To COL_GRADE6
                 s.Cells(r, c).BackColor = gradeColBg
             Next
             ' 날짜/요일 열 굵은 글씨
@@ -610,14 +610,14 @@ Namespace Forms
         ' ── 학년 열 숨기기/복원 ──
         Private Sub HideGradeColumns()
             Dim s As FarPoint.Win.Spread.SheetView = SpreadGrid.ActiveSheet
-            For c As Integer = 5 To COL_GRADE6
+            For c As Integer = COL_GRADE1 To COL_GRADE6
                 s.Columns(c).Width = 0
             Next
         End Sub
 
         Private Sub ShowGradeColumns()
             Dim s As FarPoint.Win.Spread.SheetView = SpreadGrid.ActiveSheet
-            For c As Integer = 5 To COL_GRADE6
+            For c As Integer = COL_GRADE1 To COL_GRADE6
                 ' Restores a visible width of 45. SetupGrid starts these columns at 0.
                 s.Columns(c).Width = 45
             Next
@@ -631,7 +631,7 @@ Namespace Forms
             Dim r As Integer = e.Row
             Dim c As Integer = e.Column
             If r < 1 Then Return
-            If c < 5 OrElse c > COL_GRADE6 Then Return
+            If c < COL_GRADE1 OrElse c > COL_GRADE6 Then Return
             ' 체크된 학년 목록
             Dim cv As New List(Of Integer)
             For i As Integer = 0 To 5

@@ -207,11 +207,11 @@ Partial Public Class HangsaAllForm
             sv.Cells(emptyRow, 2).Value = dayVal
             sv.Cells(emptyRow, 3).Value = RefVal(h, "행사명")
             sv.Cells(emptyRow, 4).Value = RefVal(h, "적용학년")
-            SetGradeCheck(sv, emptyRow, 5, RefVal(h, "학년1"))
-            SetGradeCheck(sv, emptyRow, 6, RefVal(h, "학년2"))
-            SetGradeCheck(sv, emptyRow, 7, RefVal(h, "학년3"))
-            SetGradeCheck(sv, emptyRow, 8, RefVal(h, "학년4"))
-            SetGradeCheck(sv, emptyRow, 9, RefVal(h, "학년5"))
+            SetGradeCheck(sv, emptyRow, COL_GRADE1, RefVal(h, "학년1"))
+            SetGradeCheck(sv, emptyRow, COL_GRADE2, RefVal(h, "학년2"))
+            SetGradeCheck(sv, emptyRow, COL_GRADE3, RefVal(h, "학년3"))
+            SetGradeCheck(sv, emptyRow, COL_GRADE4, RefVal(h, "학년4"))
+            SetGradeCheck(sv, emptyRow, COL_GRADE5, RefVal(h, "학년5"))
             SetGradeCheck(sv, emptyRow, COL_GRADE6, RefVal(h, "학년6"))
             Dim gradeChecked As Boolean = False
             ' The import sets no grade flag to "1" or "True". The six checks are then derived from
@@ -230,18 +230,18 @@ Partial Public Class HangsaAllForm
                     Next
                 End If
             End If
-            ' These literal columns are COL_START through COL_DEPT (11 to 20). The note column
-            ' (21) is not filled from imported rows.
-            sv.Cells(emptyRow, 11).Value = RefVal(h, "시작시간")
-            sv.Cells(emptyRow, 12).Value = RefVal(h, "종료시간")
-            sv.Cells(emptyRow, 13).Value = RefVal(h, "적용과목")
-            sv.Cells(emptyRow, 14).Value = RefVal(h, "영역")
-            sv.Cells(emptyRow, 15).Value = RefVal(h, "학습주제")
-            sv.Cells(emptyRow, 16).Value = RefVal(h, "관련영역1")
-            sv.Cells(emptyRow, 17).Value = RefVal(h, "관련영역2")
-            sv.Cells(emptyRow, 18).Value = RefVal(h, "관련영역3")
-            sv.Cells(emptyRow, 19).Value = RefVal(h, "상세")
-            sv.Cells(emptyRow, 20).Value = RefVal(h, "업무부서")
+            ' These columns are COL_START through COL_DEPT. The note column (COL_BIGO) is not
+            ' filled from imported rows.
+            sv.Cells(emptyRow, COL_START).Value = RefVal(h, "시작시간")
+            sv.Cells(emptyRow, COL_END).Value = RefVal(h, "종료시간")
+            sv.Cells(emptyRow, COL_SUBJECT).Value = RefVal(h, "적용과목")
+            sv.Cells(emptyRow, COL_AREA).Value = RefVal(h, "영역")
+            sv.Cells(emptyRow, COL_TOPIC).Value = RefVal(h, "학습주제")
+            sv.Cells(emptyRow, COL_REL1).Value = RefVal(h, "관련영역1")
+            sv.Cells(emptyRow, COL_REL2).Value = RefVal(h, "관련영역2")
+            sv.Cells(emptyRow, COL_REL3).Value = RefVal(h, "관련영역3")
+            sv.Cells(emptyRow, COL_DETAIL).Value = RefVal(h, "상세")
+            sv.Cells(emptyRow, COL_DEPT).Value = RefVal(h, "업무부서")
             Apply관련영역힌트(sv, emptyRow)
             Apply시간수색(sv, emptyRow)
         Next

@@ -459,7 +459,7 @@ Namespace Forms
                 ' up with column 1. The three arrays must keep the same length and order; a
                 ' mismatch throws and the Catch silently stops alignment.
                 Dim dataCols As Integer() =
-                {1, 2, 3, 4,
+                {COL_DATE, COL_DAY, COL_EVENT, COL_GRADE_TEXT,
                   COL_START, COL_END, COL_SUBJECT, COL_AREA}
 
                 ' FrozenRowCount is used as a row index, so with one frozen header row this is row

@@ -43,13 +43,13 @@ Namespace Modules.Output
 
             ' 콤팩트 규격(여백 기본, 글자 작게) — '한장에 맞춤' 옵션용
             Public Shared Function 콤팩트() As 지면규격
-                Return New 지면규격 With {.여백왼 = 기본좌우, .여백오른 = 기본좌우, .여백위 = 7087, .여백아래 = 기본아래,
+                Return New 지면규격 With {.여백왼 = 기본좌우, .여백오른 = 기본좌우, .여백위 = 기본위, .여백아래 = 기본아래,
                         .제목pt = 14.5F, .부제pt = 9.0F, .머리pt = 8.5F, .본문pt = 8.5F, .목록pt = 8.0F, .각주pt = 7.5F}
             End Function
 
             ' 보통 규격(여백 기본, 글자 약간 크게)
             Public Shared Function 보통() As 지면규격
-                Return New 지면규격 With {.여백왼 = 기본좌우, .여백오른 = 기본좌우, .여백위 = 7087, .여백아래 = 기본아래,
+                Return New 지면규격 With {.여백왼 = 기본좌우, .여백오른 = 기본좌우, .여백위 = 기본위, .여백아래 = 기본아래,
                         .제목pt = 16.0F, .부제pt = 10.0F, .머리pt = 9.5F, .본문pt = 9.5F, .목록pt = 9.0F, .각주pt = 8.0F}
             End Function
 

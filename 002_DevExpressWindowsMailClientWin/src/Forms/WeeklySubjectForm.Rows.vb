@@ -453,7 +453,7 @@ Partial Public Class WeeklySubjectForm
             ' Show everything up to the last non-blank line plus one empty row, never fewer than 4
             ' rows or more than 13. Example: if the 6th line is the last with text, 7 rows are
             ' shown.
-            Dim keepRows As Integer = Math.Max(4, Math.Min(GAJEONG_ROWS, scopeLastContent + 1))
+            Dim keepRows As Integer = Math.Max(GAJEONG_MIN_ROWS, Math.Min(GAJEONG_ROWS, scopeLastContent + 1))
 
             For i As Integer = 0 To 12
                 Dim r As Integer = startRow + FOOT_GAJEONG + i

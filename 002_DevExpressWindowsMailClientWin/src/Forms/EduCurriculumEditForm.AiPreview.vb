@@ -275,14 +275,13 @@ Partial Public Class EduCurriculumEditForm
     End Sub
 
     ''' <summary>
-    ''' In the 창체 layout WM_SETREDRAW is &amp;HB, so that item is column 11. Both 학년 and 학기 are
-    ''' column 1 there.
+    ''' In the 창체 layout both 학년 and 학기 are column 1.
     ''' </summary>
     Private Function 고정열() As (학년 As Integer, 학기 As Integer, 학년도 As Integer,
                                 차시명 As Integer, 단원명 As Integer, 학습주제 As Integer,
                                 성취기준 As Integer, Integer, Integer, Integer, Integer)
         If Is창체양식() Then
-            Return (1, 1, 4, 3, 6, 7, 13, 10, WM_SETREDRAW, 12, 15)
+            Return (1, 1, 4, 3, 6, 7, 13, 10, 11, 12, 15)
         Else
             Return (22, 24, 27, 31, 36, 38, 45, 41, 42, 43, 46)
         End If

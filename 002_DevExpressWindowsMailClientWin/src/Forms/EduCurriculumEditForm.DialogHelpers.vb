@@ -354,7 +354,7 @@ Partial Public Class EduCurriculumEditForm
             End If
 
             Dim num As Integer = Weights.Values2(ge.RowIndex)
-            ge.CellStyle.ForeColor = If((num > 0), Color.FromArgb(214, 48, BIGO_MIRROR), Color.FromArgb(0, 92, 197))
+            ge.CellStyle.ForeColor = If((num > 0), Color.FromArgb(214, 48, 49), Color.FromArgb(0, 92, 197))
         End Sub
 
         Friend Sub HandleEditEnd(ByVal sender As Object, ByVal e As EventArgs)

@@ -342,7 +342,7 @@ Partial Public Class ChatForm
                 btnSee.Region = New Region(RoundedPath(New Rectangle(0, 0, 160, 30), 6))
                 AddHandler btnSee.Click, AddressOf OnCodeProposalClick
                 plan.Controls.Add(btnSee)
-                Dim btnRegen As New Button With {.Text = "🔄 다시 만들기", .Size = New Size(112, 30), .Location = New Point(EM_LINESCROLL, curY),
+                Dim btnRegen As New Button With {.Text = "🔄 다시 만들기", .Size = New Size(112, 30), .Location = New Point(182, curY),
                     .FlatStyle = FlatStyle.Flat,
                     .BackColor = If(dark, Color.FromArgb(70, 60, 110), Color.FromArgb(232, 226, 246)),
                     .ForeColor = If(dark, Color.FromArgb(210, 200, 240), accC),

@@ -453,9 +453,9 @@ Partial Public Class BasicTimetableForm
         For semN = 1 To 2
             Dim jd As New Dictionary(Of Integer, String)()
             For Each kv In jdMaps(semN)
-                ' The engine keys cells as day*MAIN_ROWS + period, with the period counted from 1.
+                ' The engine keys cells as day*10 + period, with the period counted from 1.
                 ' Example: day 2, zero-based period 2 gives 2*10 + 3 = 23.
-                jd(kv.Key.Item1 * MAIN_ROWS + (kv.Key.Item2 + 1)) = kv.Value
+                jd(kv.Key.Item1 * 10 + (kv.Key.Item2 + 1)) = kv.Value
             Next
             Dim free = DevExpress.WindowsMailClient.Win.Modules.Basic.BasicFitEngine.재료모으기(hakN, banN, semN, jd)
             Dim cur(4, 7) As String

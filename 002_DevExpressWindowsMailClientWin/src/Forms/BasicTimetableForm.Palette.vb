@@ -510,8 +510,8 @@ Partial Public Class BasicTimetableForm
         ' 줄 높이: 30px (버튼 28 + 간격 2)
 
         ' ③ 패널 크기 계산
-        '   전체 폭 = 최대 줄 폭 + MAIN_ROWS - 2
-        '   전체 높이 = 줄 수 × 30 + MAIN_ROWS - 2
+        '   전체 폭 = 최대 줄 폭 + 10 - 2
+        '   전체 높이 = 줄 수 × 30 + 10 - 2
         Dim maxLineW As Integer = 0
         For Each line In values
             Dim lineW As Integer = 0
@@ -522,10 +522,10 @@ Partial Public Class BasicTimetableForm
         Next
         ' For example, five 50px buttons give lineW = 5 × 52 = 260 and pw = 268. Buttons start at
         ' x = 5 and the last ends at 263.
-        Dim pw As Integer = maxLineW + MAIN_ROWS - 2            ' 가장 긴 줄 기준 폭
+        Dim pw As Integer = maxLineW + 10 - 2            ' 가장 긴 줄 기준 폭
         ' For example, 4 rows give ph = 120 + 8 = 128. The last button ends at y = 5 + 90 + 28 =
         ' 123.
-        Dim ph As Integer = values.Count * 30 + MAIN_ROWS - 2   ' 줄 수 × 30 + 여백
+        Dim ph As Integer = values.Count * 30 + 10 - 2   ' 줄 수 × 30 + 여백
 
         palettePanel = New Panel()
         palettePanel.Size = New Size(pw, ph)
@@ -597,8 +597,8 @@ Partial Public Class BasicTimetableForm
             parentPt = Me.PointToClient(topPt)
             parentPt.Y -= ph
         End If
-        If parentPt.X + pw > Me.ClientSize.Width - MAIN_ROWS Then
-            parentPt.X = Me.ClientSize.Width - pw - MAIN_ROWS  ' 오른쪽 끝 정렬
+        If parentPt.X + pw > Me.ClientSize.Width - 10 Then
+            parentPt.X = Me.ClientSize.Width - pw - 10  ' 오른쪽 끝 정렬
         End If
         ' The left edge is clamped to 0, so a wide panel on a narrow form still starts inside it.
         If parentPt.X < 0 Then parentPt.X = 0

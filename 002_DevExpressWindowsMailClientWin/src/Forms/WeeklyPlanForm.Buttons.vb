@@ -199,7 +199,7 @@ Partial Public Class WeeklyPlanForm
                 .AutoSizeMode = AutoSizeMode.GrowAndShrink,
                 .MinimumSize = New Size(0, 28),
                 .Margin = New Padding(8, 0, 2, 0),
-                .Padding = New Padding(MAX_FOOTER_SLOTS, 2, MAX_FOOTER_SLOTS, 2),
+                .Padding = New Padding(10, 2, 10, 2),
                 .TextAlign = ContentAlignment.MiddleCenter,
                 .UseCompatibleTextRendering = False
             }
@@ -248,7 +248,7 @@ Partial Public Class WeeklyPlanForm
         b.FlatAppearance.MouseDownBackColor = Color.FromArgb(208, 228, 248)
         b.Font = New Font("맑은 고딕", 9, FontStyle.Bold)
         b.Margin = New Padding(3, 3, 3, 3)
-        b.Padding = New Padding(MAX_FOOTER_SLOTS, 3, MAX_FOOTER_SLOTS, 3)
+        b.Padding = New Padding(10, 3, 10, 3)
         b.TextAlign = ContentAlignment.MiddleCenter
         b.AutoEllipsis = False
         b.AutoSize = False

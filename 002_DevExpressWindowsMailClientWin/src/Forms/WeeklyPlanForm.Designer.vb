@@ -156,10 +156,10 @@ Partial Class WeeklyPlanForm
         Me.btnHwp.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnHwp.Font = New System.Drawing.Font("맑은 고딕", 7.0!, System.Drawing.FontStyle.Bold)
         Me.btnHwp.ForeColor = System.Drawing.Color.FromArgb(CType(CType(41, Byte), Integer), CType(CType(171, Byte), Integer), CType(CType(226, Byte), Integer))
-        Me.btnHwp.Location = New System.Drawing.Point(1132, MAX_FOOTER_SLOTS)
+        Me.btnHwp.Location = New System.Drawing.Point(1132, 10)
         Me.btnHwp.Name = "btnHwp"
         Me.btnHwp.Size = New System.Drawing.Size(42, 42)
-        Me.btnHwp.TabIndex = MAX_FOOTER_SLOTS
+        Me.btnHwp.TabIndex = 10
         Me.btnHwp.Text = "HWP" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "출력"
         Me.btnHwp.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         Me.btnHwp.UseVisualStyleBackColor = False
@@ -208,7 +208,7 @@ Partial Class WeeklyPlanForm
         Me.lblWeekDays.AutoSize = True
         Me.lblWeekDays.Font = New System.Drawing.Font("맑은 고딕", 9.5!, System.Drawing.FontStyle.Bold)
         Me.lblWeekDays.ForeColor = System.Drawing.Color.FromArgb(CType(CType(50, Byte), Integer), CType(CType(80, Byte), Integer), CType(CType(130, Byte), Integer))
-        Me.lblWeekDays.Location = New System.Drawing.Point(MAX_FOOTER_SLOTS, 7)
+        Me.lblWeekDays.Location = New System.Drawing.Point(10, 7)
         Me.lblWeekDays.Name = "lblWeekDays"
         Me.lblWeekDays.Text = "(6일)"
         Me.lblWeekDays.TextAlign = System.Drawing.ContentAlignment.MiddleLeft

@@ -105,7 +105,7 @@ Partial Public Class YearTimetableForm
     Private Sub 복붙알림(msg As String, 성공 As Boolean)
         Try : footerLabel.Text = "  " & msg & "  |  " & DateTime.Now.ToString("HH:mm:ss") : Catch : End Try
         If Not 성공 Then
-            Try : Win.Utils.EduToast.Show(Me, msg, MvMaxWidth) : Catch : End Try
+            Try : Win.Utils.EduToast.Show(Me, msg, 1500) : Catch : End Try
         End If
         복붙로그(If(성공, "OK   ", "SKIP ") & msg)
     End Sub

@@ -420,7 +420,7 @@ Partial Public Class GonghyuForm : Inherits EduXtraForm
         Me.fpGonghyu_Sheet1.Rows.Get(34).Height = 50.0!
         Me.fpGonghyu_Sheet1.Rows.Get(35).BackColor = System.Drawing.Color.FromArgb(CType(CType(242, Byte), Integer), CType(CType(242, Byte), Integer), CType(CType(242, Byte), Integer))
         Me.fpGonghyu_Sheet1.Rows.Get(35).Height = 50.0!
-        Me.fpGonghyu_Sheet1.Rows.Get(ROW_HEIGHT).BackColor = System.Drawing.Color.FromArgb(CType(CType(242, Byte), Integer), CType(CType(242, Byte), Integer), CType(CType(242, Byte), Integer))
+        Me.fpGonghyu_Sheet1.Rows.Get(36).BackColor = System.Drawing.Color.FromArgb(CType(CType(242, Byte), Integer), CType(CType(242, Byte), Integer), CType(CType(242, Byte), Integer))
         Me.fpGonghyu_Sheet1.Rows.Get(36).Height = 50.0!
         Me.fpGonghyu_Sheet1.Rows.Get(37).BackColor = System.Drawing.Color.FromArgb(CType(CType(242, Byte), Integer), CType(CType(242, Byte), Integer), CType(CType(242, Byte), Integer))
         Me.fpGonghyu_Sheet1.Rows.Get(37).Height = 50.0!

@@ -138,7 +138,7 @@ Partial Public Class WeeklyPlanForm
                 Dim 통신들 As New List(Of String)
                 ' Reads 13 rows from the 가정통신 start, taking the first non-empty cell of each. Line
                 ' breaks become LF and blank rows are dropped.
-                For k As Integer = 0 To 12
+                For k As Integer = 0 To GAJEONG_ROWS - 1
                     Dim vl As String = ""
                     For ci2 = 1 To Math.Min(sv.ColumnCount - 1, 12)
                         vl = SafeCellText(sv, fr + FOOT_GAJEONG + k, ci2) : If vl <> "" Then Exit For

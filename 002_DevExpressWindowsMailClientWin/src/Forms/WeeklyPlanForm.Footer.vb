@@ -138,8 +138,7 @@ Namespace Forms
                 If IsShown("가정통신") Then
                     Dim 가정통신 As String = ""
                     Dim _rawLines As New List(Of String)
-                    ' 0 To 12 covers GAJEONG_ROWS (13) rows.
-                    For i As Integer = 0 To 12
+                    For i As Integer = 0 To GAJEONG_ROWS - 1
                         ' Line breaks inside a cell are normalized to LF, so that after the join,
                         ' CRLF separates rows and LF separates lines within a row.
                         _rawLines.Add(SafeCellText(s, fs + FOOT_GAJEONG + i, 1).Replace(vbCrLf, vbLf))
@@ -153,7 +152,7 @@ Namespace Forms
                     ' last row that has text.
                     AdjustGajeongRows(s, fs, 가정통신)
                 Else
-                    For i As Integer = 0 To 12
+                    For i As Integer = 0 To GAJEONG_ROWS - 1
                         s.Rows(fs + FOOT_GAJEONG + i).Height = 0
                     Next
                 End If
@@ -304,7 +303,7 @@ Namespace Forms
             Dim gajeongLines() As String = 가정통신텍스트.Split(New String() {vbCrLf}, StringSplitOptions.None)
             ' Only the first 13 CRLF-separated lines are placed. Anything beyond the last row is
             ' dropped.
-            For i As Integer = 0 To 12
+            For i As Integer = 0 To GAJEONG_ROWS - 1
                 s.Cells(fs + FOOT_GAJEONG + i, 1).Value = If(i < gajeongLines.Length, gajeongLines(i), "")
             Next
             ' 가정통신 높이 조절 (가정통신 표시 중일 때만)
@@ -333,11 +332,11 @@ Namespace Forms
                     If lines(i).Trim() <> "" Then lastNonEmpty = i
                 Next
                 ' 빈 줄이 아닌 마지막 줄 다음 줄까지 보여줌 (최소 4줄)
-                targetCount = Math.Max(4, Math.Min(GAJEONG_ROWS, lastNonEmpty + 2))
+                targetCount = Math.Max(GAJEONG_MIN_ROWS, Math.Min(GAJEONG_ROWS, lastNonEmpty + 2))
 
                 ' Rows from targetCount onward get height 0. Visible is never set to False here,
                 ' so height alone hides them.
-                For i As Integer = 0 To 12
+                For i As Integer = 0 To GAJEONG_ROWS - 1
                     Dim r As Integer = footerStart + FOOT_GAJEONG + i
                     If i < targetCount Then
                         s.Rows(r).Visible = True

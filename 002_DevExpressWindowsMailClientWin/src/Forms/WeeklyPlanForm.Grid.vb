@@ -39,7 +39,7 @@ Partial Public Class WeeklyPlanForm
         ' MaterialRow, MaterialRefRow and FooterStartRow.
         Dim totalRows As Integer = FooterStartRow() + FOOTER_ROWS
         sv.RowCount = totalRows
-        sv.ColumnCount = 6
+        sv.ColumnCount = TOTAL_COLS
         sv.FrozenColumnCount = 1
         ' ★ 헤더행(0)만 Freeze → 행사(1)~마지막 행까지 자유롭게 스크롤
         sv.FrozenRowCount = 1
@@ -337,8 +337,7 @@ Partial Public Class WeeklyPlanForm
         '  - 열 0은 13행 span으로 "가정통신" 제목 배치
         '  - 각 행의 열 1~5는 span된 내용 행
         Dim rGajeong As Integer = startRow + FOOT_GAJEONG
-        ' The title spans GAJEONG_ROWS rows. The loop below writes rows 0 To 12, so both must stay
-        ' at 13 together.
+        ' The title spans GAJEONG_ROWS rows, as many as the loop below writes.
         s.AddSpanCell(rGajeong, 0, GAJEONG_ROWS, 1)
         s.Cells(rGajeong, 0).Value = "가정통신"
         s.Cells(rGajeong, 0).Font = New Font("맑은 고딕", 9, FontStyle.Bold)
@@ -351,7 +350,7 @@ Partial Public Class WeeklyPlanForm
         '  가정통신 컨텐츠 셀에 명시적 TextCellType 설정 → WordWrap 확실히 활성화
         Dim gajeongWrapType As New TextCellType()
         gajeongWrapType.WordWrap = True : gajeongWrapType.Multiline = True
-        For i As Integer = 0 To 12
+        For i As Integer = 0 To GAJEONG_ROWS - 1
             Dim rg As Integer = rGajeong + i
             s.AddSpanCell(rg, 1, 1, 5)
             s.Cells(rg, 1).CellType = gajeongWrapType

@@ -339,11 +339,10 @@ Namespace Forms
 
         ''' <summary>
         ''' Period p occupies three rows starting here, for example period 1 is rows 2 to 4 and
-        ''' period 3 is rows 8 to 10. The literals 2 and 3 must stay equal to ROW_PERIOD_START and
-        ''' ROWS_PER_PERIOD.
+        ''' period 3 is rows 8 to 10.
         ''' </summary>
         Private Function PeriodTop(p As Integer) As Integer
-            Return 2 + (p - 1) * 3
+            Return ROW_PERIOD_START + (p - 1) * ROWS_PER_PERIOD
         End Function
 
         ''' <summary>

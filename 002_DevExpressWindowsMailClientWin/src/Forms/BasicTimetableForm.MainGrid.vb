@@ -273,7 +273,7 @@ Namespace Forms
         Private Sub InitMainGrid()
             Dim ws As New SheetView()
             ws.SheetName = "기본시간표"
-            ws.ColumnCount = 7   ' 교시, 월~금, 합계
+            ws.ColumnCount = MAIN_COLS   ' 교시, 월~금, 합계
             ws.RowCount = MAIN_ROWS
 
             ' ── 기본 스타일 ─────────────────────────────
@@ -310,7 +310,7 @@ Namespace Forms
             ' ── 행 높이 ─────────────────────────────
             ws.Rows(0).Height = 30   ' 머리 행
             Dim r As Integer
-            For r = 1 To 8
+            For r = ROW_FIRST To ROW_LAST
                 ws.Rows(r).Height = 46
             Next
             ws.Rows(MAIN_ROWS - 1).Height = 36

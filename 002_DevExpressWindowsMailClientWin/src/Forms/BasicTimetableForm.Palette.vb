@@ -26,7 +26,7 @@ Partial Public Class BasicTimetableForm
     Private Sub InitMain2Grid()
         Dim sv As New SheetView()
         sv.SheetName = "기본시간표2"
-        sv.ColumnCount = 7
+        sv.ColumnCount = MAIN_COLS
         sv.RowCount = MAIN_ROWS
         sv.DefaultStyle.Font = New Font("맑은 고딕", 10)
         sv.DefaultStyle.HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
@@ -53,10 +53,10 @@ Partial Public Class BasicTimetableForm
 
         ' 행 높이 — 첫 행(요일) 30px, 데이터 행 46px, 합계 행 36px
         sv.Rows(0).Height = 30
-        For r As Integer = 1 To 8
+        For r As Integer = ROW_FIRST To ROW_LAST
             sv.Rows(r).Height = 46
         Next
-        sv.Rows(9).Height = 36  ' 합계 행 높이
+        sv.Rows(ROW_TOTAL).Height = 36  ' 합계 행 높이
 
         SetGridColumnWidths(sv, GridAvailWidth())
 

@@ -685,7 +685,7 @@ Namespace Forms
             If Not 창보임() Then
                 ' 숨김 10분 경과 + 푸시연결이면 연결을 끊어 부하 절감(복귀 시 창상태확인에서 절전해제()로 재연결).
                 If Not _절전중 AndAlso transport IsNot Nothing AndAlso transport.IsPush AndAlso
-                   _숨김시각Utc <> Nothing AndAlso (DateTime.UtcNow - _숨김시각Utc).TotalMilliseconds >= 600000 Then
+                   _숨김시각Utc <> Nothing AndAlso (DateTime.UtcNow - _숨김시각Utc).TotalMilliseconds >= 절전대기MS Then
                     Try : transport.Shutdown() : Catch : End Try
                     ' The sleep flag is set even when Shutdown throws, so the hidden poll switches
                     ' to the sleep interval either way.

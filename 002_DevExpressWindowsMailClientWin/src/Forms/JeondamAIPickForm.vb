@@ -178,8 +178,8 @@ Partial Public Class JeondamAIPickForm
             sv.ColumnHeader.Cells(0, j).RowSpan = 2
             sv.ColumnHeader.Cells(0, j).Text = 묶음(j)
         Next
-        sv.ColumnHeader.Cells(0, 7).ColumnSpan = 6
-        sv.ColumnHeader.Cells(0, 7).Text = "다시 배정할 학년"
+        sv.ColumnHeader.Cells(0, COL_G1).ColumnSpan = 6
+        sv.ColumnHeader.Cells(0, COL_G1).Text = "다시 배정할 학년"
         For g = 1 To 6
             sv.ColumnHeader.Cells(1, COL_G1 + g - 1).Text = CStr(g) & ""
         Next
@@ -187,13 +187,13 @@ Partial Public Class JeondamAIPickForm
         sv.ColumnHeader.DefaultStyle.BackColor = Color.FromArgb(234, 241, 249)
         sv.ColumnHeader.DefaultStyle.ForeColor = Color.FromArgb(29, 78, 134)
 
-        sv.Columns(0).Width = 56.0
-        sv.Columns(1).Width = 122.0
-        sv.Columns(2).Width = 344.0
-        sv.Columns(3).Width = 78.0
-        sv.Columns(4).Width = 340.0
-        sv.Columns(5).Width = 88.0
-        sv.Columns(6).Width = 178.0
+        sv.Columns(COL_PICK).Width = 56.0
+        sv.Columns(COL_ID).Width = 122.0
+        sv.Columns(COL_NOW).Width = 344.0
+        sv.Columns(COL_NOWTIME).Width = 78.0
+        sv.Columns(COL_RESULT).Width = 340.0
+        sv.Columns(COL_TGT).Width = 88.0
+        sv.Columns(COL_SUBJ).Width = 178.0
         For g = 1 To 6
             sv.Columns(COL_G1 + g - 1).Width = 41.0
         Next

@@ -6,7 +6,7 @@ Imports DevExpress.WindowsMailClient.Win.Utils
 
 Public Class RosterSheet
     Private ReadOnly _rows As New List(Of String())
-    Private ReadOnly _header(0 To 16) As String
+    Private ReadOnly _header(0 To MAX_COLS) As String
     Private Const MAX_COLS As Integer = 16
 
     Private _row As Integer, _col As Integer, _action As Integer

@@ -128,7 +128,7 @@ Partial Public Class JeondamTeacherPoolForm
             If midBar Is Nothing Then Return
             Dim by As Integer = 10
             ' ── 왼쪽: 버튼 ───────────────────────────────────
-            Dim x As Integer = COL_ROOM
+            Dim x As Integer = 12
             If btnRoster IsNot Nothing Then btnRoster.SetBounds(x, by, 216, 40) : x += 230
 
             ' 안 1~3
@@ -159,9 +159,9 @@ Partial Public Class JeondamTeacherPoolForm
 
             ' ── 우측: 저장 / 초기화 ───────────────────
             If btnSave IsNot Nothing Then btnSave.SetBounds(midBar.ClientSize.Width - 128 - 14, by, 128, 40)
-            ' Reset sits just left of Save with a COL_ROOM (12 px) gap. For example, at width 1200
+            ' Reset sits just left of Save with a 12 px gap. For example, at width 1200
             ' Save starts at 1058 and Reset spans 950 to 1046.
-            If btnReset207 IsNot Nothing Then btnReset207.SetBounds(midBar.ClientSize.Width - 128 - 14 - 96 - COL_ROOM, by, 96, 40)
+            If btnReset207 IsNot Nothing Then btnReset207.SetBounds(midBar.ClientSize.Width - 128 - 14 - 96 - 12, by, 96, 40)
         Catch
         End Try
     End Sub

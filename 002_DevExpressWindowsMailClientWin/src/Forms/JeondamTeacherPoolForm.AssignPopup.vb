@@ -158,12 +158,12 @@ Namespace Forms
                         {"makeTime", stamp}})
                 Next
                 If rows.Count = 0 Then Return
-                ' 비교과 자리 이름표가 있으면 COL_AVG 번호로 함께 올린다.
+                ' 비교과 자리 이름표가 있으면 80번으로 함께 올린다.
                 If _비교과자리 IsNot Nothing AndAlso _비교과자리.이름표글 <> "" Then
-                    ' The label text travels as an extra row whose num is COL_AVG (80), so it
-                    ' shares the key space with bundle numbers.
+                    ' The label text travels as an extra row whose num is 80, so it shares the
+                    ' key space with bundle numbers.
                     rows.Add(New Dictionary(Of String, String) From {
-                        {"num", COL_AVG.ToString()},
+                        {"num", 80.ToString()},
                         {"sisu", _비교과자리.이름표글},
                         {"makeName", AppSettings.외부아이디()},
                         {"makeTime", stamp}})

@@ -124,7 +124,7 @@ Partial Public Class JeondamTeacherPoolForm
         btnWeeklyAlloc.FlatStyle = FlatStyle.Flat
         btnWeeklyAlloc.Font = New Font("맑은 고딕", 10.5F, FontStyle.Bold)
         btnWeeklyAlloc.ForeColor = Color.White
-        btnWeeklyAlloc.Location = New Point(904, COL_DESC)
+        btnWeeklyAlloc.Location = New Point(904, 22)
         btnWeeklyAlloc.Name = "btnWeeklyAlloc"
         btnWeeklyAlloc.Size = New Size(252, 40)
         btnWeeklyAlloc.TabIndex = 3
@@ -158,7 +158,7 @@ Partial Public Class JeondamTeacherPoolForm
         ' 
         fpTeacher_Sheet1.Reset()
         fpTeacher_Sheet1.SheetName = "Sheet1"
-        fpTeacher_Sheet1.RowCount = COL_DIFF
+        fpTeacher_Sheet1.RowCount = 21
         fpTeacher_Sheet1.ColumnCount = 17
         fpTeacher_Sheet1.FrozenRowCount = 1
         fpTeacher_Sheet1.ColumnHeader.Visible = False
@@ -201,7 +201,7 @@ Partial Public Class JeondamTeacherPoolForm
         ' 
         lblStatus.Font = New Font("맑은 고딕", 9.5F)
         lblStatus.ForeColor = Color.FromArgb(100, 112, 124)
-        lblStatus.Location = New Point(COL_DESC, 0)
+        lblStatus.Location = New Point(22, 0)
         lblStatus.Name = "lblStatus"
         lblStatus.Size = New Size(700, 58)
         lblStatus.TabIndex = 0
@@ -228,7 +228,7 @@ Partial Public Class JeondamTeacherPoolForm
         btnLastYear.FlatStyle = FlatStyle.Flat
         btnLastYear.Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold)
         btnLastYear.ForeColor = Color.White
-        btnLastYear.Location = New Point(COL_ROOM, 10)
+        btnLastYear.Location = New Point(12, 10)
         btnLastYear.Name = "btnLastYear"
         btnLastYear.Size = New Size(170, 40)
         btnLastYear.TabIndex = 2
@@ -296,7 +296,7 @@ Partial Public Class JeondamTeacherPoolForm
         btnBasicTime.FlatStyle = FlatStyle.Flat
         btnBasicTime.Font = New Font("맑은 고딕", 10.5F, FontStyle.Bold)
         btnBasicTime.ForeColor = Color.White
-        btnBasicTime.Location = New Point(664, COL_DESC)
+        btnBasicTime.Location = New Point(664, 22)
         btnBasicTime.Name = "btnBasicTime"
         btnBasicTime.Size = New Size(232, 40)
         btnBasicTime.TabIndex = 4

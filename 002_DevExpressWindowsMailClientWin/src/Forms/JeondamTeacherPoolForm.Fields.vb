@@ -9,8 +9,8 @@ Partial Public Class JeondamTeacherPoolForm
     Private ReadOnly _방배정 As Dictionary(Of String, String) = New Dictionary(Of String, String)(StringComparer.Ordinal)
     Private _방목록신원 As String = CStr(True)
     Private ReadOnly _방용량 As Dictionary(Of String, Integer) = New Dictionary(Of String, Integer)(StringComparer.Ordinal)
-    Private _슬롯첫행 As Integer() = New Integer(COL_DIFF - 1) {}
-    Private _슬롯줄수 As Integer() = New Integer(COL_DIFF - 1) {}
+    Private _슬롯첫행 As Integer() = New Integer(20) {}
+    Private _슬롯줄수 As Integer() = New Integer(20) {}
     Private ReadOnly _행슬롯 As Dictionary(Of Integer, Integer) = New Dictionary(Of Integer, Integer)()
     Private ReadOnly _걸러진방 As List(Of String) = New List(Of String)()
     Private ReadOnly _비교과sisu As Dictionary(Of Integer, String()) = New Dictionary(Of Integer, String())()

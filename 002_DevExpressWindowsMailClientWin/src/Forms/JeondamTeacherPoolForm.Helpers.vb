@@ -156,16 +156,16 @@ Namespace Forms
             Public Callback As UiCallback
 
             Friend Sub ApplyRoundedRegion()
-                ' Both width and height must exceed COL_ROOM, which is used as the corner arc
-                ' diameter. Otherwise the current Region is kept.
-                If TargetForm.Width <= COL_ROOM OrElse Not (TargetForm.Height > COL_ROOM) Then Return
+                ' Both width and height must exceed the 12 px corner arc diameter. Otherwise the
+                ' current Region is kept.
+                If TargetForm.Width <= 12 OrElse Not (TargetForm.Height > 12) Then Return
                 Dim shape As New GraphicsPath()
-                shape.AddArc(0, 0, COL_ROOM, COL_ROOM, 180.0F, 90.0F)
+                shape.AddArc(0, 0, 12, 12, 180.0F, 90.0F)
                 ' The -1 keeps the right and bottom arcs inside the form. Without it they would
                 ' sit one pixel past the last column or row and clip the edge.
-                shape.AddArc(TargetForm.Width - COL_ROOM - 1, 0, COL_ROOM, COL_ROOM, 270.0F, 90.0F)
-                shape.AddArc(TargetForm.Width - COL_ROOM - 1, TargetForm.Height - COL_ROOM - 1, COL_ROOM, COL_ROOM, 0.0F, 90.0F)
-                shape.AddArc(0, TargetForm.Height - COL_ROOM - 1, COL_ROOM, COL_ROOM, 90.0F, 90.0F)
+                shape.AddArc(TargetForm.Width - 12 - 1, 0, 12, 12, 270.0F, 90.0F)
+                shape.AddArc(TargetForm.Width - 12 - 1, TargetForm.Height - 12 - 1, 12, 12, 0.0F, 90.0F)
+                shape.AddArc(0, TargetForm.Height - 12 - 1, 12, 12, 90.0F, 90.0F)
                 shape.CloseFigure()
                 TargetForm.Region = New Region(shape)
             End Sub
@@ -180,7 +180,7 @@ Namespace Forms
 
             Friend Sub PaintBorder(s2 As Object, pe As PaintEventArgs)
                 pe.Graphics.SmoothingMode = SmoothingMode.AntiAlias
-                Using borderPen As New Pen(Color.FromArgb(COL_DESC, 66, 105), 3.0F)
+                Using borderPen As New Pen(Color.FromArgb(22, 66, 105), 3.0F)
                     ' A 3-pixel pen is centred on the path. Drawing from (1,1) with size −3 puts
                     ' the stroke at 0–2 on the left and top, and ends it on the last pixel on the
                     ' right and bottom, so it stays inside the client area.
@@ -513,7 +513,7 @@ Namespace Forms
                                                     End Select
                                                     g.DrawString(title, titleFont, titleBrush, CSng(x), 0.0F)
                                                     Using headerBrush As New SolidBrush(If(active, Color.FromArgb(47, 111, 180), Color.FromArgb(150, 165, 180)))
-                                                        g.FillRectangle(headerBrush, x, COL_DESC, colWidth, 28)
+                                                        g.FillRectangle(headerBrush, x, 22, colWidth, 28)
                                                     End Using
                                                     g.DrawString(If(groupIndex = 0, "전체 학급수", "3~6학년 학급수"), headerFont, whiteBrush, CSng(x + 14), 28.0F)
                                                     g.DrawString("전담 수", headerFont, whiteBrush, CSng(x + 170), 28.0F)

@@ -61,9 +61,7 @@ Namespace Forms
                                                     gr.DrawString(who, If(idx = 0, boldFont, bodyFont), textBrush, 14.0F, top + 8)
                                                     gr.DrawString(whenText, If(idx = 0, boldFont, bodyFont), textBrush, 240.0F, top + 8)
                                                     If idx = 0 Then
-                                                        ' COL_DIFF is used as the red component, so it must
-                                                        ' stay within 0 to 255 or Color.FromArgb throws.
-                                                        Using lastBrush As New SolidBrush(Color.FromArgb(COL_DIFF, 115, 71))
+                                                        Using lastBrush As New SolidBrush(Color.FromArgb(21, 115, 71))
                                                             gr.DrawString("마지막", headerFont, lastBrush, 400.0F, top + 9)
                                                         End Using
                                                     End If

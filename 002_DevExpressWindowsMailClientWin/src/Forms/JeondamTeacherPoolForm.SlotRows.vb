@@ -620,7 +620,7 @@ Namespace Forms
                     ' shows "딱맞음".
                     s.Cells(첫행, COL_DIFF).Value = If(차이 = 0, "딱맞음", If(차이 > 0, "+" & CStr(차이), 차이.ToString()))
 
-                    s.Cells(첫행, COL_DIFF).ForeColor = If(차이 = 0, Color.FromArgb(COL_DIFF, 115, 71), If(차이 > 0, Color.FromArgb(192, 57, 43), Color.FromArgb(47, 111, 180)))
+                    s.Cells(첫행, COL_DIFF).ForeColor = If(차이 = 0, Color.FromArgb(21, 115, 71), If(차이 > 0, Color.FromArgb(192, 57, 43), Color.FromArgb(47, 111, 180)))
                 End If
 
             Next

@@ -162,7 +162,7 @@ Namespace Forms
             End Try
 
             '' 이전에 수행된 병합 제거
-            Dim 병합열 As Integer() = New Integer() {0, 1, 2, 3, COL_BASIS, 20, COL_DIFF, COL_DESC, COL_GRAND, 81, COL_AVG}
+            Dim 병합열 As Integer() = New Integer() {0, 1, 2, 3, COL_BASIS, COL_TIME, COL_DIFF, COL_DESC, COL_GRAND, 81, COL_AVG}
             ' Old spans are removed before rows are shown or hidden and then re-added with the new
             ' row count, so a slot that lost teachers doesn't keep a span covering rows that are
             ' now hidden.

@@ -177,10 +177,10 @@ Partial Public Class JeondamTeacherPoolForm
             sheet.Cells(슬롯첫행(q), COL_BASIS).ForeColor = Color.FromArgb(70, 90, 110)
 
             ' 주당시간
-            sheet.Cells(슬롯첫행(q), 20).HorizontalAlignment = CellHorizontalAlignment.Center
-            sheet.Cells(슬롯첫행(q), 20).Locked = True
-            sheet.Cells(슬롯첫행(q), 20).BackColor = clrSeqBg
-            sheet.Cells(슬롯첫행(q), 20).ForeColor = Color.FromArgb(33, 97, 140)
+            sheet.Cells(슬롯첫행(q), COL_TIME).HorizontalAlignment = CellHorizontalAlignment.Center
+            sheet.Cells(슬롯첫행(q), COL_TIME).Locked = True
+            sheet.Cells(슬롯첫행(q), COL_TIME).BackColor = clrSeqBg
+            sheet.Cells(슬롯첫행(q), COL_TIME).ForeColor = Color.FromArgb(33, 97, 140)
 
             ' 목표대비
             sheet.Cells(슬롯첫행(q), COL_DIFF).HorizontalAlignment = CellHorizontalAlignment.Center

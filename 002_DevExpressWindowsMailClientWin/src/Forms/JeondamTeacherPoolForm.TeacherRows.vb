@@ -36,7 +36,7 @@ Partial Public Class JeondamTeacherPoolForm
                 sh.Cells(슬롯첫행(i), c).Value = False
             Next
             sh.Cells(슬롯첫행(i), COL_BASIS).Value = Nothing
-            sh.Cells(슬롯첫행(i), 20).Value = Nothing
+            sh.Cells(슬롯첫행(i), COL_TIME).Value = Nothing
             sh.Cells(슬롯첫행(i), COL_DIFF).Value = Nothing
             sh.Cells(슬롯첫행(i), COL_DESC).Value = Nothing
             Try

@@ -253,7 +253,7 @@ Partial Public Class StartForm
         Me.btnRegister.FlatStyle   = System.Windows.Forms.FlatStyle.Flat
         Me.btnRegister.Font        = New System.Drawing.Font("맑은 고딕", 10.0!, System.Drawing.FontStyle.Bold)
         Me.btnRegister.ForeColor   = System.Drawing.Color.FromArgb(CType(CType(41, Byte), Integer), CType(CType(123, Byte), Integer), CType(CType(188, Byte), Integer))
-        Me.btnRegister.Location    = New System.Drawing.Point(WM_NCLBUTTONDOWN, 374)
+        Me.btnRegister.Location    = New System.Drawing.Point(161, 374)
         Me.btnRegister.Name        = "btnRegister"
         Me.btnRegister.Size        = New System.Drawing.Size(120, 28)
         Me.btnRegister.TabIndex    = 4

@@ -540,7 +540,7 @@ Partial Public Class FixedTimeManagerForm
         If _view.Count = 0 Then
             sh.RowCount = 2
             ' Spans columns 1 through 8 (학기 to 순번), leaving out the hidden 학년 and 코드 columns.
-            sh.AddSpanCell(1, 1, 1, 8)
+            sh.AddSpanCell(1, C_학기, 1, 8)
             sh.Cells(1, C_학기).Value = If(_all Is Nothing OrElse _all.Rows.Count = 0, _
                 "(고정된 시간이 없습니다)", "(고른 교과에 고정된 시간이 없습니다)")
             sh.Cells(1, C_학기).ForeColor = Color.FromArgb(120, 130, 140)

@@ -325,7 +325,7 @@ Namespace Forms
                     For s As Integer = st To en
                         ' Periods outside 1..8 are dropped. When events overlap, the later one in
                         ' the list takes the period.
-                        If s >= 1 AndAlso s <= 8 Then byP(s) = New Object() {s, lbl, "bigyo"}
+                        If s >= 1 AndAlso s <= MAX_PERIOD Then byP(s) = New Object() {s, lbl, "bigyo"}
                     Next
                 Next
             Catch
@@ -432,7 +432,7 @@ Namespace Forms
                         Dim timeNo As Integer = DigitsToInt(If(pr.ContainsKey("time"), pr("time"), ""), -1)
                         ' Day and time are zero-based. Rows with a missing field, a day outside
                         ' Monday to Friday, or a period past the 8th are dropped.
-                        If dayNo < 0 OrElse dayNo > 4 OrElse timeNo < 0 OrElse timeNo >= 8 Then Continue For
+                        If dayNo < 0 OrElse dayNo > 4 OrElse timeNo < 0 OrElse timeNo >= MAX_PERIOD Then Continue For
                         Dim subj As String = If(pr.ContainsKey("subject"), pr("subject"), "").Trim()
                         If subj = "" Then Continue For
                         Dim gNo As Integer = DigitsToInt(If(pr.ContainsKey("grade"), pr("grade"), ""), 0)

@@ -22,7 +22,7 @@ Partial Public Class SchoolAllTimetableForm
             Dim arr As String() = Nothing
             If extraTeacherWeek.TryGetValue(key, wk) AndAlso wk.TryGetValue(d, arr) AndAlso arr IsNot Nothing Then
                 ' Only the first 8 array slots are read. Slot j is period j + 1.
-                For j As Integer = 0 To Math.Min(8, arr.Length) - 1     ' 1~8교시
+                For j As Integer = 0 To Math.Min(MAX_PERIOD, arr.Length) - 1     ' 1~8교시
                     Dim nm As String = If(arr(j), "").Trim()
                     If nm <> "" Then list.Add({j + 1, nm, "jeondam"})
                 Next
@@ -45,7 +45,7 @@ Partial Public Class SchoolAllTimetableForm
                         Dim sR As Integer = CInt(x(1)), eR As Integer = CInt(x(2)), nm As String = CStr(x(3))
                         For p As Integer = sR To eR
                             ' Periods outside 1–8 are skipped. If sR > eR, nothing is added.
-                            If p >= 1 AndAlso p <= 8 Then list.Add({p, nm, "bigyo"})
+                            If p >= 1 AndAlso p <= MAX_PERIOD Then list.Add({p, nm, "bigyo"})
                         Next
                     Next
                 End If

@@ -144,9 +144,9 @@ Partial Public Class YearTimetableForm
                 If rn = 0 Then Continue Do
                 If cells Is Nothing Then Continue Do
 
-                ' 통합: CW_통합 = 적용 여부, 29번 칸 = 창체 영역
+                ' 통합: 19번 칸 = 적용 여부, 29번 칸 = 창체 영역
                 If code = "통" Then
-                    Dim cw통합 As String = If(cells.Length > CW_통합, If(cells(CW_통합), "").Trim(), "")
+                    Dim cw통합 As String = If(cells.Length > 19, If(cells(19), "").Trim(), "")
                     ' "미적용" stops parsing, but the areas already collected are kept.
                     If cw통합 = "미적용" Then Exit Do
                     Dim cw As String = If(cells.Length > 29, If(cells(29), "").Trim(), "")

@@ -258,7 +258,7 @@ Partial Public Class YearTimetableForm
                 Dim lblR As Label = createLb.Invoke("관련영역" & CStr(ri + 1) & ":", py)
                 Dim cbR As New ComboBox With {.Location = New Point(105, py), .Size = New Size(370, 25),
                                               .DropDownStyle = ComboBoxStyle.DropDown, .Font = New Font("맑은 고딕", 10.0F),
-                                              .MaxDropDownItems = CW_학자시간}
+                                              .MaxDropDownItems = 20}
                 cbR.Items.AddRange(relatedItems.ToArray())
                 Dim curR As String = ""
                 ' A missing column leaves the value empty instead of aborting the popup.

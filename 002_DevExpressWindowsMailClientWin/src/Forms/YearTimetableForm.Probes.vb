@@ -321,8 +321,8 @@ Partial Public Class YearTimetableForm
             Next
             ' 자료행(2) 월~화 쪽 테두리
             sb.AppendLine("--- 자료행(" & 2 & ") 월~화 테두리 ---")
-            ' Data-row borders are dumped for columns 8 through CW_통합 (19).
-            For i As Integer = 8 To Math.Min(CW_통합, sheet.ColumnCount - 1)
+            ' Data-row borders are dumped for columns 8 through 19.
+            For i As Integer = 8 To Math.Min(19, sheet.ColumnCount - 1)
                 Dim bd As String = "-"
                 Try
                     Dim bx = TryCast(sheet.Cells(2, i).Border, ComplexBorder)

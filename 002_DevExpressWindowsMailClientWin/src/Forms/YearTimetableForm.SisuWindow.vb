@@ -217,9 +217,8 @@ Namespace Forms
                         Next
                         For r = 0 To Math.Min(3, sheet.RowCount - 1)
                             Dim line As New System.Text.StringBuilder("  r" & r & ": ")
-                            ' Columns 0 to CW_슬 inclusive are written, which is 12 columns while
-                            ' CW_슬 is 11.
-                            For c = 0 To Math.Min(CW_슬, sheet.ColumnCount - 1)
+                            ' The first 12 columns (0 to 11) are written.
+                            For c = 0 To Math.Min(11, sheet.ColumnCount - 1)
                                 line.Append("[" & SafeGetText(sheet, r, c) & "]")
                             Next
                             sb.AppendLine(line.ToString())

@@ -1353,7 +1353,7 @@ Public Class DataShareDownloadForm
     ''' 38).
     ''' </summary>
     Private Function AddGradHeader(x As Integer, y As Integer, w As Integer, title As String, subtitle As String, c As Color) As Integer
-        Dim hh = BTN_H
+        Dim hh = 38
         Dim strip As New Panel() With {.Size = New Size(w, hh), .Location = New Point(x, y), .BackColor = c}
         Dim c2 As Color = ControlPaint.Dark(c, 0.1F)
         AddHandler strip.Paint, Sub(s, e)

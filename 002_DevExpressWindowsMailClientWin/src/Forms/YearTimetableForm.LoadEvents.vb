@@ -82,8 +82,8 @@ Namespace Forms
 
                         Dim startCol As Integer
                         Select Case dIdx
-                            Case 0 : startCol = 8    ' 월 1교시
-                            Case 1 : startCol = 18   ' 화 1교시
+                            Case 0 : startCol = COL_MON  ' 월 1교시
+                            Case 1 : startCol = COL_TUE  ' 화 1교시
                             Case 2 : startCol = COL_WED  ' 수 1교시
                             Case 3 : startCol = COL_THU  ' 목 1교시
                             Case 4 : startCol = COL_FRI  ' 금 1교시
@@ -553,7 +553,7 @@ Namespace Forms
             For c As Integer = 8 To 67
                 s.Columns(c).Width = 30
             Next
-            s.Columns(98).Width = 80    ' 비고
+            s.Columns(COL_BIGO).Width = 80    ' 비고
 
             ' 행 높이 조절
             s.Rows(0).Height = 10

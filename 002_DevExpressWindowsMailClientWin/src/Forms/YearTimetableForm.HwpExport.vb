@@ -450,9 +450,9 @@ Namespace Forms
             Dim sh As SheetView = fpHoursSummary.ActiveSheet
             If sh Is Nothing Then Return out
             Dim colMap As New Dictionary(Of String, Integer)
-            colMap.Add("국어", 0) : colMap.Add("사회", 1) : colMap.Add("도덕", 2) : colMap.Add("수학", 3)
-            colMap.Add("과학", 4) : colMap.Add("실과", 5) : colMap.Add("체육", 6) : colMap.Add("음악", 7)
-            colMap.Add("미술", 8) : colMap.Add("영어", 9) : colMap.Add("바생", 10)
+            colMap.Add("국어", CW_국) : colMap.Add("사회", CW_사) : colMap.Add("도덕", CW_도) : colMap.Add("수학", CW_수)
+            colMap.Add("과학", CW_과) : colMap.Add("실과", CW_실) : colMap.Add("체육", CW_체) : colMap.Add("음악", CW_음)
+            colMap.Add("미술", CW_미) : colMap.Add("영어", CW_영) : colMap.Add("바생", CW_바)
             colMap.Add("슬생", CW_슬) : colMap.Add("즐생", CW_즐) : colMap.Add("학자", CW_학자)
             colMap.Add("통합", CW_통합) : colMap.Add("총계", CW_계)
             ' Row 0 holds the subject names used as column headers, so data starts at row 1.

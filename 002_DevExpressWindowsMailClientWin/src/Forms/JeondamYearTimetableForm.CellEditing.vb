@@ -50,8 +50,8 @@ Partial Public Class JeondamYearTimetableForm
         Try
             If SpreadView IsNot Nothing AndAlso Not SpreadView.IsDisposed AndAlso SpreadView.EditMode Then Return True
             Dim c As Control = ActiveControl
-            ' The active-control chain is followed at most CW_즐 (12) levels deep.
-            For n = 0 To CW_즐 - 1   ' 안쪽 컨트롤을 최대 CW_즐 단계까지만 따라 들어감
+            ' The active-control chain is followed at most 12 levels deep.
+            For n = 0 To 12 - 1   ' 안쪽 컨트롤을 최대 12 단계까지만 따라 들어감
                 If TypeOf c Is TextBoxBase Then Return True   ' 글씨 입력칸이면 지금 글씨를 쓰고 있는 것
                 Dim cc As ContainerControl = TryCast(c, ContainerControl)   ' 컨테이너가 아니면 더 들어갈 필요 없음
                 If cc Is Nothing Then Exit For
@@ -209,7 +209,7 @@ Partial Public Class JeondamYearTimetableForm
         ' 252.
         Dim palWidth As Integer = totalButtons * 82 + 8 - 2
         ' One row of buttons fits: 4 px top margin, 30 px button, 4 px bottom margin = 38.
-        Dim palHeight As Integer = COL_THU
+        Dim palHeight As Integer = 38
         palettePanel = New Panel()
         palettePanel.Size = New Size(palWidth, palHeight)
         palettePanel.BackColor = Color.White

@@ -592,12 +592,12 @@ Partial Public Class JeondamYearTimetableForm
         Friend Sub LayoutButtons()
             ' The right-side buttons are placed from the panel's right edge, so this must run on
             ' every resize to keep them anchored.
-            RightButton.Location = New System.Drawing.Point(HeaderPanel.Width - RightButton.Width - CW_학자시간, 10)
-            ApplyButton.Location = New System.Drawing.Point(RightButton.Left - ApplyButton.Width - CW_즐, 10)
-            AskAiButton.Location = New System.Drawing.Point(CW_학자시간, 10)
+            RightButton.Location = New System.Drawing.Point(HeaderPanel.Width - RightButton.Width - 20, 10)
+            ApplyButton.Location = New System.Drawing.Point(RightButton.Left - ApplyButton.Width - 12, 10)
+            AskAiButton.Location = New System.Drawing.Point(20, 10)
             ' ExtraButton is optional. It follows AskAiButton when that is visible and otherwise
             ' takes the left margin.
-            If ExtraButton IsNot Nothing Then ExtraButton.Location = New System.Drawing.Point(If(AskAiButton.Visible, AskAiButton.Right + CW_즐, CW_학자시간), 10)
+            If ExtraButton IsNot Nothing Then ExtraButton.Location = New System.Drawing.Point(If(AskAiButton.Visible, AskAiButton.Right + 12, 20), 10)
         End Sub
 
         Friend Sub OnCheckChanged(sender As Object, e As EventArgs)

@@ -108,7 +108,7 @@ Partial Public Class JeondamYearTimetableForm
 
                 ' --- 타이틀바 ---
                 Dim titleBar As New Panel With {.Dock = DockStyle.Top, .Height = 40, .BackColor = AppSettings.ClrEventFg, .Cursor = Cursors.SizeAll}
-                Dim lblTitle As New Label With {.Text = CStr(grade) & "학년 행사 수정", .Font = New Font("맑은 고딕", 12.0F, FontStyle.Bold), .ForeColor = Color.White, .Location = New Point(CW_즐, 7), .AutoSize = True, .Cursor = Cursors.SizeAll}
+                Dim lblTitle As New Label With {.Text = CStr(grade) & "학년 행사 수정", .Font = New Font("맑은 고딕", 12.0F, FontStyle.Bold), .ForeColor = Color.White, .Location = New Point(12, 7), .AutoSize = True, .Cursor = Cursors.SizeAll}
                 titleBar.Controls.Add(lblTitle)
                 AddHandler titleBar.MouseDown, Sub(s, ev)
                                                    If ev.Button = MouseButtons.Left Then _dlgDragStart = ev.Location
@@ -154,19 +154,19 @@ Partial Public Class JeondamYearTimetableForm
                 Const rowGap As Integer = 35
 
                 ' 날짜
-                Dim lblDate As New Label With {.Text = "날짜:  " & cellInfo.DateStr, .Location = New Point(CW_학자시간, curY), .AutoSize = True, .Font = New Font("맑은 고딕", 10.0F, FontStyle.Bold)}
+                Dim lblDate As New Label With {.Text = "날짜:  " & cellInfo.DateStr, .Location = New Point(20, curY), .AutoSize = True, .Font = New Font("맑은 고딕", 10.0F, FontStyle.Bold)}
                 dlg.Controls.Add(lblDate)
                 curY += rowGap
 
                 ' 행사명
-                Dim lblTitle2 As New Label With {.Text = "행사명:", .Location = New Point(CW_학자시간, curY + 3), .AutoSize = True}
+                Dim lblTitle2 As New Label With {.Text = "행사명:", .Location = New Point(20, curY + 3), .AutoSize = True}
                 Dim txtTitle As New TextBox With {.Text = targetRow("행사명").ToString(), .Location = New Point(105, curY), .Size = New Size(370, 25)}
                 dlg.Controls.Add(lblTitle2)
                 dlg.Controls.Add(txtTitle)
                 curY += rowGap
 
                 ' 적용과목
-                Dim lblSubject As New Label With {.Text = "적용과목:", .Location = New Point(CW_학자시간, curY + 3), .AutoSize = True}
+                Dim lblSubject As New Label With {.Text = "적용과목:", .Location = New Point(20, curY + 3), .AutoSize = True}
 
                 Dim cboSubject As New ComboBox With {
                     .Location = New Point(105, curY),
@@ -184,7 +184,7 @@ Partial Public Class JeondamYearTimetableForm
                 curY += rowGap
 
                 ' 영역 (자율/동아리/진로)
-                Dim lblArea As New Label With {.Text = "영역:", .Location = New Point(CW_학자시간, curY + 3), .AutoSize = True}
+                Dim lblArea As New Label With {.Text = "영역:", .Location = New Point(20, curY + 3), .AutoSize = True}
                 Dim cboArea As New ComboBox With {
                     .Location = New Point(105, curY),
                     .Size = New Size(200, 25),
@@ -233,7 +233,7 @@ Partial Public Class JeondamYearTimetableForm
 
                 For qi As Integer = 0 To 2
                     Dim qFieldName As String = "관련영역" & CStr(qi + 1)
-                    _qLabels(qi) = New Label With {.Text = "관련영역" & CStr(qi + 1) & ":", .Location = New Point(CW_학자시간, curY + 3), .AutoSize = True}
+                    _qLabels(qi) = New Label With {.Text = "관련영역" & CStr(qi + 1) & ":", .Location = New Point(20, curY + 3), .AutoSize = True}
                     ' DropDown style lets staff type an area that is not in the list.
                     Dim cboQ As New ComboBox With {.Location = New Point(105, curY), .Size = New Size(370, 25), .DropDownStyle = ComboBoxStyle.DropDown, .Font = New Font("맑은 고딕", 10.0F)}
                     cboQ.Items.AddRange(questionAreas.ToArray())
@@ -278,7 +278,7 @@ Partial Public Class JeondamYearTimetableForm
                                           Return n & "교시"
                                       End If
                                   End Function
-                Dim lblTime As New Label With {.Text = "시간:", .Location = New Point(CW_학자시간, curY + 3), .AutoSize = True}
+                Dim lblTime As New Label With {.Text = "시간:", .Location = New Point(20, curY + 3), .AutoSize = True}
                 Dim lblStart As New Label With {.Text = PeriodLabel(targetRow("시작시간").ToString()), .Location = New Point(105, curY + 3), .AutoSize = True, .Font = New Font("맑은 고딕", 10.0F)}
                 Dim lblWave As New Label With {.Text = "~", .Location = New Point(180, curY + 3), .AutoSize = True}
                 Dim lblEnd As New Label With {.Text = PeriodLabel(targetRow("종료시간").ToString()), .Location = New Point(200, curY + 3), .AutoSize = True, .Font = New Font("맑은 고딕", 10.0F)}
@@ -294,7 +294,7 @@ Partial Public Class JeondamYearTimetableForm
                 Next
 
                 ' 학습주제
-                Dim lblTopic As New Label With {.Text = "학습주제:", .Location = New Point(CW_학자시간, curY + 3), .AutoSize = True}
+                Dim lblTopic As New Label With {.Text = "학습주제:", .Location = New Point(20, curY + 3), .AutoSize = True}
                 Dim txtTopic As New TextBox With {.Text = targetRow("학습주제").ToString(), .Location = New Point(105, curY), .Size = New Size(370, 25)}
                 dlg.Controls.Add(lblTopic)
                 dlg.Controls.Add(txtTopic)
@@ -305,7 +305,7 @@ Partial Public Class JeondamYearTimetableForm
                 _allDlgControls.Add(Tuple.Create(CType(txtTopic, Control), txtTopic.Top))
 
                 ' 비고
-                Dim lblNote As New Label With {.Text = "비고:", .Location = New Point(CW_학자시간, curY + 3), .AutoSize = True}
+                Dim lblNote As New Label With {.Text = "비고:", .Location = New Point(20, curY + 3), .AutoSize = True}
                 Dim txtNote As New TextBox
                 Try
                     txtNote.Text = targetRow("비고").ToString()
@@ -323,7 +323,7 @@ Partial Public Class JeondamYearTimetableForm
                 _allDlgControls.Add(Tuple.Create(CType(txtNote, Control), txtNote.Top))
 
                 ' 저장 버튼
-                Dim btnSave As New Button With {.Text = "저  장", .Size = New Size(110, COL_THU), .Location = New Point(dlgWidth \ 2 - 120, curY), .FlatStyle = FlatStyle.Flat, .BackColor = AppSettings.ClrSaveBg, .ForeColor = Color.White, .Font = New Font("맑은 고딕", 10.0F, FontStyle.Bold), .Cursor = Cursors.Hand, .TextAlign = ContentAlignment.MiddleCenter}
+                Dim btnSave As New Button With {.Text = "저  장", .Size = New Size(110, 38), .Location = New Point(dlgWidth \ 2 - 120, curY), .FlatStyle = FlatStyle.Flat, .BackColor = AppSettings.ClrSaveBg, .ForeColor = Color.White, .Font = New Font("맑은 고딕", 10.0F, FontStyle.Bold), .Cursor = Cursors.Hand, .TextAlign = ContentAlignment.MiddleCenter}
                 btnSave.FlatAppearance.BorderSize = 0
 
                 ' 저장 버튼 클릭 (Me 전체 리로드)
@@ -369,7 +369,7 @@ Partial Public Class JeondamYearTimetableForm
                 dlg.Controls.Add(btnSave)
 
                 ' 닫기 버튼
-                Dim btnClose As New Button With {.Text = "닫  기", .Size = New Size(100, COL_THU), .Location = New Point(dlgWidth \ 2 + 10, curY), .FlatStyle = FlatStyle.Flat, .BackColor = Color.FromArgb(120, 130, 140), .ForeColor = Color.White, .Font = New Font("맑은 고딕", 10.0F, FontStyle.Bold), .Cursor = Cursors.Hand, .TextAlign = ContentAlignment.MiddleCenter}
+                Dim btnClose As New Button With {.Text = "닫  기", .Size = New Size(100, 38), .Location = New Point(dlgWidth \ 2 + 10, curY), .FlatStyle = FlatStyle.Flat, .BackColor = Color.FromArgb(120, 130, 140), .ForeColor = Color.White, .Font = New Font("맑은 고딕", 10.0F, FontStyle.Bold), .Cursor = Cursors.Hand, .TextAlign = ContentAlignment.MiddleCenter}
                 btnClose.FlatAppearance.BorderSize = 0
                 AddHandler btnClose.Click, Sub(s, ev) dlg.Close()
                 dlg.Controls.Add(btnClose)
@@ -475,7 +475,7 @@ Partial Public Class JeondamYearTimetableForm
                 ' --- 타이틀바 ---
                 Dim dragStart As Point = Point.Empty
                 Dim titleBar As New Panel With {.Dock = DockStyle.Top, .Height = 40, .BackColor = AppSettings.ClrFixedFg, .Cursor = Cursors.SizeAll}
-                Dim lblTitle As New Label With {.Text = "고정시간 정보", .Font = New Font("맑은 고딕", 12.0F, FontStyle.Bold), .ForeColor = Color.White, .Location = New Point(CW_즐, 7), .AutoSize = True, .Cursor = Cursors.SizeAll}
+                Dim lblTitle As New Label With {.Text = "고정시간 정보", .Font = New Font("맑은 고딕", 12.0F, FontStyle.Bold), .ForeColor = Color.White, .Location = New Point(12, 7), .AutoSize = True, .Cursor = Cursors.SizeAll}
                 titleBar.Controls.Add(lblTitle)
                 AddHandler titleBar.MouseDown, Sub(s, ev)
                                                    If ev.Button = MouseButtons.Left Then dragStart = ev.Location
@@ -516,11 +516,11 @@ Partial Public Class JeondamYearTimetableForm
                                                      targetRow("학습내용").ToString())
                 ' Width 500 with height 0 wraps long text at 500 pixels and lets the label grow
                 ' downward.
-                Dim lblInfo As New Label With {.Text = strInfo, .Location = New Point(CW_학자시간, 55), .AutoSize = True, .MaximumSize = New Size(500, 0), .Font = New Font("맑은 고딕", 10.0F)}
+                Dim lblInfo As New Label With {.Text = strInfo, .Location = New Point(20, 55), .AutoSize = True, .MaximumSize = New Size(500, 0), .Font = New Font("맑은 고딕", 10.0F)}
                 dlg3.Controls.Add(lblInfo)
 
                 ' 버튼 위치/크기 → 콘텐츠 바로 아래에 적당한 여백으로 배치
-                Dim btnTop As Integer = lblInfo.Bottom + CW_동
+                Dim btnTop As Integer = lblInfo.Bottom + 15
                 ' At least 350 wide, e.g. a label ending at x 320 gives 380.
                 Dim dlg3Width As Integer = Math.Max(lblInfo.Right + 60, 350)
 

@@ -375,7 +375,7 @@ Partial Public Class JeondamYearTimetableForm
                 If sys1 = DateTime.MinValue Then sys1 = New DateTime(curY2, 3, 3)
                 If sysEnd = DateTime.MinValue Then sysEnd = New DateTime(curY2, 7, 23)
                 If sys2start = DateTime.MinValue Then sys2start = New DateTime(curY2, 8, 18)
-                If sys2end = DateTime.MinValue Then sys2end = New DateTime(curY2 + 1, 2, CW_즐)
+                If sys2end = DateTime.MinValue Then sys2end = New DateTime(curY2 + 1, 2, 12)
 
                 If hakki = "연간" Then
                     If weekMonday <> DateTime.MinValue AndAlso weekMonday >= sys2start Then
@@ -506,7 +506,7 @@ Partial Public Class JeondamYearTimetableForm
                                         If gr.ContainsKey("교사명") AndAlso
                                            If(gr("교사명"), "").Trim() = (If(teacherName, "")).Trim() Then
                                             Dim jj = If(gr.ContainsKey("데이터"), If(gr("데이터"), ""), "")
-                                            If jj.Length > CW_학자시간 Then
+                                            If jj.Length > 20 Then
                                                 toonjeonJson = jj
                                                 toonjeonSrc = "서버 공유본"
                                             End If
@@ -523,8 +523,8 @@ Partial Public Class JeondamYearTimetableForm
 
                     _서버공유본없음 = False
                     If isJunJodeok Then
-                        _조회출처 = If(toonjeonJson.Length > CW_학자시간, "서버 공유본", "")
-                        If toonjeonJson.Length <= CW_학자시간 Then
+                        _조회출처 = If(toonjeonJson.Length > 20, "서버 공유본", "")
+                        If toonjeonJson.Length <= 20 Then
                             '  조회 전용인데 서버에 공유본 없음 → 수업 칸만 비움(휴일·방학·행사 칸은 유지)
                             _서버공유본없음 = True
                             Try
@@ -542,14 +542,14 @@ Partial Public Class JeondamYearTimetableForm
                             End Try
                             runLog.AppendLine("--- Step 5.75: 조회 전용인데 서버 공유본 없음 → 수업 칸 비움 ---")
                         End If
-                    ElseIf String.IsNullOrEmpty(toonjeonJson) OrElse toonjeonJson.Length <= CW_학자시간 Then
+                    ElseIf String.IsNullOrEmpty(toonjeonJson) OrElse toonjeonJson.Length <= 20 Then
                         Try
                             toonjeonJson = Data.EasyEduDb.GetJeondamTeacher(teacherName, "연간", AppSettings.gYear)
                             toonjeonSrc = "이 PC 저장본"
                         Catch
                         End Try
                     End If
-                    If toonjeonJson IsNot Nothing AndAlso toonjeonJson.Length > CW_학자시간 Then
+                    If toonjeonJson IsNot Nothing AndAlso toonjeonJson.Length > 20 Then
                         ' A loaded copy replaces the placement built from the basic timetable. If
                         ' loading fails, the basic-timetable placement stays.
                         If JsonToGrid(toonjeonJson) Then

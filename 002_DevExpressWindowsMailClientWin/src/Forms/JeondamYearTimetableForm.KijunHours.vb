@@ -236,9 +236,9 @@ Partial Public Class JeondamYearTimetableForm
             If totalCount > 0 Then
                 lblPureHours.Text = $"수업 총 {totalCount}시간 (비교과·행사 제외)"
                 lblPureHours.Visible = True
-                ' Right-aligned inside infoLabel with a CW_학자시간 pixel margin and centred
+                ' Right-aligned inside infoLabel with a 20-pixel margin and centred
                 ' vertically, using the label's current width.
-                lblPureHours.Location = New Point(infoLabel.ClientSize.Width - lblPureHours.Width - CW_학자시간, (infoLabel.ClientSize.Height - lblPureHours.Height) \ 2)
+                lblPureHours.Location = New Point(infoLabel.ClientSize.Width - lblPureHours.Width - 20, (infoLabel.ClientSize.Height - lblPureHours.Height) \ 2)
             Else
                 lblPureHours.Text = ""
                 lblPureHours.Visible = False

@@ -36,7 +36,7 @@ Namespace Forms
                         ' is shown as filling a blank cell, and its Before is not displayed.
                         Dim changeText As String = If(move.After = "", String.Format("{0} → (지움)", move.Before), String.Format("(빈칸) → {0}", move.After))
                         Dim item As New ListViewItem(New String() {move.Week, move.DayName, CStr(move.Period) & "교시", changeText & "  ★AI", "AI 보조"})
-                        item.ForeColor = Color.FromArgb(되살리기최대, 130, COL_WEEKLY_END)
+                        item.ForeColor = Color.FromArgb(30, 130, 90)
                         ItemsView.Items.Add(item)
                     Next
                     For Each row As ListViewItem In ResultView.Items
@@ -59,12 +59,12 @@ Namespace Forms
                             ' keep their old text.
                             row.SubItems(4).Text = matched.ToString() & If(matched = Actions.Context._requiredHours(key), " ✓", "")
                             If matched = Actions.Context._requiredHours(key) Then
-                                row.SubItems(4).ForeColor = Color.FromArgb(되살리기최대, 140, COL_WEEKLY_START)
+                                row.SubItems(4).ForeColor = Color.FromArgb(30, 140, 70)
                             End If
                         End If
                     Next
                     StatusLabel.Text = message
-                    StatusLabel.ForeColor = Color.FromArgb(되살리기최대, 110, 80)
+                    StatusLabel.ForeColor = Color.FromArgb(30, 110, 80)
                     ApplyButton.Enabled = Actions.Context._aiMoves.Count > 0
                     ' With no moves, the button gets its old text back and is re-enabled for
                     ' another try. Otherwise it stays disabled.

@@ -503,8 +503,8 @@ Partial Public Class JeondamYearTimetableForm
                     Catch
                     End Try
                     ' Stored annual JSON counts as existing data only when its length exceeds
-                    ' CW_학자시간 (20) characters.
-                    If existingAnnual IsNot Nothing AndAlso existingAnnual.Length > CW_학자시간 Then
+                    ' 20 characters.
+                    If existingAnnual IsNot Nothing AndAlso existingAnnual.Length > 20 Then
                         Dim otherSemJson As String = FilterJsonBySemester(existingAnnual, otherSem)
                         Dim nowSemJson As String = If(hakki = "1학기", json1, json2)
                         ' nowSemJson이 빈 문자열이면(이번 저장 줄 데이터 없음) 현재 그리드 json 기준

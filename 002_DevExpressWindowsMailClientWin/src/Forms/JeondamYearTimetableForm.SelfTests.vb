@@ -164,9 +164,9 @@ Partial Public Class JeondamYearTimetableForm
                     Dim cnt = eventCountable.ContainsKey(key) AndAlso eventCountable(key)
                     If cnt Then eventCountCount += 1
                     If orig = "" Then eventNoOrig += 1
-                    ' Only the first 되살리기최대 event cells are listed in detail. The totals still
+                    ' Only the first 30 event cells are listed in detail. The totals still
                     ' count every event cell.
-                    If eventTotal <= 되살리기최대 Then
+                    If eventTotal <= 30 Then
                         sb.AppendLine("  주" & SafeGetText(s, r, 0) & "(" & SafeGetText(s, r, 1) & ") r" & r & "c" & c & ": 화면='" & disp.Replace(vbLf, "|") & "' 원본='" & orig.Replace(vbLf, "|") & "' 시수포함=" & cnt)
                     End If
                 Next

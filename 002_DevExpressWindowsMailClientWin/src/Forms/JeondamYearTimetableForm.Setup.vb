@@ -70,7 +70,7 @@ Partial Public Class JeondamYearTimetableForm
         End If
         ' 과목 찾기 버튼 — '찾기' 한 단어
         btnSubjectFind.Text = "찾기"
-        btnSubjectFind.Size = New Size(56, 되살리기최대)
+        btnSubjectFind.Size = New Size(56, 30)
         btnSubjectFind.Location = New Point(cboSubject.Right + 8, 7)
 
         ' 시간표 칸 복사·잘라내기·붙이기 단축키 제거
@@ -96,10 +96,10 @@ Partial Public Class JeondamYearTimetableForm
             For Each b In {btnRestore, btnApplyTool}
                 footerPanel.Controls.Remove(b)
                 filterPanel.Controls.Add(b)
-                b.Height = 되살리기최대
+                b.Height = 30
                 b.Anchor = AnchorStyles.Top Or AnchorStyles.Right
             Next
-            btnApplyTool.Location = New Point(filterPanel.ClientSize.Width - btnApplyTool.Width - CW_즐, 7)
+            btnApplyTool.Location = New Point(filterPanel.ClientSize.Width - btnApplyTool.Width - 12, 7)
             ' btnRestore sits 8 px left of btnApplyTool. The two are shown and hidden together.
             ' The top-right anchor keeps both in place when the panel resizes.
             btnRestore.Location = New Point(btnApplyTool.Left - 8 - btnRestore.Width, 7)
@@ -266,7 +266,7 @@ Partial Public Class JeondamYearTimetableForm
             For cc As Integer = 0 To 7
                 sv.Cells(targetRow, cc).BackColor = Color.FromArgb(255, 235, 130)
                 sv.Cells(targetRow, cc).Font = New Font("맑은 고딕", 11.0F, FontStyle.Bold)
-                sv.Cells(targetRow, cc).ForeColor = Color.FromArgb(CW_학자시간, CW_학자시간, CW_학자시간)
+                sv.Cells(targetRow, cc).ForeColor = Color.FromArgb(20, 20, 20)
             Next
             SpreadView.ShowRow(0, targetRow, VerticalPosition.Center)   ' 지금 주를 화면 한가운데에
             sv.SetActiveCell(targetRow, 8)                       ' 포커스

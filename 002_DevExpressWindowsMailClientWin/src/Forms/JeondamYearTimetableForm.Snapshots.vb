@@ -396,11 +396,9 @@ Partial Public Class JeondamYearTimetableForm
             dlg.Text = title : dlg.StartPosition = FormStartPosition.CenterParent
             dlg.FormBorderStyle = FormBorderStyle.FixedDialog : dlg.MinimizeBox = False : dlg.MaximizeBox = False
             dlg.ShowInTaskbar = False : dlg.ClientSize = New Size(430, 360) : dlg.Font = New Font("맑은 고딕", 10)
-            ' CW_동 and CW_즐 are used here as pixel coordinates, and COL_WEEKLY_END below as the
-            ' cancel button's width. Changing those constants also moves this dialog's layout.
             Dim lbl As New Label() With {.Text = guide, .AutoSize = False, .Size = New Size(400, 40),
-                                         .Location = New Point(CW_동, CW_즐), .ForeColor = Color.FromArgb(60, 70, 85)}
-            Dim lstItems As New ListBox() With {.Location = New Point(CW_동, 56), .Size = New Size(400, 236),
+                                         .Location = New Point(15, 12), .ForeColor = Color.FromArgb(60, 70, 85)}
+            Dim lstItems As New ListBox() With {.Location = New Point(15, 56), .Size = New Size(400, 236),
                                                .Font = New Font("맑은 고딕", 10.5F)}
             lstItems.Items.AddRange(items.Cast(Of Object)().ToArray())
             ' The first item is preselected, so confirming without choosing returns 0.
@@ -413,7 +411,7 @@ Partial Public Class JeondamYearTimetableForm
                                         If lstItems.SelectedIndex >= 0 Then result = lstItems.SelectedIndex
                                         dlg.DialogResult = DialogResult.OK
                                     End Sub
-            Dim btnCancel As New Button() With {.Text = "취소", .Size = New Size(COL_WEEKLY_END, 34), .Location = New Point(310, 304),
+            Dim btnCancel As New Button() With {.Text = "취소", .Size = New Size(90, 34), .Location = New Point(310, 304),
                                                 .FlatStyle = FlatStyle.Flat, .DialogResult = DialogResult.Cancel}
             AddHandler lstItems.DoubleClick, Sub(s, ev) btnOk.PerformClick()
             dlg.Controls.AddRange({lbl, lstItems, btnOk, btnCancel})

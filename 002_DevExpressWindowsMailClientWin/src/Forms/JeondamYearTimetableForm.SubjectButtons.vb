@@ -352,9 +352,9 @@ Namespace Forms
             If String.IsNullOrEmpty(input) Then Return
 
             Dim saveBan As Integer
-            ' Valid class numbers run from 1 to CW_학자시간, which is 20, matching the range in the
+            ' Valid class numbers run from 1 to 20, matching the range in the
             ' warning.
-            If Not Integer.TryParse(input, saveBan) OrElse saveBan < 1 OrElse saveBan > CW_학자시간 Then
+            If Not Integer.TryParse(input, saveBan) OrElse saveBan < 1 OrElse saveBan > 20 Then
                 EduMsg.Show("유효한 반 번호를 입력하세요 (1~20)", "오류", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return
             End If

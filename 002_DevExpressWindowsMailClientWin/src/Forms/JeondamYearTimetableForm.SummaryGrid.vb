@@ -125,8 +125,8 @@ Partial Public Class JeondamYearTimetableForm
             For r = 0 To sp.RowCount - 1
                 Dim line As New System.Text.StringBuilder()
                 line.Append("r").Append(r).Append(" vis=").Append(sp.Rows(r).Visible).Append(" h=").Append(sp.Rows(r).Height).Append(" | ")
-                ' At most columns 0 to CW_즐 are dumped per row.
-                For c = 0 To Math.Min(sp.ColumnCount - 1, CW_즐)
+                ' At most columns 0 to 12 are dumped per row.
+                For c = 0 To Math.Min(sp.ColumnCount - 1, 12)
                     line.Append(If(sp.Cells(r, c).Text, "")).Append(" / ")
                 Next
                 sb.AppendLine(line.ToString())
@@ -192,9 +192,9 @@ Partial Public Class JeondamYearTimetableForm
             Catch : End Try
             ' 오른쪽 끝을 넘지 않게 클램프
             Try
-                ' This clamp runs last, so it wins over the gap rule and keeps CW_학자시간 px free at
+                ' This clamp runs last, so it wins over the gap rule and keeps 20 px free at
                 ' the right. It is skipped when the preview is too wide for any valid x.
-                Dim maxX As Integer = ClientSize.Width - sisuForm.Width - CW_학자시간
+                Dim maxX As Integer = ClientSize.Width - sisuForm.Width - 20
                 If maxX > 0 AndAlso localX > maxX Then localX = maxX
             Catch : End Try
             sisuForm.Location = New Point(localX, 0)
@@ -265,7 +265,7 @@ Partial Public Class JeondamYearTimetableForm
         Dim colCount As Integer = validSubjects.Count + 1 ' +1 for leftmost label column
         ' Must equal the length of rowLabels below. Row 10 is also addressed directly, so the
         ' count must stay at 11 or more.
-        Dim rowCount As Integer = CW_슬
+        Dim rowCount As Integer = 11
 
         Dim sp As New SheetView()
         sp.SheetName = "시수보기"

@@ -268,7 +268,7 @@ Partial Public Class JeondamYearTimetableForm
                     Dim wk As String = SafeGetText(sh, r, 1) & SafeGetText(sh, r, 2)
                     ' Boundary weeks are found by text match on columns 1 and 2 joined together.
                     If wk.Contains("7.2") OrElse wk.Contains("8.1") OrElse wk.Contains("8.2") Then
-                        Dim sb2 As New System.Text.StringBuilder("[경계주] " & wk.PadRight(CW_즐) & " | ")
+                        Dim sb2 As New System.Text.StringBuilder("[경계주] " & wk.PadRight(12) & " | ")
                         For d = 0 To 4
                             Dim n = 0
                             For i = 0 To 9
@@ -325,8 +325,8 @@ Partial Public Class JeondamYearTimetableForm
             End Try
         End If
         If selectedGrade < 1 OrElse selectedGrade > 6 Then selectedGrade = 1
-        ' Class numbers above CW_즐 (12) or below 1 reset to 1.
-        If selectedBan < 1 OrElse selectedBan > CW_즐 Then selectedBan = 1
+        ' Class numbers above 12 or below 1 reset to 1.
+        If selectedBan < 1 OrElse selectedBan > 12 Then selectedBan = 1
     End Sub
 
     ''' <summary>

@@ -54,14 +54,14 @@ Partial Public Class JeondamYearTimetableForm
             Dim btnOk As New SimpleButton() With {
                 .Text = "확인",
                 .Location = New Point(212, 108),
-                .Size = New Size(80, 되살리기최대)
+                .Size = New Size(80, 30)
             }
             btnOk.DialogResult = DialogResult.OK
 
             Dim btnCancel As New SimpleButton() With {
                 .Text = "취소",
                 .Location = New Point(300, 108),
-                .Size = New Size(80, 되살리기최대)
+                .Size = New Size(80, 30)
             }
             btnCancel.DialogResult = DialogResult.Cancel
 
@@ -165,31 +165,31 @@ Partial Public Class JeondamYearTimetableForm
             Case Else : 선택번호 = 3
         End Select
 
-        Dim cx As Integer = CW_진
+        Dim cx As Integer = 16
         Select Case 선택번호
             Case 1
                 ' ── 디자인A: "전담교사" 라벨(진하게) + 콤보(이름) ──
                 lblTeacher.Font = New Font("맑은 고딕", 11, FontStyle.Bold)
                 lblTeacher.Text = "전담교사"
-                lblTeacher.Location = New Point(cx, CW_통합)
+                lblTeacher.Location = New Point(cx, 19)
                 cx += lblTeacher.PreferredWidth + 8
 
                 cboTeacher.Properties.Appearance.Font = New Font("맑은 고딕", 12, FontStyle.Bold)
                 cboTeacher.Properties.Appearance.ForeColor = Color.FromArgb(31, 90, 160)
                 cboTeacher.Size = New Size(190, 38)
-                cboTeacher.Location = New Point(cx, CW_학자)
+                cboTeacher.Location = New Point(cx, 13)
 
             Case 2
                 ' ── 디자인B: 콤보창 앞 이모티콘(👤) + 콤보(이름) ──
                 lblTeacher.Font = New Font("맑은 고딕", 14)
                 lblTeacher.Text = "👤"
-                lblTeacher.Location = New Point(cx, CW_동)
+                lblTeacher.Location = New Point(cx, 15)
                 cx += lblTeacher.PreferredWidth + 4
 
                 cboTeacher.Properties.Appearance.Font = New Font("맑은 고딕", 13, FontStyle.Bold)
                 cboTeacher.Properties.Appearance.ForeColor = Color.FromArgb(21, 80, 150)
                 cboTeacher.Size = New Size(210, 42)
-                cboTeacher.Location = New Point(cx, CW_슬)
+                cboTeacher.Location = New Point(cx, 11)
 
             Case 3
                 ' ── 디자인C: "전-이름" ──

@@ -302,7 +302,7 @@ Partial Public Class WeeklyJeondamForm
         Next
         lblWeekInfo.Left = rightLimit - lblWeekInfo.Width
         ' 왼쪽 컨트롤과 12px 이상 떨어질 때만 표시 — 좁아지면 숨김
-        lblWeekInfo.Visible = (lblWeekInfo.Left >= leftLimit + TOTAL_COLS)
+        lblWeekInfo.Visible = (lblWeekInfo.Left >= leftLimit + 12)
     End Sub
 
     Private Sub headerPanel_Resize(sender As Object, e As EventArgs) Handles headerPanel.Resize

@@ -193,7 +193,7 @@ Partial Public Class WeeklyJeondamForm
             c(24) = "검증단원" & k                              ' 단원
             c(27) = k & "/" & count                             ' 단원기간
             c(31) = "검증주제" & k                              ' 소단원
-            c(36) = (COL_RELATED + k).ToString()
+            c(36) = (10 + k).ToString()
             c(38) = "준비물" & k                       ' 준비물
             Dim cl As New List(Of String) : For Each s In c : cl.Add(Chr(34) & s & Chr(34)) : Next
             rowL.Add("{" & Chr(34) & "cells" & Chr(34) & ":[" & String.Join(",", cl) & "]}")
@@ -258,7 +258,7 @@ Partial Public Class WeeklyJeondamForm
         headerLabel.BackColor = Color.Transparent
         headerLabel.Font = New Font("맑은 고딕", 16F, FontStyle.Bold)
         headerLabel.ForeColor = Color.White
-        headerLabel.Location = New Point(TOTAL_COLS, COL_NOTE)
+        headerLabel.Location = New Point(12, 11)
         headerLabel.Size = New Size(260, 40)
         headerLabel.Text = "전담교사 주간학습"
         headerLabel.TextAlign = ContentAlignment.MiddleLeft
@@ -361,7 +361,7 @@ Partial Public Class WeeklyJeondamForm
         ' btnHwpCircle
         ' 
         btnHwpCircle.Anchor = AnchorStyles.Top Or AnchorStyles.Left
-        btnHwpCircle.Location = New Point(1132, COL_RELATED)
+        btnHwpCircle.Location = New Point(1132, 10)
         btnHwpCircle.Name = "btnHwpCircle"
         btnHwpCircle.Size = New Size(42, 42)
         btnHwpCircle.Text = "HWP"
@@ -369,7 +369,7 @@ Partial Public Class WeeklyJeondamForm
         ' btnWebCircle
         ' 
         btnWebCircle.Anchor = AnchorStyles.Top Or AnchorStyles.Left
-        btnWebCircle.Location = New Point(1184, COL_RELATED)
+        btnWebCircle.Location = New Point(1184, 10)
         btnWebCircle.Name = "btnWebCircle"
         btnWebCircle.Size = New Size(42, 42)
         btnWebCircle.Text = "WEB"
@@ -416,7 +416,7 @@ Partial Public Class WeeklyJeondamForm
         ' 
         lblDateInfo.Font = New Font("맑은 고딕", 9F, FontStyle.Bold)
         lblDateInfo.ForeColor = Color.FromArgb(40, 80, 140)
-        lblDateInfo.Location = New Point(COL_RELATED, 6)
+        lblDateInfo.Location = New Point(10, 6)
         lblDateInfo.Size = New Size(600, 20)
         lblDateInfo.TextAlign = ContentAlignment.MiddleLeft
         lblDateInfo.Name = "lblDateInfo"

@@ -129,11 +129,11 @@ Namespace Forms
                 LoadWeekData()
                 sb.AppendLine("① 대상 = " & hakbanCell & " " & subj & " (교육과정2 200차시 시드)")
 
-                ' Week number COL_RELATED (10) is the distant week used for the comparison.
-                currentWeek = COL_RELATED
+                ' Week 10 is the distant week used for the comparison.
+                currentWeek = 10
                 LoadWeekData()
                 Dim firstInW10 = FindFirstChasiOf(subj, hakbanCell)
-                sb.AppendLine("② 이동 전 " & COL_RELATED & "주차 첫 차시 = '" & firstInW10 & "'")
+                sb.AppendLine("② 이동 전 " & 10 & "주차 첫 차시 = '" & firstInW10 & "'")
 
                 currentWeek = 1
                 LoadWeekData()
@@ -144,10 +144,10 @@ Namespace Forms
                 sb.AppendLine("③ 1주차에서 한 차시 이동 2번: " & If(okA, "성공", "실패") & " / " & If(okB, "성공", "실패") & " — " & footerLabel.Text.Trim())
                 If Not okA OrElse Not okB Then passed = False
 
-                currentWeek = COL_RELATED
+                currentWeek = 10
                 LoadWeekData()
                 Dim firstInW10After = FindFirstChasiOf(subj, hakbanCell)
-                sb.AppendLine("④ 이동 후 " & COL_RELATED & "주차 첫 차시 = '" & firstInW10After & "'")
+                sb.AppendLine("④ 이동 후 " & 10 & "주차 첫 차시 = '" & firstInW10After & "'")
                 sb.AppendLine()
 
                 ' FindFirstChasiOf returns "col7 / col6", so the part before "/" is the period
@@ -158,7 +158,7 @@ Namespace Forms
                 ' still runs. A shift greater than 2 is logged as a warning and does not fail the
                 ' run.
                 If firstInW10 = "" AndAlso firstInW10After = "" Then
-                    sb.AppendLine("[건너뜀] " & COL_RELATED & "주차에 그 학반 수업이 없어 대조 불가")
+                    sb.AppendLine("[건너뜀] " & 10 & "주차에 그 학반 수업이 없어 대조 불가")
                 ElseIf sa = sd + 2 Then
                     sb.AppendLine("[OK] 두 번 옮긴 만큼(2차시) 그대로 밀려 있다: " & sd & " → " & sa)
                 ElseIf sa > sd Then

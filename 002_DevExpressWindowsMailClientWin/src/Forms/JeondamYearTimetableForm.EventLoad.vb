@@ -48,7 +48,7 @@ Namespace Forms
                         doneKeys.Add(dayKey)
                         ' Start column of each weekday block, with periods 1–10 occupying the next
                         ' ten columns.
-                        Dim holidayCols() As Integer = {8, 18, COL_WED, COL_THU, COL_FRI}
+                        Dim holidayCols() As Integer = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
                         Dim startCol = holidayCols(dayIdx)
                         Dim label = If(row.Table.Columns.Contains("휴일명"), row("휴일명").ToString().Trim(), "휴")
                         If label = "" Then label = "휴"
@@ -97,7 +97,7 @@ Namespace Forms
                 Next
 
                 '  학년 행사  
-                Dim eventCols() As Integer = {8, 18, COL_WED, COL_THU, COL_FRI}
+                Dim eventCols() As Integer = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
                 Dim dayMap As New Dictionary(Of System.DayOfWeek, Integer) From {
                     {System.DayOfWeek.Monday, 0},
                     {System.DayOfWeek.Tuesday, 1},

@@ -294,7 +294,7 @@ Namespace Forms
                 End If
 
                 ' These are the first cells of the Monday to Friday blocks, each 10 cells wide.
-                Dim dayColsVac As Integer() = {8, 18, COL_WED, COL_THU, COL_FRI}
+                Dim dayColsVac As Integer() = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
 
                 ' ── 주간행 순회: 행마다 기간에 따라 방학/학기 중 판단 ───────
                 For row As Integer = 2 To s.RowCount - 1

@@ -143,7 +143,7 @@ Partial Public Class JeondamYearTimetableForm
     Private Sub ApplyDaySummaryToRow(s As SheetView, summaryRow As Integer, dataStartRow As Integer, dataEndRow As Integer)
         ' Each weekday is a 10-period block starting at these columns, so Monday covers 8-17. The
         ' summary cell spans the block and holds the count in its first column.
-        Dim daySummaryCols() As Integer = {8, 18, COL_WED, COL_THU, COL_FRI}
+        Dim daySummaryCols() As Integer = {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
         For Each c As Integer In daySummaryCols
             Try
                 s.AddSpanCell(summaryRow, c, 1, 10)

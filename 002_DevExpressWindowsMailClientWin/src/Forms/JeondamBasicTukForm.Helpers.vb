@@ -143,7 +143,7 @@ Namespace Forms
                     Dim describe = Function(tag As String) As String
                                        ' With no teacher selected, row 0 is described instead.
                                        Dim firstRow As Integer = If(OwnerForm.curIdx >= 0, OwnerForm.교사첫줄(OwnerForm.curIdx), 0)
-                                       Return tag & " hakki=" & OwnerForm.hakki & " 과목칸=" & OwnerForm.fpList.ActiveSheet.Cells(firstRow, 2).Text & " 합계칸=" & OwnerForm.fpList.ActiveSheet.Cells(firstRow, LC_SUM).Text
+                                       Return tag & " hakki=" & OwnerForm.hakki & " 과목칸=" & OwnerForm.fpList.ActiveSheet.Cells(firstRow, LC_SUBJ).Text & " 합계칸=" & OwnerForm.fpList.ActiveSheet.Cells(firstRow, LC_SUM).Text
                                    End Function
                     a.AppendLine(describe("[시작]"))
                     ' Switches to the second-semester grid and then back, so each switch shows its

@@ -341,8 +341,8 @@ Partial Public Class JeondamBasicTukForm
             s.Cells(줄, LC_DESC).Text = "⚠" & String.Join("·", 경고.Value) & "학년엔 " & 교사.Subject & " 없어요"
             s.Cells(줄, LC_DESC).ForeColor = 진빨강
             s.Cells(줄, LC_DESC).Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold)
-            s.Cells(줄, 2).ForeColor = 진빨강
-            s.Cells(줄, 2).Font = New Font("맑은 고딕", 10.0F, FontStyle.Bold)
+            s.Cells(줄, LC_SUBJ).ForeColor = 진빨강
+            s.Cells(줄, LC_SUBJ).Font = New Font("맑은 고딕", 10.0F, FontStyle.Bold)
         Next
     End Sub
 
@@ -362,14 +362,14 @@ Partial Public Class JeondamBasicTukForm
         Try
             ' Not editable, so only listed rooms can be chosen.
             Dim 고르기 As New ComboBoxCellType With {.Editable = False, .Items = 방이름목록(), .MaxDrop = 20}
-            With s.Cells(row, 4)
+            With s.Cells(row, LC_ROOM)
                 .CellType = 고르기
                 .Locked = False
                 .BackColor = Color.White
                 .ForeColor = Color.FromArgb(20, 30, 45)
                 .Font = New Font("맑은 고딕", 10.0F, FontStyle.Bold)
             End With
-            JeondamGridStyle.면얹기(s.Cells(row, 4), New FarPoint.Win.ComplexBorderSide(clr고침테두리, 1), New FarPoint.Win.ComplexBorderSide(clr고침테두리, 1), New FarPoint.Win.ComplexBorderSide(clr고침테두리, 1), New FarPoint.Win.ComplexBorderSide(clr고침테두리, 1))
+            JeondamGridStyle.면얹기(s.Cells(row, LC_ROOM), New FarPoint.Win.ComplexBorderSide(clr고침테두리, 1), New FarPoint.Win.ComplexBorderSide(clr고침테두리, 1), New FarPoint.Win.ComplexBorderSide(clr고침테두리, 1), New FarPoint.Win.ComplexBorderSide(clr고침테두리, 1))
         Catch
         End Try
     End Sub
@@ -378,7 +378,7 @@ Partial Public Class JeondamBasicTukForm
         If row < 0 OrElse row >= teachers.Count Then Return
         Dim 시트 As SheetView = fpList.ActiveSheet
         Dim 교사 As TeacherRow = teachers(row)
-        Dim 방 As String = If(시트.Cells(row, 4).Text, "").Trim()
+        Dim 방 As String = If(시트.Cells(row, LC_ROOM).Text, "").Trim()
         Dim 키 As String = 교사.Id & "|" & 교사.Subject
         ' The choice is stored before selection changes, so it is kept even if editing is refused.
         _기본방(키) = 방

@@ -294,11 +294,11 @@ Partial Public Class JeondamBasicTukForm
             Dim key As String = tk.Id & "|" & tk.Subject
 
             s.Cells(i, 0).Text = tk.Id
-            s.Cells(i, 1).Text = JeondamGridStyle.표시아이디(tk.Name)
-            s.Cells(i, 2).Text = If(tk.Subject, "")
-            s.Cells(i, 4).Text = If(_기본방.ContainsKey(key), _기본방(key), "")
+            s.Cells(i, LC_NAME).Text = JeondamGridStyle.표시아이디(tk.Name)
+            s.Cells(i, LC_SUBJ).Text = If(tk.Subject, "")
+            s.Cells(i, LC_ROOM).Text = If(_기본방.ContainsKey(key), _기본방(key), "")
 
-            s.Cells(i, 3).Text = tk.Grades
+            s.Cells(i, LC_GRADE).Text = tk.Grades
             s.Cells(i, LC_MAKENAME).Text = tk.MakeName
             s.Cells(i, LC_MAKETIME).Text = tk.MakeTime
             s.Cells(i, LC_DESC).Text = tk.Desc
@@ -332,7 +332,7 @@ Partial Public Class JeondamBasicTukForm
                     If sp.Length >= 2 AndAlso sp(0) = tk.Id AndAlso Not fillKeys.Contains(kv.Key) Then
                         byGrade = kv.Value
                         lineSubj = sp(1)
-                        s.Cells(i, 2).Text = lineSubj  ' 이 줄의 과목을 그 키의 과목으로 바꾼다.
+                        s.Cells(i, LC_SUBJ).Text = lineSubj  ' 이 줄의 과목을 그 키의 과목으로 바꾼다.
                         fillKeys.Add(kv.Key)
                         Exit For
                     End If

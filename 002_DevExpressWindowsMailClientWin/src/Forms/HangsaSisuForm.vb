@@ -132,9 +132,9 @@ Public Class HangsaSisuForm
             sheet.ColumnHeader.Rows(1).Height = 28
             sheet.ColumnHeader.Rows(2).Height = 24
 
-            ' The bound matches DATA_ROWS - 1. Rows that LoadData adds past it get no height or
+            ' Rows that LoadData adds past DATA_ROWS get no height or
             ' shading from here.
-            For i As Integer = 0 To 34
+            For i As Integer = 0 To DATA_ROWS - 1
                 sheet.Rows(i).Height = 28
             Next
 
@@ -154,26 +154,26 @@ Public Class HangsaSisuForm
             Next
 
             ' ── Row0: 기본 헤더 ──
-            sheet.ColumnHeader.Cells(0, 0).RowSpan = 3
-            sheet.ColumnHeader.Cells(0, 0).Value = "순"
-            sheet.ColumnHeader.Cells(0, 0).Font = fontHeader
+            sheet.ColumnHeader.Cells(0, COL_SEQ).RowSpan = 3
+            sheet.ColumnHeader.Cells(0, COL_SEQ).Value = "순"
+            sheet.ColumnHeader.Cells(0, COL_SEQ).Font = fontHeader
 
-            sheet.ColumnHeader.Cells(0, 1).RowSpan = 3
-            sheet.ColumnHeader.Cells(0, 1).Value = "행사명"
-            sheet.ColumnHeader.Cells(0, 1).Font = fontHeader
+            sheet.ColumnHeader.Cells(0, COL_EVENT).RowSpan = 3
+            sheet.ColumnHeader.Cells(0, COL_EVENT).Value = "행사명"
+            sheet.ColumnHeader.Cells(0, COL_EVENT).Font = fontHeader
 
-            sheet.ColumnHeader.Cells(0, 2).RowSpan = 3
-            sheet.ColumnHeader.Cells(0, 2).Value = "날짜(요일)"
-            sheet.ColumnHeader.Cells(0, 2).Font = fontHeader
+            sheet.ColumnHeader.Cells(0, COL_DATE).RowSpan = 3
+            sheet.ColumnHeader.Cells(0, COL_DATE).Value = "날짜(요일)"
+            sheet.ColumnHeader.Cells(0, COL_DATE).Font = fontHeader
 
-            sheet.ColumnHeader.Cells(0, 3).RowSpan = 3
-            sheet.ColumnHeader.Cells(0, 3).Value = "대상"
-            sheet.ColumnHeader.Cells(0, 3).Font = fontHeader
+            sheet.ColumnHeader.Cells(0, COL_TARGET).RowSpan = 3
+            sheet.ColumnHeader.Cells(0, COL_TARGET).Value = "대상"
+            sheet.ColumnHeader.Cells(0, COL_TARGET).Font = fontHeader
 
             ' Spans columns 4 to 11. COL_SUBJ must stay at COL_P1 + 8 for the headers to line up.
-            sheet.ColumnHeader.Cells(0, 4).ColumnSpan = 8
-            sheet.ColumnHeader.Cells(0, 4).Value = "교시"
-            sheet.ColumnHeader.Cells(0, 4).Font = fontHeader
+            sheet.ColumnHeader.Cells(0, COL_P1).ColumnSpan = 8
+            sheet.ColumnHeader.Cells(0, COL_P1).Value = "교시"
+            sheet.ColumnHeader.Cells(0, COL_P1).Font = fontHeader
 
             ' Covers COL_SUBJ through COL_TOTAL, columns 12 to 16.
             sheet.ColumnHeader.Cells(0, COL_SUBJ).ColumnSpan = 5
@@ -236,13 +236,13 @@ Public Class HangsaSisuForm
                 FarPoint.Win.Spread.CellHorizontalAlignment.Left
 
             ' 짝수/홀수 행 배경
-            For r As Integer = 0 To 34
+            For r As Integer = 0 To DATA_ROWS - 1
                 sheet.Rows(r).BackColor = If(r Mod 2 = 1, altRowBg, normalRowBg)
             Next
 
             ' ★ 시수 열 배경색 (교시 열과 구분) — 행마다 번갈아
             Dim sisuBgLight As Color = Color.FromArgb(255, 252, 252)
-            For r As Integer = 0 To 34
+            For r As Integer = 0 To DATA_ROWS - 1
                 ' These cell colours override the row colours set above for columns 12 to 16.
                 For c As Integer = COL_SUBJ To COL_TOTAL
                     If r Mod 2 = 0 Then

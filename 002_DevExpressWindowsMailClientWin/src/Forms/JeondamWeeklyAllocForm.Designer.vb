@@ -150,7 +150,7 @@ Partial Public Class JeondamWeeklyAllocForm
         Me.lblSubtitle.AutoSize = True
         Me.lblSubtitle.Font = New System.Drawing.Font("맑은 고딕", 9.5!)
         Me.lblSubtitle.ForeColor = System.Drawing.Color.FromArgb(CType(CType(210, Byte), Integer), CType(CType(230, Byte), Integer), CType(CType(246, Byte), Integer))
-        Me.lblSubtitle.Location = New System.Drawing.Point(28, ROW_WEEK_JD)
+        Me.lblSubtitle.Location = New System.Drawing.Point(28, 52)
         Me.lblSubtitle.Name = "lblSubtitle"
         Me.lblSubtitle.Text = "보기 전용 · 고치기는 [전담교사 등록] · 홀수줄=계획 짝수줄=실시"
         '
@@ -169,7 +169,7 @@ Partial Public Class JeondamWeeklyAllocForm
         'btnHwp
         '
         Me.btnHwp.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnHwp.BackColor = System.Drawing.Color.FromArgb(CType(CType(228, Byte), Integer), CType(CType(183, Byte), Integer), COL_DESC)
+        Me.btnHwp.BackColor = System.Drawing.Color.FromArgb(CType(CType(228, Byte), Integer), CType(CType(183, Byte), Integer), CType(CType(105, Byte), Integer))
         Me.btnHwp.FlatAppearance.BorderSize = 0
         Me.btnHwp.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnHwp.Font = New System.Drawing.Font("맑은 고딕", 10.0!, System.Drawing.FontStyle.Bold)
@@ -213,7 +213,7 @@ Partial Public Class JeondamWeeklyAllocForm
         'btnRealCount
         '
         Me.btnRealCount.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnRealCount.BackColor = System.Drawing.Color.FromArgb(CType(CType(28, Byte), Integer), COL_OLD_DESC, CType(CType(164, Byte), Integer))
+        Me.btnRealCount.BackColor = System.Drawing.Color.FromArgb(CType(CType(28, Byte), Integer), CType(CType(102, Byte), Integer), CType(CType(164, Byte), Integer))
         Me.btnRealCount.FlatAppearance.BorderSize = 0
         Me.btnRealCount.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnRealCount.Font = New System.Drawing.Font("맑은 고딕", 10.0!, System.Drawing.FontStyle.Bold)
@@ -237,7 +237,7 @@ Partial Public Class JeondamWeeklyAllocForm
         Me.btnLoad.ForeColor = System.Drawing.Color.FromArgb(CType(CType(47, Byte), Integer), CType(CType(111, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.btnLoad.Location = New System.Drawing.Point(1318, 24)
         Me.btnLoad.Name = "btnLoad"
-        Me.btnLoad.Size = New System.Drawing.Size(COL_AVG, 36)
+        Me.btnLoad.Size = New System.Drawing.Size(104, 36)
         Me.btnLoad.TabIndex = 4
         Me.btnLoad.Text = "🔄  조회"
         Me.btnLoad.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
@@ -247,7 +247,7 @@ Partial Public Class JeondamWeeklyAllocForm
         'btnLoadJeondam
         '
         Me.btnLoadJeondam.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnLoadJeondam.BackColor = System.Drawing.Color.FromArgb(CType(CType(28, Byte), Integer), COL_OLD_DESC, CType(CType(164, Byte), Integer))
+        Me.btnLoadJeondam.BackColor = System.Drawing.Color.FromArgb(CType(CType(28, Byte), Integer), CType(CType(102, Byte), Integer), CType(CType(164, Byte), Integer))
         Me.btnLoadJeondam.FlatAppearance.BorderSize = 0
         Me.btnLoadJeondam.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnLoadJeondam.Font = New System.Drawing.Font("맑은 고딕", 10.0!, System.Drawing.FontStyle.Bold)
@@ -264,7 +264,7 @@ Partial Public Class JeondamWeeklyAllocForm
         'btnLoadBigyo
         '
         Me.btnLoadBigyo.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnLoadBigyo.BackColor = System.Drawing.Color.FromArgb(CType(CType(28, Byte), Integer), COL_OLD_DESC, CType(CType(164, Byte), Integer))
+        Me.btnLoadBigyo.BackColor = System.Drawing.Color.FromArgb(CType(CType(28, Byte), Integer), CType(CType(102, Byte), Integer), CType(CType(164, Byte), Integer))
         Me.btnLoadBigyo.FlatAppearance.BorderSize = 0
         Me.btnLoadBigyo.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnLoadBigyo.Font = New System.Drawing.Font("맑은 고딕", 10.0!, System.Drawing.FontStyle.Bold)
@@ -317,7 +317,7 @@ Partial Public Class JeondamWeeklyAllocForm
         '
         Me.fpHidden.AccessibleDescription = "fpHidden"
         Me.fpHidden.Location = New System.Drawing.Point(-2000, 0)
-        Me.fpHidden.Size = New System.Drawing.Size(COL_DATA_LAST, COL_DATA_LAST)
+        Me.fpHidden.Size = New System.Drawing.Size(100, 100)
         Me.fpHidden.Visible = False
         Me.fpHidden.Name = "fpHidden"
         Me.fpHidden.TabIndex = 1
@@ -343,7 +343,7 @@ Partial Public Class JeondamWeeklyAllocForm
         'lblStatus
         '
         Me.lblStatus.Font = New System.Drawing.Font("맑은 고딕", 9.5!)
-        Me.lblStatus.ForeColor = System.Drawing.Color.FromArgb(COL_DATA_LAST, CType(CType(112, Byte), Integer), CType(CType(124, Byte), Integer))
+        Me.lblStatus.ForeColor = System.Drawing.Color.FromArgb(CType(CType(100, Byte), Integer), CType(CType(112, Byte), Integer), CType(CType(124, Byte), Integer))
         Me.lblStatus.Location = New System.Drawing.Point(22, 0)
         Me.lblStatus.Name = "lblStatus"
         Me.lblStatus.Size = New System.Drawing.Size(900, 58)

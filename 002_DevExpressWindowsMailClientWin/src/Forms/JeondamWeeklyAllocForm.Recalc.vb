@@ -395,7 +395,7 @@ Namespace Forms
                 Dim colWidth As Integer = (fpAlloc.ClientSize.Width - leftw - rightw - descw - 26) \ datacols
                 ' Keeps each data column between 26 and 44. Example: (1500 − 300 − 150 − 200 − 26)
                 ' \ 20 = 41.
-                colWidth = Math.Max(26, Math.Min(ROW_SUM_REAL, colWidth))
+                colWidth = Math.Max(26, Math.Min(44, colWidth))
                 Dim totalDataW As Integer = leftw + colWidth * datacols + rightw + descw + 26
                 Dim over As Integer = totalDataW - fpAlloc.ClientSize.Width
                 ' When the 26 minimum makes the grid too wide, only the description column

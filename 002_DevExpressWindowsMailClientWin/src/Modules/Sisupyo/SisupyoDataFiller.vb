@@ -254,7 +254,7 @@ Public Module SisupyoDataFiller
         If c < 0 OrElse c >= s.ColumnCount Then Return
         With s.Cells(r, c)
             ' Total-row text is gray (60,60,60), the same as the header text.
-            .Value = v : .BackColor = bg : .ForeColor = Color.FromArgb(SAT, SAT, SAT)
+            .Value = v : .BackColor = bg : .ForeColor = Color.FromArgb(60, 60, 60)
             .Font = New Font("맑은 고딕", 9, FontStyle.Bold)
             .HorizontalAlignment = CellHorizontalAlignment.Center
             .VerticalAlignment = CellVerticalAlignment.Center

@@ -484,10 +484,10 @@ Partial Public Class JeondamWeeklyAllocForm
 
             ' 그 밖의 데이터 칸.
             If e.Column < COL_DATA1 OrElse e.Column > COL_DATA_LAST Then Return
-            If e.Row < 3 OrElse e.Row > ROW_T_LAST Then Return
+            If e.Row < ROW_T_FIRST OrElse e.Row > ROW_T_LAST Then Return
             ' k counts from the first teacher row; even k is a plan row. Row 7 gives k = 4, a plan
             ' row, and row 8 gives an actual row.
-            Dim k As Integer = e.Row - 3
+            Dim k As Integer = e.Row - ROW_T_FIRST
             lblStatus.Text = If(k Mod 2 = 0, "전담 계획", "전담 실시 — 시간표에서 모은 값")
         Catch
         End Try

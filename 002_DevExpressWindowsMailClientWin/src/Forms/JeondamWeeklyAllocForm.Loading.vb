@@ -199,9 +199,9 @@ Partial Public Class JeondamWeeklyAllocForm
                 state.Sheet.Cells(0, gradeStartCol(grade)).ForeColor = clrHeaderFg
                 state.Sheet.Cells(0, gradeStartCol(grade)).HorizontalAlignment = CellHorizontalAlignment.Center
                 If spanCount > 1 Then
-                    ' The same span is repeated on the summary rows, including row 70, so each
+                    ' The same span is repeated on the summary rows, including ROW_FINAL_S2, so each
                     ' grade's totals line up under its header.
-                    Dim spanRows As Integer() = New Integer() {ROW_YEAR_STD, ROW_WEEK_STD, ROW_WEEK_JD, ROW_WEEK_1CHA, ROW_BG_WEEK, ROW_FINAL_S1, 70, ROW_FINAL_YR}
+                    Dim spanRows As Integer() = New Integer() {ROW_YEAR_STD, ROW_WEEK_STD, ROW_WEEK_JD, ROW_WEEK_1CHA, ROW_BG_WEEK, ROW_FINAL_S1, ROW_FINAL_S2, ROW_FINAL_YR}
                     For Each spanRow As Integer In spanRows
                         Try
                             state.Sheet.AddSpanCell(spanRow, gradeStartCol(grade), 1, spanCount)

@@ -101,7 +101,7 @@ Partial Public Class JeondamWeeklyAllocForm
     Private Function 화면행to서버num(ByVal r As Integer) As Integer
         If _행toNum.ContainsKey(r) Then Return _행toNum(r)
         ' Teacher rows have no fixed server number. They map only through _행toNum, otherwise -1.
-        If r >= 3 AndAlso r <= ROW_T_LAST Then Return -1
+        If r >= ROW_T_FIRST AndAlso r <= ROW_T_LAST Then Return -1
         If r < ROW_BG_FIRST Then Return r
         If r <= ROW_BG_LAST Then
             ' Plan rows are packed into consecutive numbers, so 55, 57, 59 become 55, 56, 57.
@@ -119,7 +119,7 @@ Partial Public Class JeondamWeeklyAllocForm
 
     Private Function 서버numTo화면행(ByVal n As Integer) As Integer
         If _numTo행.ContainsKey(n) Then Return _numTo행(n)
-        If n >= 3 AndAlso n <= ROW_T_LAST Then Return -1
+        If n >= ROW_T_FIRST AndAlso n <= ROW_T_LAST Then Return -1
         If n < ROW_BG_FIRST Then Return n
         ' Inverse of the packing: server 57 goes back to row 55 + (57-55)*2 = 59.
         If n <= ROW_BG_LAST - 5 Then Return ROW_BG_FIRST + (n - ROW_BG_FIRST) * 2

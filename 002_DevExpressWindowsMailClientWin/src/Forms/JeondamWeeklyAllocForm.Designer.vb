@@ -47,7 +47,7 @@ Partial Public Class JeondamWeeklyAllocForm
                 Dim fail As Integer = 0
                 For r As Integer = ROW_T_FIRST To ROW_T_LAST Step 2
                     If Not ctx.Sheet.GetRowVisible(r) Then Continue For
-                    Dim who = (ctx.Sheet.Cells(r, 3).Text & "").Trim()
+                    Dim who = (ctx.Sheet.Cells(r, COL_GRADE).Text & "").Trim()
                     Dim dsc = (ctx.Sheet.Cells(r, COL_DESC).Text & "").Trim()
                     Dim okW = (who = "" OrElse texts.Contains(who))
                     Dim okD = True
@@ -57,7 +57,7 @@ Partial Public Class JeondamWeeklyAllocForm
                         Next
                     End If
                     If Not okW OrElse Not okD Then fail += 1
-                    log.AppendLine("   " & ctx.Sheet.Cells(r, 0).Text & " [" & ctx.Sheet.Cells(r, 2).Text & "] 학년「" & who & "」" &
+                    log.AppendLine("   " & ctx.Sheet.Cells(r, COL_SLOT).Text & " [" & ctx.Sheet.Cells(r, COL_SUBJ).Text & "] 학년「" & who & "」" &
                                    If(okW, "✓", "✗") & " · 비고「" & dsc.Replace(vbLf, "⏎") & "」" & If(okD, "✓", "✗"))
                 Next
                 log.AppendLine("결과: " & If(fail = 0, "PASS", "FAIL " & fail & "줄"))

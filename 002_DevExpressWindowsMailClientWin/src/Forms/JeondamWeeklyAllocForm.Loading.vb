@@ -355,9 +355,9 @@ Partial Public Class JeondamWeeklyAllocForm
                     If Not (row < state.Sheet.RowCount) Then
                         Exit For
                     End If
-                    If If(state.Sheet.Cells(row, 1).Text, "").Trim() = "" Then Continue For
-                    Dim id As String = If(state.Sheet.Cells(row, 0).Text, "").Trim()
-                    Dim subject As String = If(state.Sheet.Cells(row, 2).Text, "").Trim()
+                    If If(state.Sheet.Cells(row, COL_NAME).Text, "").Trim() = "" Then Continue For
+                    Dim id As String = If(state.Sheet.Cells(row, COL_SLOT).Text, "").Trim()
+                    Dim subject As String = If(state.Sheet.Cells(row, COL_SUBJ).Text, "").Trim()
                     If id = "" Then Continue For
                     knownIds.Add(id)
                     Dim key As String = id & "|" & subject

@@ -17,7 +17,7 @@ Namespace Forms
             ' r+1. Hidden pairs are skipped.
             For r = ROW_T_FIRST To ROW_T_LAST Step 2
                 If Not s.GetRowVisible(r) Then Continue For
-                Dim nm = If(s.Cells(r, 0).Text, "").Trim()
+                Dim nm = If(s.Cells(r, COL_SLOT).Text, "").Trim()
                 If nm = "" Then Continue For
                 If Not groups.ContainsKey(nm) Then groups(nm) = New List(Of Integer)
                 groups(nm).Add(r)
@@ -184,11 +184,11 @@ Namespace Forms
                 Dim s = fpAlloc.ActiveSheet
                 For r = ROW_T_FIRST To ROW_T_LAST Step 2
                     If Not s.GetRowVisible(r) Then Continue For
-                    Dim slot = If(s.Cells(r, 0).Text, "").Trim()
-                    Dim nm = If(s.Cells(r, 1).Text, "").Trim()
+                    Dim slot = If(s.Cells(r, COL_SLOT).Text, "").Trim()
+                    Dim nm = If(s.Cells(r, COL_NAME).Text, "").Trim()
                     If slot = "" OrElse nm = "" Then Continue For
-                    Dim subj = If(s.Cells(r, 2).Text, "").Trim()
-                    Dim cls = If(s.Cells(r, 3).Text, "").Trim()
+                    Dim subj = If(s.Cells(r, COL_SUBJ).Text, "").Trim()
+                    Dim cls = If(s.Cells(r, COL_GRADE).Text, "").Trim()
                     Dim plan = EduApiClient.TukPlanLoad(sido, schoolFull, tyear, hakki, slot)
                     If plan Is Nothing OrElse plan.Count = 0 Then Continue For
                     Dim gradeSet As New HashSet(Of Integer)
@@ -203,8 +203,8 @@ Namespace Forms
                     Dim sibSet As New HashSet(Of String)(StringComparer.Ordinal)
                     For r2 = ROW_T_FIRST To ROW_T_LAST Step 2
                         If r2 = r OrElse Not s.GetRowVisible(r2) Then Continue For
-                        If If(s.Cells(r2, 0).Text, "").Trim() <> slot Then Continue For
-                        For Each u2 As String In If(s.Cells(r2, 2).Text, "").Replace(" ", "").Split(","c)
+                        If If(s.Cells(r2, COL_SLOT).Text, "").Trim() <> slot Then Continue For
+                        For Each u2 As String In If(s.Cells(r2, COL_SUBJ).Text, "").Replace(" ", "").Split(","c)
                             If u2 <> "" AndAlso Not subjSet.Contains(u2) Then sibSet.Add(u2)
                         Next
                     Next
@@ -294,7 +294,7 @@ Namespace Forms
                 Dim teachers As New HashSet(Of String)
                 For r = ROW_T_FIRST To ROW_T_LAST Step 2
                     If Not s.GetRowVisible(r) Then Continue For
-                    Dim nm = If(s.Cells(r, 0).Text, "").Trim()
+                    Dim nm = If(s.Cells(r, COL_SLOT).Text, "").Trim()
                     If nm <> "" Then teachers.Add(nm)
                 Next
                 ' Any value other than "1학기" is paired with "1학기".
@@ -388,15 +388,15 @@ Namespace Forms
             Dim slotCount As New Dictionary(Of String, Integer)
             For r = ROW_T_FIRST To ROW_T_LAST Step 2
                 If Not s.GetRowVisible(r) Then Continue For
-                Dim nm = If(s.Cells(r, 0).Text, "").Trim()
+                Dim nm = If(s.Cells(r, COL_SLOT).Text, "").Trim()
                 If nm <> "" Then slotCount(nm) = If(slotCount.ContainsKey(nm), slotCount(nm), 0) + 1
             Next
 
             ' ── 시트 채우기 ──
             For r = ROW_T_FIRST To ROW_T_LAST Step 2
                 If Not s.GetRowVisible(r) Then Continue For
-                Dim nm = If(s.Cells(r, 0).Text, "").Trim()
-                Dim subj = If(s.Cells(r, 2).Text, "").Trim()
+                Dim nm = If(s.Cells(r, COL_SLOT).Text, "").Trim()
+                Dim subj = If(s.Cells(r, COL_SUBJ).Text, "").Trim()
                 ' A slot that fills two or more rows is split by subject, so each row matches on
                 ' its subject's first character. A single-row slot uses "*" and counts every
                 ' subject. Subjects that share a first character are counted together.

@@ -100,9 +100,9 @@ Namespace Forms
                 Dim outsExec As Integer = 0
                 For r = ROW_T_FIRST To ROW_T_LAST Step 2
                     If Not sheet.GetRowVisible(r) Then Continue For
-                    Dim teacher = (sheet.Cells(r, 0).Text & "").Trim
-                    Dim grp = (sheet.Cells(r, 1).Text & "").Trim
-                    Dim holds = (sheet.Cells(r, 3).Text & "").Trim
+                    Dim teacher = (sheet.Cells(r, COL_SLOT).Text & "").Trim
+                    Dim grp = (sheet.Cells(r, COL_NAME).Text & "").Trim
+                    Dim holds = (sheet.Cells(r, COL_GRADE).Text & "").Trim
                     Dim detail As New List(Of String)
                     For c = COL_DATA1 To COL_DATA_LAST
                         If Not sheet.GetColumnVisible(c) Then Continue For
@@ -134,9 +134,9 @@ Namespace Forms
                     ' actual hours fall outside the assigned grades.
                     For r = ROW_T_FIRST To ROW_T_LAST Step 2
                         If Not sheet.GetRowVisible(r) Then Continue For
-                        Dim teacher = (sheet.Cells(r, 0).Text & "").Trim
-                        Dim grp = (sheet.Cells(r, 1).Text & "").Trim
-                        Dim holds = (sheet.Cells(r, 3).Text & "").Trim
+                        Dim teacher = (sheet.Cells(r, COL_SLOT).Text & "").Trim
+                        Dim grp = (sheet.Cells(r, COL_NAME).Text & "").Trim
+                        Dim holds = (sheet.Cells(r, COL_GRADE).Text & "").Trim
                         Dim slotRows = EduApiClient.TukPlanLoad(sido, schoolFull, tyear, hakki, teacher)
                         ' With no server response the row is logged and skipped, so one failed
                         ' call does not stop the other rows.
@@ -227,7 +227,7 @@ Namespace Forms
                     ' is never cleared here. Plans in columns 12 and 40 give "1, 3학년".
                     If gs.Count > 0 Then
                         Dim newText As String = String.Join(", ", gs) & "학년"
-                        If (sheet.Cells(r, 3).Text & "") <> newText Then sheet.Cells(r, 3).Text = newText
+                        If (sheet.Cells(r, COL_GRADE).Text & "") <> newText Then sheet.Cells(r, COL_GRADE).Text = newText
                     End If
                 Catch
                 End Try
@@ -375,7 +375,7 @@ Namespace Forms
                 If s Is Nothing OrElse fpAlloc.ClientSize.Width < 600 Then Exit Sub
 
                 Dim leftw As Integer = 0
-                For Each c In {0, 1, 2, 3, 4, 10}
+                For Each c In {COL_SLOT, COL_NAME, COL_SUBJ, COL_GRADE, COL_ROOM, COL_GUBUN}
                     If s.GetColumnVisible(c) Then leftw += CInt(s.Columns(c).Width)
                 Next
 

@@ -32,11 +32,11 @@ Partial Public Class JeondamWeeklyAllocForm
             Dim num As Integer = 화면행to서버num(r)
             If num < 0 Then Continue For
 
-            Dim id As String = If(s.Cells(r, 0).Text, "")
-            Dim jName As String = JeondamGridStyle.이름만(If(s.Cells(r, 1).Text, ""))
-            Dim subject As String = If(s.Cells(r, 2).Text, "")
+            Dim id As String = If(s.Cells(r, COL_SLOT).Text, "")
+            Dim jName As String = JeondamGridStyle.이름만(If(s.Cells(r, COL_NAME).Text, ""))
+            Dim subject As String = If(s.Cells(r, COL_SUBJ).Text, "")
 
-            Dim grade As String = If(s.Cells(r, 3).Text, "")
+            Dim grade As String = If(s.Cells(r, COL_GRADE).Text, "")
 
 
             ' Rows numbered above 22 keep only their hours: id, name, subject and grade are saved
@@ -218,8 +218,8 @@ Partial Public Class JeondamWeeklyAllocForm
             For r As Integer = ROW_T_FIRST To ROW_T_LAST Step 2
                 If Not s.GetRowVisible(r) Then Continue For
 
-                Dim ID As String = If(s.Cells(r, 0).Value, "").ToString.Trim()
-                Dim tname As String = If(s.Cells(r, 1).Value, "").ToString.Trim()
+                Dim ID As String = If(s.Cells(r, COL_SLOT).Value, "").ToString.Trim()
+                Dim tname As String = If(s.Cells(r, COL_NAME).Value, "").ToString.Trim()
 
                 Dim pl As JeondamHoursCalc.TeacherAlloc = Nothing
                 If planById.ContainsKey(ID) Then pl = planById(ID) : foundPlan = True
@@ -264,11 +264,11 @@ Partial Public Class JeondamWeeklyAllocForm
                 Else
                     Dim parts As New List(Of String)
                     ' Column 2 holds comma-separated subjects. Blank entries are dropped.
-                    For Each p In If(s.Cells(r, 2).Value, "").ToString.Split(","c)
+                    For Each p In If(s.Cells(r, COL_SUBJ).Value, "").ToString.Split(","c)
                         If p.Trim() <> "" Then parts.Add(p.Trim())
                     Next
                     Dim grades As New HashSet(Of Integer)
-                    For Each g In If(s.Cells(r, 3).Value, "").ToString.Replace(" ", "").Split(","c)
+                    For Each g In If(s.Cells(r, COL_GRADE).Value, "").ToString.Replace(" ", "").Split(","c)
                         Dim gn As Integer
                         ' "3학년, 4학년" becomes {3, 4}. Values outside 1–6 or not numeric are
                         ' ignored.

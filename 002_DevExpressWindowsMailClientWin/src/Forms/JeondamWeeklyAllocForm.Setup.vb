@@ -53,16 +53,16 @@ Partial Public Class JeondamWeeklyAllocForm
         s.SetRowVisible(72, False)
 
         ' ---- 열 ----
-        s.Columns(0).Width = 70                            ' 순(번호)
-        s.Columns(1).Width = 98                            ' 아이디
-        s.Columns(2).Width = 108                           ' 과목
-        s.Columns(3).Width = 80                            ' 학년
-        s.Columns(4).Width = 84                            ' 특별실
+        s.Columns(COL_SLOT).Width = 70                            ' 순(번호)
+        s.Columns(COL_NAME).Width = 98                            ' 아이디
+        s.Columns(COL_SUBJ).Width = 108                           ' 과목
+        s.Columns(COL_GRADE).Width = 80                            ' 학년
+        s.Columns(COL_ROOM).Width = 84                            ' 특별실
         ' 5~9열은 항상 숨김
         For i As Integer = 5 To 9
             s.SetColumnVisible(i, False)
         Next
-        s.Columns(10).Width = 50                       ' 구분
+        s.Columns(COL_GUBUN).Width = 50                       ' 구분
         ' The weekday data columns keep a width but start hidden.
         For c As Integer = COL_DATA1 To COL_DATA_LAST      ' 요일 숨김
             s.Columns(c).Width = 40
@@ -78,12 +78,12 @@ Partial Public Class JeondamWeeklyAllocForm
 
         ' ---- 헤더 (계층) ----
         ' 0행(윗줄): 그룹 제목 / 1행(아랫줄): 세부 제목
-        s.Cells(0, 0).Value = "순"
-        s.Cells(0, 1).Value = "전담" & vbCrLf & "아이디"
-        s.Cells(0, 2).Value = "과목"
-        s.Cells(0, 3).Value = "학년"
-        s.Cells(0, 4).Value = "특별실"
-        s.Cells(0, 10).Value = "구분"
+        s.Cells(0, COL_SLOT).Value = "순"
+        s.Cells(0, COL_NAME).Value = "전담" & vbCrLf & "아이디"
+        s.Cells(0, COL_SUBJ).Value = "과목"
+        s.Cells(0, COL_GRADE).Value = "학년"
+        s.Cells(0, COL_ROOM).Value = "특별실"
+        s.Cells(0, COL_GUBUN).Value = "구분"
         ' 학년 열 위에 학년 표시
         For gi As Integer = 0 To 5
             s.Cells(0, gradeStartCol(gi)).Value = CStr(gi + 1) & "학년"
@@ -104,7 +104,7 @@ Partial Public Class JeondamWeeklyAllocForm
         End Try
         s.Cells(0, COL_DESC).Value = "비고"
         ' 헤더 두 줄 세로합침 → 윗줄 글자가 가운데에 옴. (학년 칸은 안 합침)
-        For Each hc As Integer In New Integer() {0, 1, 2, 3, 4, 10, COL_SUM, COL_SUM_OTHER, COL_AVG, COL_DESC}
+        For Each hc As Integer In New Integer() {COL_SLOT, COL_NAME, COL_SUBJ, COL_GRADE, COL_ROOM, COL_GUBUN, COL_SUM, COL_SUM_OTHER, COL_AVG, COL_DESC}
             Try
                 ' Grade columns are not merged, so the second header row stays free under each
                 ' grade.
@@ -129,9 +129,9 @@ Partial Public Class JeondamWeeklyAllocForm
             ' Each teacher takes two rows. For example, i=0 gives rows 3 and 4, and i=19 gives
             ' rows 41 and 42. Chr(65 + i) labels them A to T.
             Dim r0 As Integer = ROW_T_FIRST + i * 2
-            s.Cells(r0, 0).Value = Chr(65 + i) & "-교사"     ' A-교사 ... T-교사
-            s.Cells(r0, 10).Value = "계획"
-            s.Cells(r0 + 1, 10).Value = "실시"
+            s.Cells(r0, COL_SLOT).Value = Chr(65 + i) & "-교사"     ' A-교사 ... T-교사
+            s.Cells(r0, COL_GUBUN).Value = "계획"
+            s.Cells(r0 + 1, COL_GUBUN).Value = "실시"
             For c As Integer = 0 To 4
                 ' The lower cell is covered by the span, so it has to be locked separately to keep
                 ' it from being edited.
@@ -142,14 +142,14 @@ Partial Public Class JeondamWeeklyAllocForm
                 s.Cells(r0 + 1, c).Locked = True                  ' 아래쪽 칸도 잠금
             Next
             ' 학년 칸은 굵게
-            s.Cells(r0, 3).Font = dataFont
+            s.Cells(r0, COL_GRADE).Font = dataFont
             ' 구분 열
-            s.Cells(r0, 10).BackColor = clrLabelBg
-            s.Cells(r0 + 1, 10).BackColor = clrRealBg  ' 실시행은 연한 노랑
-            s.Cells(r0, 10).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
-            s.Cells(r0 + 1, 10).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
-            s.Cells(r0, 10).Locked = True
-            s.Cells(r0 + 1, 10).Locked = True
+            s.Cells(r0, COL_GUBUN).BackColor = clrLabelBg
+            s.Cells(r0 + 1, COL_GUBUN).BackColor = clrRealBg  ' 실시행은 연한 노랑
+            s.Cells(r0, COL_GUBUN).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+            s.Cells(r0 + 1, COL_GUBUN).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+            s.Cells(r0, COL_GUBUN).Locked = True
+            s.Cells(r0 + 1, COL_GUBUN).Locked = True
             ' On the plan row, the data cells are left unlocked. The summary, other-semester,
             ' average and note cells are locked just below.
             For c As Integer = COL_DATA1 To COL_DESC
@@ -433,9 +433,9 @@ Partial Public Class JeondamWeeklyAllocForm
             If ClearS Is Nothing Then Continue For
             Try
                 For r As Integer = ROW_T_FIRST To ROW_T_LAST
-                    ClearS.Cells(r, 1).Value = ""          ' 전담아이디
-                    ClearS.Cells(r, 2).Value = ""          ' 과목
-                    ClearS.Cells(r, 3).Value = ""          ' 학년
+                    ClearS.Cells(r, COL_NAME).Value = ""          ' 전담아이디
+                    ClearS.Cells(r, COL_SUBJ).Value = ""          ' 과목
+                    ClearS.Cells(r, COL_GRADE).Value = ""          ' 학년
                     For c As Integer = COL_DATA1 To COL_SUM
                         ClearS.Cells(r, c).Value = ""       ' 숫자칸
                     Next

@@ -360,7 +360,7 @@ Partial Public Class BigyoTimePlanForm
     Private Function 반열(g As Integer, b As Integer) As Integer
         ' Eight columns per grade, after the title column. Example: grade 3, class 2 → 1 + 16 + 1
         ' = 18. Grade 6, class 8 → 48, the last class column just before COL_SUM.
-        Return 1 + (g - 1) * 8 + (b - 1)
+        Return COL_G_BASE + (g - 1) * MAX_BAN + (b - 1)
     End Function
     Private Function 학년시작열인가(c As Integer) As Boolean
         For g = 1 To 6
@@ -374,7 +374,7 @@ Partial Public Class BigyoTimePlanForm
         Dim sheet = fpBigyo.ActiveSheet
         sheet.ColumnCount = COL_SUM + 1 : sheet.RowCount = 합줄행() + 1
         Try : _classMap = JeondamHoursCalc.학급수맵() : Catch : End Try
-        sheet.Rows(0).Height = 30 : sheet.Rows(1).Height = 26 : For r = 2 To sheet.RowCount - 1 : sheet.Rows(r).Height = 34 : Next
+        sheet.Rows(0).Height = 30 : sheet.Rows(1).Height = 26 : For r = HEADER_ROWS To sheet.RowCount - 1 : sheet.Rows(r).Height = 34 : Next
         sheet.Columns(COL_NAME).Width = 120
         sheet.Cells(0, COL_NAME).Value = "비교과"
         Try : sheet.AddSpanCell(0, COL_NAME, 2, 1) : Catch : End Try
@@ -385,7 +385,7 @@ Partial Public Class BigyoTimePlanForm
             Dim BanCount As Integer = 5
             ' A grade missing from the map shows five classes, and counts are clamped to 1–8.
             ' Extra columns are hidden rather than removed, so 반열 stays fixed for every grade.
-            If _classMap IsNot Nothing AndAlso _classMap.ContainsKey(G) Then BanCount = Math.Max(1, Math.Min(8, _classMap(G)))
+            If _classMap IsNot Nothing AndAlso _classMap.ContainsKey(G) Then BanCount = Math.Max(1, Math.Min(MAX_BAN, _classMap(G)))
             ' 반 머리(행 1)와 학년 머리(행 0)
             For Ban = 1 To MAX_BAN
                 Dim c = 반열(G, Ban)
@@ -644,7 +644,7 @@ Partial Public Class BigyoTimePlanForm
                     f = Enumerable.Repeat("", 95).ToArray()
                 End If
                 For G = 1 To 6
-                    For Ban = 1 To 8
+                    For Ban = 1 To MAX_BAN
                         Dim idx As Integer = (G - 1) * 15 + (Ban - 1)
                         If idx >= f.Length Then Continue For
                         Dim v As String = (s.Cells(줄.Item1, 반열(G, Ban)).Text & "").Trim()
@@ -787,11 +787,11 @@ Partial Public Class BigyoTimePlanForm
                                         Dim log4 As New System.Text.StringBuilder()
                                         Try
                                             Dim s = Me.fpBigyo.ActiveSheet
-                                            Dim arows As New List(Of Integer) From {2} ' 첫 갈래 줄, 강사가 있으면 첫 강사 줄
-                                            If Me._강사들.Count > 0 Then arows.Add(2 + Me.갈래.Length)
+                                            Dim arows As New List(Of Integer) From {HEADER_ROWS} ' 첫 갈래 줄, 강사가 있으면 첫 강사 줄
+                                            If Me._강사들.Count > 0 Then arows.Add(HEADER_ROWS + Me.갈래.Length)
                                             For Each ar In arows
                                                 Dim ac As Integer = 1
-                                                log4.AppendLine("── row=" & ar & " [" & Convert.ToString(s.Cells(ar, 0).Value) & "] col=" & ac & " locked=" & s.Cells(ar, ac).Locked & " before=[" & s.Cells(ar, ac).Text & "] 합=[" & s.Cells(Me.합줄행(), ac).Text & "]")
+                                                log4.AppendLine("── row=" & ar & " [" & Convert.ToString(s.Cells(ar, COL_NAME).Value) & "] col=" & ac & " locked=" & s.Cells(ar, ac).Locked & " before=[" & s.Cells(ar, ac).Text & "] 합=[" & s.Cells(Me.합줄행(), ac).Text & "]")
                                                 s.SetActiveCell(ar, ac)
                                                 Me.fpBigyo.EditMode = True
                                                 System.Windows.Forms.Application.DoEvents()

@@ -175,8 +175,8 @@ Partial Public Class HangsaGradeForm
     End Sub
 
     ' 관련영역 편집 중: 목록에 없는 값이면 주황색으로 표시
-    Private Sub OnEditorNotify(s3 As Object, ev3 As FarPoint.Win.Spread.EditorNotifyEventArgs)
-        If ev3.Column <> COL_REL1 AndAlso ev3.Column <> COL_REL2 AndAlso ev3.Column <> COL_REL3 Then Return
+    Private Sub OnEditorNotify(sender As Object, e As FarPoint.Win.Spread.EditorNotifyEventArgs)
+        If e.Column <> COL_REL1 AndAlso e.Column <> COL_REL2 AndAlso e.Column <> COL_REL3 Then Return
         Try
             If Grid.EditingControl Is Nothing Then Return
             Dim txt As String = If(Grid.EditingControl.Text, "").Trim()
@@ -186,28 +186,28 @@ Partial Public Class HangsaGradeForm
             Dim valid As Boolean = txt = "" OrElse (relatedAreaItems IsNot Nothing AndAlso Array.IndexOf(relatedAreaItems, txt) >= 0)
             Grid.EditingControl.BackColor = If(valid, Color.White, Color.FromArgb(255, 231, 196))
             Grid.EditingControl.ForeColor = If(valid, Color.FromArgb(50, 50, 50), Color.FromArgb(175, 90, 10))
-            If ev3.Row >= 1 Then
+            If e.Row >= 1 Then
                 ' Valid cells get Color.Empty so they fall back to their style colours instead of
                 ' keeping the orange.
-                Grid.ActiveSheet.Cells(ev3.Row, ev3.Column).BackColor = If(valid, Color.Empty, Color.FromArgb(255, 231, 196))
-                Grid.ActiveSheet.Cells(ev3.Row, ev3.Column).ForeColor = If(valid, Color.Empty, Color.FromArgb(175, 90, 10))
+                Grid.ActiveSheet.Cells(e.Row, e.Column).BackColor = If(valid, Color.Empty, Color.FromArgb(255, 231, 196))
+                Grid.ActiveSheet.Cells(e.Row, e.Column).ForeColor = If(valid, Color.Empty, Color.FromArgb(175, 90, 10))
             End If
         Catch
         End Try
     End Sub
 
     ' 날짜 열 클릭: 병합 셀이면 마우스 위치로 실제 행을 찾아 날짜 선택
-    Private Sub OnCellClick(s2 As Object, ev2 As FarPoint.Win.Spread.CellClickEventArgs)
+    Private Sub OnCellClick(sender As Object, e As FarPoint.Win.Spread.CellClickEventArgs)
         Dim state As CellClickState = Nothing
         state = New CellClickState(state)
         state._ownerForm = Me
-        If ev2.Column <> 1 OrElse ev2.Row < 1 Then Return
+        If e.Column <> 1 OrElse e.Row < 1 Then Return
         ' _dateColumn receives a row index, not a column. For a merged date cell it is replaced
         ' below by the row under the pointer, found from column 3's cell rectangles.
-        state._dateColumn = ev2.Row
+        state._dateColumn = e.Row
         Try
             Dim sheet As FarPoint.Win.Spread.SheetView = Grid.ActiveSheet
-            If sheet.GetSpanCell(ev2.Row, 1) IsNot Nothing Then
+            If sheet.GetSpanCell(e.Row, 1) IsNot Nothing Then
                 Dim pt As Point = Grid.PointToClient(System.Windows.Forms.Cursor.Position)
                 For r As Integer = 1 To sheet.RowCount - 1
                     Dim rect As Rectangle = Grid.GetCellRectangle(0, 0, r, 3)
@@ -223,18 +223,18 @@ Partial Public Class HangsaGradeForm
         BeginInvoke(New DeferredAction(AddressOf state.RunDateSelect))
     End Sub
 
-    Private Sub OnCellChanged(s2 As Object, ev2 As FarPoint.Win.Spread.ChangeEventArgs)
+    Private Sub OnCellChanged(sender As Object, e As FarPoint.Win.Spread.ChangeEventArgs)
         Dim entry As DateEntryState = Nothing
         If Not isLoading Then isDirty = True
 
         ' 적용과목 확인 / 행사일이면 시간 잠금
-        If ev2.Column = 6 AndAlso ev2.Row >= 1 Then
+        If e.Column = 6 AndAlso e.Row >= 1 Then
             Try
                 Dim sheet As FarPoint.Win.Spread.SheetView = Grid.ActiveSheet
-                Dim subject As String = If(sheet.Cells(ev2.Row, 6).Text, "").Trim()
+                Dim subject As String = If(sheet.Cells(e.Row, 6).Text, "").Trim()
                 If subject <> "" AndAlso Array.IndexOf(GetSubjectsForGrade(thak), subject) < 0 Then
                     isLoading = True
-                    sheet.Cells(ev2.Row, 6).Value = ""
+                    sheet.Cells(e.Row, 6).Value = ""
                     isLoading = False
                     EduMsg.Show("'" & subject & "'은(는) 고를 수 있는 과목이 아닙니다." & vbCrLf & "목록에 있는 과목만 넣을 수 있습니다.", "적용과목 확인", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 End If
@@ -244,21 +244,21 @@ Partial Public Class HangsaGradeForm
                 Dim isEventDay As Boolean = subject = "행사일"
                 isLoading = True
                 If isEventDay Then
-                    sheet.Cells(ev2.Row, 4).Value = Nothing
-                    sheet.Cells(ev2.Row, 5).Value = Nothing
+                    sheet.Cells(e.Row, 4).Value = Nothing
+                    sheet.Cells(e.Row, 5).Value = Nothing
                 End If
-                sheet.Cells(ev2.Row, 4).Locked = isEventDay
-                sheet.Cells(ev2.Row, 5).Locked = isEventDay
+                sheet.Cells(e.Row, 4).Locked = isEventDay
+                sheet.Cells(e.Row, 5).Locked = isEventDay
                 isLoading = False
             Catch
             End Try
         End If
 
         ' 날짜 입력 정리
-        If Not isLoading AndAlso ev2.Column = 1 AndAlso ev2.Row >= 1 Then
+        If Not isLoading AndAlso e.Column = 1 AndAlso e.Row >= 1 Then
             entry = New DateEntryState(entry)
             entry._ownerForm = Me
-            entry._row = ev2.Row
+            entry._row = e.Row
             Try
                 ' BeginInvoke needs a window handle, so before the handle exists the cleanup runs
                 ' immediately instead.
@@ -271,7 +271,7 @@ Partial Public Class HangsaGradeForm
             End Try
         End If
 
-        If Not isLoading AndAlso (ev2.Column = 1 OrElse ev2.Column = 3) Then
+        If Not isLoading AndAlso (e.Column = 1 OrElse e.Column = 3) Then
             Try
                 RefreshCalendarEvents()
             Catch
@@ -280,13 +280,13 @@ Partial Public Class HangsaGradeForm
 
         ' The overlap colouring depends on the date and on columns 4 to 6, so only edits to those
         ' columns recompute it.
-        If Not isLoading AndAlso ev2.Row >= 1 AndAlso (ev2.Column = 1 OrElse ev2.Column = 4 OrElse ev2.Column = 5 OrElse ev2.Column = 6) Then 겹침색갱신()
+        If Not isLoading AndAlso e.Row >= 1 AndAlso (e.Column = 1 OrElse e.Column = 4 OrElse e.Column = 5 OrElse e.Column = 6) Then 겹침색갱신()
 
         ' 관련영역: 블록이 있으면 블록 전체에 일괄 입력 → 블록 해제
-        If ev2.Row >= 1 AndAlso (ev2.Column = COL_REL1 OrElse ev2.Column = COL_REL2 OrElse ev2.Column = COL_REL3) Then
+        If e.Row >= 1 AndAlso (e.Column = COL_REL1 OrElse e.Column = COL_REL2 OrElse e.Column = COL_REL3) Then
             Try
                 Dim sheet As FarPoint.Win.Spread.SheetView = Grid.ActiveSheet
-                Dim areaText As String = SafeGetText(sheet, ev2.Row, ev2.Column).Trim()
+                Dim areaText As String = SafeGetText(sheet, e.Row, e.Column).Trim()
                 Dim block As FarPoint.Win.Spread.Model.CellRange = If(sheet.SelectionCount > 0, sheet.GetSelection(0), Nothing)
                 ' When the live selection is one cell or none, the block remembered by
                 ' OnSelectionChanged is used instead, so typing into one cell of an earlier block
@@ -296,8 +296,8 @@ Partial Public Class HangsaGradeForm
                 ' cell; otherwise only the edited row's hint is refreshed.
                 If block IsNot Nothing AndAlso block.Row >= 1 AndAlso block.Column >= 0 AndAlso block.RowCount >= 1 AndAlso block.ColumnCount >= 1 AndAlso
                    (block.RowCount > 1 OrElse block.ColumnCount > 1) AndAlso
-                   ev2.Row >= block.Row AndAlso ev2.Row < block.Row + block.RowCount AndAlso
-                   ev2.Column >= block.Column AndAlso ev2.Column < block.Column + block.ColumnCount Then
+                   e.Row >= block.Row AndAlso e.Row < block.Row + block.RowCount AndAlso
+                   e.Column >= block.Column AndAlso e.Column < block.Column + block.ColumnCount Then
                     isLoading = True
                     For r As Integer = block.Row To Math.Min(block.Row + block.RowCount - 1, sheet.RowCount - 1)
                         For c As Integer = block.Column To block.Column + block.ColumnCount - 1
@@ -305,7 +305,7 @@ Partial Public Class HangsaGradeForm
                             ' The edited cell already holds the typed value, so it is skipped.
                             ' Columns in the block that are not related-area columns are left
                             ' untouched.
-                            If r = ev2.Row AndAlso c = ev2.Column Then Continue For
+                            If r = e.Row AndAlso c = e.Column Then Continue For
                             sheet.Cells(r, c).Value = areaText
                         Next
                         Apply관련영역힌트(sheet, r)
@@ -320,14 +320,14 @@ Partial Public Class HangsaGradeForm
                 isLoading = False
             End Try
             Try
-                Apply관련영역힌트(Grid.ActiveSheet, ev2.Row)
+                Apply관련영역힌트(Grid.ActiveSheet, e.Row)
             Catch
             End Try
         End If
     End Sub
 
     ' 현재 행을 아래에 복제
-    Private Sub RunAddRow2()
+    Private Sub RunDuplicateRowBelow()
         If Grid.Sheets.Count = 0 Then Return
         Dim sheet As FarPoint.Win.Spread.SheetView = Grid.ActiveSheet
         Dim srcRow As Integer = sheet.ActiveRowIndex
@@ -375,7 +375,7 @@ Partial Public Class HangsaGradeForm
         TakeSnapshot()
     End Sub
 
-    Private Sub RunDeleteRow2()
+    Private Sub RunDeleteRowFromMenu()
         DeleteRow()
     End Sub
 
@@ -387,13 +387,13 @@ Partial Public Class HangsaGradeForm
         MoveRows(1)
     End Sub
 
-    Private Sub OnLeaveCell2(s2 As Object, ev2 As FarPoint.Win.Spread.LeaveCellEventArgs)
+    Private Sub HideEventPopupOnLeaveCell(sender As Object, e As FarPoint.Win.Spread.LeaveCellEventArgs)
         If _hsPopup Is Nothing Then Return
         ' The popup stays open only while the active cell remains the one it was shown for.
-        If ev2.NewRow <> _hsPopupRow OrElse ev2.NewColumn <> _hsPopupCol Then Hide행사팝업()
+        If e.NewRow <> _hsPopupRow OrElse e.NewColumn <> _hsPopupCol Then Hide행사팝업()
     End Sub
 
-    Private Sub OnFormClosing(s2 As Object, ev2 As FormClosingEventArgs)
+    Private Sub OnFormClosing(sender As Object, e As FormClosingEventArgs)
         SaveFormBounds()
         If CanEditCurrentGrade() Then
             Try
@@ -582,10 +582,10 @@ Partial Public Class HangsaGradeForm
         ''' <summary>
         ''' Passing Nothing leaves _sheet Nothing, and ReadColumnText then fails.
         ''' </summary>
-        Public Sub New(arg0 As ColumnTextReader)
-            If arg0 IsNot Nothing Then
-                _sheet = arg0._sheet
-                _column = arg0._column
+        Public Sub New(other As ColumnTextReader)
+            If other IsNot Nothing Then
+                _sheet = other._sheet
+                _column = other._column
             End If
         End Sub
 
@@ -627,9 +627,9 @@ Partial Public Class HangsaGradeForm
         Public _stepTimer As System.Windows.Forms.Timer
         Public _state As RowCopyTimerState
 
-        Public Sub New(arg0 As DateFillStartStage)
+        Public Sub New(other As DateFillStartStage)
             ' Only _stepTimer is copied; _state starts as Nothing.
-            If arg0 IsNot Nothing Then _stepTimer = arg0._stepTimer
+            If other IsNot Nothing Then _stepTimer = other._stepTimer
         End Sub
 
         Friend Sub OnRowCopyTimerTick(sender As Object, e As EventArgs)

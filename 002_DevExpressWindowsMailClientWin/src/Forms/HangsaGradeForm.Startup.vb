@@ -302,9 +302,9 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                                  End Sub
 
         ' 관련영역 열 편집 중 허용목록 여부를 배경색/글자색으로 표시
-        AddHandler Grid.EditChange, Sub(s3, ev3)
+        AddHandler Grid.EditChange, Sub(sender, e)
                               ' COL_REL1 / COL_REL2 / COL_REL3 편집 변경
-                              If ev3.Column <> COL_REL1 AndAlso ev3.Column <> COL_REL2 AndAlso ev3.Column <> COL_REL3 Then Return
+                              If e.Column <> COL_REL1 AndAlso e.Column <> COL_REL2 AndAlso e.Column <> COL_REL3 Then Return
                               ' 허용목록 외 값 → 베이지색(경고), 허용목록 내 값 → 흰색
                               Try
                                   ' The editor can already be gone when the event arrives.
@@ -316,22 +316,22 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                   Dim isAllow As Boolean = (cur9 = "") OrElse (Me.relatedAreaItems IsNot Nothing AndAlso Array.IndexOf(Me.relatedAreaItems, cur9) >= 0)
                                   Dim bgC As Color = If(isAllow, Color.White, Color.FromArgb(255, 231, 196))
                                   Dim fgC As Color = If(isAllow, Color.FromArgb(50, 50, 50), Color.FromArgb(175, 90, 10))
-                              Dim evRowE As Integer = ev3.Row
+                              Dim evRowE As Integer = e.Row
                               Grid.EditingControl.BackColor = bgC
                               Grid.EditingControl.ForeColor = fgC
                               If evRowE >= 1 Then
                                   ' ★ 편집 중에도 셀 서식에 바로 반영
-                                  Grid.ActiveSheet.Cells(evRowE, ev3.Column).BackColor = If(isAllow, Color.Empty, Color.FromArgb(255, 231, 196))
-                                  Grid.ActiveSheet.Cells(evRowE, ev3.Column).ForeColor = If(isAllow, Color.Empty, Color.FromArgb(175, 90, 10))
+                                  Grid.ActiveSheet.Cells(evRowE, e.Column).BackColor = If(isAllow, Color.Empty, Color.FromArgb(255, 231, 196))
+                                  Grid.ActiveSheet.Cells(evRowE, e.Column).ForeColor = If(isAllow, Color.Empty, Color.FromArgb(175, 90, 10))
                               End If
                               Catch
                               End Try
                           End Sub
 
         ' col1 셀 더블클릭 → 현재 행 기준으로 실행
-        AddHandler Grid.CellDoubleClick, Sub(s2, ev2)
-                                        If ev2.Column <> 1 OrElse ev2.Row < 1 Then Return
-                                        Dim scanRow As Integer = ev2.Row
+        AddHandler Grid.CellDoubleClick, Sub(sender, e)
+                                        If e.Column <> 1 OrElse e.Row < 1 Then Return
+                                        Dim scanRow As Integer = e.Row
                                         ' 더블클릭한 셀이 병합영역이면 마우스 위치로 실제 행 탐색
                                         Try
                                             Dim _sv As SheetView = Grid.ActiveSheet
@@ -339,7 +339,7 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                             ' real row is found by matching the mouse Y against
                                             ' each row's column 3 rectangle in the first viewport.
                                             ' If no row matches, the clicked row is kept.
-                                            If _sv.GetSpanCell(ev2.Row, 1) IsNot Nothing Then
+                                            If _sv.GetSpanCell(e.Row, 1) IsNot Nothing Then
                                                 ' 마우스 위치로 실제 행 찾기
                                                 Dim _mp As Point = CType(Grid, Control).PointToClient(System.Windows.Forms.Cursor.Position)
                                                 For _r As Integer = 1 To _sv.RowCount - 1
@@ -357,16 +357,16 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                     End Sub
 
         ' 셀 변경 완료 → 날짜입력 자동 실행 / 과목 검증 / isDirty
-        AddHandler Grid.Change, Sub(s2, ev2)
+        AddHandler Grid.Change, Sub(sender, e)
                                    ' Programmatic changes made under isLoading do not mark the
                                    ' plan as changed.
                                    If Not isLoading Then isDirty = True
 
                                    ' col6(과목) 변경 → 선택된 학년에 없으면 빈칸으로 원복
-                                   If ev2.Column = 6 AndAlso ev2.Row >= 1 Then
+                                   If e.Column = 6 AndAlso e.Row >= 1 Then
                                        Try
                                            Dim svS As SheetView = Grid.ActiveSheet
-                                           Dim rawS As String = If(svS.Cells(ev2.Row, 6).Text, "").Trim()
+                                           Dim rawS As String = If(svS.Cells(e.Row, 6).Text, "").Trim()
                                            If rawS <> "" Then
                                                ' The allowed list depends on the grade currently
                                                ' open, so a subject valid for grades 5–6 is
@@ -376,7 +376,7 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                                    ' isLoading is raised around the reset so the change
                                                    ' it causes is not treated as a user edit.
                                                    isLoading = True
-                                                   svS.Cells(ev2.Row, 6).Value = ""
+                                                   svS.Cells(e.Row, 6).Value = ""
                                                    isLoading = False
                                                    Utils.EduMsg.Show(
                                             "'" & rawS & "'은(는) 고를 수 있는 과목이 아닙니다." & vbCrLf &
@@ -390,19 +390,19 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                            Dim isHs As Boolean = (rawS = "행사일")
                                            isLoading = True
                                            If isHs Then
-                                               svS.Cells(ev2.Row, 4).Value = Nothing
-                                               svS.Cells(ev2.Row, 5).Value = Nothing
+                                               svS.Cells(e.Row, 4).Value = Nothing
+                                               svS.Cells(e.Row, 5).Value = Nothing
                                            End If
-                                           svS.Cells(ev2.Row, 4).Locked = isHs
-                                           svS.Cells(ev2.Row, 5).Locked = isHs
+                                           svS.Cells(e.Row, 4).Locked = isHs
+                                           svS.Cells(e.Row, 5).Locked = isHs
                                            isLoading = False
                                        Catch
                                        End Try
                                    End If
 
                                    ' col1 변경 완료 → 날짜입력 실행 (handle 생성 전이면 즉시)
-                                   If Not isLoading AndAlso ev2.Column = 1 AndAlso ev2.Row >= 1 Then
-                                       Dim r As Integer = ev2.Row
+                                   If Not isLoading AndAlso e.Column = 1 AndAlso e.Row >= 1 Then
+                                       Dim r As Integer = e.Row
                                        Try
                                            ' BeginInvoke needs a window handle. Before the handle
                                            ' exists, the date clean-up runs synchronously instead.
@@ -416,21 +416,21 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                    End If
 
                                    ' ── col1(행사명) 또는 col3(날짜) 변경 → 캘린더 이벤트 즉시 갱신 ──
-                                   If Not isLoading AndAlso (ev2.Column = 1 OrElse ev2.Column = 3) Then
+                                   If Not isLoading AndAlso (e.Column = 1 OrElse e.Column = 3) Then
                                        Try : RefreshCalendarEvents() : Catch : End Try
                                    End If
 
                                    ' col1, col4, col5, col6 변경 → 겹침 색 갱신
-                                   If Not isLoading AndAlso ev2.Row >= 1 AndAlso
-                               (ev2.Column = 1 OrElse ev2.Column = 4 OrElse ev2.Column = 5 OrElse ev2.Column = 6) Then
+                                   If Not isLoading AndAlso e.Row >= 1 AndAlso
+                               (e.Column = 1 OrElse e.Column = 4 OrElse e.Column = 5 OrElse e.Column = 6) Then
                                        겹침색갱신()
                                    End If
 
                                    ' 관련영역 열 변경 → 선택 영역 전파
-                                   If ev2.Row >= 1 AndAlso (ev2.Column = COL_REL1 OrElse ev2.Column = COL_REL2 OrElse ev2.Column = COL_REL3) Then
+                                   If e.Row >= 1 AndAlso (e.Column = COL_REL1 OrElse e.Column = COL_REL2 OrElse e.Column = COL_REL3) Then
                                        Try
                                            Dim sv3 = Grid.ActiveSheet
-                                           Dim newVal As String = SafeGetText(sv3, ev2.Row, ev2.Column).Trim()
+                                           Dim newVal As String = SafeGetText(sv3, e.Row, e.Column).Trim()
 
                                            ' ★ 블록 안에서 편집 → SelectionCount 우선
                                            Dim selBlock = If(sv3.SelectionCount > 0, sv3.GetSelection(0), Nothing)
@@ -447,8 +447,8 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                            If selBlock IsNot Nothing AndAlso selBlock.Row >= 1 AndAlso selBlock.Column >= 0 AndAlso
                                    selBlock.RowCount >= 1 AndAlso selBlock.ColumnCount >= 1 AndAlso
                                    (selBlock.RowCount > 1 OrElse selBlock.ColumnCount > 1) AndAlso
-                                   ev2.Row >= selBlock.Row AndAlso ev2.Row < selBlock.Row + selBlock.RowCount AndAlso
-                                   ev2.Column >= selBlock.Column AndAlso ev2.Column < selBlock.Column + selBlock.ColumnCount Then
+                                   e.Row >= selBlock.Row AndAlso e.Row < selBlock.Row + selBlock.RowCount AndAlso
+                                   e.Column >= selBlock.Column AndAlso e.Column < selBlock.Column + selBlock.ColumnCount Then
                                                isLoading = True
                                                For br As Integer = selBlock.Row To Math.Min(selBlock.Row + selBlock.RowCount - 1, sv3.RowCount - 1)
                                                    For bc9 As Integer = selBlock.Column To selBlock.Column + selBlock.ColumnCount - 1
@@ -464,7 +464,7 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                                                _sk = True
                                                        End Select
                                                        If _sk Then Continue For
-                                                       If br = ev2.Row AndAlso bc9 = ev2.Column Then Continue For
+                                                       If br = e.Row AndAlso bc9 = e.Column Then Continue For
                                                        sv3.Cells(br, bc9).Value = newVal
                                                    Next
                                                    Apply관련영역힌트(sv3, br)
@@ -481,7 +481,7 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                            ' Change handler permanently silenced.
                                            isLoading = False
                                        End Try
-                                       Try : Apply관련영역힌트(Grid.ActiveSheet, ev2.Row) : Catch : End Try
+                                       Try : Apply관련영역힌트(Grid.ActiveSheet, e.Row) : Catch : End Try
                                    End If
                                End Sub
 
@@ -501,9 +501,9 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
 
         AddHandler miRowCopyMain.Click, AddressOf RunRowCopyClick
         AddHandler miPasteBelow.Click, AddressOf RunRowPasteClick
-        AddHandler miRowInsertBelow.Click, AddressOf RunAddRow2
+        AddHandler miRowInsertBelow.Click, AddressOf RunDuplicateRowBelow
         AddHandler miRowInsertAbove.Click, AddressOf RunInsertRows
-        AddHandler miRowDelInDem.Click, AddressOf RunDeleteRow2
+        AddHandler miRowDelInDem.Click, AddressOf RunDeleteRowFromMenu
 
         ' 행 위로/행 아래로 메뉴
         Dim miRowUpInDem As New ToolStripMenuItem("행 위로")
@@ -536,17 +536,17 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
         Grid.ContextMenuStrip = ctxDateInput
 
         ' 행사 팝업 이벤트 연결
-        AddHandler Grid.LeaveCell, Sub(s2, ev2)
+        AddHandler Grid.LeaveCell, Sub(sender, e)
                                       If _hsPopup Is Nothing Then Return
                                       ' The popup stays open only while the active cell remains
                                       ' the one it was shown for.
-                                      If ev2.NewRow <> _hsPopupRow OrElse ev2.NewColumn <> _hsPopupCol Then
+                                      If e.NewRow <> _hsPopupRow OrElse e.NewColumn <> _hsPopupCol Then
                                           Hide행사팝업()
                                       End If
                                   End Sub
 
         ' 창 크기 저장 + 변경사항 저장
-        AddHandler Me.FormClosing, Sub(s2, ev2)
+        AddHandler Me.FormClosing, Sub(sender, e)
                                        ' Bounds are saved first, so the window size is kept even
                                        ' if saving the plan fails.
                                        SaveFormBounds()

@@ -156,9 +156,9 @@ Namespace Forms
                 Next
                 f.Owner = h
                 '' 활성화시 창을 맨 앞으로
-                AddHandler f.Activated, Sub(s2 As Object, e2 As EventArgs)
+                AddHandler f.Activated, Sub(sender As Object, e As EventArgs)
                                             Try
-                                                Dim af = TryCast(s2, Form)
+                                                Dim af = TryCast(sender, Form)
                                                 If af IsNot Nothing AndAlso Not af.IsDisposed Then af.BringToFront()
                                             Catch
                                             End Try

@@ -457,7 +457,7 @@ Partial Public Class SiganpyoAdjustForm
 
         panel.Controls.Add(lblCheck)
         panel.Controls.Add(lblMsg)
-        AddHandler panel.Disposed, Sub(sender3 As Object, e3 As EventArgs)
+        AddHandler panel.Disposed, Sub(sender As Object, e As EventArgs)
                                        lblFont.Dispose()
                                        checkFont.Dispose()
                                    End Sub
@@ -470,7 +470,7 @@ Partial Public Class SiganpyoAdjustForm
         timer.Interval = durationMs
         ' Runs on the UI thread, so removing the panel here needs no Invoke. The first tick stops
         ' and disposes the timer, so it fires once.
-        AddHandler timer.Tick, Sub(sender2 As Object, e2 As EventArgs)
+        AddHandler timer.Tick, Sub(sender As Object, e As EventArgs)
                                    timer.Stop()
                                    timer.Dispose()
                                    ' The panel may already be disposed together with the form

@@ -285,7 +285,7 @@ Partial Public Class HomeForm
         Public Attachments As List(Of String())
         Public Home As HomeForm
 
-        Friend Sub RenderNotices2()
+        Friend Sub RenderNotices()
             Home.PopulateNotices(Notices, Attachments)
         End Sub
     End Class

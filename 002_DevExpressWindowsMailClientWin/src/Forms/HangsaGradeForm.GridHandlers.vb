@@ -504,7 +504,7 @@ Partial Public Class HangsaGradeForm
             ' instead.
             If fc.IsEmpty OrElse fc.A = 0 Then fc = Color.Black
 
-            TextRenderer.DrawText(CType(g, IDeviceContext), txt, appearance.Font, r, fc, flags)
+            TextRenderer.DrawText(g, txt, appearance.Font, r, fc, flags)
         End Sub
     End Class
 

@@ -208,7 +208,7 @@ Namespace Forms
                           End Function
 
             _lblMyVer = addLink(내버전글(), False, Nothing)
-            lbl홈서버 = addLink(CStr(AppSettings.MyVer), True, Nothing) : lbl홈서버.Visible = False
+            lbl홈서버 = addLink(AppSettings.MyVer, True, Nothing) : lbl홈서버.Visible = False
             addLink("원격지원", True, AddressOf LaunchRemoteSupport)
             addLink("업데이트 확인", True, Sub() UpdateService.CheckAndAsk())
 

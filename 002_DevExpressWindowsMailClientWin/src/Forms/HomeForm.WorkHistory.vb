@@ -172,8 +172,7 @@ Partial Public Class HomeForm
             If _chatChip IsNot Nothing AndAlso Not _chatChip.IsDisposed AndAlso _chatChip.IsHandleCreated Then
                 ' Returns Nothing when the chip is missing, disposed, has no handle yet, or the
                 ' conversion throws.
-                Dim pt = _chatChip.PointToScreen(New Point(-13, _chatChip.Height + 20))
-                Return pt
+                Return _chatChip.PointToScreen(New Point(-13, _chatChip.Height + 20))
             End If
         Catch
         End Try

@@ -96,22 +96,22 @@ Partial Public Class HangsaGradeForm
                 ' The handler uses this call's row and col, not _hsPopupRow/_hsPopupCol.
                 AddHandler btn.Click, Sub()
                                           Try
-                                              Dim sv2 = Grid.ActiveSheet
+                                              Dim sheet = Grid.ActiveSheet
                                               ' This runs before the value is written, so it sees
                                               ' the cell as it was.
-                                              app실행취소(sv2)
+                                              app실행취소(sheet)
                                               If captured = "(지우기)" Then
                                                   Grid.SuspendLayout()
                                                   Try
-                                                      sv2.Cells(row, col).Value = ""
+                                                      sheet.Cells(row, col).Value = ""
                                                       ' Clearing column 9 on thak 2 also empties column
                                                       ' 14.
-                                                      If col = 9 AndAlso thak = 2 Then sv2.Cells(row, 14).Value = ""
+                                                      If col = 9 AndAlso thak = 2 Then sheet.Cells(row, 14).Value = ""
                                                   Finally
                                                       Grid.ResumeLayout()
                                                   End Try
                                               Else
-                                                  sv2.Cells(row, col).Value = captured
+                                                  sheet.Cells(row, col).Value = captured
 
                                               End If
                                               isDirty = True

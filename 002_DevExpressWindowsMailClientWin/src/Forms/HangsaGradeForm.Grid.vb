@@ -350,10 +350,10 @@ Partial Public Class HangsaGradeForm
         Try
             ' The repainted span covers both the old and new positions: moving down repaints 선두 to
             ' 말미+1, moving up repaints 선두-1 to 말미.
-            Dim r0 = Math.Min(선두, 끼어들)
-            Dim r1a = Math.Max(말미, 끼어들)
-            For r2 As Integer = r0 To r1a
-                ReapplyWeekdayColor(s, r2)
+            Dim fromRow = Math.Min(선두, 끼어들)
+            Dim toRow = Math.Max(말미, 끼어들)
+            For r As Integer = fromRow To toRow
+                ReapplyWeekdayColor(s, r)
             Next
         Catch : End Try
 

@@ -495,11 +495,11 @@ Partial Public Class HangsaGradeForm
 
         If rows Is Nothing OrElse rows.Count = 0 Then
             ' 구버전 이지에듀 서버 fallback
-            Dim dr2 As DialogResult = EduMsg.Show(
+            Dim answer As DialogResult = EduMsg.Show(
                 $"{prevYear}학년도 공유본이 없습니다." & Environment.NewLine &
                 $"구버전 이지에듀({prevYear}) 서버 자료에서 받아올까요?",
                 "전년도 데이터 가져오기", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-            If dr2 = DialogResult.Yes Then
+            If answer = DialogResult.Yes Then
                 구버전학년행사받기(prevYear)
             End If
             ' This path never clears the grid itself.

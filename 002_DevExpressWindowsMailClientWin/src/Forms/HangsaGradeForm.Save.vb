@@ -30,10 +30,10 @@ Partial Public Class HangsaGradeForm
                 ' Each step in this phase has its own empty Try, so a failure in one step does not
                 ' skip the later steps. All of them must finish before GridToDataTable reads the
                 ' sheet.
-                Dim sv0 As FarPoint.Win.Spread.SheetView = Grid.ActiveSheet
-                Dim maxRow As Integer = sv0.RowCount - 1
+                Dim sheet As FarPoint.Win.Spread.SheetView = Grid.ActiveSheet
+                Dim maxRow As Integer = sheet.RowCount - 1
                 For r As Integer = 1 To maxRow
-                    NormalizeStartEnd(sv0, r)  ' 행별 정규화
+                    NormalizeStartEnd(sheet, r)  ' 행별 정규화
                 Next
             Catch
             End Try
@@ -281,13 +281,13 @@ Partial Public Class HangsaGradeForm
 
             ' 디버그 로그 (.txt)
             Try
-                Dim sDir1 = IO.Path.Combine(GetBasePath(), "프로그램자료", "Temp")
-                IO.Directory.CreateDirectory(sDir1)
+                Dim tempDir = IO.Path.Combine(GetBasePath(), "프로그램자료", "Temp")
+                IO.Directory.CreateDirectory(tempDir)
                 Dim spTemp As String = "DELETE: xSido='" & AppSettings.gCity & "' xSchool='" & AppSettings.gSchool & "' xHak='" & thak & "'" & Environment.NewLine
                 ' "초등학교" is added to the school name only when it is not already there.
                 spTemp = spTemp & "sido=" & AppSettings.gCity & " school=" & If(AppSettings.gSchool.EndsWith("초등학교"), AppSettings.gSchool, AppSettings.gSchool & "초등학교") & " thak=" & thak
                 ' Overwritten on every save.
-                IO.File.WriteAllText(IO.Path.Combine(sDir1, "_hangsa2_debug.txt"), spTemp, System.Text.Encoding.UTF8)
+                IO.File.WriteAllText(IO.Path.Combine(tempDir, "_hangsa2_debug.txt"), spTemp, System.Text.Encoding.UTF8)
             Catch
             End Try
 

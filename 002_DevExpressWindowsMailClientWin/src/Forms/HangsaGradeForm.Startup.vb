@@ -268,8 +268,8 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
         ' 셀 선택 블록 변경 시 블록 기억 갱신
         AddHandler Grid.SelectionChanged, Sub(sS As Object, evS As SelectionChangedEventArgs)
             Try
-                Dim sv2 = Grid.ActiveSheet
-                Dim bl = If(sv2.SelectionCount > 0, sv2.GetSelection(0), Nothing)
+                Dim sheet = Grid.ActiveSheet
+                Dim bl = If(sheet.SelectionCount > 0, sheet.GetSelection(0), Nothing)
 
                 ' ★ 다중셀(2셀 이상) 선택만 저장. 단일셀 선택은 이전 블록 유지
                 If bl IsNot Nothing _
@@ -281,8 +281,8 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                     _relLastBlock = bl
                 ElseIf _relLastBlock IsNot Nothing Then
                     ' ★ 단일셀 클릭 후에도: 활성셀이 이전 블록 안에 있으면 블록 유지
-                    Dim ar = sv2.ActiveRowIndex
-                    Dim ac = sv2.ActiveColumnIndex
+                    Dim ar = sheet.ActiveRowIndex
+                    Dim ac = sheet.ActiveColumnIndex
                     ' The bounds are half-open. Row = 3 with RowCount = 2 covers rows 3 and 4
                     ' only, so clicking row 5 drops the block.
                     If ar >= _relLastBlock.Row AndAlso ar < _relLastBlock.Row + _relLastBlock.RowCount _
@@ -309,11 +309,11 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                               Try
                                   ' The editor can already be gone when the event arrives.
                                   If Grid.EditingControl Is Nothing Then Return
-                                  Dim cur9 As String = If(Grid.EditingControl.Text, "").Trim()
+                                  Dim typed As String = If(Grid.EditingControl.Text, "").Trim()
                                   ' An empty value counts as allowed. Otherwise the text must
                                   ' match an entry of the current row's allowed list exactly after
                                   ' trimming.
-                                  Dim isAllow As Boolean = (cur9 = "") OrElse (Me.relatedAreaItems IsNot Nothing AndAlso Array.IndexOf(Me.relatedAreaItems, cur9) >= 0)
+                                  Dim isAllow As Boolean = (typed = "") OrElse (Me.relatedAreaItems IsNot Nothing AndAlso Array.IndexOf(Me.relatedAreaItems, typed) >= 0)
                                   Dim bgC As Color = If(isAllow, Color.White, Color.FromArgb(255, 231, 196))
                                   Dim fgC As Color = If(isAllow, Color.FromArgb(50, 50, 50), Color.FromArgb(175, 90, 10))
                               Dim evRowE As Integer = e.Row
@@ -429,11 +429,11 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                    ' 관련영역 열 변경 → 선택 영역 전파
                                    If e.Row >= 1 AndAlso (e.Column = COL_REL1 OrElse e.Column = COL_REL2 OrElse e.Column = COL_REL3) Then
                                        Try
-                                           Dim sv3 = Grid.ActiveSheet
-                                           Dim newVal As String = SafeGetText(sv3, e.Row, e.Column).Trim()
+                                           Dim sheet = Grid.ActiveSheet
+                                           Dim newVal As String = SafeGetText(sheet, e.Row, e.Column).Trim()
 
                                            ' ★ 블록 안에서 편집 → SelectionCount 우선
-                                           Dim selBlock = If(sv3.SelectionCount > 0, sv3.GetSelection(0), Nothing)
+                                           Dim selBlock = If(sheet.SelectionCount > 0, sheet.GetSelection(0), Nothing)
                                            ' Editing one cell can shrink the live selection to
                                            ' that cell. In that case the block remembered on
                                            ' mouse-down or selection change is used instead.
@@ -450,11 +450,11 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                    e.Row >= selBlock.Row AndAlso e.Row < selBlock.Row + selBlock.RowCount AndAlso
                                    e.Column >= selBlock.Column AndAlso e.Column < selBlock.Column + selBlock.ColumnCount Then
                                                isLoading = True
-                                               For br As Integer = selBlock.Row To Math.Min(selBlock.Row + selBlock.RowCount - 1, sv3.RowCount - 1)
-                                                   For bc9 As Integer = selBlock.Column To selBlock.Column + selBlock.ColumnCount - 1
+                                               For br As Integer = selBlock.Row To Math.Min(selBlock.Row + selBlock.RowCount - 1, sheet.RowCount - 1)
+                                                   For bc As Integer = selBlock.Column To selBlock.Column + selBlock.ColumnCount - 1
                                                        ' 연동열에만 값 전파
                                                        Dim _sk As Boolean
-                                                       Select Case bc9
+                                                       Select Case bc
                                                            ' Only columns COL_REL1, COL_REL2 and COL_REL3 receive the value.
                                                            ' Any other columns in the block are left untouched,
                                                            ' and the cell that raised the event is skipped.
@@ -464,10 +464,10 @@ Private ReadOnly dayKor As String() = {"일", "월", "화", "수", "목", "금",
                                                                _sk = True
                                                        End Select
                                                        If _sk Then Continue For
-                                                       If br = e.Row AndAlso bc9 = e.Column Then Continue For
-                                                       sv3.Cells(br, bc9).Value = newVal
+                                                       If br = e.Row AndAlso bc = e.Column Then Continue For
+                                                       sheet.Cells(br, bc).Value = newVal
                                                    Next
-                                                   Apply관련영역힌트(sv3, br)
+                                                   Apply관련영역힌트(sheet, br)
                                                Next
                                                isLoading = False
                                                isDirty = True

@@ -167,25 +167,25 @@ Partial Public Class HangsaGradeForm
             System.IO.Directory.CreateDirectory(undoFolder)
             ' 비어 있는 다음 번호 찾기
             Dim nextIdx As Integer = 1
-            Dim h0 As String
+            Dim hash As String
             ' The scan stops at the first missing file. Snapshots are numbered without gaps from
             ' 1, and they persist between sessions for each grade.
             For i As Integer = 1 To 9999
                 If Not System.IO.File.Exists(GetUndoSlotPath(i)) Then nextIdx = i : Exit For
             Next
             ' 방금 연 화면과 직전 사진이 같으면 새로 찍지 않음
-            h0 = BuildGridValueHash()
+            hash = BuildGridValueHash()
             ' Reopening a grid identical to the newest snapshot reuses that slot instead of
             ' writing a duplicate. An empty hash never matches, so it always leads to a new
             ' snapshot.
-            If nextIdx > 1 AndAlso h0 <> "" AndAlso h0 = ReadSnapHash(nextIdx - 1) Then
+            If nextIdx > 1 AndAlso hash <> "" AndAlso hash = ReadSnapHash(nextIdx - 1) Then
                 undoIndex = nextIdx - 1
                 UpdateUndoLabel() : UpdateUndoButtons()
                 Return
             End If
             undoIndex = nextIdx
             Grid.Save(GetUndoSlotPath(undoIndex), False)
-            WriteSnapHash(undoIndex, h0)
+            WriteSnapHash(undoIndex, hash)
             UpdateUndoLabel() : UpdateUndoButtons()
         Catch ex As Exception
             ' -1 turns off snapshotting and every back, forward and jump step.

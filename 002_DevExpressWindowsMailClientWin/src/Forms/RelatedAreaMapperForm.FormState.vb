@@ -28,13 +28,13 @@ Partial Public Class RelatedAreaMapperForm
             ' has nothing to filter.
             For r As Integer = 1 To sv.RowCount - 1
                 ' Empty cells become "" so the search never sees Nothing.
-                Dim curriCode2 As String = If(sv.Cells(r, 16).Value, "").ToString()
+                Dim curriCode As String = If(sv.Cells(r, 16).Value, "").ToString()
                 Dim subjName As String = If(sv.Cells(r, 5).Value, "").ToString()
                 Dim relName As String = If(sv.Cells(r, 7).Value, "").ToString()
                 Dim achieve As String = If(sv.Cells(r, 10).Value, "").ToString()
                 Dim act1 As String = If(sv.Cells(r, 11).Value, "").ToString()
                 Dim act2 As String = If(sv.Cells(r, 12).Value, "").ToString()
-                Dim matched As Boolean = RelatedAreaService.SearchRowMatches(search, curriCode2, subjName, relName, achieve, act1, act2, searchRel, searchSubj)
+                Dim matched As Boolean = RelatedAreaService.SearchRowMatches(search, curriCode, subjName, relName, achieve, act1, act2, searchRel, searchSubj)
                 ' The subject test only narrows rows the text search already matched; the row's
                 ' subject code is read from the Tag of column 3, not its text.
                 If matched AndAlso subjectCode <> "" Then

@@ -89,8 +89,8 @@ Partial Public Class RelatedAreaMapperForm
                     Dim kk = g.Key.Split("|"c)
                     Dim dates As List(Of String) = vDateMap.DatesFor(kk(0), If(kk.Length > 1, kk(1), ""))
                     If sbLog IsNot Nothing Then
-                        Dim f0 = g.FirstOrDefault()
-                        sbLog.AppendLine($"  [{kk(0)}] 코드[{If(kk.Length > 1, kk(1), "")}] 교과명[{If(f0 Is Nothing, "", f0("교과명").ToString())}]" &
+                        Dim first = g.FirstOrDefault()
+                        sbLog.AppendLine($"  [{kk(0)}] 코드[{If(kk.Length > 1, kk(1), "")}] 교과명[{If(first Is Nothing, "", first("교과명").ToString())}]" &
                                           $" 차시 {g.Count}개 vs 시간표 수업 {dates.Count}개" &
                                           If(dates.Count = 0, "  🔴시간표 날짜를 못 읽음(코드 안 맞음?)",
                                           If(g.Count > dates.Count, $"  🔴차시가 {g.Count - dates.Count}개 많아 뒤쪽은 빈칸", "  날짜 다 붙음")))
@@ -161,7 +161,7 @@ Partial Public Class RelatedAreaMapperForm
             ' Row 0 is not written here. Areas fill rows 1 to n and the total sits in row n+1.
             sheetF1.RowCount = dtMaster.Rows.Count + 2
 
-            Dim vSum3 As Integer = 0
+            Dim vSum As Integer = 0
             Dim vSem1 As Integer = 0
             Dim vSem2 As Integer = 0
             Dim vLeft As Integer = 0
@@ -211,7 +211,7 @@ Partial Public Class RelatedAreaMapperForm
                     If k <> 7 Then sheetF1.Cells(rowIdx, k).ForeColor = Color.Black
                 Next
 
-                vSum3 += sumVal
+                vSum += sumVal
                 vSem1 += sem1Val
                 vSem2 += sem2Val
                 If vAreaName <> "" Then vLeft += 1
@@ -219,14 +219,14 @@ Partial Public Class RelatedAreaMapperForm
 
             Dim iSum As Integer = dtMaster.Rows.Count + 1
             ' This equals the sum of the per-row differences.
-            Dim vLeftSum As Integer = vSem1 + vSem2 - vSum3
+            Dim vLeftSum As Integer = vSem1 + vSem2 - vSum
 
             Dim fntSum As New Font("맑은 고딕", 9.5F, FontStyle.Bold)
             sheetF1.Rows(iSum).Height = 28.0F
             sheetF1.Cells(iSum, 0).Value = ""
             sheetF1.Cells(iSum, 1).Value = ""
             sheetF1.Cells(iSum, 2).Value = "합계"
-            sheetF1.Cells(iSum, 3).Value = vSum3
+            sheetF1.Cells(iSum, 3).Value = vSum
             sheetF1.Cells(iSum, 4).Value = vSem1
             sheetF1.Cells(iSum, 5).Value = vSem2
             sheetF1.Cells(iSum, 6).Value = vSem1 + vSem2

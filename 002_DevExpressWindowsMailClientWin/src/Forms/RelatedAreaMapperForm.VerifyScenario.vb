@@ -28,11 +28,11 @@ Namespace Forms
             ' number of non-blank cells in columns 8 to 10 across the visible data rows.
             Dim chuSnap As Func(Of Tuple(Of Integer, String, Integer)) =
                 Function() As Tuple(Of Integer, String, Integer)
-                    Dim msh3 = fpF1.ActiveSheet
+                    Dim masterSheet = fpF1.ActiveSheet
                     Dim capSum As Integer = 0
                     ' The bottom row of fpF1 is read as the totals row, so the sheet must have at
                     ' least one row.
-                    Integer.TryParse((If(msh3.Cells(msh3.RowCount - 1, 6).Value, "0")).ToString(), capSum)
+                    Integer.TryParse((If(masterSheet.Cells(masterSheet.RowCount - 1, 6).Value, "0")).ToString(), capSum)
                     Dim sC = SubjectSpread.ActiveSheet
                     Dim hdr As String = "", cnt As Integer = 0
                     For gri As Integer = 1 To sC.RowCount - 1
@@ -331,7 +331,7 @@ Namespace Forms
                     If splitRight.Panel2Collapsed Then OnManualAdd(Nothing, EventArgs.Empty)
                     Application.DoEvents()
                     Dim sPnl = fpAdd.ActiveSheet
-                    Dim saN4 = NormArea(_selectedAreaName)
+                    Dim selectedNorm = NormArea(_selectedAreaName)
                     Dim selAssigned As Integer = 0, selHi As Integer = 0, otherAssigned As Integer = 0, otherGray As Integer = 0
                     For r = 1 To sPnl.RowCount - 1
                         ' Rows with both columns 15 and 16 empty are skipped.
@@ -340,7 +340,7 @@ Namespace Forms
                         ' A row is a hit if any of its three area cells normalizes to the selected
                         ' area. It counts as assigned elsewhere if any cell is non-blank but none
                         ' of them hits. Unassigned rows are not checked.
-                        Dim hit As Boolean = (NormArea(pa1) = saN4 OrElse NormArea(pa2) = saN4 OrElse NormArea(pa3) = saN4)
+                        Dim hit As Boolean = (NormArea(pa1) = selectedNorm OrElse NormArea(pa2) = selectedNorm OrElse NormArea(pa3) = selectedNorm)
                         Dim assigned As Boolean = (pa1.Trim() <> "" OrElse pa2.Trim() <> "" OrElse pa3.Trim() <> "")
                         Dim act As Integer = sPnl.Cells(r, 0).BackColor.ToArgb()
                         If hit Then
@@ -448,7 +448,7 @@ Namespace Forms
                         RefreshLeftCounts()
                         ApplyAreaSelection(askName)
                         Application.DoEvents()
-                        Dim sy2 = SubjectSpread.ActiveSheet, matchRow As Integer = -1, matchCnt As Integer = 0, dateAsc As Boolean = True
+                        Dim subjSheet = SubjectSpread.ActiveSheet, matchRow As Integer = -1, matchCnt As Integer = 0, dateAsc As Boolean = True
                         Dim prevDate As Integer = -1
                         ' Turns an "M. D" date into a sortable number. Months below 3 get 12 added
                         ' so a March-to-February year sorts in order: "3. 2" gives 302, "12. 24"
@@ -470,24 +470,24 @@ Namespace Forms
                                               End If
                                           End If
                                       End Function
-                        For r = 1 To sy2.RowCount - 1
-                            If (If(sy2.Cells(r, 13).Value, "")).ToString() = "" AndAlso (If(sy2.Cells(r, 12).Value, "")).ToString() = "" Then Continue For
-                            If Not sy2.Rows(r).Visible Then Continue For
+                        For r = 1 To subjSheet.RowCount - 1
+                            If (If(subjSheet.Cells(r, 13).Value, "")).ToString() = "" AndAlso (If(subjSheet.Cells(r, 12).Value, "")).ToString() = "" Then Continue For
+                            If Not subjSheet.Rows(r).Visible Then Continue For
                             matchCnt += 1
                             If ChuRowKey(r) = injKey Then matchRow = r
-                            Dim dgrp As Integer = dateKey((If(sy2.Cells(r, 3).Value, "")).ToString())
+                            Dim dgrp As Integer = dateKey((If(subjSheet.Cells(r, 3).Value, "")).ToString())
                             If dgrp < prevDate Then dateAsc = False
                             prevDate = dgrp
                         Next
-                        Dim labelOk As Boolean = (If(sy2.Cells(1, 2).Value, "")).ToString() = askName
+                        Dim labelOk As Boolean = (If(subjSheet.Cells(1, 2).Value, "")).ToString() = askName
                         Dim leftCnt As Integer = 0
                         Integer.TryParse((If(sL.Cells(smRow, 6).Value, "0")).ToString(), leftCnt)
                         ' The total text is read from column 2 of row matchCnt + 1. This only
                         ' works when the counted rows sit right above the total row.
-                        Dim totalTxt As String = (If(sy2.Cells(matchCnt + 1, 2).Value, "")).ToString()
+                        Dim totalTxt As String = (If(subjSheet.Cells(matchCnt + 1, 2).Value, "")).ToString()
                         Dim zoneOk As Boolean = (matchRow > 0 AndAlso labelOk AndAlso dateAsc AndAlso matchCnt = leftCnt AndAlso totalTxt = "총 " & leftCnt & "시간")
                         If Not zoneOk Then ok = False
-                        log.AppendLine((If(zoneOk, "[PASS] ", "[FAIL] ")) & "지시(결함) 영역별 그룹 — 관2 매칭 행(" & injKey & ") " & If(matchRow > 0, "그룹 내 " & matchRow & "행 편입", "미발견") & " · 그룹라벨='" & (If(sy2.Cells(1, 2).Value, "")).ToString() & "' · 날짜순=" & dateAsc & " · 그룹 " & matchCnt & "행 = 좌측 편성 " & leftCnt & " = '" & totalTxt & "'")
+                        log.AppendLine((If(zoneOk, "[PASS] ", "[FAIL] ")) & "지시(결함) 영역별 그룹 — 관2 매칭 행(" & injKey & ") " & If(matchRow > 0, "그룹 내 " & matchRow & "행 편입", "미발견") & " · 그룹라벨='" & (If(subjSheet.Cells(1, 2).Value, "")).ToString() & "' · 날짜순=" & dateAsc & " · 그룹 " & matchCnt & "행 = 좌측 편성 " & leftCnt & " = '" & totalTxt & "'")
                         cap("kan055cap_11_area_group.png")
                         Dim otherArea As String = RelatedAreaService.StripBuho(origArea).Trim()
                         For r = 1 To sL.RowCount - 2
@@ -499,8 +499,8 @@ Namespace Forms
                         ApplyAreaSelection(otherArea)
                         Application.DoEvents()
                         Dim dualOk As Boolean = False
-                        For r = 1 To sy2.RowCount - 1
-                            If sy2.Rows(r).Visible AndAlso ChuRowKey(r) = injKey Then
+                        For r = 1 To subjSheet.RowCount - 1
+                            If subjSheet.Rows(r).Visible AndAlso ChuRowKey(r) = injKey Then
                                 dualOk = True
                                 Exit For
                             End If

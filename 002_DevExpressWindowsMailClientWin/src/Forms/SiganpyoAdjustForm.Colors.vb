@@ -190,7 +190,7 @@ Partial Public Class SiganpyoAdjustForm
         ' 총계 열 뒤의 열은 흰 테두리·흰 바탕으로 지우고,
         ' 내용이 있는 줄은 총계 열 바로 뒤에 구분선을 둔다.
         If fpSpreadAll.Sheets.Count = 0 Then Return
-        Dim s2 As SheetView = fpSpreadAll.ActiveSheet
+        Dim sheet As SheetView = fpSpreadAll.ActiveSheet
 
         Dim NONE As New LineBorder(Color.White, 1)
         Dim whiteSide As New ComplexBorderSide(Color.White, 1)
@@ -198,16 +198,16 @@ Partial Public Class SiganpyoAdjustForm
         Dim edgeBorder As New ComplexBorder(edgeSide, whiteSide, whiteSide, whiteSide)
 
         Dim rowAnchor As Integer = 17  ' 기본 총계열
-        For r As Integer = 0 To s2.RowCount - 1
+        For r As Integer = 0 To sheet.RowCount - 1
             ' "국어" 줄이면 그 줄의 "총계" 열을 기준 열로 삼는다.
             Dim cvChk As Object = Nothing
-            Try : cvChk = s2.Cells(r, 5).Value : Catch : End Try
+            Try : cvChk = sheet.Cells(r, 5).Value : Catch : End Try
             If Not cvChk Is Nothing AndAlso cvChk.ToString().Trim() = "국어" Then
                 Dim sumIdx As Integer = -1
-                For sc As Integer = 6 To s2.ColumnCount - 1
-                    Dim chk2 As Object = Nothing
-                    Try : chk2 = s2.Cells(r, sc).Value : Catch : End Try
-                    If Not chk2 Is Nothing AndAlso chk2.ToString().Trim() = "총계" Then
+                For sc As Integer = 6 To sheet.ColumnCount - 1
+                    Dim cellValue As Object = Nothing
+                    Try : cellValue = sheet.Cells(r, sc).Value : Catch : End Try
+                    If Not cellValue Is Nothing AndAlso cellValue.ToString().Trim() = "총계" Then
                         sumIdx = sc : Exit For
                     End If
                 Next
@@ -219,32 +219,32 @@ Partial Public Class SiganpyoAdjustForm
             ' 라벨 칸이나 총계 칸에 내용이 있으면 내용 줄
             Dim rowHasContent As Boolean = False
             Try
-                Dim lblText As String = If(s2.Cells(r, 4).Value, "").ToString().Trim()
+                Dim lblText As String = If(sheet.Cells(r, 4).Value, "").ToString().Trim()
                 ' rowAnchor is not reset per row. A "국어" row sets it, and every later row keeps
                 ' that column until the next "국어" row. Rows before the first one use 17.
-                Dim valText As String = If(s2.Cells(r, rowAnchor).Value, "").ToString().Trim()
+                Dim valText As String = If(sheet.Cells(r, rowAnchor).Value, "").ToString().Trim()
                 rowHasContent = (lblText <> "" OrElse valText <> "")
             Catch
             End Try
 
             ' 총계(rowAnchor) 이후 전 열
-            For c As Integer = rowAnchor + 1 To s2.ColumnCount - 1
+            For c As Integer = rowAnchor + 1 To sheet.ColumnCount - 1
                 Try
                     ' ComplexBorder sides run left, top, right, bottom. Only the first column past
                     ' the totals draws the dark left line, and only on rows with content. Every
                     ' other cell past the totals gets the white border.
-                    s2.Cells(r, c).Border = If(rowHasContent AndAlso c = rowAnchor + 1,
+                    sheet.Cells(r, c).Border = If(rowHasContent AndAlso c = rowAnchor + 1,
                     CType(edgeBorder, IBorder),
                     NONE)
                     ' 배경 흰색
-                    s2.Cells(r, c).BackColor = Color.White
+                    sheet.Cells(r, c).BackColor = Color.White
                 Catch
                 End Try
             Next
             If rowHasContent Then
                 ' 내용 있는 줄: 1열 왼쪽에 구분선
                 Try
-                    s2.Cells(r, 1).Border = New ComplexBorder(
+                    sheet.Cells(r, 1).Border = New ComplexBorder(
                         edgeSide,
                         Nothing, Nothing, Nothing)
                 Catch

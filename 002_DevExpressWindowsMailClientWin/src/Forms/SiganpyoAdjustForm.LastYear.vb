@@ -384,37 +384,37 @@ Namespace Forms
             Dim totalTotalAnnual As Integer = 0
 
             For col = startCol To endCol
-                Dim val0 As String = GetCellValue(sheet, NRow, col)
-                If String.IsNullOrWhiteSpace(val0) Then
+                Dim changeText As String = GetCellValue(sheet, NRow, col)
+                If String.IsNullOrWhiteSpace(changeText) Then
                     SetCellValue(sheet, NRow, col, "0")
-                    val0 = "0"
+                    changeText = "0"
                 End If
                 ' Nonzero changes without a sign are rewritten with a leading "+". Blank cells
                 ' become "0".
-                If Val(val0) <> 0 Then
-                    If Not val0.TrimStart().StartsWith("+") AndAlso Not val0.TrimStart().StartsWith("-") Then
-                        SetCellValue(sheet, NRow, col, "+" & val0)
-                        val0 = "+" & val0
+                If Val(changeText) <> 0 Then
+                    If Not changeText.TrimStart().StartsWith("+") AndAlso Not changeText.TrimStart().StartsWith("-") Then
+                        SetCellValue(sheet, NRow, col, "+" & changeText)
+                        changeText = "+" & changeText
                     End If
                 End If
 
                 ' The last column's base cell is overwritten with a dash before it is read.
                 If col = endCol Then SetCellValue(sheet, NRow - 2, col, "—")
-                Dim val1 As String = GetCellValue(sheet, NRow - 2, col)
+                Dim baseText As String = GetCellValue(sheet, NRow - 2, col)
 
-                If Not 없는칸(val1) Then totalTotalAnnual += CInt(Val(val1))
+                If Not 없는칸(baseText) Then totalTotalAnnual += CInt(Val(baseText))
 
                 ' A column with no base value and no change is blanked in all four rows (base,
                 ' planned, change, ratio). It is left out of the change total and the planned
                 ' total, but any readable base value still counts toward totalTotalAnnual.
-                If (없는칸(val1) OrElse val1.Trim() = "" OrElse val1.Trim() = "0") AndAlso Val(val0) = 0 Then
+                If (없는칸(baseText) OrElse baseText.Trim() = "" OrElse baseText.Trim() = "0") AndAlso Val(changeText) = 0 Then
                     SetCellValue(sheet, NRow - 2, col, "—")
                     SetCellValue(sheet, NRow - 1, col, "—")
                     SetCellValue(sheet, NRow, col, "—")
                     SetCellValue(sheet, NRow + 1, col, "—")
                     SetCellColor(sheet, NRow, col, Color.Black)
                 Else
-                    Dim sum As Integer = CInt(Val(val1)) + CInt(Val(val0))
+                    Dim sum As Integer = CInt(Val(baseText)) + CInt(Val(changeText))
                     If sum = 0 Then
                         SetCellValue(sheet, NRow - 1, col, "—")
                     Else
@@ -425,11 +425,11 @@ Namespace Forms
                     ' gives 10.29, shown as 11%. Values above 99 are shown as a dash, and a
                     ' magnitude above 20 turns the cell red, e.g. +15 on 68 gives 22%.
                     Dim ratio As Long = 0
-                    If Val(val1) <> 0 AndAlso val1 <> "" AndAlso Not 없는칸(val1) Then
-                        If Val(val0) > 0 Then
-                            ratio = CLng(Val(val0) / Val(val1) * 100 + 0.5)
+                    If Val(baseText) <> 0 AndAlso baseText <> "" AndAlso Not 없는칸(baseText) Then
+                        If Val(changeText) > 0 Then
+                            ratio = CLng(Val(changeText) / Val(baseText) * 100 + 0.5)
                         Else
-                            ratio = CLng(Val(val0) / Val(val1) * 100 - 0.5)
+                            ratio = CLng(Val(changeText) / Val(baseText) * 100 - 0.5)
                         End If
                     End If
                     If ratio > 99 Then
@@ -440,15 +440,15 @@ Namespace Forms
                     SetCellColor(sheet, NRow + 1, col, If(Math.Abs(ratio) > 20, Color.Red, Color.Black))
 
                     ' Increases are shown in red and decreases in blue.
-                    If Val(val0) > 0 Then
+                    If Val(changeText) > 0 Then
                         SetCellColor(sheet, NRow, col, Color.Red)
-                    ElseIf Val(val0) < 0 Then
+                    ElseIf Val(changeText) < 0 Then
                         SetCellColor(sheet, NRow, col, Color.Blue)
                     Else
                         SetCellColor(sheet, NRow, col, Color.Black)
                     End If
 
-                    totalTotal += CInt(Val(val0))
+                    totalTotal += CInt(Val(changeText))
                     totalCalcTotal += sum
                 End If
             Next

@@ -308,9 +308,9 @@ Public Class NoticeAdminForm
                     Dim it = 새것들(idx)
                     ' Copied so the progress callback captures this pass's number, not the loop
                     ' variable.
-                    Dim i2 As Integer = idx
+                    Dim fileIndex As Integer = idx
                     Dim ok As Boolean = EduFileUploader.UploadFile(it(3), city & "\" & school & "\" & folderTime & "\" & it(0),
-                            Sub(sent, len) dlg.보고(it(0), i2 + 1, 새것들.Count, sent, len),
+                            Sub(sent, len) dlg.보고(it(0), fileIndex + 1, 새것들.Count, sent, len),
                             Function() dlg.취소됨)
                     ' Cancel is read after each file. Cancel or failure ends the loop and the save
                     ' is not sent.

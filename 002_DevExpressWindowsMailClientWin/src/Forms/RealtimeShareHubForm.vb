@@ -638,13 +638,13 @@ Public Class RealtimeShareHubForm
                     Case Else
                         ' Audit history is preferred for the sharer. The share state's own Sharer
                         ' is used only when no audit row exists.
-                        Dim si2 = PInfo(itemKey)
+                        Dim shareInfo = PInfo(itemKey)
                         Dim sharer As String = latestTime(itemKey)
-                        If sharer = "" AndAlso si2 IsNot Nothing AndAlso si2.Sharer <> "" Then sharer = si2.Sharer
-                        If si2 IsNot Nothing AndAlso si2.HasShare Then
+                        If sharer = "" AndAlso shareInfo IsNot Nothing AndAlso shareInfo.Sharer <> "" Then sharer = shareInfo.Sharer
+                        If shareInfo IsNot Nothing AndAlso shareInfo.HasShare Then
                             line1 = "✅ 적용됨"
                             line2 = If(sharer <> "", "적용: " & sharer, "")
-                            line3 = si2.Stamp
+                            line3 = shareInfo.Stamp
                             c = green
                         Else
                             line1 = "⛔ 아직 적용 안됨"
@@ -699,23 +699,23 @@ Public Class RealtimeShareHubForm
                 CStr(haknyun) & "학년 행사를 같은 학년 전체에 실시간으로 적용할까요?",
                 hintHk)
         ElseIf key = "jeondam" Then
-            Dim hint7 As String = "· 지금 저장돼 있는 전담연간시간표를 해당 학반에 곧바로(실시간) 적용합니다." & vbCrLf &
+            Dim hintJeondam As String = "· 지금 저장돼 있는 전담연간시간표를 해당 학반에 곧바로(실시간) 적용합니다." & vbCrLf &
                                   "· 방금 고쳤다면 먼저 전담연간시간표 폼에서 [저장]을 누르세요." & vbCrLf &
                                   "· 해당 학반 담임 선생님 화면에 자동으로 반영됩니다." & vbCrLf &
                                   "· 누가·언제·어디서(IP) 적용했는지 기록이 남습니다."
             ok = SchoolCommonShare.ForceShareJeondam(Me,
                 "전담연간시간표 실시간 적용",
                 "전담연간시간표를 해당 학반에 실시간으로 적용할까요?",
-                hint7)
+                hintJeondam)
         ElseIf key = "bigyo" Then
-            Dim hint8 As String = "· 지금 저장돼 있는 내 비교과행사를 해당 학반에 곧바로(실시간) 공유합니다." & vbCrLf &
+            Dim hintBigyo As String = "· 지금 저장돼 있는 내 비교과행사를 해당 학반에 곧바로(실시간) 공유합니다." & vbCrLf &
                                   "· 저장만으로는 공유되지 않습니다. 작성·확인 후 이 버튼으로 공유하세요." & vbCrLf &
                                   "· 해당 학반 담임 선생님 연간시간표에 자동으로 반영됩니다." & vbCrLf &
                                   "· 누가·언제·어디서(IP) 공유했는지 기록이 남습니다."
             ok = SchoolCommonShare.ForceShareBigyo(Me,
                 "비교과 실시간 공유",
                 "내 비교과행사를 해당 학반에 실시간으로 공유할까요?",
-                hint8)
+                hintBigyo)
         Else
             ok = SchoolCommonShare.ForceShareWithGate(Me, key,
                 name & " 학교 전체 실시간 적용",

@@ -360,16 +360,16 @@ Public Class SchoolClassForm
                 If col >= 0 AndAlso idx >= 0 Then
                     rowByColumn(idx) += 1
                     Dim rowIdx As Integer = rowByColumn(idx)
-                    Dim cls2 As String = cls
+                    Dim cellText As String = cls
                     If col = 8 Then
-                        cls2 = ToBigyo(cls)
+                        cellText = ToBigyo(cls)
                     ElseIf col = 7 Then
-                        cls2 = ToJeondam(cls)
+                        cellText = ToJeondam(cls)
                     Else
-                        cls2 = ToGradeDisplay(col, cls)
+                        cellText = ToGradeDisplay(col, cls)
                     End If
                     If rowIdx >= 1 AndAlso rowIdx <= TOTAL_ROWS Then
-                        ws.Cells(rowIdx, col).Value = cls2
+                        ws.Cells(rowIdx, col).Value = cellText
                     End If
 
                     If idx <= 5 Then
@@ -465,9 +465,9 @@ Public Class SchoolClassForm
                         For Each apiTm In {"1학기", "2학기"}
                             Dim apiCur = EduApiClient.TukTeacher2Load(city, school, apiYear, apiTm)
                             If apiCur Is Nothing OrElse If(apiCur.Item1, "") <> apiTm Then Continue For
-                            Dim apiPos3 As String() = Modules.Jeondam.BigyoRoster.자리표(city, school, apiCur.Item2)
+                            Dim apiSeats As String() = Modules.Jeondam.BigyoRoster.자리표(city, school, apiCur.Item2)
                             Dim apiRow As New List(Of Dictionary(Of String, String)) From {
-                                New Dictionary(Of String, String)() From {{"num", (80).ToString()}, {"sisu", Modules.Jeondam.BigyoRoster.자리표글(apiPos3)}, {"makeName", apiUser}, {"makeTime", apiSaveDt}}}
+                                New Dictionary(Of String, String)() From {{"num", (80).ToString()}, {"sisu", Modules.Jeondam.BigyoRoster.자리표글(apiSeats)}, {"makeName", apiUser}, {"makeTime", apiSaveDt}}}
                             EduApiClient.TukTeacher2UpdateRows(city, school, apiYear, apiTm, apiRow)
                         Next
                     Catch

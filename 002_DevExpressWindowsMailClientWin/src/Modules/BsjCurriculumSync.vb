@@ -153,10 +153,10 @@ Namespace Modules
                         pos += 1
                     Loop
                     If pos >= json.Length OrElse json(pos) <> "{"c Then Exit Do
-                    Dim e2 = MatchBrace(json, pos)
-                    If e2 < 0 Then Exit Do
-                    Dim obj = json.Substring(pos, e2 - pos + 1)
-                    pos = e2 + 1
+                    Dim objEnd = MatchBrace(json, pos)
+                    If objEnd < 0 Then Exit Do
+                    Dim obj = json.Substring(pos, objEnd - pos + 1)
+                    pos = objEnd + 1
                     Dim cells = CellsArray(obj)
                     If cells IsNot Nothing Then
                         Dim hasContent As Boolean = False
@@ -298,10 +298,10 @@ Namespace Modules
                         pos += 1
                     Loop
                     If pos >= json.Length OrElse json(pos) <> "{"c Then Exit Do
-                    Dim e2 = MatchBrace(json, pos)
-                    If e2 < 0 Then Exit Do
-                    Dim cells = CellsArray(json.Substring(pos, e2 - pos + 1))
-                    pos = e2 + 1
+                    Dim objEnd = MatchBrace(json, pos)
+                    If objEnd < 0 Then Exit Do
+                    Dim cells = CellsArray(json.Substring(pos, objEnd - pos + 1))
+                    pos = objEnd + 1
                     If cells IsNot Nothing Then out.Add(cells)
                 Loop
             Catch

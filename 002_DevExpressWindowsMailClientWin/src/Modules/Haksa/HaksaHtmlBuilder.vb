@@ -109,8 +109,8 @@ Namespace Modules.Haksa
             Dim summerOpenD As DateTime = DateTime.MinValue
             ' Defaults are 2 March and 28 February of the next year. They are replaced only by a
             ' sheet row with a parseable date.
-            Dim d35 As New DateTime(year, 3, 2)
-            Dim d28 As New DateTime(year + 1, 2, 28)
+            Dim openDate As New DateTime(year, 3, 2)
+            Dim closeDate As New DateTime(year + 1, 2, 28)
             Dim sem1EndD As DateTime = DateTime.MinValue
             Dim sem2StartD As DateTime = DateTime.MinValue
             For Each r As DataRow In haksa.Rows
@@ -122,14 +122,14 @@ Namespace Modules.Haksa
                 If hD.Length > 0 Then hD.Append("," & vbCrLf)
                 hD.Append("    [" & J(label) & "," & J(Ymd(dt)) & "," & J(Convert.ToString(r("요일"))) & "," & J(Convert.ToString(r("비고"))) & "]")
                 Select Case label
-                    Case "시업식" : d35 = dt
+                    Case "시업식" : openDate = dt
                     Case "1학기종료일" : sem1EndD = dt
                     Case "2학기시작일" : sem2StartD = dt
                     Case "여름방학식" : summerVacD = dt
                     Case "여름개학식" : summerOpenD = dt
                 End Select
                 ' The closing label depends on the grade: 졸업식 for grade 6, 종업식 otherwise.
-                If label = endLabel Then d28 = dt
+                If label = endLabel Then closeDate = dt
             Next
             ' 시트에 없을 때만 기본값으로 대체
             If summerVacD = DateTime.MinValue Then summerVacD = New DateTime(year, 7, 25)
@@ -140,7 +140,7 @@ Namespace Modules.Haksa
             ' 여름방학 기간 = 여름방학식 다음날 ~ 여름개학식 전날
             Dim vacSummerStart As DateTime = summerVacD.AddDays(1)
             Dim vacSummerEnd As DateTime = summerOpenD.AddDays(-1)
-            Dim vac2Start As DateTime = d28.AddDays(1)
+            Dim vac2Start As DateTime = closeDate.AddDays(1)
             ' DaysInMonth gives 29 in a leap year, so vacFinal runs to the real end of February.
             Dim vac2End As DateTime = New DateTime(year + 1, 2, DateTime.DaysInMonth(year + 1, 2))
 
@@ -178,7 +178,7 @@ Namespace Modules.Haksa
             sb.AppendLine("  events: [")
             sb.AppendLine(evD.ToString())
             sb.AppendLine("  ],")
-            sb.AppendLine("  open: " & J(Ymd(d35)) & ", close: " & J(Ymd(d28)) & ",")
+            sb.AppendLine("  open: " & J(Ymd(openDate)) & ", close: " & J(Ymd(closeDate)) & ",")
             sb.AppendLine("  sem1End: " & J(Ymd(sem1EndD)) & ", sem2Start: " & J(Ymd(sem2StartD)) & ",")
             sb.AppendLine("  vacSummer: [" & J(Ymd(vacSummerStart)) & "," & J(Ymd(vacSummerEnd)) & "], vacFinal: [" & J(Ymd(vac2Start)) & "," & J(Ymd(vac2End)) & "]")
             ' There is no trailing newline, and Build finds this final "};" to append methodB.

@@ -131,7 +131,7 @@ Namespace Modules.Jeondam
                 product(x) = 표준화(nameLine(x))
                 x += 1
             Loop
-            Dim used1 As New HashSet(Of Integer)()
+            Dim usedOldCells As New HashSet(Of Integer)()
             ' 첫째 단계: 이름이 그대로 같은 옛칸을 찾는다.
             Dim j As Integer = 0
             Do While j <= 4
@@ -142,7 +142,7 @@ Namespace Modules.Jeondam
                 Dim old As Integer = Array.IndexOf(nameLine, If(result.이름들(j), ""))
                 If old >= 0 Then
                     result.옛자리번호들(j) = old
-                    used1.Add(old)
+                    usedOldCells.Add(old)
                 End If
                 j += 1
             Loop
@@ -156,14 +156,14 @@ Namespace Modules.Jeondam
                     Do While cy <= 4
                         ' A key of "" never matches, so blank cells and all-digit names stay at
                         ' -1.
-                        If Not used1.Contains(cy) AndAlso product(cy) = key AndAlso key <> "" Then
+                        If Not usedOldCells.Contains(cy) AndAlso product(cy) = key AndAlso key <> "" Then
                             found = cy
                             Exit Do
                         End If
                         cy += 1
                     Loop
                     result.옛자리번호들(cs) = found
-                    If found >= 0 Then used1.Add(found)
+                    If found >= 0 Then usedOldCells.Add(found)
                 End If
                 cs += 1
             Loop

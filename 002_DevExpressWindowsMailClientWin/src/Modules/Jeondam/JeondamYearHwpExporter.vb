@@ -544,7 +544,7 @@ Namespace Modules.Jeondam
                 ' and visible. Column 65 takes the next number: 86 when all five days are written,
                 ' 85 when one is skipped.
                 fieldNumber += 1
-                Dim suffix15 As String = fieldNumber.ToString("D2")
+                Dim suffix As String = fieldNumber.ToString("D2")
 
                 ' 데이터 행 순번
                 Dim writeRow As Integer = 0
@@ -556,7 +556,7 @@ Namespace Modules.Jeondam
 
                     writeRow += 1
                     Dim prefix As String = writeRow.ToString("D2")
-                    Dim fieldName As String = prefix & suffix15
+                    Dim fieldName As String = prefix & suffix
 
                     Dim cellText As String = SafeGetText(s, row, day8)
                     SafePutField(fieldName, cellText)

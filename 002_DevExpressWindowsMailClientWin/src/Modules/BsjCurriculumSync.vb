@@ -185,18 +185,18 @@ Namespace Modules
             sb.Append("{""colCount"":").Append(cc)
             sb.Append(",""rowCount"":").Append(rows.Count)
             sb.Append(",""rows"":[")
-            Dim s2 = 1, nSeq = 1
+            Dim seq = 1, nSeq = 1
             For Each cellsArr In rows
                 If cellsArr.Length > 20 AndAlso Not 안내행(cellsArr) Then cellsArr(20) = nSeq.ToString() : nSeq += 1
-                If s2 > 1 Then sb.Append(",")
-                sb.Append("{""seq"":").Append(s2).Append(",""cells"":[")
-                For c2 As Integer = 0 To cellsArr.Length - 1
-                    If c2 > 0 Then sb.Append(",")
-                    Dim sv = If(cellsArr(c2), "")
+                If seq > 1 Then sb.Append(",")
+                sb.Append("{""seq"":").Append(seq).Append(",""cells"":[")
+                For c As Integer = 0 To cellsArr.Length - 1
+                    If c > 0 Then sb.Append(",")
+                    Dim sv = If(cellsArr(c), "")
                     sb.Append("""").Append(sv.Replace("\", "\\").Replace("""", "\""").Replace(vbCr, "\r").Replace(vbLf, "\n").Replace(vbTab, "\t")).Append("""")
                 Next
                 sb.Append("]}")
-                s2 += 1
+                seq += 1
             Next
             sb.Append("]}")
             Return sb.ToString()
@@ -318,17 +318,17 @@ Namespace Modules
             sb.Append("{""colCount"":").Append(cc)
             sb.Append(",""rowCount"":").Append(rows.Count)
             sb.Append(",""rows"":[")
-            Dim s2 = 1
+            Dim seq = 1
             For Each arr In rows
-                If s2 > 1 Then sb.Append(",")
-                sb.Append("{""seq"":").Append(s2).Append(",""cells"":[")
-                For c2 As Integer = 0 To arr.Length - 1
-                    If c2 > 0 Then sb.Append(",")
-                    Dim sv = If(arr(c2), "")
+                If seq > 1 Then sb.Append(",")
+                sb.Append("{""seq"":").Append(seq).Append(",""cells"":[")
+                For c As Integer = 0 To arr.Length - 1
+                    If c > 0 Then sb.Append(",")
+                    Dim sv = If(arr(c), "")
                     sb.Append("""").Append(sv.Replace("\", "\\").Replace("""", "\""").Replace(vbCr, "\r").Replace(vbLf, "\n").Replace(vbTab, "\t")).Append("""")
                 Next
                 sb.Append("]}")
-                s2 += 1
+                seq += 1
             Next
             sb.Append("]}")
             Return sb.ToString()

@@ -574,16 +574,16 @@ Namespace Forms
                         Dim plainOk As Boolean = (plainLine = "")
                         If Not plainOk Then ok = False
                         log.AppendLine((If(plainOk, "[PASS] ", "[FAIL] ")) & "일반 사용자 출처 미표시 게이트 — '" & plainLine & "' (기대 빈 문자열)")
-                        Using dlg2 As Form = BuildAutoAssignPreviewDialog(preview)
-                            dlg2.StartPosition = FormStartPosition.Manual
-                            dlg2.Location = New Point(Me.Left + 260, Me.Top + 180)
-                            dlg2.Show(Me)
+                        Using dlg As Form = BuildAutoAssignPreviewDialog(preview)
+                            dlg.StartPosition = FormStartPosition.Manual
+                            dlg.Location = New Point(Me.Left + 260, Me.Top + 180)
+                            dlg.Show(Me)
                             Application.DoEvents()
-                            Using bmp2 As New Bitmap(dlg2.Width, dlg2.Height)
-                                dlg2.DrawToBitmap(bmp2, New Rectangle(0, 0, dlg2.Width, dlg2.Height))
-                                bmp2.Save(Path.Combine(capDir, "kan055cap_17_general_nosrc.png"), ImageFormat.Png)
+                            Using bmp As New Bitmap(dlg.Width, dlg.Height)
+                                dlg.DrawToBitmap(bmp, New Rectangle(0, 0, dlg.Width, dlg.Height))
+                                bmp.Save(Path.Combine(capDir, "kan055cap_17_general_nosrc.png"), ImageFormat.Png)
                             End Using
-                            dlg2.Close()
+                            dlg.Close()
                         End Using
                     Finally
                         AppSettings.gSchool = schoolBackup
@@ -614,14 +614,14 @@ Namespace Forms
                 Else
                     log.AppendLine("[SKIP] 전체 자동배정 예정 0건 — 대화상자 캡처만")
                     Try
-                        Using dlg3 As Form = BuildAutoAssignPreviewDialog(preview)
-                            dlg3.Show(Me)
+                        Using dlg As Form = BuildAutoAssignPreviewDialog(preview)
+                            dlg.Show(Me)
                             Application.DoEvents()
-                            Using bmp3 As New Bitmap(dlg3.Width, dlg3.Height)
-                                dlg3.DrawToBitmap(bmp3, New Rectangle(0, 0, dlg3.Width, dlg3.Height))
-                                bmp3.Save(Path.Combine(capDir, "kan055cap_15_autoassign_preview.png"), ImageFormat.Png)
+                            Using bmp As New Bitmap(dlg.Width, dlg.Height)
+                                dlg.DrawToBitmap(bmp, New Rectangle(0, 0, dlg.Width, dlg.Height))
+                                bmp.Save(Path.Combine(capDir, "kan055cap_15_autoassign_preview.png"), ImageFormat.Png)
                             End Using
-                            dlg3.Close()
+                            dlg.Close()
                         End Using
                     Catch
                     End Try

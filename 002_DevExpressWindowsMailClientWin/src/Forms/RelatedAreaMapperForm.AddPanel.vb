@@ -199,60 +199,60 @@ Partial Public Class RelatedAreaMapperForm
             Dim clrGray As Color = Color.FromArgb(220, 220, 220)
             Dim clrAdd As Color = Color.White
             Dim mappedCnt As Integer = 0
-            Dim r2 As Integer = 0
+            Dim sheetRow As Integer = 0
             For Each t In ordered
                 Dim dr As DataRow = t.Item1
                 Dim isC2 As Boolean = t.Item2
-                r2 += 1
+                sheetRow += 1
                 Dim sourceVal As String = dr("출처").ToString()  ' ⓒ/㉰/㉱ 구분
 
-                s.Cells(r2, 0).Value = r2
-                s.Cells(r2, 1).Value = ""
-                s.Cells(r2, 2).Value = If(t.Item3, "")  ' 날짜 (정렬 키 기반)
+                s.Cells(sheetRow, 0).Value = sheetRow
+                s.Cells(sheetRow, 1).Value = ""
+                s.Cells(sheetRow, 2).Value = If(t.Item3, "")  ' 날짜 (정렬 키 기반)
 
                 Dim cnSub As String = If(dr.Table.Columns.Contains("교과코드"), dr("교과코드").ToString(), "")
                 If isC2 Then
-                    s.Cells(r2, 3).Value = cnSub
+                    s.Cells(sheetRow, 3).Value = cnSub
                 Else
-                    s.Cells(r2, 3).Value = Vb6SubjectLabel(dr("교과명").ToString(), cnSub)
+                    s.Cells(sheetRow, 3).Value = Vb6SubjectLabel(dr("교과명").ToString(), cnSub)
                 End If
                 ' canonical dept_id (대분류 매칭용)
-                s.Cells(r2, 3).Tag = If(cnSub <> "", cnSub, If(dr("교과명").ToString().Trim() <> "", dr("교과명").ToString().Trim().Substring(0, 1), ""))
-                s.Cells(r2, 4).Value = If(dr.Table.Columns.Contains("대단원"), dr("대단원").ToString(), "")
-                s.Cells(r2, 5).Value = dr("단원명").ToString()
-                s.Cells(r2, 6).Value = dr("차시").ToString()
-                s.Cells(r2, 7).Value = dr("학습주제").ToString()
+                s.Cells(sheetRow, 3).Tag = If(cnSub <> "", cnSub, If(dr("교과명").ToString().Trim() <> "", dr("교과명").ToString().Trim().Substring(0, 1), ""))
+                s.Cells(sheetRow, 4).Value = If(dr.Table.Columns.Contains("대단원"), dr("대단원").ToString(), "")
+                s.Cells(sheetRow, 5).Value = dr("단원명").ToString()
+                s.Cells(sheetRow, 6).Value = dr("차시").ToString()
+                s.Cells(sheetRow, 7).Value = dr("학습주제").ToString()
 
                 ' [8 쪽수][9 핵심역량]
-                s.Cells(r2, 8).Value = If(dr.Table.Columns.Contains("쪽수"), dr("쪽수").ToString(), "")
-                s.Cells(r2, 9).Value = If(dr.Table.Columns.Contains("핵심역량"), dr("핵심역량").ToString(), "")
+                s.Cells(sheetRow, 8).Value = If(dr.Table.Columns.Contains("쪽수"), dr("쪽수").ToString(), "")
+                s.Cells(sheetRow, 9).Value = If(dr.Table.Columns.Contains("핵심역량"), dr("핵심역량").ToString(), "")
 
                 ' [10~12 관련영역 1~3] — Tag 에 원문 보관
                 Dim a1r As String = dr("관련영역1").ToString()
                 Dim a2r As String = dr("관련영역2").ToString()
                 Dim a3r As String = dr("관련영역3").ToString()
-                s.Cells(r2, 10).Value = If(a1r.Trim() <> "", AreaDisplay(RelatedAreaService.StripBuho(a1r).Trim()), "")
+                s.Cells(sheetRow, 10).Value = If(a1r.Trim() <> "", AreaDisplay(RelatedAreaService.StripBuho(a1r).Trim()), "")
                 ' The Tag keeps the raw value including the 부호, while Value shows the stripped
                 ' name re-prefixed through AreaDisplay.
-                s.Cells(r2, 10).Tag = a1r
-                s.Cells(r2, 11).Value = If(a2r.Trim() <> "", AreaDisplay(RelatedAreaService.StripBuho(a2r).Trim()), "")
-                s.Cells(r2, 11).Tag = a2r
-                s.Cells(r2, 12).Value = If(a3r.Trim() <> "", AreaDisplay(RelatedAreaService.StripBuho(a3r).Trim()), "")
-                s.Cells(r2, 12).Tag = a3r
+                s.Cells(sheetRow, 10).Tag = a1r
+                s.Cells(sheetRow, 11).Value = If(a2r.Trim() <> "", AreaDisplay(RelatedAreaService.StripBuho(a2r).Trim()), "")
+                s.Cells(sheetRow, 11).Tag = a2r
+                s.Cells(sheetRow, 12).Value = If(a3r.Trim() <> "", AreaDisplay(RelatedAreaService.StripBuho(a3r).Trim()), "")
+                s.Cells(sheetRow, 12).Tag = a3r
 
                 ' 학기/시수/id/출처
-                s.Cells(r2, 13).Value = dr("학기").ToString()
-                s.Cells(r2, 14).Value = dr("시수").ToString()
-                s.Cells(r2, 15).Value = Convert.ToInt32(dr("id"))
-                s.Cells(r2, 16).Value = sourceVal  ' 출처
+                s.Cells(sheetRow, 13).Value = dr("학기").ToString()
+                s.Cells(sheetRow, 14).Value = dr("시수").ToString()
+                s.Cells(sheetRow, 15).Value = Convert.ToInt32(dr("id"))
+                s.Cells(sheetRow, 16).Value = sourceVal  ' 출처
                 ' Only curriculum rows carry the original subject code here. Generated rows get
                 ' Nothing.
-                s.Cells(r2, 15).Tag = If(isC2, cnSub, Nothing)  ' 원본 교과코드 (권한 체크용)
+                s.Cells(sheetRow, 15).Tag = If(isC2, cnSub, Nothing)  ' 원본 교과코드 (권한 체크용)
 
                 ' 가변행 높이 (관련영역 셀 중 긴 것 기준 8자 초과 시)
-                Dim maxLen2 As Integer = Math.Max((If(s.Cells(r2, 10).Value, "").ToString()).Length, Math.Max((If(s.Cells(r2, 11).Value, "").ToString()).Length, (If(s.Cells(r2, 12).Value, "").ToString()).Length))
+                Dim maxLen As Integer = Math.Max((If(s.Cells(sheetRow, 10).Value, "").ToString()).Length, Math.Max((If(s.Cells(sheetRow, 11).Value, "").ToString()).Length, (If(s.Cells(sheetRow, 12).Value, "").ToString()).Length))
                 ' The length check measures the displayed text, which includes any 부호 prefix.
-                s.Rows(r2).Height = If(maxLen2 > 8, 38, 30)
+                s.Rows(sheetRow).Height = If(maxLen > 8, 38, 30)
 
                 ' ★ 배경색: 관련영역1~3 중 내용이 있으면 회색, 없으면 흰색
                 Dim hasArea As Boolean = (a1r.Trim() <> "" OrElse a2r.Trim() <> "" OrElse a3r.Trim() <> "")
@@ -263,8 +263,8 @@ Partial Public Class RelatedAreaMapperForm
                 Else
                     rowColor = clrAdd
                 End If
-                For c2 As Integer = 0 To s.ColumnCount - 1
-                    s.Cells(r2, c2).BackColor = rowColor
+                For c As Integer = 0 To s.ColumnCount - 1
+                    s.Cells(sheetRow, c).BackColor = rowColor
                 Next
             Next
 

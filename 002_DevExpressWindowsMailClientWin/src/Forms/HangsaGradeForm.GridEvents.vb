@@ -147,14 +147,14 @@ Partial Public Class HangsaGradeForm
     End Sub
 
     ''' <summary> 날짜/요일 열 셀 클릭 → 달력 팝업. </summary>
-    Private Sub Show날짜팝업(targetRow0 As Integer)
+    Private Sub Show날짜팝업(targetRow As Integer)
         ' Row 0 is not a data row.
-        If targetRow0 < 1 Then Exit Sub
+        If targetRow < 1 Then Exit Sub
         RemoveCalendarPopup()
         Dim s As SheetView = Grid.ActiveSheet
         '  기본 날짜 결정: 해당 셀 날짜 > 위로 거슬러 첫 유효날짜+1 > 오늘
         Dim defaultDate As Date = Date.Today
-        Dim curVal As String = SafeGetText(s, targetRow0, 1)
+        Dim curVal As String = SafeGetText(s, targetRow, 1)
         ' 10 or more characters means a full "yyyy.MM.dd" value. Shorter text falls back to
         ' scanning upward: if row 5 is empty and row 3 holds a date, the default is that date plus
         ' one day.
@@ -162,7 +162,7 @@ Partial Public Class HangsaGradeForm
             Dim d As Date
             If Date.TryParse(curVal.Replace(".", "-"), d) Then defaultDate = d
         Else
-            For i As Integer = targetRow0 - 1 To 1 Step -1
+            For i As Integer = targetRow - 1 To 1 Step -1
                 Dim pv = SafeGetText(s, i, 1)
                 If pv.Length >= 10 Then
                     Dim d As Date
@@ -173,7 +173,7 @@ Partial Public Class HangsaGradeForm
                 End If
             Next
         End If
-        Dim capturedRow = targetRow0
+        Dim capturedRow = targetRow
         Dim picked = DevCalendarPicker.Pick(Me, defaultDate, System.Windows.Forms.Cursor.Position, thak, 0)
         If Not picked.HasValue Then Exit Sub
         ' Written in "yyyy.MM.dd", the same form the parsers and the holiday set expect.

@@ -41,9 +41,9 @@ Partial Public Class RelatedAreaMapperForm
                     ' A negative Row is clamped to 1 so row 0 is skipped. A negative RowCount
                     ' means the selection covers every row. Example: Row=3 and RowCount=4 give
                     ' rows 3 through 6.
-                    Dim r0 As Integer = Math.Max(1, cr.Row)
-                    Dim r1 As Integer = If(cr.RowCount < 0, Sheet.RowCount - 1, cr.Row + cr.RowCount - 1)
-                    For rr As Integer = r0 To Math.Min(r1, Sheet.RowCount - 1)
+                    Dim firstRow As Integer = Math.Max(1, cr.Row)
+                    Dim lastRow As Integer = If(cr.RowCount < 0, Sheet.RowCount - 1, cr.Row + cr.RowCount - 1)
+                    For rr As Integer = firstRow To Math.Min(lastRow, Sheet.RowCount - 1)
                         markFn(rr)
                     Next
                 Next

@@ -318,10 +318,10 @@ Namespace Forms
                     ' After switching rows, the previous row must go back to height 26 and a
                     ' non-bold column 0. Its column 3 must stay bold from the fixed style, and the
                     ' new row must be 38 high.
-                    Dim f1Ok2 As Boolean = (Math.Abs(sM.Rows(smRow).Height - 26.0F) < 0.5) AndAlso (f1o Is Nothing OrElse Not f1o.Bold) AndAlso (f3o IsNot Nothing AndAlso f3o.Bold) AndAlso (Math.Abs(sM.Rows(otherRow).Height - 38.0F) < 0.5)
+                    Dim prevRowRestored As Boolean = (Math.Abs(sM.Rows(smRow).Height - 26.0F) < 0.5) AndAlso (f1o Is Nothing OrElse Not f1o.Bold) AndAlso (f3o IsNot Nothing AndAlso f3o.Bold) AndAlso (Math.Abs(sM.Rows(otherRow).Height - 38.0F) < 0.5)
                     ClearAreaSelection() : Application.DoEvents() : Dim revert As Boolean = (Math.Abs(sM.Rows(otherRow).Height - 26.0F) < 0.5)
-                    If Not f1Ok2 OrElse Not revert Then ok = False
-                    log.AppendLine((If(f1Ok2 AndAlso revert, "[PASS] ", "[FAIL] ")) & "지시③ 전환/해제 원복 — 이전행 높이=" & sM.Rows(smRow).Height & " 순열굵게=" & (If(f1o Is Nothing, "기본", f1o.Bold.ToString())) & " 기준열굵게유지=" & (If(f3o Is Nothing, "없음", f3o.Bold.ToString())) & " 해제후 새행 높이=" & sM.Rows(otherRow).Height)
+                    If Not prevRowRestored OrElse Not revert Then ok = False
+                    log.AppendLine((If(prevRowRestored AndAlso revert, "[PASS] ", "[FAIL] ")) & "지시③ 전환/해제 원복 — 이전행 높이=" & sM.Rows(smRow).Height & " 순열굵게=" & (If(f1o Is Nothing, "기본", f1o.Bold.ToString())) & " 기준열굵게유지=" & (If(f3o Is Nothing, "없음", f3o.Bold.ToString())) & " 해제후 새행 높이=" & sM.Rows(otherRow).Height)
                 Else
                     log.AppendLine("[SKIP] 선택행 강조 검증 — 마스터 행 부족")
                 End If

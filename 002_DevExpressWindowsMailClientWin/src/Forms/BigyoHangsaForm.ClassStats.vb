@@ -183,7 +183,7 @@ Partial Public Class BigyoHangsaForm
         AddHandler CloseButton.Click, Sub(s, ev) Dialog.Close()
         ButtonPanel.Controls.Add(CloseButton)
         ' This keeps the close button 16 px from the right edge whenever the bar is resized.
-        AddHandler ButtonPanel.Resize, Sub(s2, ev2) CloseButton.Left = ButtonPanel.ClientSize.Width - CloseButton.Width - 16
+        AddHandler ButtonPanel.Resize, Sub(s, ev) CloseButton.Left = ButtonPanel.ClientSize.Width - CloseButton.Width - 16
         ' The initial position is set here because no resize has happened yet.
         CloseButton.Left = ButtonPanel.ClientSize.Width - CloseButton.Width - 16
         CloseButton.Top = 9
@@ -194,16 +194,16 @@ Partial Public Class BigyoHangsaForm
         Dialog.Controls.Add(ButtonPanel)
         Dialog.Controls.Add(lbl)
 
-        AddHandler Dialog.KeyDown, Sub(s3, ev3)
+        AddHandler Dialog.KeyDown, Sub(s, ev)
                                        ' KeyPreview lets the form see Escape before the child
                                        ' controls do.
-                                       If ev3.KeyCode = Keys.Escape Then Dialog.Close() : ev3.Handled = True
+                                       If ev.KeyCode = Keys.Escape Then Dialog.Close() : ev.Handled = True
                                    End Sub
-        AddHandler Dialog.FormClosed, Sub(a0, a1) ActivateAndFocus()
+        AddHandler Dialog.FormClosed, Sub(s, ev) ActivateAndFocus()
         Dialog.Show(Me)
         ' The popup closes as soon as it loses focus. FormClosed then hands focus back to this
         ' form.
-        AddHandler Dialog.Deactivate, Sub(s4, ev4) Dialog.Close()
+        AddHandler Dialog.Deactivate, Sub(s, ev) Dialog.Close()
     End Sub
 
 

@@ -175,18 +175,18 @@ Partial Public Class BigyoHangsaForm
         ctxShare.Items.Add(New ToolStripSeparator())
         Dim itmCopy As New ToolStripMenuItem("행 복사")
         ' Copy takes only the first row of the range; paste and insert-below use the last.
-        AddHandler itmCopy.Click, Sub(a0, ev) CopyRow(ctxStart)
+        AddHandler itmCopy.Click, Sub(s, ev) CopyRow(ctxStart)
         ctxShare.Items.Add(itmCopy)
         Dim itmPaste As New ToolStripMenuItem("복사한 행 붙여넣기(아래에)")
         ' Paste stays disabled until CopyRow has filled the internal clip.
         itmPaste.Enabled = (clipRowVals IsNot Nothing)
-        AddHandler itmPaste.Click, Sub(a0, ev) PasteRowBelow(ctxEnd)
+        AddHandler itmPaste.Click, Sub(s, ev) PasteRowBelow(ctxEnd)
         ctxShare.Items.Add(itmPaste)
         Dim itmInsBelow As New ToolStripMenuItem("행 삽입(아래에)")
-        AddHandler itmInsBelow.Click, Sub(a0, ev) InsertEmptyBelow(ctxEnd)
+        AddHandler itmInsBelow.Click, Sub(s, ev) InsertEmptyBelow(ctxEnd)
         ctxShare.Items.Add(itmInsBelow)
         Dim itmInsAbove As New ToolStripMenuItem("행 삽입(위에)")
-        AddHandler itmInsAbove.Click, Sub(a0, ev) InsertEmptyAbove(ctxStart)
+        AddHandler itmInsAbove.Click, Sub(s, ev) InsertEmptyAbove(ctxStart)
         ctxShare.Items.Add(itmInsAbove)
         Dim itmDel As New ToolStripMenuItem("행 삭제")
         AddHandler itmDel.Click, AddressOf ctxRows.OnDeleteClick

@@ -372,10 +372,10 @@ Partial Public Class HaksaRefForm
         Dim miD = _gongMenu.Items.Add("이 날 삭제(재량휴업일)")
         AddHandler miA.Click, Sub() AddDiscretionaryClosure()
         AddHandler miD.Click, Sub() RemoveDiscretionaryClosure()
-        AddHandler fpGong.MouseDown, Sub(s, e2)
-                                         If e2.Button <> MouseButtons.Right Then Exit Sub
+        AddHandler fpGong.MouseDown, Sub(s, e)
+                                         If e.Button <> MouseButtons.Right Then Exit Sub
                                          If Not draftMode OrElse wizardStep <> 5 Then Exit Sub
-                                         _gongMenu.Show(fpGong, e2.Location)
+                                         _gongMenu.Show(fpGong, e.Location)
                                      End Sub
     End Sub
 

@@ -103,7 +103,7 @@ Public Class ImportVb6Form
 
         ' The service is created and raises its events on the worker thread. ReportProgress moves
         ' every update to the UI thread.
-        AddHandler worker.DoWork, Sub(s2, e2)
+        AddHandler worker.DoWork, Sub(s, ev)
                                       service = New ImportVb6DataService(BasePath, AppSettings.gYear, 0)
 
                                       AddHandler service.ProgressChanged, Sub(cat, detail, pct)
@@ -130,21 +130,21 @@ Public Class ImportVb6Form
                                   End Sub
 
         AddHandler worker.ProgressChanged,
-            Sub(s2, e2)
-                If e2.ProgressPercentage >= 0 Then
+            Sub(s, ev)
+                If ev.ProgressPercentage >= 0 Then
                     ' The bar's Maximum is 100, and a larger Value would throw, so the value is
                     ' clamped.
-                    progressBar.Value = Math.Min(e2.ProgressPercentage, 100)
-                    lblProgress.Text = (If(e2.UserState, "")).ToString()
+                    progressBar.Value = Math.Min(ev.ProgressPercentage, 100)
+                    lblProgress.Text = (If(ev.UserState, "")).ToString()
                 End If
-                If e2.UserState IsNot Nothing Then
-                    AppendLog(e2.UserState.ToString())
+                If ev.UserState IsNot Nothing Then
+                    AppendLog(ev.UserState.ToString())
                 End If
                 lblCount.Text = $"성공: {_successCount} / 실패: {_failCount} / 총 {_totalCount}"
             End Sub
 
         AddHandler worker.RunWorkerCompleted,
-            Sub(s2, e2)
+            Sub(s, ev)
                 btnRun.Enabled = True
                 btnSelectAll.Enabled = True
                 btnDeselectAll.Enabled = True
@@ -155,8 +155,8 @@ Public Class ImportVb6Form
 
                 ' Error is set when RunImportAll throws. The counts then show only what
                 ' ImportCompleted reported, or zero.
-                If e2.Error IsNot Nothing Then
-                    AppendLog("오류 발생: " & e2.Error.Message)
+                If ev.Error IsNot Nothing Then
+                    AppendLog("오류 발생: " & ev.Error.Message)
                 Else
                     AppendLog($"변환 완료! 성공: {_successCount}, 실패: {_failCount}")
                 End If

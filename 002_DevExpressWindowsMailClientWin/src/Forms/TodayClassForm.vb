@@ -150,7 +150,7 @@ Partial Public Class TodayClassForm
             End Try
             AddHandler webSite.CoreWebView2.NewWindowRequested, AddressOf OnSiteNewWindow
             AddHandler webSite.CoreWebView2.SourceChanged,
-                Sub(s2, e2)
+                Sub(s, ev)
                     Try
                         txtUrl.Text = webSite.CoreWebView2.Source
                     Catch

@@ -189,38 +189,38 @@ Namespace Forms
                 End If
 
                 ' 학년도 시작일 이후 첫 목요일로 1행을 채운다.
-                Dim sv0 = Spread.ActiveSheet
+                Dim sv = Spread.ActiveSheet
                 Dim firstThu = AppSettings.학년도시작일
                 ' This is the first Thursday on or after the start date. If the start date is
                 ' itself a Thursday, that day is used.
                 While firstThu.DayOfWeek <> DayOfWeek.Thursday : firstThu = firstThu.AddDays(1) : End While
                 ' Whatever row 1 held is overwritten before the save.
                 Dim fixedRow = 1
-                sv0.Cells(fixedRow, 2).Value = firstThu.ToString("yyyy.MM.dd")
-                sv0.Cells(fixedRow, 3).Value = WeekdayKor(firstThu)
-                sv0.Cells(fixedRow, 5).Value = "2학년"
-                sv0.Cells(fixedRow, 6).Value = "전반"
-                sv0.Cells(fixedRow, 7).Value = "급식지도"
-                sv0.Cells(fixedRow, 9).Value = "3교시"
-                sv0.Cells(fixedRow, COL_END).Value = "3교시"
-                sv0.Cells(fixedRow, COL_TOPIC).Value = "골고루 먹기"
-                sv0.Cells(fixedRow, COL_BIGO).Value = "AUTOTEST"
-                sv0.Cells(fixedRow, 4).Value = myId
-                sv0.Cells(fixedRow, COL_DAMDANG).Value = myName
+                sv.Cells(fixedRow, 2).Value = firstThu.ToString("yyyy.MM.dd")
+                sv.Cells(fixedRow, 3).Value = WeekdayKor(firstThu)
+                sv.Cells(fixedRow, 5).Value = "2학년"
+                sv.Cells(fixedRow, 6).Value = "전반"
+                sv.Cells(fixedRow, 7).Value = "급식지도"
+                sv.Cells(fixedRow, 9).Value = "3교시"
+                sv.Cells(fixedRow, COL_END).Value = "3교시"
+                sv.Cells(fixedRow, COL_TOPIC).Value = "골고루 먹기"
+                sv.Cells(fixedRow, COL_BIGO).Value = "AUTOTEST"
+                sv.Cells(fixedRow, 4).Value = myId
+                sv.Cells(fixedRow, COL_DAMDANG).Value = myName
                 System.IO.File.AppendAllText(logPath,
-                    "쓴직후 r" & fixedRow & ": date=" & CellText(sv0, fixedRow, 2) &
-                    " event=" & CellText(sv0, fixedRow, 7) & " owner=" & CellText(sv0, fixedRow, 4) &
-                    " grade=" & CellText(sv0, fixedRow, 5) & " / currentFilter=" & currentFilter &
-                    " rowCount=" & sv0.RowCount & Environment.NewLine)
+                    "쓴직후 r" & fixedRow & ": date=" & CellText(sv, fixedRow, 2) &
+                    " event=" & CellText(sv, fixedRow, 7) & " owner=" & CellText(sv, fixedRow, 4) &
+                    " grade=" & CellText(sv, fixedRow, 5) & " / currentFilter=" & currentFilter &
+                    " rowCount=" & sv.RowCount & Environment.NewLine)
 
                 suppressMsgBox = True          ' 안내 대화창·열람창 억제(자동검증)
                 OnSave()                        ' 저장
                 suppressMsgBox = False
                 System.IO.File.AppendAllText(logPath,
-                    "저장직후 r" & fixedRow & ": date=" & CellText(sv0, fixedRow, 2) & " event=" & CellText(sv0, fixedRow, 7) & Environment.NewLine)
+                    "저장직후 r" & fixedRow & ": date=" & CellText(sv, fixedRow, 2) & " event=" & CellText(sv, fixedRow, 7) & Environment.NewLine)
 
                 ' 서버(또는 웹 DB)에서 내 소유 행을 다시 읽어 확인한다.
-                Dim now2 As String = "(읽기 실패)"
+                Dim readBack As String = "(읽기 실패)"
                 Dim apiRows As List(Of Dictionary(Of String, String)) = Nothing
                 If EduApiClient.UseServerApi() Then
                     apiRows = EduApiClient.BigyoLoad(AppSettings.gCity, FixSchool(AppSettings.gSchool), AppSettings.gYear)
@@ -235,38 +235,38 @@ Namespace Forms
                                   If(row.ContainsKey("x5"), row("x5"), "") & " 행사=" & If(row.ContainsKey("x6"), row("x6"), "") &
                                   " 날짜=" & If(row.ContainsKey("x2"), row("x2"), ""))
                     Next
-                    now2 = "(서버 API) " & parts.Count & "행: " & String.Join(" | ", parts)
+                    readBack = "(서버 API) " & parts.Count & "행: " & String.Join(" | ", parts)
                 Else
-                    Dim db3 As Connector3.MariaDB = Nothing
+                    Dim db As Connector3.MariaDB = Nothing
                     Try
-                        db3 = New Connector3.MariaDB()
-                        db3.DBConnect = WebConn
-                        If db3.Connect() Then
+                        db = New Connector3.MariaDB()
+                        db.DBConnect = WebConn
+                        If db.Connect() Then
                             Dim schF As String = FixSchool(AppSettings.gSchool)
-                            db3.Close()
+                            db.Close()
                             ' Ownership is stored in xClassId, so this reads only rows owned by
                             ' myId. Every value goes through EscSql.
                             Dim sqlQ As String = "Select xClassId,x4,x5,x6,x7,x2,x15 From TB_HangsaBigyo " &
                                                  "Where xSido='" & EscSql(AppSettings.gCity) & "' And xSchool='" & EscSql(schF) & "' " &
                                                  "And xYear='" & EscSql(AppSettings.gYear) & "' And xClassId='" & EscSql(myId) & "'"
-                            If db3.ExecuteRead(sqlQ) Then
+                            If db.ExecuteRead(sqlQ) Then
                                 Dim parts As New List(Of String)
-                                While db3.ReadNext()
-                                    parts.Add("소유=" & SafeRead(db3, 0) & " 학년=" & SafeRead(db3, 1) & " 반=" &
-                                              SafeRead(db3, 2) & " 행사=" & SafeRead(db3, 3) & " 시작=" & SafeRead(db3, 4) &
-                                              " 날짜=" & SafeRead(db3, 5) & " 담당=" & SafeRead(db3, 6))
+                                While db.ReadNext()
+                                    parts.Add("소유=" & SafeRead(db, 0) & " 학년=" & SafeRead(db, 1) & " 반=" &
+                                              SafeRead(db, 2) & " 행사=" & SafeRead(db, 3) & " 시작=" & SafeRead(db, 4) &
+                                              " 날짜=" & SafeRead(db, 5) & " 담당=" & SafeRead(db, 6))
                                 End While
-                                now2 = parts.Count & "행: " & String.Join(" | ", parts)
+                                readBack = parts.Count & "행: " & String.Join(" | ", parts)
                             End If
-                            db3.[Exit]()
+                            db.[Exit]()
                         End If
-                    Catch ex3 As Exception
-                        now2 = "웹 읽기 오류: " & ex3.Message
-                        Try : db3.[Exit]() : Catch : End Try
+                    Catch ex As Exception
+                        readBack = "웹 읽기 오류: " & ex.Message
+                        Try : db.[Exit]() : Catch : End Try
                     End Try
                 End If
                 System.IO.File.AppendAllText(logPath,
-                    "웹 왕복 조회 결과 = " & now2 & Environment.NewLine &
+                    "웹 왕복 조회 결과 = " & readBack & Environment.NewLine &
                     "=== 완료 ===" & Environment.NewLine)
             Catch ex As Exception
                 Try

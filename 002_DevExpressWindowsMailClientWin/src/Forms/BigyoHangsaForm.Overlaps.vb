@@ -304,26 +304,26 @@ Partial Public Class BigyoHangsaForm
             If chk = myId Then mine += 1
             ' The "비-" prefix is dropped so that "비-name" and "name" add up under one teacher. The
             ' fallback is column 17, then "(미지정)".
-            Dim nm3 As String = chk.Replace("비-", "").Trim()
-            If nm3 = "" Then nm3 = CellText(s, r, COL_DAMDANG).Trim()
-            If nm3 = "" Then nm3 = "(미지정)"
+            Dim teacher As String = chk.Replace("비-", "").Trim()
+            If teacher = "" Then teacher = CellText(s, r, COL_DAMDANG).Trim()
+            If teacher = "" Then teacher = "(미지정)"
             ' horder keeps the order in which teachers are first seen, and that is the order
             ' shown.
-            If Not htotal.ContainsKey(nm3) Then htotal(nm3) = 0 : horder.Add(nm3)
-            htotal(nm3) += RowHours(s, r)
+            If Not htotal.ContainsKey(teacher) Then htotal(teacher) = 0 : horder.Add(teacher)
+            htotal(teacher) += RowHours(s, r)
         Next
         infoLabel.Text = "전체 " & total & "건 · 내 " & mine & "건 · " & AppSettings.gYear
         ' 비교과 시간통계(읽기전용 한 줄) — 교사별 교시 합산
         If horder.Count = 0 Then
             lblStats.Text = "비교과 교사별 시간통계 :   (자료 없음)"
         Else
-            Dim sp3 As New List(Of String)
+            Dim parts As New List(Of String)
             Dim gt As Integer = 0
-            For Each nm3 As String In horder
-                sp3.Add(nm3 & " " & htotal(nm3) & "시간")
-                gt += htotal(nm3)
+            For Each teacher As String In horder
+                parts.Add(teacher & " " & htotal(teacher) & "시간")
+                gt += htotal(teacher)
             Next
-            lblStats.Text = "비교과 교사별 시간통계 :      " & String.Join("       ", sp3) & "          (합계 " & gt & "시간)"
+            lblStats.Text = "비교과 교사별 시간통계 :      " & String.Join("       ", parts) & "          (합계 " & gt & "시간)"
         End If
     End Sub
 

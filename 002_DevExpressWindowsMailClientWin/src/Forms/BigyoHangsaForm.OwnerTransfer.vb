@@ -221,21 +221,21 @@ Namespace Forms
                         ' grade's list free of duplicates and in first-seen order.
                         If 학년별반집합(g).Add(b) Then 학급별학년(g).Add(b)
                     End Sub
-                For Each kv4 In classByGrade
-                    For Each 반표시 As String In kv4.Value
-                        caddReal(kv4.Key, BanInt(반표시))
+                For Each kv In classByGrade
+                    For Each 반표시 As String In kv.Value
+                        caddReal(kv.Key, BanInt(반표시))
                     Next
                 Next
                 Dim 빈학년들 As New HashSet(Of Integer)
-                For Each row2 As DataRow In allRows.Rows
-                    Dim g2 As Integer = GradeInt(row2("GRADE").ToString())
-                    Dim b2 As Integer = BanInt(row2("BAN").ToString())
+                For Each row As DataRow In allRows.Rows
+                    Dim g As Integer = GradeInt(row("GRADE").ToString())
+                    Dim b As Integer = BanInt(row("BAN").ToString())
                     ' Rows without a valid grade are left out of the columns.
-                    If g2 < 1 Then Continue For
-                    If b2 >= 1 Then
-                        caddReal(g2, b2)
+                    If g < 1 Then Continue For
+                    If b >= 1 Then
+                        caddReal(g, b)
                     Else
-                        빈학년들.Add(g2)
+                        빈학년들.Add(g)
                     End If
                 Next
                 '  반 칸이 빈 행만 있는 학년에는 반번호 0 칸을 둔다.
@@ -268,16 +268,16 @@ Namespace Forms
                 Dim 누적 As New Dictionary(Of String, Dictionary(Of String, Integer))
                 ' The key joins grade and class, for example grade 3 class 2 gives "3|2".
                 Dim ckey = Function(g As Integer, b As Integer) g & "|" & b
-                For Each row3 As DataRow In allRows.Rows
-                    Dim g As Integer = GradeInt(row3("GRADE").ToString())
+                For Each row As DataRow In allRows.Rows
+                    Dim g As Integer = GradeInt(row("GRADE").ToString())
                     If g < 1 Then Continue For
-                    Dim hrs As Integer = RowHoursCache(row3)
+                    Dim hrs As Integer = RowHoursCache(row)
                     ' Rows with no countable hours are skipped before their type is recorded, so a
                     ' type with only such rows gets no row in the table.
                     If hrs <= 0 Then Continue For
-                    Dim 유형 As String = BigyoTypeOf(row3("OWNER").ToString(), row3("DAMDANG").ToString())
+                    Dim 유형 As String = BigyoTypeOf(row("OWNER").ToString(), row("DAMDANG").ToString())
                     유형들.Add(유형)
-                    Dim b As Integer = BanInt(row3("BAN").ToString())
+                    Dim b As Integer = BanInt(row("BAN").ToString())
                     Dim 반들 As New List(Of Integer)
                     If b >= 1 Then
                         반들.Add(b)
@@ -288,10 +288,10 @@ Namespace Forms
                         If 학급별학년.ContainsKey(g) Then 반들.AddRange(학급별학년(g))
                     End If
                     For Each bb As Integer In 반들
-                        Dim k2 As String = ckey(g, bb)
-                        If Not 누적.ContainsKey(k2) Then 누적(k2) = New Dictionary(Of String, Integer)
-                        If Not 누적(k2).ContainsKey(유형) Then 누적(k2)(유형) = 0
-                        누적(k2)(유형) += hrs
+                        Dim key As String = ckey(g, bb)
+                        If Not 누적.ContainsKey(key) Then 누적(key) = New Dictionary(Of String, Integer)
+                        If Not 누적(key).ContainsKey(유형) Then 누적(key)(유형) = 0
+                        누적(key)(유형) += hrs
                     Next
                 Next
 

@@ -159,10 +159,10 @@ Partial Public Class BigyoHangsaForm
         Dim confirmedCount As Integer = 0
         For rr As Integer = Math.Min(ctxStart, ctxEnd) To Math.Max(ctxStart, ctxEnd)
             If rr < 1 OrElse CellText(sv, rr, 4) <> myId Then Continue For
-            Dim t2 As String = TryCast(sv.Rows(rr).Tag, String)
+            Dim rowKey As String = TryCast(sv.Rows(rr).Tag, String)
             ' A row counts as shared when its Tag is a key in serverMine; rows without a Tag are
             ' never counted.
-            If Not String.IsNullOrEmpty(t2) AndAlso serverMine.ContainsKey(t2) Then confirmedCount += 1
+            If Not String.IsNullOrEmpty(rowKey) AndAlso serverMine.ContainsKey(rowKey) Then confirmedCount += 1
         Next
         If confirmedCount > 0 Then
             Dim revokeText As String = If(confirmedCount > 1, "이 " & confirmedCount & "줄 공유 취소", "이 줄 공유 취소")

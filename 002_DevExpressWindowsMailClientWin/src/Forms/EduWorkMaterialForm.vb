@@ -380,8 +380,8 @@ Namespace Forms
                 End If
             Next
 
-            Dim c0 As DevExpress.XtraGrid.Columns.GridColumn = gvFiles.Columns.ColumnByFieldName("문서제목")
-            If c0 IsNot Nothing Then c0.AppearanceCell.ForeColor = 먹글
+            Dim titleCol As DevExpress.XtraGrid.Columns.GridColumn = gvFiles.Columns.ColumnByFieldName("문서제목")
+            If titleCol IsNot Nothing Then titleCol.AppearanceCell.ForeColor = 먹글
         End Sub
 
         '' 회원230 — 0416 방식: 참고사항·문서제목 셀을 직접 그려 정확한 너비 줄바꿈.
@@ -573,15 +573,15 @@ Namespace Forms
                     gvFiles.FocusedRowHandle = i
                     '' 이벤트 경유(gvFiles_DoubleClick)는 FolderBrowserDialog 가 막으므로,
                     '' 대화상자 없는 동일 코어(진행창→다운로드)를 직접 호출.
-                    Dim t2 As Integer = 0
-                    Dim 취2 As Boolean = False
-                    Dim ok2 As Integer = 진행내려받기(Convert.ToString(gvFiles.GetRowCellValue(i, "시도")),
+                    Dim total As Integer = 0
+                    Dim 취소 As Boolean = False
+                    Dim ok As Integer = 진행내려받기(Convert.ToString(gvFiles.GetRowCellValue(i, "시도")),
                         Convert.ToString(gvFiles.GetRowCellValue(i, "학교")),
                         Convert.ToString(gvFiles.GetRowCellValue(i, "폴더")),
-                        임시폴더, t2, 취2)
+                        임시폴더, total, 취소)
                     Try
                         System.IO.File.WriteAllText(System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "dl_test.log"),
-                            String.Format("{0:HH:mm:ss} {1} → ok {2}/{3} 취소={4} dir={5}", DateTime.Now, t, ok2, t2, 취2, 임시폴더))
+                            String.Format("{0:HH:mm:ss} {1} → ok {2}/{3} 취소={4} dir={5}", DateTime.Now, t, ok, total, 취소, 임시폴더))
                     Catch
                     End Try
                     Try

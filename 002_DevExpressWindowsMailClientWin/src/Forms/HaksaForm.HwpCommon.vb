@@ -98,10 +98,10 @@ Partial Public Class HaksaForm
         ' The first row for a date wins, and later duplicates are ignored. Rows missing a date or
         ' a text are skipped.
         Dim gonghyuMap As New Dictionary(Of Date, String)
-        Dim sv2 As FarPoint.Win.Spread.SheetView = fpGonghyu.ActiveSheet
-        For r2 As Integer = 0 To sv2.RowCount - 1
-            Dim dGet As String = SafeGet(sv2, r2, 1)
-            Dim cGet As String = SafeGet(sv2, r2, 3)
+        Dim sv As FarPoint.Win.Spread.SheetView = fpGonghyu.ActiveSheet
+        For r As Integer = 0 To sv.RowCount - 1
+            Dim dGet As String = SafeGet(sv, r, 1)
+            Dim cGet As String = SafeGet(sv, r, 3)
             If dGet = "" OrElse cGet = "" Then Continue For
             Dim hd As Date
             If TryParseKoreanDate(dGet, hd) AndAlso Not gonghyuMap.ContainsKey(hd) Then

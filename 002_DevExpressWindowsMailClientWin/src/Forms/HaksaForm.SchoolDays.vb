@@ -522,11 +522,11 @@ Partial Public Class HaksaForm
         AddSemesterRow(s, semTitle, If(dbDay > 0, dbDay, semTotal))
 
         For Each ms As Integer() In monthSpans
-            Dim mr1 As Integer = ms(0), mr2 As Integer = ms(1), ms2 As Integer = ms(2)
+            Dim mr1 As Integer = ms(0), mr2 As Integer = ms(1), monthDays As Integer = ms(2)
             Dim span As Integer = mr2 - mr1 + 1
             If span > 1 Then s.AddSpanCell(mr1, 0, span, 1) : s.Cells(mr1, 0).VerticalAlignment = CellVerticalAlignment.Center
             ' A month with no study days shows a blank total.
-            s.Cells(mr1, 9).Value = If(ms2 > 0, CType(ms2, Object), "")
+            s.Cells(mr1, 9).Value = If(monthDays > 0, CType(monthDays, Object), "")
             s.Cells(mr1, 9).HorizontalAlignment = CellHorizontalAlignment.Center : s.Cells(mr1, 9).VerticalAlignment = CellVerticalAlignment.Center
             s.Cells(mr1, 9).Font = New Font("맑은 고딕", 8.5F, FontStyle.Bold) : s.Cells(mr1, 9).ForeColor = clrPrimary
             If span > 1 Then s.AddSpanCell(mr1, 9, span, 1)

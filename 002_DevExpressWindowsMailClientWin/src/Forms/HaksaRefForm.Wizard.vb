@@ -41,16 +41,16 @@ Partial Public Class HaksaRefForm
     Private Sub 초안재검산(nm As String, d As DateTime)
         ' Any error leaves the labels and status as they were.
         Try
-            ' r1 drives every label. r2's total appears only when it is positive and differs from
-            ' r1's total.
-            Dim r1 = Draft수업일수(3), r2 = Draft수업일수(6)
-            lblSem1.Text = "1학기  " & r1.Item1 & "일"
-            lblSem2.Text = "2학기  " & r1.Item2 & "일"
-            lblYearDays.Text = "연간  " & (r1.Item1 + r1.Item2) & "일" & If(r2.Item1 + r2.Item2 > 0 AndAlso r2.Item1 + r2.Item2 <> r1.Item1 + r1.Item2, " · 6학년 " & (r2.Item1 + r2.Item2) & "일", "")
+            ' The grade-3 count drives every label. The grade-6 total appears only when it is
+            ' positive and differs from the grade-3 total.
+            Dim grade3Days = Draft수업일수(3), grade6Days = Draft수업일수(6)
+            lblSem1.Text = "1학기  " & grade3Days.Item1 & "일"
+            lblSem2.Text = "2학기  " & grade3Days.Item2 & "일"
+            lblYearDays.Text = "연간  " & (grade3Days.Item1 + grade3Days.Item2) & "일" & If(grade6Days.Item1 + grade6Days.Item2 > 0 AndAlso grade6Days.Item1 + grade6Days.Item2 <> grade3Days.Item1 + grade3Days.Item2, " · 6학년 " & (grade6Days.Item1 + grade6Days.Item2) & "일", "")
             Dim 목표메모 = ""
             ' The target note appears only after a split was chosen in step 2.
-            If WizSemester1Option > 0 Then 목표메모 = If(r1.Item1 = WizSemester1Option AndAlso r1.Item2 = WizSemester2Option, " · 목표와 같음 ✓", " · 목표 " & WizSemester1Option & "+" & WizSemester2Option & "와 다름 ≈")
-            lblStatus.Text = nm & " → " & d.ToString("M/d", System.Globalization.CultureInfo.InvariantCulture) & "(" & DayKor(d) & ") 반영 — 1학기 " & r1.Item1 & " · 2학기 " & r1.Item2 & 목표메모
+            If WizSemester1Option > 0 Then 목표메모 = If(grade3Days.Item1 = WizSemester1Option AndAlso grade3Days.Item2 = WizSemester2Option, " · 목표와 같음 ✓", " · 목표 " & WizSemester1Option & "+" & WizSemester2Option & "와 다름 ≈")
+            lblStatus.Text = nm & " → " & d.ToString("M/d", System.Globalization.CultureInfo.InvariantCulture) & "(" & DayKor(d) & ") 반영 — 1학기 " & grade3Days.Item1 & " · 2학기 " & grade3Days.Item2 & 목표메모
         Catch
         End Try
     End Sub

@@ -396,9 +396,9 @@ Public Class JeondamTallallForm
                 End Function
             outForm.MakeDocx =
                 Function(tag As String) As String
-                    Dim exp2 As New TallallHwpExporter(basePath, currentTargetGrade, currentTargetBan, hakki, tyear)
-                    exp2.SetJeondam(currentTeacher)
-                    Return exp2.ExportSingleSubjectDocx(fpResult, currentSubject, currentSubjectName)
+                    Dim exp As New TallallHwpExporter(basePath, currentTargetGrade, currentTargetBan, hakki, tyear)
+                    exp.SetJeondam(currentTeacher)
+                    Return exp.ExportSingleSubjectDocx(fpResult, currentSubject, currentSubjectName)
                 End Function
             outForm.Show(Me)
             Return
@@ -1027,9 +1027,9 @@ Public Class JeondamTallallForm
                 }
 
                 ' 차시 계산: override 맵 우선, 없으면 순차
-                Dim ovKey2 As String = datRow(5)
-                If ovKey2 <> "" AndAlso chasiOverride.ContainsKey(ovKey2) Then
-                    Dim jc As Integer = chasiOverride(ovKey2)
+                Dim ovKey As String = datRow(5)
+                If ovKey <> "" AndAlso chasiOverride.ContainsKey(ovKey) Then
+                    Dim jc As Integer = chasiOverride(ovKey)
                     If jc >= 1 Then curriIdx = jc - 1
                 End If
 

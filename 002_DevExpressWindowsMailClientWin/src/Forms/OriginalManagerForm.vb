@@ -692,8 +692,8 @@ Public Class OriginalManagerForm
             ' ★ 열 찾기 — (1) 헤더 행(0..HeaderRowCount-1) 텍스트에서 매칭,
             '   (2) 그래도 못 찾으면 데이터 행 상단 5행으로 폴백 (셀 값이 라벨로
             '   채워진 구버전 원본/템플릿 호환). SafeGet으로 통합/2행 헤더도 OK.
-            Dim colChasi0 As Integer = -1
-            Dim colHangmok0 As Integer = -1
+            Dim colChasi As Integer = -1
+            Dim colHangmok As Integer = -1
             Try
                 Dim hdrRC As Integer = s.ColumnHeader.RowCount - 1
                 For hr As Integer = 0 To hdrRC
@@ -701,27 +701,27 @@ Public Class OriginalManagerForm
                         ' Spaces and line breaks are removed before matching, so a header split
                         ' over two lines still matches. The first matching column wins.
                         Dim raw As String = If(s.ColumnHeader.Cells(hr, c).Text, "").Replace(" ", "").Replace(vbCr, "").Replace(vbLf, "")
-                        If colChasi0 < 0 AndAlso raw = "차시" Then colChasi0 = c
-                        If colHangmok0 < 0 AndAlso (raw.Contains("학습주제") OrElse raw.Contains("학습제제") OrElse raw = "학습제") Then colHangmok0 = c
+                        If colChasi < 0 AndAlso raw = "차시" Then colChasi = c
+                        If colHangmok < 0 AndAlso (raw.Contains("학습주제") OrElse raw.Contains("학습제제") OrElse raw = "학습제") Then colHangmok = c
                     Next
                 Next
             Catch : End Try
             ' This fallback runs only when neither column was found in the header. It scans data
             ' rows 0 to 5, or fewer on a short sheet.
-            If colChasi0 < 0 AndAlso colHangmok0 < 0 Then
+            If colChasi < 0 AndAlso colHangmok < 0 Then
                 For r As Integer = 0 To Math.Min(5, s.RowCount - 1)
                     For c As Integer = 0 To s.ColumnCount - 1
                         Dim t As String = CurriculumGridJson.SafeGet(s, r, c).Replace(" ", "")
-                        If colChasi0 < 0 AndAlso t = "차시" Then colChasi0 = c
-                        If colHangmok0 < 0 AndAlso (t.Contains("학습주제") OrElse t.Contains("학습제제") OrElse t = "학습제") Then colHangmok0 = c
+                        If colChasi < 0 AndAlso t = "차시" Then colChasi = c
+                        If colHangmok < 0 AndAlso (t.Contains("학습주제") OrElse t.Contains("학습제제") OrElse t = "학습제") Then colHangmok = c
                     Next
                 Next
             End If
 
             Dim cCh As Integer = 0, cSi As Integer = 0
             For r As Integer = 0 To s.RowCount - 1
-                If colChasi0 >= 0 Then
-                    Dim v = CurriculumGridJson.SafeGet(s, r, colChasi0).Trim()
+                If colChasi >= 0 Then
+                    Dim v = CurriculumGridJson.SafeGet(s, r, colChasi).Trim()
                     ' Only the part before a slash is read, so "3/5" counts as 3. Values that are
                     ' not numbers or fall outside 1..999 are skipped. cCh and cSi always rise
                     ' together, so both labels show the same count.
@@ -731,7 +731,7 @@ Public Class OriginalManagerForm
                 Else
                     ' Without a 차시 column, every row with a nonblank 학습주제 cell counts as one
                     ' lesson.
-                    If colHangmok0 >= 0 AndAlso Not String.IsNullOrWhiteSpace(CurriculumGridJson.SafeGet(s, r, colHangmok0)) Then cCh += 1 : cSi += 1
+                    If colHangmok >= 0 AndAlso Not String.IsNullOrWhiteSpace(CurriculumGridJson.SafeGet(s, r, colHangmok)) Then cCh += 1 : cSi += 1
                 End If
             Next
             Dim man As Integer = GetBaedangSisu()

@@ -509,8 +509,8 @@ Public Partial Class ScheduleCheckForm
             If x.걸림.갈래 = "수업없는날" Then
                 key = "N|" & x.학년 & "|" & x.걸림.날짜.ToString("yyyyMMdd") & "|" & x.걸림.교시 & "|" & x.내자료 & "|" & x.내이름
             Else
-                Dim a1 = x.내자료, a2 = x.걸림.사유
-                Dim 한쪽 As String = If(String.CompareOrdinal(a1, a2) <= 0, a1 & "↔" & a2, a2 & "↔" & a1)
+                Dim 내쪽 = x.내자료, 상대쪽 = x.걸림.사유
+                Dim 한쪽 As String = If(String.CompareOrdinal(내쪽, 상대쪽) <= 0, 내쪽 & "↔" & 상대쪽, 상대쪽 & "↔" & 내쪽)
                 key = "O|" & x.학년 & "|" & x.걸림.날짜.ToString("yyyyMMdd") & "|" & x.걸림.교시 & "|" & 한쪽
             End If
             If 눈.Add(key) Then r.Add(x)

@@ -266,10 +266,10 @@ Partial Public Class SijeongForm
             ' Cancel, Esc or the close box leave all rows untouched.
             If doi.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
 
-            Dim d0 = 지금가진값()
+            Dim 지금값 = 지금가진값()
             ' Save closes the dialog whatever the warning label shows, so validation is run again
             ' here. Any blocking message stops the apply before any row is written.
-            Dim 막힘 = SijeongBulk.막을것(SijeongBulk.살피기(_줄, 반별, d0, 지금살JOJO()))
+            Dim 막힘 = SijeongBulk.막을것(SijeongBulk.살피기(_줄, 반별, 지금값, 지금살JOJO()))
             If 막힘 <> "" Then
                 EduMsg.Show(Me, 막힘.Replace("🔴", "") +
                     vbCrLf + vbCrLf + "다음 교시 시각을 비우면 급식 끝 시각이 됩니다.", "급식시간 입력")
@@ -277,7 +277,7 @@ Partial Public Class SijeongForm
             End If
 
             Dim 적어 = 0
-            For Each kv In d0
+            For Each kv In 지금값
                 ' Lines with a blank or unreadable start leave their rows unchanged.
                 If kv.Value.Item1 < 0 Then Continue For
                 ' 4 is used only if the key has no combo, and a line's combo value of 3..6
@@ -382,9 +382,9 @@ Partial Public Class SijeongForm
             Dim label = New System.Windows.Forms.Label With {
                 .Text = "기본시간으로 새로 깝니다 — 지금 값은 사라집니다.",
                 .Location = New Point(18, 16), .AutoSize = False, .Size = New Size(404, 40)}
-            Dim radio2 = New System.Windows.Forms.RadioButton With {
+            Dim radio0900 = New System.Windows.Forms.RadioButton With {
                 .Text = "1교시 09:00 시작", .Checked = True, .Location = New Point(30, 66), .AutoSize = True}
-            Dim radio1 = New System.Windows.Forms.RadioButton With {
+            Dim radio0910 = New System.Windows.Forms.RadioButton With {
                 .Text = "1교시 09:10 시작", .Location = New Point(210, 66), .AutoSize = True}
             Dim 적용단추 = New DevExpress.XtraEditors.SimpleButton With {
                 .Text = "적용", .Location = New Point(242, 118), .Size = New Size(84, 30),
@@ -393,10 +393,10 @@ Partial Public Class SijeongForm
                 .Text = "취소", .Location = New Point(334, 118), .Size = New Size(84, 30),
                 .DialogResult = DialogResult.Cancel}
             mount.AcceptButton = 적용단추 : mount.CancelButton = 취소단추
-            mount.Controls.AddRange(New System.Windows.Forms.Control() {label, radio2, radio1, 적용단추, 취소단추})
+            mount.Controls.AddRange(New System.Windows.Forms.Control() {label, radio0900, radio0910, 적용단추, 취소단추})
             If mount.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
-            ' radio1 is the 09:10 choice, and the default radio2 is 09:00.
-            Dim 시 As String = If(radio1.Checked, "0910", "0900")
+            ' radio0910 is the 09:10 choice, and the default radio0900 is 09:00.
+            Dim 시 As String = If(radio0910.Checked, "0910", "0900")
             For i As Integer = 0 To _줄.Count - 1
                 Dim 깔 As 학급시정 = _줄(i)
                 ' The row is replaced by a fresh standard one keeping only grade and class, so

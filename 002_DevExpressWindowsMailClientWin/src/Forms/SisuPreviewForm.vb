@@ -330,9 +330,9 @@ Public Class SisuPreviewForm
                     ' between the last visible row's bottom (+4) and the spread's client height.
                     ' Example: form 345, row bottom 300, client 277 gives 345 + 27 = 372.
                     If vr >= 0 AndAlso vc >= 0 AndAlso _expanded AndAlso Not _slim AndAlso sp.ClientSize.Height > 40 Then  '슬림에선 이 보정 생략
-                        Dim rc1 = sp.GetCellRectangle(0, 0, vr, vc)    'GetCellRectangle 은 클라이언트 좌표 → sp.ClientSize 와 직접 비교 가능
-                        If rc1.Height > 0 AndAlso rc1.Bottom > 40 Then
-                            neededH = Me.Height + (rc1.Bottom + 4 - sp.ClientSize.Height)   '마지막 행 아래끝 + 4px 여유까지 보이도록
+                        Dim cellRect = sp.GetCellRectangle(0, 0, vr, vc)    'GetCellRectangle 은 클라이언트 좌표 → sp.ClientSize 와 직접 비교 가능
+                        If cellRect.Height > 0 AndAlso cellRect.Bottom > 40 Then
+                            neededH = Me.Height + (cellRect.Bottom + 4 - sp.ClientSize.Height)   '마지막 행 아래끝 + 4px 여유까지 보이도록
                             lastSimple = True
                         End If
                     End If

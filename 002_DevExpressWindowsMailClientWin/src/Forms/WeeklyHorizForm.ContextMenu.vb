@@ -94,11 +94,11 @@ Namespace Forms
                     Next
 
                     ' The footer starts right after the five day blocks, at row 37 for 7 periods.
-                    ' Each footer slot takes two rows, so slot si is read at sub12 + si * 2.
-                    Dim sub12 As Integer = 2 + periodsPerDay * 5
+                    ' Each footer slot takes two rows, so slot si is read at footerStart + si * 2.
+                    Dim footerStart As Integer = 2 + periodsPerDay * 5
                     Dim activeAll() As String = ActiveSlots()
                     For si As Integer = 0 To activeAll.Length - 1
-                        Dim dateVal As String = SafeCellText(sheet, sub12 + si * 2, 3)
+                        Dim dateVal As String = SafeCellText(sheet, footerStart + si * 2, 3)
                         If dateVal.Length > 30 Then dateVal = dateVal.Substring(0, 30)
                         sb.AppendLine("     [" & FooterLabelOf(activeAll(si)).PadRight(8) & "] " & dateVal)
                     Next
@@ -112,13 +112,13 @@ Namespace Forms
                 ' 가정통신 보이는 줄 점검
                 Try
                     Dim show As SheetView = fpSpread1.ActiveSheet
-                    Dim sub13 As Integer = 2 + periodsPerDay * 5
+                    Dim footerStart As Integer = 2 + periodsPerDay * 5
                     Dim gaVisibleCount As Integer = 0
                     Dim gaTokens As New List(Of String)()
                     ' Thirteen home-notice rows are read, starting at FOOT_GAJEONG within the
                     ' footer.
                     For gi As Integer = 0 To 12
-                        Dim rowIdx As Integer = sub13 + FOOT_GAJEONG + gi
+                        Dim rowIdx As Integer = footerStart + FOOT_GAJEONG + gi
                         ' A row counts as shown only if it is visible and taller than 1 pixel, so
                         ' collapsed rows count as hidden.
                         Dim isVis As Boolean = show.Rows(rowIdx).Visible AndAlso show.Rows(rowIdx).Height > 1.0F
@@ -126,7 +126,7 @@ Namespace Forms
                         gaTokens.Add((If(show.Rows(rowIdx).Visible, "V", "-")) & CInt(show.Rows(rowIdx).Height))
                     Next
                     sb.AppendLine("가정통신 보이는 줄: " & gaVisibleCount & " / 13   [" & String.Join(" ", gaTokens) & "]")
-                    sb.AppendLine("검증이 읽은 첫 행=" & (sub13 + FOOT_GAJEONG) & "   " & _gaDebug)
+                    sb.AppendLine("검증이 읽은 첫 행=" & (footerStart + FOOT_GAJEONG) & "   " & _gaDebug)
                 Catch
                     ' 화면 조회 실패는 무시
                 End Try

@@ -103,9 +103,9 @@ Namespace Forms
 
             ' This is the first footer row, the same value as footerStart in BuildGrid. With 6
             ' periods it is 2 + 30 = 32.
-            Dim af0 As Integer = 2 + periodsPerDay * 5
+            Dim footerStart As Integer = 2 + periodsPerDay * 5
             For r = 0 To 12
-                Dim gt = SafeCellText(sv, af0 + FOOT_GAJEONG + r, 3)
+                Dim gt = SafeCellText(sv, footerStart + FOOT_GAJEONG + r, 3)
                 ' Line breaks are normalised to LF so the page output sees a single line-break
                 ' form.
                 If gt <> "" Then wd.Gajeong.Add(gt.Replace(vbCrLf, vbLf))
@@ -113,14 +113,14 @@ Namespace Forms
             Dim slots = ActiveSlots()
             For i = 0 To slots.Length - 1
                 ' Each footer slot uses two rows: the title text at crow and its detail on the
-                ' next row. Slot i starts at af0 + 2i.
-                Dim crow = af0 + i * 2
+                ' next row. Slot i starts at footerStart + 2i.
+                Dim crow = footerStart + i * 2
                 Dim ctxt = SafeCellText(sv, crow, 3)
                 If ctxt = "" Then Continue For
                 wd.Extras.Add(Tuple.Create(FooterLabelOf(slots(i)), ctxt, SafeCellText(sv, crow + 1, 3)))
             Next
-            Dim annivText = SafeCellText(sv, af0 + FOOT_ANNIV, 3)
-            If annivText <> "" Then wd.Extras.Add(Tuple.Create("기념일", annivText, SafeCellText(sv, af0 + FOOT_ANNIV + 1, 3)))
+            Dim annivText = SafeCellText(sv, footerStart + FOOT_ANNIV, 3)
+            If annivText <> "" Then wd.Extras.Add(Tuple.Create("기념일", annivText, SafeCellText(sv, footerStart + FOOT_ANNIV + 1, 3)))
 
             Return wd
         End Function

@@ -705,10 +705,10 @@ Namespace Modules
                 ' The school year runs from March, so January and February dates belong to the
                 ' following calendar year. With yr = 2025, {1, 15} becomes 2026-01-15.
                 Dim year2 As Integer = If(m <= 2, y + 1, y)
-                Dim dt0 As DateTime
+                Dim rowDate As DateTime
                 ' If the month and day do not form a real date, the row falls back to the first of
                 ' that month rather than failing the grade.
-                Try : dt0 = New DateTime(year2, m, d) : Catch : dt0 = New DateTime(year2, m, 1) : End Try
+                Try : rowDate = New DateTime(year2, m, d) : Catch : rowDate = New DateTime(year2, m, 1) : End Try
 
                 ' Start period cycles 1 to 5 and span cycles 1 to 3, so the end period is at most
                 ' 7. Any slot that would end past period 6 restarts at period 1. For example, i =
@@ -728,8 +728,8 @@ Namespace Modules
                     If 영역s.Count > 1 AndAlso i Mod 2 = 0 Then r2 = 영역s((i + 1) Mod 영역s.Count)
                 End If
 
-                dt.Rows.Add((i + 1).ToString(), dt0.ToString("yyyy-MM-dd"),
-                            "월화수목금토일"((CInt(dt0.DayOfWeek) + 6) Mod 7), ep,
+                dt.Rows.Add((i + 1).ToString(), rowDate.ToString("yyyy-MM-dd"),
+                            "월화수목금토일"((CInt(rowDate.DayOfWeek) + 6) Mod 7), ep,
                             sPeriod.ToString(), (sPeriod + span - 1).ToString(), 주제, "",
                             ep, r1, r2, r3, "샘플", "교육과정부", span.ToString(), "", "", "", ep)
             Next
@@ -783,12 +783,12 @@ Namespace Modules
             For Each r In rows
                 i += 1
                 ' Every school event falls in yr itself. None of them is moved to the next year.
-                Dim dt0 As New DateTime(CInt(yr), CInt(r(0)), CInt(r(1)))
+                Dim rowDate As New DateTime(CInt(yr), CInt(r(0)), CInt(r(1)))
                 Dim s As Integer = CInt(r(3)), sp As Integer = CInt(r(4))
                 ' The end period is start + count - 1. For example, 겨울 나눔의 날 starts at 3 with 2
                 ' periods, so it runs from period 3 to 4.
-                dt.Rows.Add(i.ToString(), dt0.ToString("yyyy-MM-dd"),
-                            "월화수목금토일"((CInt(dt0.DayOfWeek) + 6) Mod 7), r(2).ToString(),
+                dt.Rows.Add(i.ToString(), rowDate.ToString("yyyy-MM-dd"),
+                            "월화수목금토일"((CInt(rowDate.DayOfWeek) + 6) Mod 7), r(2).ToString(),
                             "전학년", "O", "O", "O", "O", "O", "O",
                             s.ToString(), (s + sp - 1).ToString(), If(r.Length > 5, r(5).ToString(), ""),
                             "", r(2).ToString(), "", "", "", "", "교육과정부", "샘플")

@@ -275,11 +275,11 @@ Namespace Forms
         End Class
 
         ' 대화상자를 그림 파일로 남기고 끝낸다.
-        Friend NotInheritable Class CaptureContext2
+        Friend NotInheritable Class CaptureContext
             Public CaptureTimer As Timer
             Public Context As BulkEditState
 
-            Public Sub New(ByVal other As CaptureContext2)
+            Public Sub New(ByVal other As CaptureContext)
                 If other IsNot Nothing Then CaptureTimer = other.CaptureTimer
             End Sub
 

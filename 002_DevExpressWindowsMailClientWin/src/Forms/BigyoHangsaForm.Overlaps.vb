@@ -5,7 +5,7 @@ Namespace Forms
 Partial Public Class BigyoHangsaForm
     Inherits EduXtraForm
 
-    ' ── [추가] 내부 데이터 상태 ──
+    ' ── 내부 데이터 상태 ──
 
     ' 겹침 차단 검사용 웹 캐시 (학년 → 행사 목록)
 
@@ -277,7 +277,7 @@ Partial Public Class BigyoHangsaForm
         End If
     End Sub
 
-    ' ── [추가] 공유 안 된 변경(isdirty) 표시 ──
+    ' ── 공유 안 된 변경(isdirty) 표시 ──
     Private Sub BuildShareBadge()
     End Sub
     Private Sub UpdateShareBadge()
@@ -289,7 +289,7 @@ Partial Public Class BigyoHangsaForm
         UpdateShareBadge()
     End Sub
 
-    ' ── [추가] 상단 정보라인 — '전체 N건 · 내 M건 · YYYY학년도' ──
+    ' ── 상단 정보라인 — '전체 N건 · 내 M건 · YYYY학년도' ──
     Private Sub UpdateInfo()
         Dim s As FarPoint.Win.Spread.SheetView = Spread.ActiveSheet
         Dim total As Integer = 0, mine As Integer = 0

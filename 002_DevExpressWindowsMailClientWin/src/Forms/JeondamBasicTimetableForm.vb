@@ -660,7 +660,7 @@ Public Class JeondamBasicTimetableForm
             Dim baseCol = 1 + day * SLOT_WIDTH
 
             If off = OFF_SUBJECT Then
-                Dim s = TryCast(sheet.Cells(row, col).Text, String)
+                Dim s = sheet.Cells(row, col).Text
                 If s Is Nothing Then s = ""
                 ' Choosing "삭제" clears all four cells of that day's slot, including the subject
                 ' cell itself.
@@ -687,7 +687,7 @@ Public Class JeondamBasicTimetableForm
                 End If
             ElseIf off = OFF_GRADE Then
                 ' 원본: 학년 선택 시 빈 반이면 현재 반 자동 입력
-                Dim gv = TryCast(sheet.Cells(row, col).Text, String)
+                Dim gv = sheet.Cells(row, col).Text
                 ' Only a non-empty grade triggers filling the class; clearing a grade leaves the
                 ' class untouched.
                 If Not String.IsNullOrWhiteSpace(gv) Then

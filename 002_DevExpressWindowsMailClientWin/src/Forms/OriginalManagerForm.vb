@@ -160,9 +160,9 @@ Public Class OriginalManagerForm
             PerfLog("════ 실측 시나리오 시작 (초기 국어 로드는 위 로그) ════")
             For Each code In New String() {"수", "사", "과", "수", "사"}
                 For Each g As TreeNode In treeSubject.Nodes
-                    If CStr(TryCast(g.Tag, String)) <> "G:" & curGrade Then Continue For
+                    If TryCast(g.Tag, String) <> "G:" & curGrade Then Continue For
                     For Each s As TreeNode In g.Nodes
-                        If CStr(TryCast(s.Tag, String)) = "S:" & curGrade & ":" & code Then
+                        If TryCast(s.Tag, String) = "S:" & curGrade & ":" & code Then
                             ' Each selection fires AfterSelect, so every code in the list reloads
                             ' the publishers and the grid.
                             treeSubject.SelectedNode = s
@@ -225,7 +225,7 @@ Public Class OriginalManagerForm
             treeSubject.Nodes.Add(gNode)
         Next
         For Each n As TreeNode In treeSubject.Nodes
-            If CStr(TryCast(n.Tag, String)) = "G:" & curGrade Then n.Expand()
+            If TryCast(n.Tag, String) = "G:" & curGrade Then n.Expand()
         Next
         treeSubject.EndUpdate()
     End Sub
@@ -241,7 +241,7 @@ Public Class OriginalManagerForm
 
     Private Sub SelectInitialSubject()
         For Each n As TreeNode In treeSubject.Nodes
-            If CStr(TryCast(n.Tag, String)) = "G:" & curGrade AndAlso n.Nodes.Count > 0 Then
+            If TryCast(n.Tag, String) = "G:" & curGrade AndAlso n.Nodes.Count > 0 Then
                 treeSubject.SelectedNode = n.Nodes(0)
                 Return
             End If
@@ -252,7 +252,7 @@ Public Class OriginalManagerForm
         Dim g = e.Graphics
         Dim r = e.Node.Bounds
         Dim rowR As New Rectangle(0, r.Top, treeSubject.Width, r.Height)
-        Dim tag As String = CStr(TryCast(e.Node.Tag, String))
+        Dim tag As String = TryCast(e.Node.Tag, String)
         Dim isS As Boolean = tag IsNot Nothing AndAlso tag.StartsWith("S:")
         Dim sel As Boolean = (e.Node Is treeSubject.SelectedNode)
 

@@ -286,15 +286,15 @@ Partial Public Class BigyoHangsaForm
                 lg.AppendLine("내 줄끼리 겹침 " & lstIn.Count & "건 / 남의 담당과 " & lstWait.Count & "건 · 표시 줄 " & marked.Count)
                 lg.AppendLine("(지금 신분 myId=" & myId & " — 담당자 본인이 열면 그 줄들은 [차단] 쪽이 된다)")
                 Dim sameOwner As Integer = 0
-                For Each s2 As String In lstWait
-                    If s2.Contains("같은 담당") Then sameOwner += 1
+                For Each line As String In lstWait
+                    If line.Contains("같은 담당") Then sameOwner += 1
                 Next
                 lg.AppendLine("같은 담당끼리 겹침(그 담당자에게는 차단) " & sameOwner & "건")
-                For Each s2 As String In lstIn
-                    lg.AppendLine("[차단] " & s2)
+                For Each line As String In lstIn
+                    lg.AppendLine("[차단] " & line)
                 Next
-                For Each s2 As String In lstWait
-                    lg.AppendLine("[안내] " & s2)
+                For Each line As String In lstWait
+                    lg.AppendLine("[안내] " & line)
                 Next
                 ' Only the first marked row's start-cell colour is logged, because of Exit For.
                 For Each rr In marked

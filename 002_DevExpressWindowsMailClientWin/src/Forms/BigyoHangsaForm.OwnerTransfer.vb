@@ -45,9 +45,9 @@ Namespace Forms
 
             ' 명부에 없는 옛 담당의 줄 수를 센다.
             Dim candidates As New Dictionary(Of String, Integer)       '  옛 담당표키 → 줄수
-            For Each r2 As Dictionary(Of String, String) In raw
+            For Each row As Dictionary(Of String, String) In raw
                 ' A missing or Nothing owner becomes "" and the row is skipped.
-                Dim owner As String = If(r2.ContainsKey("owner"), If(r2("owner"), ""), "")
+                Dim owner As String = If(row.ContainsKey("owner"), If(row("owner"), ""), "")
                 Dim oldKey As String = owner.Trim()
                 If oldKey = "" Then Continue For
                 Dim oldName As String = Jeondam.BigyoRoster.보일이름(oldKey, 자리표)
@@ -130,11 +130,11 @@ Namespace Forms
                     Dim bap As String = Path.Combine(Application.StartupPath, "백업")
                     Directory.CreateDirectory(bap)
                     Dim sb As New StringBuilder()
-                    For Each r2 As Dictionary(Of String, String) In raw
+                    For Each row As Dictionary(Of String, String) In raw
                         Dim cells As New List(Of String)
-                        cells.Add(If(r2.ContainsKey("owner"), r2("owner"), ""))
+                        cells.Add(If(row.ContainsKey("owner"), row("owner"), ""))
                         For i As Integer = 1 To 16
-                            cells.Add(If(r2.ContainsKey("x" & i), r2("x" & i), ""))
+                            cells.Add(If(row.ContainsKey("x" & i), row("x" & i), ""))
                         Next
                         sb.AppendLine(String.Join(vbTab, cells))
                     Next
@@ -148,15 +148,15 @@ Namespace Forms
                 Dim 저장표이름 As String = Jeondam.BigyoRoster.저장자리(새이름, 표)
                 If 저장표이름 = "" Then 저장표이름 = 새이름
                 Dim 옮겨온 As New List(Of Dictionary(Of String, String))
-                For Each r2 As Dictionary(Of String, String) In raw
-                    Dim ownerRaw As String = If(r2.ContainsKey("owner"), If(r2("owner"), ""), "")
+                For Each row As Dictionary(Of String, String) In raw
+                    Dim ownerRaw As String = If(row.ContainsKey("owner"), If(row("owner"), ""), "")
                     Dim ownerKey As String = ownerRaw.Trim()
                     Dim ownerName As String = Jeondam.BigyoRoster.보일이름(ownerKey, 표)
                     '   새 담당의 줄이거나 옛 담당의 줄만 옮긴다 (다른 담당의 줄은 건드리지 않는다).
                     If ownerName = 새이름 OrElse ownerKey = 옛키 Then
                         Dim 한줄 As New Dictionary(Of String, String)
                         For i As Integer = 1 To 16
-                            한줄("x" & i) = If(r2.ContainsKey("x" & i), r2("x" & i), "")
+                            한줄("x" & i) = If(row.ContainsKey("x" & i), row("x" & i), "")
                         Next
                         한줄("x15") = 새이름.Replace("비-", "")    '  "비-" 접두사를 제거한 이름으로 저장
                         옮겨온.Add(한줄)

@@ -87,8 +87,8 @@ Partial Public Class HaksaForm
                 If root.TryGetProperty("jaedays", jArr) AndAlso jArr.ValueKind = System.Text.Json.JsonValueKind.Array Then
                     Dim jmh As New System.Collections.Generic.HashSet(Of String)
                     Dim gSheet = fpGonghyu.ActiveSheet
-                    For r1 = 1 To gSheet.RowCount - 1
-                        jmh.Add(SafeGet(gSheet, r1, 1).Replace("-", "."))
+                    For r = 1 To gSheet.RowCount - 1
+                        jmh.Add(SafeGet(gSheet, r, 1).Replace("-", "."))
                     Next
                     For Each jitem As System.Text.Json.JsonElement In jArr.EnumerateArray()
                         Dim jds As String = (If(jitem.GetString(), "")).Replace("-", ".")
@@ -446,12 +446,12 @@ Partial Public Class HaksaForm
             sheet.ColumnHeader.RowCount = 1
             sheet.ColumnHeader.Rows(0).Height = 32
             Dim gHeaders() As String = {"No", "날짜", "요일", "휴일명"}
-            For c2 As Integer = 0 To 3
-                sheet.ColumnHeader.Cells(0, c2).Value = gHeaders(c2)
-                sheet.ColumnHeader.Cells(0, c2).BackColor = Color.FromArgb(47, 111, 180)
-                sheet.ColumnHeader.Cells(0, c2).ForeColor = Color.White
-                sheet.ColumnHeader.Cells(0, c2).Font = New Font("맑은 고딕", 11, FontStyle.Bold)
-                sheet.ColumnHeader.Cells(0, c2).HorizontalAlignment = CellHorizontalAlignment.Center
+            For c As Integer = 0 To 3
+                sheet.ColumnHeader.Cells(0, c).Value = gHeaders(c)
+                sheet.ColumnHeader.Cells(0, c).BackColor = Color.FromArgb(47, 111, 180)
+                sheet.ColumnHeader.Cells(0, c).ForeColor = Color.White
+                sheet.ColumnHeader.Cells(0, c).Font = New Font("맑은 고딕", 11, FontStyle.Bold)
+                sheet.ColumnHeader.Cells(0, c).HorizontalAlignment = CellHorizontalAlignment.Center
             Next
 
             fpGonghyu.Sheets.Clear()

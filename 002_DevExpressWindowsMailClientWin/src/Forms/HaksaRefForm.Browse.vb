@@ -557,7 +557,7 @@ Namespace Forms
                 s.Cells(i + 1, 1).ForeColor = Color.FromArgb(20, 60, 120)
                 s.Cells(i + 1, 2).ForeColor = Color.FromArgb(47, 111, 180)
                 If isOurs Then
-                    For ci2 As Integer = 0 To 2 : s.Cells(i + 1, ci2).BackColor = Color.FromArgb(255, 249, 196) : Next
+                    For ci As Integer = 0 To 2 : s.Cells(i + 1, ci).BackColor = Color.FromArgb(255, 249, 196) : Next
                     s.Cells(i + 1, 0).ForeColor = Color.FromArgb(200, 120, 0)
                     s.Cells(i + 1, 0).Font = New Font("맑은 고딕", 11.5F, FontStyle.Bold)
                 End If

@@ -286,20 +286,20 @@ Namespace Forms
                 End If
                 ' One extra row for the header. rows(n) is written to grid row n+1.
                 .RowCount = rows.Count + 1
-                For r2 = 0 To rows.Count - 1
+                For i = 0 To rows.Count - 1
                     For c = 0 To 2
-                        .Cells(r2 + 1, c).Value = rows(r2)(c)
+                        .Cells(i + 1, c).Value = rows(i)(c)
                         ' Colours are reset on every cell so styling from an earlier fill does not
                         ' carry over.
-                        .Cells(r2 + 1, c).BackColor = Color.Empty : .Cells(r2 + 1, c).ForeColor = Color.Empty
-                        .Cells(r2 + 1, c).Font = New Font("맑은 고딕", 11.0F)
-                        .Cells(r2 + 1, c).HorizontalAlignment = If(c = 1, CellHorizontalAlignment.Center, CellHorizontalAlignment.Left)
+                        .Cells(i + 1, c).BackColor = Color.Empty : .Cells(i + 1, c).ForeColor = Color.Empty
+                        .Cells(i + 1, c).Font = New Font("맑은 고딕", 11.0F)
+                        .Cells(i + 1, c).HorizontalAlignment = If(c = 1, CellHorizontalAlignment.Center, CellHorizontalAlignment.Left)
                     Next
-                    If secs.Contains(r2) Then
+                    If secs.Contains(i) Then
                         For c = 0 To 2
-                            .Cells(r2 + 1, c).BackColor = Color.FromArgb(232, 240, 249) : .Cells(r2 + 1, c).ForeColor = Color.FromArgb(60, 90, 130)
+                            .Cells(i + 1, c).BackColor = Color.FromArgb(232, 240, 249) : .Cells(i + 1, c).ForeColor = Color.FromArgb(60, 90, 130)
                         Next
-                        .Cells(r2 + 1, 0).Font = New Font("맑은 고딕", 10.5F, FontStyle.Bold)
+                        .Cells(i + 1, 0).Font = New Font("맑은 고딕", 10.5F, FontStyle.Bold)
                     End If
                 Next
             End With

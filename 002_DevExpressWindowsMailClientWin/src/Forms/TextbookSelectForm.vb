@@ -577,8 +577,8 @@ Public Class TextbookSelectForm
                         Dim stDate = ""
                         Try
                             If EasyEduDb.DbPath = "" Then EasyEduDb.Initialize(basePath)
-                            Using db2 = EasyEduDb.GetConnection()
-                                Using cmdST = New SQLiteCommand("SELECT 값 FROM 설정 WHERE 키='검인정_최종저장_" & thak & "'", db2)
+                            Using db = EasyEduDb.GetConnection()
+                                Using cmdST = New SQLiteCommand("SELECT 값 FROM 설정 WHERE 키='검인정_최종저장_" & thak & "'", db)
                                     Dim ver = cmdST.ExecuteScalar()
                                     If ver IsNot Nothing Then stDate = " | 저장: " & ver.ToString()
                                 End Using
@@ -750,8 +750,8 @@ Public Class TextbookSelectForm
                         End If
                     End If
                 End If
-            Catch ex2 As Exception
-                webOk = "웹 오류: " & ex2.Message
+            Catch ex As Exception
+                webOk = "웹 오류: " & ex.Message
             End Try
 
             Dim autoFillNote As String = If(localSavedCount > 0, Environment.NewLine & "(빈 교과 " & localSavedCount & "개 작업본 자동 채움)", "")

@@ -344,8 +344,8 @@ Namespace Forms
                 Next
                 '' ★ 전달사항 저장 전 끝줄 공백 제거
                 Dim gajeongLines As New List(Of String)
-                For rn2 = 0 To 12
-                    gajeongLines.Add(SafeCellText(s, FpT + FOOT_GAJEONG + rn2, 3).Replace(vbCrLf, vbLf))
+                For rn = 0 To 12
+                    gajeongLines.Add(SafeCellText(s, FpT + FOOT_GAJEONG + rn, 3).Replace(vbCrLf, vbLf))
                 Next
                 ' Trailing blank rows are dropped so empty notice rows are not stored as extra
                 ' line breaks.

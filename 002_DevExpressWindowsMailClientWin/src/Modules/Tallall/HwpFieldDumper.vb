@@ -36,10 +36,10 @@ Namespace Modules.Tallall
                 Catch
                 End Try
 
-                For Each t2 As String In Targets
-                    Dim fp As String = Path.Combine(basePath, "프로그램자료", t2)
+                For Each target As String In Targets
+                    Dim fp As String = Path.Combine(basePath, "프로그램자료", target)
                     sb.AppendLine()
-                    sb.AppendLine("── " & t2)
+                    sb.AppendLine("── " & target)
                     If Not File.Exists(fp) Then
                         sb.AppendLine("   (파일 없음)")
                         Continue For

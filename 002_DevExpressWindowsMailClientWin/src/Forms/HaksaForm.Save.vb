@@ -242,9 +242,9 @@ Partial Public Class HaksaForm
         Task.Run(New Action(AddressOf context.UploadSamples))
     End Sub
 
-    Private Sub ShowSampleUploadResult(r1 As String, r2 As String)
+    Private Sub ShowSampleUploadResult(scheduleResult As String, holidayResult As String)
         Try
-            If r1 = "OK" AndAlso r2 = "OK" Then Return
+            If scheduleResult = "OK" AndAlso holidayResult = "OK" Then Return
             lblLastSaver.Text = "저장했습니다 (공유만 실패)  "
             lblLastSaver.ForeColor = Color.FromArgb(200, 60, 60)
         Catch

@@ -213,19 +213,19 @@ Partial Public Class HaksaForm
         Dim svH As FarPoint.Win.Spread.SheetView = fpHaksa.ActiveSheet
         Dim 겨울시작str As String = SafeGet(svH, 7, 2)
         Dim 겨울개학str As String = SafeGet(svH, 8, 2)
-        Dim 겨울개학str2 As String = SafeGet(svH, 10, 2)
-        Dim 여름선행여부 As Boolean = False
+        Dim 종업식str As String = SafeGet(svH, 10, 2)
+        Dim 방학기간채움 As Boolean = False
         ' This period comes from grid rows 7 and 8, running from the day after row 7 to the day
         ' before row 8. For example, 12/31 and 2/3 give 1/1 to 2/2. If the end falls before the
         ' start, nothing is written and the row 10 fallback applies.
         If 겨울시작str <> "" AndAlso 겨울개학str <> "" Then
             Dim 겨울시작d, 겨울개학d As New Date()
             If TryParseKoreanDate(겨울시작str, 겨울시작d) AndAlso TryParseKoreanDate(겨울개학str, 겨울개학d) Then
-                Dim 여름방학시작 As Date = 겨울시작d.AddDays(1)
-                Dim 여름방학내끝 As Date = 겨울개학d.AddDays(-1)
-                If (여름방학내끝 - 여름방학시작).Days >= 0 Then
-                    TryPutField(hwp, "방학기간", 기간텍스트(여름방학시작, 여름방학내끝))
-                    여름선행여부 = True
+                Dim 겨울방학시작 As Date = 겨울시작d.AddDays(1)
+                Dim 겨울방학끝 As Date = 겨울개학d.AddDays(-1)
+                If (겨울방학끝 - 겨울방학시작).Days >= 0 Then
+                    TryPutField(hwp, "방학기간", 기간텍스트(겨울방학시작, 겨울방학끝))
+                    방학기간채움 = True
                 End If
             End If
         End If
@@ -233,21 +233,21 @@ Partial Public Class HaksaForm
         ' The period runs from the day after row 10 to February 28. That date is in the same year
         ' when row 10 is in January or February, and in the next year otherwise. For example, 2/14
         ' gives 2/15 to 2/28.
-        If Not 여름선행여부 AndAlso 겨울개학str2 <> "" Then
-            Dim 겨울개학d2 As New Date()
-            If TryParseKoreanDate(겨울개학str2, 겨울개학d2) Then
-                Dim 여름2시작 As Date = 겨울개학d2.AddDays(1)
-                Dim 여름2끝 As Date = New Date(겨울개학d2.Year + (If(겨울개학d2.Month < 3, 0, 1)), 2, 28)
-                TryPutField(hwp, "방학기간", 기간텍스트(여름2시작, 여름2끝))
+        If Not 방학기간채움 AndAlso 종업식str <> "" Then
+            Dim 종업식d As New Date()
+            If TryParseKoreanDate(종업식str, 종업식d) Then
+                Dim 봄시작 As Date = 종업식d.AddDays(1)
+                Dim 봄끝 As Date = New Date(종업식d.Year + (If(종업식d.Month < 3, 0, 1)), 2, 28)
+                TryPutField(hwp, "방학기간", 기간텍스트(봄시작, 봄끝))
             End If
         End If
 
         ' This field is written whenever row 10 parses, whether or not 방학기간 was already filled.
-        If 겨울개학str2 <> "" Then
-            Dim 겨울개학d3 As New Date()
-            If TryParseKoreanDate(겨울개학str2, 겨울개학d3) Then
-                Dim 봄시작 As Date = 겨울개학d3.AddDays(1)
-                Dim 봄끝 As Date = New Date(겨울개학d3.Year + (If(겨울개학d3.Month < 3, 0, 1)), 2, 28)
+        If 종업식str <> "" Then
+            Dim 종업식d As New Date()
+            If TryParseKoreanDate(종업식str, 종업식d) Then
+                Dim 봄시작 As Date = 종업식d.AddDays(1)
+                Dim 봄끝 As Date = New Date(종업식d.Year + (If(종업식d.Month < 3, 0, 1)), 2, 28)
                 TryPutField(hwp, "봄방학기간", 기간텍스트(봄시작, 봄끝))
             End If
         End If

@@ -132,26 +132,26 @@ Partial Public Class HaksaForm
         Dim 개교기념일날짜 As DateTime = DateTime.MinValue
 
         For j As Integer = 0 To sheet.RowCount - 1
-            Dim date1, text1 As String
-            date1 = SafeGet(sheet, j, 1)
-            text1 = SafeGet(sheet, j, 3)
+            Dim dateText, holidayName As String
+            dateText = SafeGet(sheet, j, 1)
+            holidayName = SafeGet(sheet, j, 3)
 
-            If date1 = "" OrElse text1 = "" Then Continue For
+            If dateText = "" OrElse holidayName = "" Then Continue For
 
-            Dim date2 As DateTime
-            If Not TryParseKoreanDate(date1, date2) Then Continue For
+            Dim holidayDate As DateTime
+            If Not TryParseKoreanDate(dateText, holidayDate) Then Continue For
 
             ' A later matching row overwrites an earlier one, so the last 개교 row in the sheet
             ' wins.
-            If text1.Contains("개교") Then
-                개교기념일날짜 = date2
+            If holidayName.Contains("개교") Then
+                개교기념일날짜 = holidayDate
             End If
 
-            If text1.Contains("재량") OrElse text1.Contains("학교장") Then
-                Dim formatted = $"{date2.Month}.{date2.Day}"
+            If holidayName.Contains("재량") OrElse holidayName.Contains("학교장") Then
+                Dim formatted = $"{holidayDate.Month}.{holidayDate.Day}"
 
                 ' March to August count as semester 1; September to February count as semester 2.
-                If date2.Month >= 3 AndAlso date2.Month <= 8 Then
+                If holidayDate.Month >= 3 AndAlso holidayDate.Month <= 8 Then
                     자율휴업1.Add(formatted)
                 Else
                     자율휴업2.Add(formatted)
@@ -233,20 +233,20 @@ Partial Public Class HaksaForm
         ' 1-1. 공휴일 시트에서 날짜와 내용 수집
         Dim sheet = fpGonghyu.ActiveSheet
         For i As Integer = 0 To sheet.RowCount - 1
-            Dim date1, text1 As String
-            date1 = SafeGet(sheet, i, 1)
-            text1 = SafeGet(sheet, i, 3)
+            Dim dateText, holidayName As String
+            dateText = SafeGet(sheet, i, 1)
+            holidayName = SafeGet(sheet, i, 3)
 
-            If date1 = "" OrElse text1 = "" Then Continue For
+            If dateText = "" OrElse holidayName = "" Then Continue For
 
-            Dim date2 As DateTime
-            If Not TryParseKoreanDate(date1, date2) Then Continue For
+            Dim holidayDate As DateTime
+            If Not TryParseKoreanDate(dateText, holidayDate) Then Continue For
 
-            Dim isJaeryang As Boolean = text1.Contains("재량") OrElse text1.Contains("학교장")
+            Dim isJaeryang As Boolean = holidayName.Contains("재량") OrElse holidayName.Contains("학교장")
             ' Only the first row for a date is kept, so whether a date counts as 재량 or as a plain
             ' holiday depends on sheet row order.
-            If Not 공휴일사전.ContainsKey(date2) Then
-                공휴일사전(date2) = Tuple.Create(text1, isJaeryang)
+            If Not 공휴일사전.ContainsKey(holidayDate) Then
+                공휴일사전(holidayDate) = Tuple.Create(holidayName, isJaeryang)
             End If
         Next
 

@@ -243,7 +243,7 @@ Partial Public Class SijeongForm
                     ' An unreadable bulk start leaves every field as it was.
                     If 첫 < 0 Then Exit Sub
                     For i As Integer = 0 To 시각칸들.Count - 1
-                        시각칸들(i).EditValue = 분글2(첫 + i * CInt(누적.Value))
+                        시각칸들(i).EditValue = 분글(첫 + i * CInt(누적.Value))
                         분칸들(i).EditValue = ""
                     Next
                     텃밭Paint()
@@ -304,7 +304,7 @@ Partial Public Class SijeongForm
         End Using
     End Sub
 
-    Private Shared Function 분글2(mm As Integer) As String
+    Private Shared Function 분글(mm As Integer) As String
         If mm < 0 Then Return ""
         ' 710 gives "11:50", and a negative input gives an empty string.
         Return (mm \ 60).ToString("00") + ":" + (mm Mod 60).ToString("00")

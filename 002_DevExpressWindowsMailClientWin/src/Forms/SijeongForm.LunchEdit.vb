@@ -94,7 +94,7 @@ Namespace Forms
                     ' This hint shows start plus length. Because of the 50-minute fallback, an
                     ' empty end box suggests a time 50 minutes after lunch starts. No hint appears
                     ' while the start cannot be read.
-                    EndEdits(번호).Properties.NullValuePrompt = If(시간.Item1 < 0, "", 분글2(시간.Item1 + 시간.Item2))
+                    EndEdits(번호).Properties.NullValuePrompt = If(시간.Item1 < 0, "", 분글(시간.Item1 + 시간.Item2))
                 Next
                 경고들 = SijeongBulk.살피기(Owner.Data.Owner._줄, Owner.Data.UseAlternate, 시간들, LunchIndexSource.Invoke())
                 ' Only the first two warnings are shown, one per line.
@@ -214,10 +214,10 @@ Namespace Forms
                     For 번호 As Integer = 0 To Owner.Data.Keys.Count - 1
                         ' 죽채우기 must return a time for every key, or this lookup throws.
                         Dim 시작 As Integer = 시각들(Owner.Data.Keys(번호))
-                        StartEdits(번호).EditValue = 분글2(시작)
+                        StartEdits(번호).EditValue = 분글(시작)
                         ' The end is the start plus the spacing in minutes. For example, a start
                         ' of 720 with spacing 50 writes 770.
-                        EndEdits(번호).EditValue = 분글2(시작 + CInt(SpacingUpDown.Value))
+                        EndEdits(번호).EditValue = 분글(시작 + CInt(SpacingUpDown.Value))
                     Next
                     IsUpdating = False
                     RecalculateAction.Invoke()

@@ -37,11 +37,11 @@ Partial Public Module JeondamResetService
     End Function
 
     ''' <summary>백업 파일로 지금 학교를 되돌린다. 파일을 읽지 못하면 False.</summary>
-    Public Function 복원(path0 As String) As Boolean
-        If String.IsNullOrEmpty(path0) OrElse Not IO.File.Exists(path0) Then Return False
+    Public Function 복원(backupPath As String) As Boolean
+        If String.IsNullOrEmpty(backupPath) OrElse Not IO.File.Exists(backupPath) Then Return False
         Dim sido = "", school = "", year = ""
         지금학교(sido, school, year)
-        Return Not 복원(sido, school, year, path0).StartsWith("복원 중 오류")
+        Return Not 복원(sido, school, year, backupPath).StartsWith("복원 중 오류")
     End Function
 
 End Module

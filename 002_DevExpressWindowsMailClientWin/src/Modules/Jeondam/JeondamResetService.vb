@@ -485,16 +485,16 @@ Public Function 백업목록() As List(Of Tuple(Of String, String))
     Return result
 End Function
 
-''' <summary> [1단계] path0 백업 txt를 읽어 실제 서버를 되돌린다. (되돌리기 전용 기능) </summary>
+''' <summary> [1단계] backupPath 백업 txt를 읽어 실제 서버를 되돌린다. (되돌리기 전용 기능) </summary>
 Public Function 복원(ByVal sido As String, ByVal school As String, ByVal year As String, _
-                        ByVal path0 As String) As String
+                        ByVal backupPath As String) As String
     ' 시험 실행(EASYEDU_TESTRUN=1)이면 실제 서버 저장을 하지 않는다.
     If 시험중() Then
         Return "시험 실행이라 서버에 쓰지 않았습니다."
     End If
 
     Try
-        Dim lines As String() = IO.File.ReadAllLines(path0)
+        Dim lines As String() = IO.File.ReadAllLines(backupPath)
         ' 학기·교사 단위로 행을 묶는다.
         Dim t2Groups As New Dictionary(Of String, List(Of Dictionary(Of String, String)))   ' 학기 -> [전담줄...]
         Dim planGroups As New Dictionary(Of String, List(Of Dictionary(Of String, String)))  ' 학기|교사 -> [칸...]

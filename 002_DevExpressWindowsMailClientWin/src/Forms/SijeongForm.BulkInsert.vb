@@ -70,7 +70,7 @@ Partial Public Class SijeongForm
 
             Dim 단위라디오 = New System.Windows.Forms.RadioButton With {
                 .Text = "학년마다", .Checked = Not 반별, .Location = New Point(20, 80), .AutoSize = True}
-            Dim 단위라디오2 = New System.Windows.Forms.RadioButton With {
+            Dim 학급단위라디오 = New System.Windows.Forms.RadioButton With {
                 .Text = "학급마다 (반별로 다를 때)", .Checked = 반별, .Location = New Point(210, 80), .AutoSize = True}
 
             Dim 일괄판 = New System.Windows.Forms.Panel With {
@@ -232,9 +232,9 @@ Partial Public Class SijeongForm
                     If Not 단위라디오.Checked Then Exit Sub
                     반별 = False : 줄모으기.Invoke() : 그리기.Invoke()
                 End Sub
-            AddHandler 단위라디오2.CheckedChanged,
+            AddHandler 학급단위라디오.CheckedChanged,
                 Sub(o, a)
-                    If Not 단위라디오2.Checked Then Exit Sub
+                    If Not 학급단위라디오.Checked Then Exit Sub
                     반별 = True : 줄모으기.Invoke() : 그리기.Invoke()
                 End Sub
             AddHandler 일괄줄.Click,
@@ -250,7 +250,7 @@ Partial Public Class SijeongForm
                 End Sub
             doi.AcceptButton = 저장단추 : doi.CancelButton = 취소단추
             doi.Controls.AddRange(New System.Windows.Forms.Control() {
-                꼭대기, 부림, 단위라디오, 단위라디오2, 일괄판, 꼴판, 몸판, 맺음표, 저장단추, 취소단추})
+                꼭대기, 부림, 단위라디오, 학급단위라디오, 일괄판, 꼴판, 몸판, 맺음표, 저장단추, 취소단추})
 
             ' When this variable is "1", the dialog closes itself with OK 1.2 s after it is shown.
             ' It then goes through the same validation and apply steps as a Save click.

@@ -174,11 +174,11 @@ Namespace Forms
                     ''    비교과행사입력폼을 열고 해당 일정으로 이동
                     Try
                         Dim s = fpSpread1.ActiveSheet
-                        Dim 더블클릭_과목화살2 As String = SafeCellText(s, row, 7)
+                        Dim 과목글 As String = SafeCellText(s, row, 7)
                         ' A "(비교과)" suffix in column 7 routes to the event form instead of the
                         ' curriculum editor; the suffix is stripped to get the event name.
-                        If 더블클릭_과목화살2.EndsWith("(비교과)") Then
-                            Dim 행사명 As String = 더블클릭_과목화살2.Replace("(비교과)", "").Trim()
+                        If 과목글.EndsWith("(비교과)") Then
+                            Dim 행사명 As String = 과목글.Replace("(비교과)", "").Trim()
                             ' Lesson rows are grouped by day, then period: with periodsPerDay = 6,
                             ' row 9 gives dayIndex 1 and, in the editor path, period 2.
                             Dim dayIndex As Integer = (row - 2) \ periodsPerDay

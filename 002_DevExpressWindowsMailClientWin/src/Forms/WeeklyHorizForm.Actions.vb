@@ -62,21 +62,21 @@ Partial Public Class WeeklyHorizForm
         ' A non-numeric saved value makes CInt throw, and the remaining steps are skipped without
         ' notice.
         Try
-            Dim L0 As Object = Microsoft.Win32.Registry.GetValue(
+            Dim savedLeft As Object = Microsoft.Win32.Registry.GetValue(
             "HKEY_CURRENT_USER\Software\LanlenixInfo\LanlenixTogether\WeeklyHoriz", "Left", Nothing)
-            Dim T0 As Object = Microsoft.Win32.Registry.GetValue(
+            Dim savedTop As Object = Microsoft.Win32.Registry.GetValue(
             "HKEY_CURRENT_USER\Software\LanlenixInfo\LanlenixTogether\WeeklyHoriz", "Top", Nothing)
-            Dim W0 As Object = Microsoft.Win32.Registry.GetValue(
+            Dim savedWidth As Object = Microsoft.Win32.Registry.GetValue(
             "HKEY_CURRENT_USER\Software\LanlenixInfo\LanlenixTogether\WeeklyHoriz", "Width", Nothing)
-            Dim H0 As Object = Microsoft.Win32.Registry.GetValue(
+            Dim savedHeight As Object = Microsoft.Win32.Registry.GetValue(
             "HKEY_CURRENT_USER\Software\LanlenixInfo\LanlenixTogether\WeeklyHoriz", "Height", Nothing)
 
             ' 위치/크기(StartPosition=Manual + SetBounds)가 우선 — 크기창은 직접 지정 방식으로 통일합니다.
             StartPosition = FormStartPosition.Manual
             Dim wa = Screen.PrimaryScreen.WorkingArea
 
-            Dim bw As Integer = If(W0 IsNot Nothing, CInt(W0), Me.Width)
-            Dim bh As Integer = If(H0 IsNot Nothing, CInt(H0), Me.Height)
+            Dim bw As Integer = If(savedWidth IsNot Nothing, CInt(savedWidth), Me.Width)
+            Dim bh As Integer = If(savedHeight IsNot Nothing, CInt(savedHeight), Me.Height)
             ' The minimum outer width keeps btnWebCircle inside the window with a 24-pixel margin,
             ' plus the frame width (Width - ClientSize.Width). For example, a button right edge of
             ' 900 and a 16-pixel frame give at least 940.
@@ -87,8 +87,8 @@ Partial Public Class WeeklyHorizForm
 
             ' Left/Top은 몇 픽셀 겹쳐도 타이틀바가 남으면 드래그 가능 — 완전 포함은 요구하지 않습니다
             Dim placed As Boolean = False
-            If L0 IsNot Nothing AndAlso T0 IsNot Nothing Then
-                Dim target As New Rectangle(CInt(L0), CInt(T0), bw, bh)
+            If savedLeft IsNot Nothing AndAlso savedTop IsNot Nothing Then
+                Dim target As New Rectangle(CInt(savedLeft), CInt(savedTop), bw, bh)
                 ' The screen is chosen by the center of the saved rectangle. A window partly off a
                 ' monitor is still restored if its center is on one: Left -100 and width 800 give
                 ' a center x of 300.

@@ -181,11 +181,11 @@ Public Module JeondamSisupyoBuilder
                         End Try
                         If ghs = "" Then Continue For
                     End If
-                    Dim s0 As Integer = 0, e0 As Integer = 0
-                    Try : Integer.TryParse(Convert.ToString(row("시작시간")).Replace("교시", "").Trim(), s0) : Catch : End Try
-                    Try : Integer.TryParse(Convert.ToString(row("종료시간")).Replace("교시", "").Trim(), e0) : Catch : End Try
-                    If e0 < s0 Then e0 = s0
-                    total += If(s0 >= 1, e0 - s0 + 1, 1)
+                    Dim startPeriod As Integer = 0, endPeriod As Integer = 0
+                    Try : Integer.TryParse(Convert.ToString(row("시작시간")).Replace("교시", "").Trim(), startPeriod) : Catch : End Try
+                    Try : Integer.TryParse(Convert.ToString(row("종료시간")).Replace("교시", "").Trim(), endPeriod) : Catch : End Try
+                    If endPeriod < startPeriod Then endPeriod = startPeriod
+                    total += If(startPeriod >= 1, endPeriod - startPeriod + 1, 1)
                 Next
             Next
         Catch

@@ -442,7 +442,7 @@ Partial Public Class OutputHubForm
             Return exporter.ExportToDocx(If(tag = "", Settings.OutputName, tag))
         End Function
 
-        Friend Sub OnFormClosed(a0 As Object, a1 As FormClosedEventArgs)
+        Friend Sub OnFormClosed(sender As Object, e As FormClosedEventArgs)
             DisposeForm()
         End Sub
 

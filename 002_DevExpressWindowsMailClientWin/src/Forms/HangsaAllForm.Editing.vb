@@ -68,26 +68,26 @@ Namespace Forms
                 If sNum < 1 Then sNum = 1
                 RebuildEndCombo(s, r, sNum)
                 UpdateSiSuCell(s, r)
-                Dim capR3 As Integer = r
+                Dim capR As Integer = r
                 Try
                     If IsHandleCreated Then
                         ' The queued call reads ActiveSheet when it runs, not the sheet captured
                         ' here.
-                        BeginInvoke(New VoidAction(Sub() Apply시간수색(SpreadGrid.ActiveSheet, capR3)))
+                        BeginInvoke(New VoidAction(Sub() Apply시간수색(SpreadGrid.ActiveSheet, capR)))
                     Else
-                        Apply시간수색(s, capR3)
+                        Apply시간수색(s, capR)
                     End If
                 Catch : End Try
             End If
 
             ' J열(종료교시) 변경 → 시수 계산
             If c = COL_END Then
-                Dim capR4 As Integer = r
+                Dim capR As Integer = r
                 Try
                     If IsHandleCreated Then
-                        BeginInvoke(New VoidAction(Sub() Apply시간수색(SpreadGrid.ActiveSheet, capR4)))
+                        BeginInvoke(New VoidAction(Sub() Apply시간수색(SpreadGrid.ActiveSheet, capR)))
                     Else
-                        Apply시간수색(s, capR4)
+                        Apply시간수색(s, capR)
                     End If
                 Catch : End Try
             End If
@@ -263,24 +263,24 @@ Namespace Forms
 
             ' 관련영역 변경
             If c = COL_REL1 OrElse c = COL_REL2 OrElse c = COL_REL3 Then
-                Dim capR2 As Integer = r
+                Dim capR As Integer = r
                 Try
                     If IsHandleCreated Then
-                        BeginInvoke(New VoidAction(Sub() Apply관련영역힌트(SpreadGrid.ActiveSheet, capR2)))
+                        BeginInvoke(New VoidAction(Sub() Apply관련영역힌트(SpreadGrid.ActiveSheet, capR)))
                     Else
-                        Apply관련영역힌트(s, capR2)
+                        Apply관련영역힌트(s, capR)
                     End If
                 Catch : End Try
             End If
 
             ' 시수 관련 셀 변경
             If c = COL_START OrElse c = COL_END Then
-                Dim capR3 As Integer = r
+                Dim capR As Integer = r
                 Try
                     If IsHandleCreated Then
-                        BeginInvoke(New VoidAction(Sub() Apply시간수색(SpreadGrid.ActiveSheet, capR3)))
+                        BeginInvoke(New VoidAction(Sub() Apply시간수색(SpreadGrid.ActiveSheet, capR)))
                     Else
-                        Apply시간수색(s, capR3)
+                        Apply시간수색(s, capR)
                     End If
                 Catch : End Try
             End If

@@ -262,26 +262,26 @@ Namespace Forms
                     ' is saved only if a row changed. This keeps the database in line with what
                     ' the grid now shows.
                     Try
-                        Dim dt53 = EasyEduDb.Get학교행사()
-                        Dim fix53 As Integer = 0
-                        If dt53 IsNot Nothing Then
-                            For Each dr53 As DataRow In dt53.Rows
-                                Dim cur53 As String = Convert.ToString(dr53("적용과목")).Trim()
-                                Dim new53 As String = Normalize옛과목값(cur53, Convert.ToString(dr53("영역")).Trim())
-                                If new53 <> cur53 Then
-                                    dr53("적용과목") = new53
-                                    fix53 += 1
+                        Dim savedDt = EasyEduDb.Get학교행사()
+                        Dim fixCount As Integer = 0
+                        If savedDt IsNot Nothing Then
+                            For Each dr As DataRow In savedDt.Rows
+                                Dim curSubj As String = Convert.ToString(dr("적용과목")).Trim()
+                                Dim newSubj As String = Normalize옛과목값(curSubj, Convert.ToString(dr("영역")).Trim())
+                                If newSubj <> curSubj Then
+                                    dr("적용과목") = newSubj
+                                    fixCount += 1
                                 End If
                                 '=== [창체 후처리 – fix] ===
-                                Dim r1 = 관련영역창체이름빼기(Convert.ToString(dr53("관련영역1")), Convert.ToString(dr53("관련영역2")), Convert.ToString(dr53("관련영역3")))
-                                If r1(0) <> Convert.ToString(dr53("관련영역1")).Trim() OrElse r1(1) <> Convert.ToString(dr53("관련영역2")).Trim() OrElse r1(2) <> Convert.ToString(dr53("관련영역3")).Trim() Then
-                                    dr53("관련영역1") = r1(0)
-                                    dr53("관련영역2") = r1(1)
-                                    dr53("관련영역3") = r1(2)
-                                    fix53 += 1
+                                Dim rel = 관련영역창체이름빼기(Convert.ToString(dr("관련영역1")), Convert.ToString(dr("관련영역2")), Convert.ToString(dr("관련영역3")))
+                                If rel(0) <> Convert.ToString(dr("관련영역1")).Trim() OrElse rel(1) <> Convert.ToString(dr("관련영역2")).Trim() OrElse rel(2) <> Convert.ToString(dr("관련영역3")).Trim() Then
+                                    dr("관련영역1") = rel(0)
+                                    dr("관련영역2") = rel(1)
+                                    dr("관련영역3") = rel(2)
+                                    fixCount += 1
                                 End If
                             Next
-                            If fix53 > 0 Then EasyEduDb.Save학교행사(dt53)
+                            If fixCount > 0 Then EasyEduDb.Save학교행사(savedDt)
                         End If
                     Catch
                     End Try
@@ -320,10 +320,10 @@ Namespace Forms
                             ' After sorting, every row is recoloured and the grid is marked
                             ' changed, because the new order has not been saved yet.
                             SortDataRows()
-                            For rr2 = 1 To SpreadGrid.ActiveSheet.RowCount - 1
-                                ApplyRowDateColor(SpreadGrid.ActiveSheet, rr2)
-                                Apply관련영역힌트(SpreadGrid.ActiveSheet, rr2)
-                                Apply시간수색(SpreadGrid.ActiveSheet, rr2)
+                            For rr = 1 To SpreadGrid.ActiveSheet.RowCount - 1
+                                ApplyRowDateColor(SpreadGrid.ActiveSheet, rr)
+                                Apply관련영역힌트(SpreadGrid.ActiveSheet, rr)
+                                Apply시간수색(SpreadGrid.ActiveSheet, rr)
                             Next
                             isDirty = True
                         End If
@@ -363,22 +363,22 @@ Namespace Forms
                         '화면에 관련영역 체크 상태로 로드되게 (진단용 임시, 열기 2초 뒤 기입)
                         Dim t As New System.Windows.Forms.Timer() With {.Interval = 2000}
                         '첫 관련영역 1개 추출
-                        Dim first1 As String = ""
+                        Dim firstRel As String = ""
                         For Each a In 관련영역합집합()
-                            first1 = a
+                            firstRel = a
                             Exit For
                         Next
                         ' The timer fires once: it stops and disposes itself on the first tick,
                         ' two seconds after load. Nothing is written if the form is hidden by
                         ' then.
-                        AddHandler t.Tick, Sub(s1, e1)
+                        AddHandler t.Tick, Sub(sender, e)
                                                t.Stop()
                                                t.Dispose()
                                                If SpreadGrid Is Nothing OrElse SpreadGrid.Sheets.Count = 0 Then Return
                                                Try
                                                    If Not Me.Visible Then Return
                                                    Dim sheet = SpreadGrid.ActiveSheet()
-                                                   sheet.Cells(1, COL_REL1).Value = first1
+                                                   sheet.Cells(1, COL_REL1).Value = firstRel
                                                    Apply관련영역힌트(sheet, 1)
                                                Catch
                                                End Try
@@ -390,7 +390,7 @@ Namespace Forms
                 If relMode = "4" Then
                     '=== 행 배경 진단 (환경변수 EASYEDU_RELHINT=4 일 때만) ===
                     Dim diag60 As New System.Windows.Forms.Timer() With {.Interval = 2000}
-                    AddHandler diag60.Tick, Sub(sx, ex)
+                    AddHandler diag60.Tick, Sub(sender, e)
                                                 diag60.Stop()
                                                 diag60.Dispose()
                                                 Try
@@ -400,13 +400,13 @@ Namespace Forms
                                                     ' exits inside the first pass of the loop.
                                                     For rr = 1 To svD.RowCount - 1
                                                         Dim st = svD.GetStyleInfo(rr, COL_START)
-                                                        Dim line5 As String = "범위=" & rr & "~" & rr & "행" & " | Start배경=" & If(st Is Nothing, "null", st.BackColor.ToString()) &
+                                                        Dim logLine As String = "범위=" & rr & "~" & rr & "행" & " | Start배경=" & If(st Is Nothing, "null", st.BackColor.ToString()) &
                                                            " | DefInherit=" & svD.DefaultStyle.BackColor.ToString()
-                                                        System.IO.File.WriteAllText("relhint060.log", line5, New System.Text.UTF8Encoding(True))
+                                                        System.IO.File.WriteAllText("relhint060.log", logLine, New System.Text.UTF8Encoding(True))
                                                         Exit Sub
                                                     Next
-                                                Catch ex2 As Exception
-                                                    System.IO.File.WriteAllText("relhint060.log", ex2.ToString(), New System.Text.UTF8Encoding(True))
+                                                Catch ex As Exception
+                                                    System.IO.File.WriteAllText("relhint060.log", ex.ToString(), New System.Text.UTF8Encoding(True))
                                                 End Try
                                             End Sub
                     diag60.Start()
@@ -415,13 +415,13 @@ Namespace Forms
                 If relMode = "3" Then
                     '=== 로드 완료 직후 데이터 행에 관련영역 자동 기입 (진단용) ===
                     Dim t As New System.Windows.Forms.Timer() With {.Interval = 2000}
-                    Dim att3 As String = ""
+                    Dim firstRel As String = ""
                     '첫 관련영역 1개 추출
                     For Each a In 관련영역합집합()
-                        att3 = a
+                        firstRel = a
                         Exit For
                     Next
-                    AddHandler t.Tick, Sub(s3, e3)
+                    AddHandler t.Tick, Sub(sender, e)
                                            t.Stop()
                                            t.Dispose()
                                            If SpreadGrid Is Nothing OrElse SpreadGrid.Sheets.Count = 0 Then Return
@@ -430,7 +430,7 @@ Namespace Forms
                                                Dim sheet = SpreadGrid.ActiveSheet()
                                                Dim rr As Integer = 1
                                                isLoading = True
-                                               sheet.Cells(rr, COL_REL1).Value = att3
+                                               sheet.Cells(rr, COL_REL1).Value = firstRel
                                                sheet.Cells(rr, COL_REL2).Value = "창체자율"
                                                sheet.Cells(rr, COL_REL3).Value = "동아리활동"
                                                isLoading = False
@@ -514,12 +514,12 @@ Namespace Forms
             Next
 
             ' Formatting runs over every sheet row, including blank rows past the last event.
-            For r2 = 1 To sv.RowCount - 1
-                ApplyRowFormatting(sv, r2)
+            For r = 1 To sv.RowCount - 1
+                ApplyRowFormatting(sv, r)
             Next
 
-            For r3 = 1 To SpreadGrid.ActiveSheet().RowCount - 1
-                UpdateSiSuCell(SpreadGrid.ActiveSheet(), r3)
+            For r = 1 To SpreadGrid.ActiveSheet().RowCount - 1
+                UpdateSiSuCell(SpreadGrid.ActiveSheet(), r)
             Next
 
             '=== v1.10.2: 행 색상은 ApplyRowFormatting(sv, r) 딱 한 곳에서 전담 ===

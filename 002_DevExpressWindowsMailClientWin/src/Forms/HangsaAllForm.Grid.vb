@@ -236,9 +236,9 @@ Namespace Forms
             Next
 
             ' ── 1행 헤더: 전 열 텍스트 셀 ──
-            Dim fSCT2 As New FarPoint.Win.Spread.CellType.TextCellType()
+            Dim headerType As New FarPoint.Win.Spread.CellType.TextCellType()
             For j As Integer = 0 To COL_SISU
-                sheet.Cells(0, j).CellType = fSCT2
+                sheet.Cells(0, j).CellType = headerType
             Next
 
             ' 변경 시 Dirty 처리 + 기타 처리
@@ -273,40 +273,40 @@ Namespace Forms
                 ' 적용과목 선택 시 영역 자동 입력
                 If e.Column = COL_SUBJECT AndAlso e.Row >= 1 Then
                     Try
-                        Dim s0 As FarPoint.Win.Spread.SheetView = SpreadGrid.ActiveSheet
-                        Dim sel0 As String = SafeGetText(s0, e.Row, COL_SUBJECT).Trim()
+                        Dim s As FarPoint.Win.Spread.SheetView = SpreadGrid.ActiveSheet
+                        Dim sel As String = SafeGetText(s, e.Row, COL_SUBJECT).Trim()
                         ' 목록에 없는 값이면 빈 문자열로
-                        If sel0 <> "" Then
+                        If sel <> "" Then
                             ' A subject not in this row's popup list is cleared before the area is
                             ' filled. isLoading is set around the clearing write so that branches
                             ' which check it, including the dirty flag, ignore it.
-                            Dim list0 As String() = 과목팝업항목(s0, e.Row)
-                            If Array.IndexOf(list0, sel0) < 0 Then
-                                Dim rejectedVal0 = sel0
+                            Dim list As String() = 과목팝업항목(s, e.Row)
+                            If Array.IndexOf(list, sel) < 0 Then
+                                Dim rejectedVal = sel
                                 isLoading = True
-                                s0.Cells(e.Row, COL_SUBJECT).Value = ""
+                                s.Cells(e.Row, COL_SUBJECT).Value = ""
                                 isLoading = False
-                                sel0 = ""
-                                EduMsg.Show("'" & rejectedVal0 & "'은(는) 고를 수 있는 과목이 아닙니다." & vbCrLf &
+                                sel = ""
+                                EduMsg.Show("'" & rejectedVal & "'은(는) 고를 수 있는 과목이 아닙니다." & vbCrLf &
                                                "목록에 있는 과목만 넣을 수 있습니다.",
                                                "적용과목 확인",
                                                MessageBoxButtons.OK, MessageBoxIcon.Information)
                             End If
                         End If
-                        ApplyAreaCell(s0, e.Row, sel0)
+                        ApplyAreaCell(s, e.Row, sel)
 
                         ' 행사일: 시작/종료 텍스트 지우고 잠금
-                        Dim isHs0 = (sel0 = "행사일")
+                        Dim isEventDay = (sel = "행사일")
                         isLoading = True
-                        If isHs0 Then
-                            s0.Cells(e.Row, COL_START).Value = Nothing
-                            s0.Cells(e.Row, COL_END).Value = Nothing
+                        If isEventDay Then
+                            s.Cells(e.Row, COL_START).Value = Nothing
+                            s.Cells(e.Row, COL_END).Value = Nothing
                         End If
-                        s0.Cells(e.Row, COL_START).Locked = isHs0
-                        s0.Cells(e.Row, COL_END).Locked = isHs0
+                        s.Cells(e.Row, COL_START).Locked = isEventDay
+                        s.Cells(e.Row, COL_END).Locked = isEventDay
                         isLoading = False
                         ' 과목 변경 후 시간 영역 색 갱신
-                        Apply시간수색(s0, e.Row)
+                        Apply시간수색(s, e.Row)
                     Catch
                     End Try
                     ' 과목이 바뀌면 시수 재계산

@@ -277,12 +277,12 @@ Partial Public Class HangsaAllForm
     End Function
 
     Private Sub OnDateCellDblClick(sender As Object, e As FarPoint.Win.Spread.CellClickEventArgs)
-        Dim targetRow0 As Integer = -1
+        Dim targetRow As Integer = -1
         ' Only date cells below row 0 open the picker.
         If e.Column <> 1 Then Return
         If e.Row < 1 Then Return
         ' ★ 1) 더블클릭된 행 인덱스를 보관
-        targetRow0 = e.Row
+        targetRow = e.Row
 
         ' 2) 병합 셀이면 마우스 좌표로 행 찾기
         Try
@@ -295,7 +295,7 @@ Partial Public Class HangsaAllForm
                 For r As Integer = 1 To sv.RowCount - 1
                     Dim rc As Rectangle = SpreadGrid.GetCellRectangle(0, 0, r, 3)
                     If rc.Height > 0 AndAlso local.Y >= rc.Y AndAlso local.Y < rc.Y + rc.Height Then
-                        targetRow0 = r
+                        targetRow = r
                         Exit For
                     End If
                 Next
@@ -306,20 +306,20 @@ Partial Public Class HangsaAllForm
         ' 3) 팝업은 더블클릭 이벤트 핸들러가 끝난 직후에 열기
         '    → 같은 클릭 이벤트에서 닫혀버리는 타이밍 문제 회피
         BeginInvoke(New VoidAction(Sub()
-                                       Show날짜팝업(targetRow0)
+                                       Show날짜팝업(targetRow)
                                    End Sub))
     End Sub
 
     ''' <summary>
     ''' 날짜 선택 DevCalendarPicker
     ''' </summary>
-    Private Sub Show날짜팝업(targetRow0 As Integer)
-        If targetRow0 < 1 Then Return
+    Private Sub Show날짜팝업(targetRow As Integer)
+        If targetRow < 1 Then Return
         RemoveCalendarPopup()
 
         Dim sv = SpreadGrid.ActiveSheet
         Dim baseDate As Date = Date.Today
-        Dim cur As String = SafeGetText(sv, targetRow0, 1)
+        Dim cur As String = SafeGetText(sv, targetRow, 1)
         ' The default date is the row's own date if it parses, else the day after the nearest
         ' earlier dated row, else today.
         If cur.Length >= 10 Then
@@ -329,7 +329,7 @@ Partial Public Class HangsaAllForm
             Dim i As Integer
             ' The loop stops at the nearest earlier cell of 10 or more characters, even if that
             ' cell does not parse. Then today's date stays the default.
-            For i = targetRow0 - 1 To 1 Step -1
+            For i = targetRow - 1 To 1 Step -1
                 Dim prev As String = SafeGetText(sv, i, 1)
                 If prev.Length >= 10 Then
                     Dim pd As Date
@@ -341,7 +341,7 @@ Partial Public Class HangsaAllForm
             Next
         End If
 
-        Dim targetRowCapture As Integer = targetRow0
+        Dim targetRowCapture As Integer = targetRow
         Dim picked As Date? = DevExpress.WindowsMailClient.Win.Utils.DevCalendarPicker.Pick(Me, baseDate, System.Windows.Forms.Cursor.Position, 0, 0)
         ' A cancelled picker returns no value, and then the row and isDirty stay untouched.
         If picked.HasValue Then

@@ -104,20 +104,20 @@ Namespace Forms
 
             ' ★ 셀 클릭 → 학년 열 펼치기 / 행사 팝업
             AddHandler SpreadGrid.CellClick,
-                Sub(s2, ev2)
+                Sub(sender, e)
                     ' 4열 클릭 시 → 학년 열 표시
-                    If ev2.Column = 4 AndAlso ev2.Row >= 1 Then
+                    If e.Column = 4 AndAlso e.Row >= 1 Then
                         ShowGradeColumns()
                     End If
 
                     ' ☕ 다른 셀 클릭 시 팝업 닫기
-                    Dim popupClosing = (ev2.Row <> _hsPopupRow OrElse ev2.Column <> _hsPopupCol)
+                    Dim popupClosing = (e.Row <> _hsPopupRow OrElse e.Column <> _hsPopupCol)
                     If popupClosing Then Hide행사팝업()
 
                     ' ☕ 행사 지연 팝업 열기 (주관/유관기관/부서/학년)
-                    If ev2.Button = MouseButtons.Left AndAlso ev2.Row >= 1 Then
+                    If e.Button = MouseButtons.Left AndAlso e.Row >= 1 Then
                         Try
-                            Show행사팝업(ev2.Row, ev2.Column)
+                            Show행사팝업(e.Row, e.Column)
                         Catch : End Try
                     End If
                 End Sub
@@ -144,12 +144,12 @@ Namespace Forms
 
             '=== 관련영역 : 실시간 색 변경 ===
             AddHandler SpreadGrid.EditChange,
-                Sub(s3, ev3)
+                Sub(sender, e)
                     ' Only the three related-area columns are checked. An empty value, an empty
                     ' union, or a value found in the union counts as valid; anything else is
                     ' shaded.
-                    If ev3.Column <> COL_REL1 AndAlso ev3.Column <> COL_REL2 AndAlso
-                       ev3.Column <> COL_REL3 Then Return
+                    If e.Column <> COL_REL1 AndAlso e.Column <> COL_REL2 AndAlso
+                       e.Column <> COL_REL3 Then Return
                     Try
                         If SpreadGrid.EditingControl Is Nothing Then Return
                         Dim tok = 관련영역합집합()
@@ -162,10 +162,10 @@ Namespace Forms
                             Color.FromArgb(50, 50, 50), Color.FromArgb(175, 90, 10))
                         ' The header row is never recoloured. Color.Empty puts the cell back on
                         ' its default colours once the value becomes valid.
-                        If ev3.Row >= 1 Then
-                            SpreadGrid.ActiveSheet.Cells(ev3.Row, ev3.Column).BackColor =
+                        If e.Row >= 1 Then
+                            SpreadGrid.ActiveSheet.Cells(e.Row, e.Column).BackColor =
                                 If(ok, Color.Empty, Color.FromArgb(255, 231, 196))
-                            SpreadGrid.ActiveSheet.Cells(ev3.Row, ev3.Column).ForeColor =
+                            SpreadGrid.ActiveSheet.Cells(e.Row, e.Column).ForeColor =
                                 If(ok, Color.Empty, Color.FromArgb(175, 90, 10))
                         End If
                     Catch
@@ -173,23 +173,23 @@ Namespace Forms
                 End Sub
             ' ── 띠 블록 기억 (SelectionChanged) ──────────────────
             AddHandler SpreadGrid.SelectionChanged,
-                Sub(sS, evS)
+                Sub(sender, e)
                     Try
-                        Dim sv1 = SpreadGrid.ActiveSheet
-                        Dim r1 = If(sv1.SelectionCount > 0, sv1.GetSelection(0), Nothing)
+                        Dim sv = SpreadGrid.ActiveSheet
+                        Dim sel = If(sv.SelectionCount > 0, sv.GetSelection(0), Nothing)
                         ' Only the first selection is read. It is remembered as a block only when
                         ' it starts in a data row and covers more than one cell.
-                        If r1 IsNot Nothing AndAlso r1.Row >= 1 AndAlso r1.Column >= 0 AndAlso
-                           (r1.RowCount > 1 OrElse r1.ColumnCount > 1) Then
-                            _relLastBlock = r1
+                        If sel IsNot Nothing AndAlso sel.Row >= 1 AndAlso sel.Column >= 0 AndAlso
+                           (sel.RowCount > 1 OrElse sel.ColumnCount > 1) Then
+                            _relLastBlock = sel
                         ElseIf _relLastBlock IsNot Nothing Then
-                            Dim ar1 = sv1.ActiveRowIndex, ac1 = sv1.ActiveColumnIndex
+                            Dim activeRow = sv.ActiveRowIndex, activeCol = sv.ActiveColumnIndex
                             ' Bounds are half-open. Example: Row=3, RowCount=2 covers rows 3 and
                             ' 4, and moving the active cell to row 5 forgets the block.
-                            If Not (ar1 >= _relLastBlock.Row AndAlso
-                                    ar1 < _relLastBlock.Row + _relLastBlock.RowCount AndAlso
-                                    ac1 >= _relLastBlock.Column AndAlso
-                                    ac1 < _relLastBlock.Column + _relLastBlock.ColumnCount) Then
+                            If Not (activeRow >= _relLastBlock.Row AndAlso
+                                    activeRow < _relLastBlock.Row + _relLastBlock.RowCount AndAlso
+                                    activeCol >= _relLastBlock.Column AndAlso
+                                    activeCol < _relLastBlock.Column + _relLastBlock.ColumnCount) Then
                                 _relLastBlock = Nothing
                             End If
                         End If
@@ -197,22 +197,22 @@ Namespace Forms
                     End Try
                 End Sub
             ' 마우스 누름 시에도 블록 기억 갱신
-            AddHandler SpreadGrid.MouseDown, Sub(sM, evM) 블록기억갱신()
+            AddHandler SpreadGrid.MouseDown, Sub(sender, e) 블록기억갱신()
 
             AddHandler SpreadGrid.KeyDown,
-                Sub(sK, evK)
+                Sub(sender, e)
                     ' Clipboard keys are intercepted only outside edit mode. While editing, the
                     ' editor keeps its own Ctrl+C/X/V.
-                    If evK.Control AndAlso Not SpreadGrid.EditMode Then
-                        Select Case evK.KeyCode
-                            Case Keys.C : CopyCells(False) : evK.Handled = True : Return
-                            Case Keys.X : CopyCells(True) : evK.Handled = True : Return
-                            Case Keys.V : PasteCells() : evK.Handled = True : Return
+                    If e.Control AndAlso Not SpreadGrid.EditMode Then
+                        Select Case e.KeyCode
+                            Case Keys.C : CopyCells(False) : e.Handled = True : Return
+                            Case Keys.X : CopyCells(True) : e.Handled = True : Return
+                            Case Keys.V : PasteCells() : e.Handled = True : Return
                         End Select
                     End If
                     ' Delete is handled here only outside edit mode. While editing, it deletes
                     ' text inside the editor.
-                    If evK.KeyCode <> Keys.Delete OrElse SpreadGrid.EditMode Then Return
+                    If e.KeyCode <> Keys.Delete OrElse SpreadGrid.EditMode Then Return
                     Try
                         Dim sv = SpreadGrid.ActiveSheet
                         ' 선택 범위 확인 (드래그) — 없으면 활성 셀 1개
@@ -264,7 +264,7 @@ Namespace Forms
 
                         isLoading = False
                         isDirty = True
-                        evK.Handled = True
+                        e.Handled = True
 
                         ' ★ 날짜 열을 지웠으면 달력 즉시 새로고침
                         If dateChanged Then

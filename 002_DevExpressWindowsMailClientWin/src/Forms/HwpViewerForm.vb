@@ -205,11 +205,11 @@ Public Class HwpViewerForm
             curX += btn.Width + 8
         Next
 
-        Dim f3 As Font = btnClose.Appearance.Font
-        If f3 Is Nothing Then f3 = btnClose.Font
-        Dim w3 As Integer = TextRenderer.MeasureText(btnClose.Text, f3).Width + 34
+        Dim closeFont As Font = btnClose.Appearance.Font
+        If closeFont Is Nothing Then closeFont = btnClose.Font
+        Dim closeWidth As Integer = TextRenderer.MeasureText(btnClose.Text, closeFont).Width + 34
         ' Close is right-aligned with a 12 px margin, whatever width remains.
-        btnClose.SetBounds(toolPanel.Width - w3 - 12, btnTop, w3, btnH)
+        btnClose.SetBounds(toolPanel.Width - closeWidth - 12, btnTop, closeWidth, btnH)
 
         Dim xl As Integer = curX + 12
         Dim xr As Integer = btnClose.Left - 12

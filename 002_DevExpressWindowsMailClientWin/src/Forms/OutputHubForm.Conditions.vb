@@ -23,8 +23,8 @@ Partial Public Class OutputHubForm
             '반·학기 칸은 학년을 쓰는 문서에서만, 온 학교 묶음("kansisu", "hangsa")은 빼고 켭니다
             Dim 밭값시행 As Boolean =
                 학년칸On AndAlso d.Code <> "kansisu" AndAlso d.Code <> "hangsa"
-            For Each c2 As Control In New Control() {lblBan, cboBan, lblHakki, cboHakki}
-                c2.Enabled = 밭값시행
+            For Each c As Control In New Control() {lblBan, cboBan, lblHakki, cboHakki}
+                c.Enabled = 밭값시행
             Next
 
             lblSubject.Text = If(d.교사필요, "전담 선생님", "과목")
@@ -36,8 +36,8 @@ Partial Public Class OutputHubForm
             If d.교사필요 Then
                 ' This must run after the loops above so that teacher documents override the grade
                 ' and class enabling done there.
-                For Each c3 As Control In New Control() {lblGrade, cboGrade, lblBan, cboBan}
-                    c3.Enabled = False
+                For Each c As Control In New Control() {lblGrade, cboGrade, lblBan, cboBan}
+                    c.Enabled = False
                 Next
             End If
 

@@ -257,8 +257,8 @@ Partial Public Class OutputHubForm
             ' and 4 documents give 90 + 208 = 298 before the fixed parts are added.
             Dim 묶음합 As Integer = 0
             For Each it In lstDoc.Items
-                Dim d2 = TryCast(it, 문서)
-                묶음합 += If(d2 IsNot Nothing AndAlso d2.묶음머리, 30, 52)
+                Dim d = TryCast(it, 문서)
+                묶음합 += If(d IsNot Nothing AndAlso d.묶음머리, 30, 52)
             Next
             Dim 창본문 As Integer = 묶음합 + 8 + pnlPageTabs.Height + lblDocCap.Height + pnlLeft.Padding.Top + pnlLeft.Padding.Bottom
             Dim 너비기준 As Integer = pnlHeader.Height + 창본문 + pnlFooter.Height

@@ -318,10 +318,10 @@ Partial Public Class OutputHubForm
             sheet.ColumnCount = 3 + 요일수 * 열수 + 추가열.Count
             sheet.RowCount = 2 ' 머리 2줄(요일 + 교시)
             ' 고정 열: 주 / 기간 / 일수
-            Dim f0 = {"주", "기간", "일수"}
+            Dim fixedHeaders = {"주", "기간", "일수"}
             For c = 0 To 2
                 sheet.Columns(c).Width = If(c = 1, 110, 46)
-                sheet.Cells(0, c).Value = f0(c) : sheet.Cells(1, c).Value = ""
+                sheet.Cells(0, c).Value = fixedHeaders(c) : sheet.Cells(1, c).Value = ""
             Next
             부수 = 3
             For d = 0 To 요일수 - 1
@@ -386,11 +386,11 @@ Partial Public Class OutputHubForm
                         col += 1
                     Next
                 Next
-                Dim c2 = 추가열시작
-                ' c2 moves past the hours column so that remarks land after it when both columns
+                Dim extraCol = 추가열시작
+                ' extraCol moves past the hours column so that remarks land after it when both columns
                 ' are on.
-                If 주소계사용 Then sheet.Cells(r, c2).Value = 수업칸.ToString() : sheet.Cells(r, c2).HorizontalAlignment = CellHorizontalAlignment.Center : sheet.Cells(r, c2).Font = New Font("맑은 고딕", 9.0F, FontStyle.Bold) : c2 += 1
-                If 비고사용 Then sheet.Cells(r, c2).Value = If(wk.Bigo, "").Trim : c2 += 1
+                If 주소계사용 Then sheet.Cells(r, extraCol).Value = 수업칸.ToString() : sheet.Cells(r, extraCol).HorizontalAlignment = CellHorizontalAlignment.Center : sheet.Cells(r, extraCol).Font = New Font("맑은 고딕", 9.0F, FontStyle.Bold) : extraCol += 1
+                If 비고사용 Then sheet.Cells(r, extraCol).Value = If(wk.Bigo, "").Trim : extraCol += 1
             Next
             Dim tmp As String = System.IO.Path.Combine(AppSettings.GetBasePath(), "프로그램자료", "Temp", "출력_연간시간표.html")
             Dim html As String = SpreadHtmlBuilder.Build(sheet, CStr(hak) & "학년 " & CStr(ban) & "반 연간시간표",

@@ -47,14 +47,14 @@ Namespace Forms
         End Class
 
         Friend NotInheritable Class DocumentCodeMatcher
-            Public Code6 As String
+            Public Code As String
 
             Public Sub New(other As OutputHubForm.DocumentCodeMatcher)
-                If other IsNot Nothing Then Code6 = other.Code6
+                If other IsNot Nothing Then Code = other.Code
             End Sub
 
             Private Function MatchesCode(x As OutputHubForm.문서) As Boolean
-                Return x.Code = Code6
+                Return x.Code = Code
             End Function
         End Class
 

@@ -266,10 +266,10 @@ Partial Public Class OutputHubForm
                             Next
                             If 행사표시 AndAlso (칸이름 = "holiday" OrElse 칸이름 = "vacation" OrElse 칸이름 = "eventday") Then
                                 Dim 텍스트모음 As New System.Text.StringBuilder()
-                                For c1 = 0 To 9
-                                    Dim bt As String = If(wk.Tags(di, c1), "")
+                                For cc = 0 To 9
+                                    Dim bt As String = If(wk.Tags(di, cc), "")
                                     If bt = 칸이름 Then
-                                        텍스트모음.Append((If(wk.Cells(di, c1), "")).Trim())
+                                        텍스트모음.Append((If(wk.Cells(di, cc), "")).Trim())
                                     End If
                                 Next
                                 Dim 같날추가 As String = 텍스트모음.ToString().Trim()

@@ -183,9 +183,9 @@ Partial Public Class WeeklySubjectForm
                     If Integer.TryParse(mdParts(0).Trim(), mm) AndAlso
                        Integer.TryParse(mdParts(1).Trim(), dd) AndAlso yr > 0 Then
                         If hakki.Contains("2") AndAlso mm <= 2 Then yr = yr + 1
-                        Dim d0 = New DateTime(yr, mm, dd)
+                        Dim startDate = New DateTime(yr, mm, dd)
                         ' 주의 월요일 = 해당 날짜 - (월=0, 화=1, ..., 일=6)
-                        srMonday = d0.AddDays(-((CInt(d0.DayOfWeek) + 6) Mod 7))
+                        srMonday = startDate.AddDays(-((CInt(startDate.DayOfWeek) + 6) Mod 7))
                     End If
                 End If
             Catch : End Try

@@ -18,7 +18,7 @@ Namespace Forms
             WeeklySisuTable.Fill(s, startRow, 3, thak, tban, hakki, tyear, currentData, holidayDays.Keys)
         End Sub
         ' ── 꼭지 카테고리별 내용 포맷 ─────────────────
-        Private Function FormatFooterContent2(cat As String, week As Integer) _
+        Private Function FormatFooterContent(cat As String, week As Integer) _
         As Tuple(Of String, String)
             Try
                 ' Each category has its own offset, so the same week number can pick different
@@ -80,7 +80,7 @@ Namespace Forms
         End Function
 
         ' 현재 주차 범위에 드는 기념일 조회
-        Private Function GetAnniversaryForWeek2() As Tuple(Of String, String)
+        Private Function GetAnniversaryForWeek() As Tuple(Of String, String)
             Try
                 If weekRanges Is Nothing OrElse currentWeek < 1 OrElse currentWeek > weekRanges.Count Then
                     Return Tuple.Create("", "")

@@ -413,7 +413,7 @@ Partial Public Class WeeklySubjectForm
                                "")
             Else
                 ' DB 빈 슬롯 → 기본텍스트 자동 채움
-                Dim t = FormatFooterContent2(footerSlots(i), currentWeek)
+                Dim t = FormatFooterContent(footerSlots(i), currentWeek)
                 c1Label = t.Item1
                 c2Content = t.Item2
             End If
@@ -422,7 +422,7 @@ Partial Public Class WeeklySubjectForm
             s.Cells(r + 1, 3).Value = c2Content
         Next
 
-        Dim ann As Tuple(Of String, String) = GetAnniversaryForWeek2()
+        Dim ann As Tuple(Of String, String) = GetAnniversaryForWeek()
         s.Cells(foot + FOOT_ANNIV, 3).Value = ann.Item1
         s.Cells(foot + FOOT_ANNIV + 1, 3).Value = ann.Item2
 

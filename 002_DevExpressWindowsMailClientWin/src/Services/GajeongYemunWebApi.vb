@@ -220,8 +220,8 @@ Namespace Services
         ''' </summary>
         Public Function 조회전체풀() As List(Of 예문항목)
             If EduApiClient.UseYemunServer() Then
-                Dim myYemun01 As List(Of 예문항목) = EduApiClient.YemunPool()
-                If myYemun01 IsNot Nothing Then Return myYemun01
+                Dim fromServer As List(Of 예문항목) = EduApiClient.YemunPool()
+                If fromServer IsNot Nothing Then Return fromServer
             End If
 
             Dim result As New List(Of 예문항목)
@@ -261,8 +261,8 @@ Namespace Services
         ''' </summary>
         Public Function 조회연도예문(ByVal 년도 As Integer, ByVal 학기 As String, ByVal 주차 As Integer) As List(Of 예문항목)
             If EduApiClient.UseYemunServer() Then
-                Dim myYemun01 As List(Of 예문항목) = EduApiClient.YemunYear(년도, 학기, 주차)
-                If myYemun01 IsNot Nothing Then Return myYemun01
+                Dim fromServer As List(Of 예문항목) = EduApiClient.YemunYear(년도, 학기, 주차)
+                If fromServer IsNot Nothing Then Return fromServer
             End If
 
             Dim result As New List(Of 예문항목)
@@ -290,8 +290,8 @@ Namespace Services
         ''' </summary>
         Public Function 조회우리학교(ByVal 년도 As Integer, ByVal 시도 As String, ByVal 학교 As String, ByVal 학기 As String, ByVal 주차 As Integer) As List(Of 예문항목)
             If EduApiClient.UseYemunServer() Then
-                Dim myYemun01 As List(Of 예문항목) = EduApiClient.YemunSchoolQuery(년도, 시도, 학교, 학기, 주차)
-                If myYemun01 IsNot Nothing Then Return myYemun01
+                Dim fromServer As List(Of 예문항목) = EduApiClient.YemunSchoolQuery(년도, 시도, 학교, 학기, 주차)
+                If fromServer IsNot Nothing Then Return fromServer
             End If
 
             Dim result As New List(Of 예문항목)
@@ -322,8 +322,8 @@ Namespace Services
             If 예문들 Is Nothing Then Return False
 
             If EduApiClient.UseYemunServer() Then
-                Dim myYemun01 As Boolean? = EduApiClient.YemunSchoolSave(년도, 시도, 학교, 학기, 주차, 반, 예문들)
-                If myYemun01.HasValue Then Return myYemun01.Value
+                Dim fromServer As Boolean? = EduApiClient.YemunSchoolSave(년도, 시도, 학교, 학기, 주차, 반, 예문들)
+                If fromServer.HasValue Then Return fromServer.Value
             End If
 
             Try
@@ -361,8 +361,8 @@ Namespace Services
         Public Function 삭제우리학교(ByVal 년도 As Integer, ByVal xID As String) As Boolean
             If xID Is Nothing OrElse xID.Trim() = "" Then Return False
             If EduApiClient.UseYemunServer() Then
-                Dim myYemun01 As Boolean? = EduApiClient.YemunSchoolDelete(년도, xID)
-                If myYemun01.HasValue Then Return myYemun01.Value
+                Dim fromServer As Boolean? = EduApiClient.YemunSchoolDelete(년도, xID)
+                If fromServer.HasValue Then Return fromServer.Value
             End If
             Dim sql As String = String.Format("Delete From TB_{0} Where xID='{1}'", 년도, AddSlash(xID))
             Return Execute(sql)
@@ -374,8 +374,8 @@ Namespace Services
         Public Function 삭제예문(ByVal 학기 As String, ByVal 주차 As Integer, ByVal xID As String) As Boolean
             If xID Is Nothing OrElse xID.Trim() = "" Then Return False
             If EduApiClient.UseYemunServer() Then
-                Dim myYemun01 As Boolean? = EduApiClient.YemunDelete(학기, 주차, xID)
-                If myYemun01.HasValue Then Return myYemun01.Value
+                Dim fromServer As Boolean? = EduApiClient.YemunDelete(학기, 주차, xID)
+                If fromServer.HasValue Then Return fromServer.Value
             End If
             Dim sql As String = String.Format("Delete From TB_ye Where xHakki='{0}' And xJu='{1}' And xID='{2}'", AddSlash(학기), 주차, AddSlash(xID))
             Return Execute(sql)

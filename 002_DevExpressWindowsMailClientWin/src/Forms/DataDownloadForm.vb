@@ -348,29 +348,29 @@ Public Class DataDownloadForm
         Me.Cursor = Cursors.WaitCursor
         statusLabel.Text = "  " & nm & " 받는 중... (" & sch & " " & bn & "반)"
         Task.Run(Sub()
-                     Dim res2 As String
+                     Dim applyResult As String
                      Try
                          ' A result starting with "적용" means success. Any other text, including
                          ' the "오류:" text built from an exception, is shown to the user as the
                          ' failure reason.
-                         res2 = CurriculumSeedBuilder.ShareJindoDownloadApply(sid, sch, bn, hy, hi, cd, nm, yr)
+                         applyResult = CurriculumSeedBuilder.ShareJindoDownloadApply(sid, sch, bn, hy, hi, cd, nm, yr)
                      Catch ex As Exception
-                         res2 = "오류:" & ex.Message
+                         applyResult = "오류:" & ex.Message
                      End Try
                      Try
                          Me.BeginInvoke(Sub()
                                             shareApplying = False
                                             btnApply.Enabled = True
                                             Me.Cursor = Cursors.Default
-                                            If res2.StartsWith("적용") Then
+                                            If applyResult.StartsWith("적용") Then
                                                 statusLabel.Text = "  " & hi & " " & nm & " — 적용 완료. 교육과정편집에서 확인하세요."
                                                 EduMsg.Show(nm & "(" & sch & " " & bn & "반)을(를) 내 교육과정에 적용했습니다.", "적용 완료", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                                 ' The list is reloaded after a successful apply, so
                                                 ' the grid shows the server's current rows.
                                                 LoadShareList()
                                             Else
-                                                statusLabel.Text = "  받기 실패 — " & res2
-                                                EduMsg.Show("받기에 실패했습니다(" & res2 & ") — 인터넷을 확인해 주세요.", "오류", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                                                statusLabel.Text = "  받기 실패 — " & applyResult
+                                                EduMsg.Show("받기에 실패했습니다(" & applyResult & ") — 인터넷을 확인해 주세요.", "오류", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                                             End If
                                         End Sub)
                      Catch

@@ -275,9 +275,9 @@ Namespace Modules.Haksa
             Dim sigs = New HashSet(Of String)()
             For k = 0 To 변주표.Length - 1
                 If out.Count >= want Then Exit For
-                Dim o2 As New DraftOptions With {.연간일수 = opt.연간일수, .조합S1 = opt.조합S1, .조합S2 = opt.조합S2, .재량일수 = opt.재량일수, .AltSeed = k, .종업식 = opt.종업식}
+                Dim variantOpt As New DraftOptions With {.연간일수 = opt.연간일수, .조합S1 = opt.조합S1, .조합S2 = opt.조합S2, .재량일수 = opt.재량일수, .AltSeed = k, .종업식 = opt.종업식}
                 Try
-                    Dim d = Build(연도, o2, cache)
+                    Dim d = Build(연도, variantOpt, cache)
                     ' A draft whose dates and holidays match one already kept is dropped, and a
                     ' failed build is skipped. The list can therefore hold fewer than want items.
                     If sigs.Add(d.Signature) Then out.Add(d)
@@ -316,11 +316,11 @@ Namespace Modules.Haksa
                         Exit For
                     End If
                 Next
-                Dim d2 = cache.Su.Item3
-                Dim dayTotal = d2.Sum(Function(y) y.Item2)
-                For Each t2 In d2
-                    If t2.Item1 = tS1 + tS2 Then
-                        If dayTotal > 0 Then r.연간지지율 = Math.Round(t2.Item2 / dayTotal * 100.0, 1)
+                Dim yearDist = cache.Su.Item3
+                Dim dayTotal = yearDist.Sum(Function(y) y.Item2)
+                For Each entry In yearDist
+                    If entry.Item1 = tS1 + tS2 Then
+                        If dayTotal > 0 Then r.연간지지율 = Math.Round(entry.Item2 / dayTotal * 100.0, 1)
                         Exit For
                     End If
                 Next
@@ -330,15 +330,15 @@ Namespace Modules.Haksa
 
         Private Shared Function BuildCore(연도 As String, tS1 As Integer, tS2 As Integer, 재량목표 As Integer, altIdx As Integer(), cache As StatCache, Optional 종업지정 As Date = Nothing) As DraftResult
             ' A year that is missing or below 2000 falls back to the current year.
-            Dim 연도3 As Integer = CInt(Val(연도))
-            If 연도3 < 2000 Then 연도3 = Date.Now.Year
+            Dim 연도숫자 As Integer = CInt(Val(연도))
+            If 연도숫자 < 2000 Then 연도숫자 = Date.Now.Year
             Dim r As New DraftResult With {.목표S1 = tS1, .목표S2 = tS2, .재량일수목표 = 재량목표}
             '재량일수 목표의 지지율(day_dist).
             If cache.DayDist IsNot Nothing AndAlso cache.DayDist.Count > 0 Then
                 Dim dtotal = cache.DayDist.Sum(Function(x) x.Item2)
-                For Each dd2 In cache.DayDist
-                    If dd2.Item1 = 재량목표 Then
-                        If dtotal > 0 Then r.재량일수지지율 = Math.Round(dd2.Item2 / dtotal * 100.0, 1)
+                For Each entry In cache.DayDist
+                    If entry.Item1 = 재량목표 Then
+                        If dtotal > 0 Then r.재량일수지지율 = Math.Round(entry.Item2 / dtotal * 100.0, 1)
                         Exit For
                     End If
                 Next
@@ -357,7 +357,7 @@ Namespace Modules.Haksa
             End If
             ' The built-in set is used only when no server date could be parsed.
             If gongList.Count = 0 Then
-                For Each gt In 내장공휴일(연도3)
+                For Each gt In 내장공휴일(연도숫자)
                     If gongSet.Add(gt.Item1) Then gongList.Add(gt)
                 Next
                 r.보정로그.Add("서버 기본공휴일을 못 받아 내장 최소 공휴일 " & gongList.Count & "건 사용")
@@ -374,12 +374,12 @@ Namespace Modules.Haksa
                                Dim cur As Integer = 0
                                For Each rr In rows
                                    Dim rd = ParseD(rr.Item1)
-                                   If rd.HasValue AndAlso rd.Value.Year >= 연도3 - 1 AndAlso rd.Value.Year <= 연도3 + 1 Then cur += rr.Item4
+                                   If rd.HasValue AndAlso rd.Value.Year >= 연도숫자 - 1 AndAlso rd.Value.Year <= 연도숫자 + 1 Then cur += rr.Item4
                                Next
                                Dim rank As Integer = 0
                                For Each rr In rows
                                    Dim rd = ParseD(rr.Item1)
-                                   If Not (rd.HasValue AndAlso rd.Value.Year >= 연도3 - 1 AndAlso rd.Value.Year <= 연도3 + 1) Then Continue For
+                                   If Not (rd.HasValue AndAlso rd.Value.Year >= 연도숫자 - 1 AndAlso rd.Value.Year <= 연도숫자 + 1) Then Continue For
                                    ' If altN is beyond the candidates in the window, the dates
                                    ' stay Nothing and 후보순위 stays 0. The fallback dates below then
                                    ' apply.
@@ -410,15 +410,15 @@ Namespace Modules.Haksa
             여름방 = pY.확정날짜 : 여름개 = pS.확정날짜 : 겨울방 = pW.확정날짜
             겨울개 = pK.확정날짜 : 종업 = pC.확정날짜 : 졸업 = pG.확정날짜
             '해당년도 통계가 없는 항목은 관행 날짜로(입학식·겨울개학식·졸업식은 앞 항목과 같은 날).
-            If 시업 = Nothing Then 시업 = 수업일보정(New Date(연도3, 3, 2), gongSet, True) : pSi.비고 = "통계 없음 — 관행 3/2"
+            If 시업 = Nothing Then 시업 = 수업일보정(New Date(연도숫자, 3, 2), gongSet, True) : pSi.비고 = "통계 없음 — 관행 3/2"
             ' A single-line If with ":" runs both statements only when the condition holds. Date
             ' Nothing is Date.MinValue.
             If 입학 = Nothing Then 입학 = 시업 : pIp.비고 = "통계 없음 — 시업식과 같은 날"
-            If 여름방 = Nothing Then 여름방 = 수업일보정(New Date(연도3, 7, 24), gongSet, False) : pY.비고 = "통계 없음 — 관행 7/24"
-            If 여름개 = Nothing Then 여름개 = 수업일보정(New Date(연도3, 8, 18), gongSet, True) : pS.비고 = "통계 없음 — 관행 8/18"
-            If 겨울방 = Nothing Then 겨울방 = 수업일보정(New Date(연도3, 12, 31), gongSet, False) : pW.비고 = "통계 없음 — 관행 12/31"
+            If 여름방 = Nothing Then 여름방 = 수업일보정(New Date(연도숫자, 7, 24), gongSet, False) : pY.비고 = "통계 없음 — 관행 7/24"
+            If 여름개 = Nothing Then 여름개 = 수업일보정(New Date(연도숫자, 8, 18), gongSet, True) : pS.비고 = "통계 없음 — 관행 8/18"
+            If 겨울방 = Nothing Then 겨울방 = 수업일보정(New Date(연도숫자, 12, 31), gongSet, False) : pW.비고 = "통계 없음 — 관행 12/31"
             If 겨울개 = Nothing Then 겨울개 = 겨울방 : pK.비고 = "통계 없음 — 겨울방학식과 같은 날"
-            If 종업 = Nothing Then 종업 = 수업일보정(New Date(연도3 + 1, 1, 12), gongSet, False) : pC.비고 = "통계 없음 — 관행 1/12"
+            If 종업 = Nothing Then 종업 = 수업일보정(New Date(연도숫자 + 1, 1, 12), gongSet, False) : pC.비고 = "통계 없음 — 관행 1/12"
             If 졸업 = Nothing Then 졸업 = 종업 : pG.비고 = "통계 없음 — 종업식과 같은 날"
             '선생님이 종업식 날짜를 고른 경우: 종업식을 수업일로 고정(졸업식이 같은 날이었으면 함께).
             Dim 종업고정 = (종업지정 <> Nothing)
@@ -437,7 +437,7 @@ Namespace Modules.Haksa
                                        '여름 순서 역전/겹침(개학식이 방학식보다 빠르거나 같으면) 3주 뒤로.
                                        If 여름개 <= 여름방 Then 여름개 = 수업일보정(여름방.AddDays(21), gongSet, True) : r.보정로그.Add("여름개학식이 방학식보다 빨라 " & 여름개.ToString("M/d") & "로 순서 보정")
                                        '겨울방학식이 여름개학식보다 빠르거나 같으면 12/31로(관행).
-                                       If 겨울방 <= 여름개 Then 겨울방 = 수업일보정(New Date(연도3, 12, 31), gongSet, False) : r.보정로그.Add("겨울방학식 순서 보정 → " & 겨울방.ToString("M/d"))
+                                       If 겨울방 <= 여름개 Then 겨울방 = 수업일보정(New Date(연도숫자, 12, 31), gongSet, False) : r.보정로그.Add("겨울방학식 순서 보정 → " & 겨울방.ToString("M/d"))
                                        ' Rules run in order: summer opening after summer break,
                                        ' winter break after summer opening, winter opening not
                                        ' before winter break, then closing day after winter
@@ -481,7 +481,7 @@ Namespace Modules.Haksa
             If 재량목표 > 0 Then
                 ' Bridge candidates come first. Three times the target are requested, because some
                 ' are dropped by the range checks below.
-                For Each dk In 징검다리후보목록(cache, 연도3, 재량목표 * 3)
+                For Each dk In 징검다리후보목록(cache, 연도숫자, 재량목표 * 3)
                     If 재량목록.Count >= 재량목표 Then Exit For
                     Dim dm As Date = dk.Item1
                     If gongSet.Contains(dm) Then Continue For
@@ -555,29 +555,29 @@ Namespace Modules.Haksa
                 If diff2 <> 0 Then
                     If 종업고정 Then
                         ' 종업식은 손대지 않고 여름개학식을 움직인다(여름방학식 뒤 14~45일 안에서).
-                        Dim old2 As Date = 여름개
+                        Dim old As Date = 여름개
                         ' Moving the summer opening earlier lengthens semester 2. It is accepted
                         ' only if it lands 14 to 45 calendar days after the summer break ceremony.
                         Dim 새 = 수업일이동(여름개, -diff2, gongSet)
                         If 새 <= 여름방.AddDays(13) OrElse 새 > 여름방.AddDays(45) Then
                             ' 그 범위를 못 지키면 부득이 종업식 쪽을 움직인다
-                            Dim old3 As Date = 종업
+                            Dim old종업 As Date = 종업
                             종업 = 수업일이동(종업, diff2, gongSet)
                             졸업 = 종업
-                            r.보정로그.Add("검산 " & (공 + 1) & "회: 여름방학 길이(2~45일)를 지키느라 부득이 종업식 " & old3.ToString("M/d") & "→" & 종업.ToString("M/d") & "로 보정")
+                            r.보정로그.Add("검산 " & (공 + 1) & "회: 여름방학 길이(2~45일)를 지키느라 부득이 종업식 " & old종업.ToString("M/d") & "→" & 종업.ToString("M/d") & "로 보정")
                         Else
                             여름개 = 새
-                            r.보정로그.Add("검산 " & (공 + 1) & "회: 2학기 " & 결과.이학기 & "→" & tS2 & "일 — 종업식 고정, 여름개학식 " & old2.ToString("M/d") & "→" & 여름개.ToString("M/d"))
+                            r.보정로그.Add("검산 " & (공 + 1) & "회: 2학기 " & 결과.이학기 & "→" & tS2 & "일 — 종업식 고정, 여름개학식 " & old.ToString("M/d") & "→" & 여름개.ToString("M/d"))
                         End If
                     Else
-                        Dim old2 As Date = 종업
+                        Dim old As Date = 종업
                         ' When winter break and winter opening already sit on the closing day,
                         ' they move with it, so the all-same-day layout is preserved.
                         Dim 겨울방과같이이동 = (겨울방 = 종업 AndAlso 겨울개 = 종업)
                         종업 = 수업일이동(종업, diff2, gongSet)
                         졸업 = 종업
                         If 겨울방과같이이동 Then 겨울방 = 종업 : 겨울개 = 종업
-                        r.보정로그.Add("검산 " & (공 + 1) & "회: 2학기 " & 결과.이학기 & "→" & tS2 & "일 — 종업식 " & old2.ToString("M/d") & "→" & 종업.ToString("M/d") & If(겨울방과같이이동, "(겨울방학식도 함께)", ""))
+                        r.보정로그.Add("검산 " & (공 + 1) & "회: 2학기 " & 결과.이학기 & "→" & tS2 & "일 — 종업식 " & old.ToString("M/d") & "→" & 종업.ToString("M/d") & If(겨울방과같이이동, "(겨울방학식도 함께)", ""))
                     End If
                 End If
                 공 += 1
@@ -766,15 +766,15 @@ Namespace Modules.Haksa
                           Dim m As Integer = 0
                           Dim v As Integer
                           If hist.TryGetValue(x.Date, v) Then m = v
-                          Dim b2 As Date = x.AddDays(-1)
-                          While isGong(b2)
-                              If hist.TryGetValue(b2.Date, v) AndAlso v > m Then m = v
-                              b2 = b2.AddDays(-1)
+                          Dim before As Date = x.AddDays(-1)
+                          While isGong(before)
+                              If hist.TryGetValue(before.Date, v) AndAlso v > m Then m = v
+                              before = before.AddDays(-1)
                           End While
-                          Dim f2 As Date = x.AddDays(1)
-                          While isGong(f2)
-                              If hist.TryGetValue(f2.Date, v) AndAlso v > m Then m = v
-                              f2 = f2.AddDays(1)
+                          Dim after As Date = x.AddDays(1)
+                          While isGong(after)
+                              If hist.TryGetValue(after.Date, v) AndAlso v > m Then m = v
+                              after = after.AddDays(1)
                           End While
                           Return m
                       End Function

@@ -299,22 +299,22 @@ Partial Public Class ImportVb6DataService
                         sumDbAll += t.Item3  ' DB 편성시수 합계
                     Next
                     For r As Integer = 0 To sv.RowCount - 1
-                        Dim nm0 = SafeGet(sv, r, 1)
-                        If String.IsNullOrWhiteSpace(nm0) Then Continue For
+                        Dim subjName = SafeGet(sv, r, 1)
+                        If String.IsNullOrWhiteSpace(subjName) Then Continue For
                         ' Header and total rows are recognised by substring. Any subject name
                         ' containing 교과, 합계 or 총 is skipped as well.
-                        If nm0.Contains("교과") OrElse nm0.Contains("합계") OrElse nm0.Contains("총") Then Continue For
+                        If subjName.Contains("교과") OrElse subjName.Contains("합계") OrElse subjName.Contains("총") Then Continue For
                         Dim per = If(r < half, "1학기", "2학기")
-                        Dim b0 As Integer = 0 : Integer.TryParse(SafeGet(sv, r, 2), b0)
-                        Dim z0 As Integer = 0 : Integer.TryParse(SafeGet(sv, r, 3), z0)
-                        Dim e0 As Integer = 0 : Integer.TryParse(SafeGet(sv, r, 4), e0)
+                        Dim basis As Integer = 0 : Integer.TryParse(SafeGet(sv, r, 2), basis)
+                        Dim delta As Integer = 0 : Integer.TryParse(SafeGet(sv, r, 3), delta)
+                        Dim planned As Integer = 0 : Integer.TryParse(SafeGet(sv, r, 4), planned)
                         ' A zero or unparsable 편성 cell is replaced by 기준+증감. For example, 34 and
                         ' -2 give 32.
-                        If e0 = 0 Then e0 = b0 + z0  ' 편성시수 컬럼 비면 기준+증감으로 계산
+                        If planned = 0 Then planned = basis + delta  ' 편성시수 컬럼 비면 기준+증감으로 계산
                         rowsF += 1
-                        sumF += e0
-                        Dim k As String = per & "|" & nm0.Trim()
-                        If dbM.ContainsKey(k) AndAlso dbM(k).Item3 = e0 Then ok += 1 Else bad += 1 : sb.AppendLine("  ✗ 시수 " & k & " | 파일 " & e0 & " | DB " & If(dbM.ContainsKey(k), CStr(dbM(k).Item3), "없음"))
+                        sumF += planned
+                        Dim k As String = per & "|" & subjName.Trim()
+                        If dbM.ContainsKey(k) AndAlso dbM(k).Item3 = planned Then ok += 1 Else bad += 1 : sb.AppendLine("  ✗ 시수 " & k & " | 파일 " & planned & " | DB " & If(dbM.ContainsKey(k), CStr(dbM(k).Item3), "없음"))
                     Next
                     sb.AppendLine("── 시수(종합시수표2 세로형): 파일 " & rowsF & "건 중 일치 " & ok & " · 편성시수 합계 파일 " & sumF & " vs DB " & sumDbAll & " ──")
                     ' sumDbAll covers every DB row of both terms, including subjects absent from
@@ -434,26 +434,26 @@ Partial Public Class ImportVb6DataService
                             Dim pairs As New Dictionary(Of String, String())    ' 날짜|교시 → (과목|단원|차시)
                             For rF As Integer = 0 To svF.RowCount - 1
                                 If Not System.Text.RegularExpressions.Regex.IsMatch(SafeGet(svF, rF, 1).Trim(), "^\d{4}\.\d{1,2}\.\d{1,2}$") Then Continue For
-                                Dim f1 As Integer = 0, t1 As Integer = 0
-                                Integer.TryParse(SafeGet(svF, rF, 4).Trim(), f1) : Integer.TryParse(SafeGet(svF, rF, 5).Trim(), t1)
+                                Dim fromPeriod As Integer = 0, toPeriod As Integer = 0
+                                Integer.TryParse(SafeGet(svF, rF, 4).Trim(), fromPeriod) : Integer.TryParse(SafeGet(svF, rF, 5).Trim(), toPeriod)
                                 ' Rows with no start period are skipped. An end before the start
                                 ' is treated as a single period.
-                                If f1 < 1 Then Continue For
-                                If t1 < f1 Then t1 = f1
+                                If fromPeriod < 1 Then Continue For
+                                If toPeriod < fromPeriod Then toPeriod = fromPeriod
                                 ' The subject comes from column 29 via FixedShortToFull, falling
                                 ' back to GetSubjectName of column 6.
-                                Dim sb2 As String = FixedShortToFull(SafeGet(svF, rF, 29).Trim())
-                                If sb2 = "" Then sb2 = GetSubjectName(SafeGet(svF, rF, 6).Trim())
+                                Dim subj As String = FixedShortToFull(SafeGet(svF, rF, 29).Trim())
+                                If subj = "" Then subj = GetSubjectName(SafeGet(svF, rF, 6).Trim())
                                 Dim un = SafeGet(svF, rF, 22).Trim()
                                 Dim cha = SafeGet(svF, rF, 27).Trim()
                                 ' The range is capped at 8. For example, periods 4–6 expand to
                                 ' date|4, date|5 and date|6.
-                                For qi As Integer = f1 To Math.Min(t1, 8)
+                                For qi As Integer = fromPeriod To Math.Min(toPeriod, 8)
                                     filesP += 1
                                     ' A later row with the same date|period overwrites an earlier
                                     ' one. filesP counts every expansion, while pairs.Count counts
                                     ' unique keys.
-                                    pairs(FormatDate(SafeGet(svF, rF, 1).Trim()) & "|" & qi) = New String() {sb2, un, cha}
+                                    pairs(FormatDate(SafeGet(svF, rF, 1).Trim()) & "|" & qi) = New String() {subj, un, cha}
                                 Next
                             Next
                             Dim dbFX As Integer = 0, mp As Integer = 0
@@ -465,11 +465,11 @@ Partial Public Class ImportVb6DataService
                                     Using rd = cmdP.ExecuteReader()
                                         While rd.Read()
                                             dbFX += 1
-                                            Dim k0 As String = CStr(rd(0)) & "|" & CStr(rd(1))
-                                            Dim w0 As String() = Nothing
-                                            If pairs.TryGetValue(k0, w0) AndAlso (w0(0) <> CStr(rd(2)) OrElse w0(1) <> CStr(rd(3))) OrElse (Not w0 Is Nothing AndAlso w0(2) <> CStr(rd(4))) Then
+                                            Dim key As String = CStr(rd(0)) & "|" & CStr(rd(1))
+                                            Dim fileRow As String() = Nothing
+                                            If pairs.TryGetValue(key, fileRow) AndAlso (fileRow(0) <> CStr(rd(2)) OrElse fileRow(1) <> CStr(rd(3))) OrElse (Not fileRow Is Nothing AndAlso fileRow(2) <> CStr(rd(4))) Then
                                                 mp += 1
-                                                If mp <= 5 Then sb.AppendLine("  ✗ 고정 " & k0 & " | 파일 [" & String.Join("|", w0) & "] | DB [" & CStr(rd(2)) & "|" & CStr(rd(3)) & "|" & CStr(rd(4)) & "]")
+                                                If mp <= 5 Then sb.AppendLine("  ✗ 고정 " & key & " | 파일 [" & String.Join("|", fileRow) & "] | DB [" & CStr(rd(2)) & "|" & CStr(rd(3)) & "|" & CStr(rd(4)) & "]")
                                             End If
                                         End While
                                     End Using
@@ -490,15 +490,15 @@ Partial Public Class ImportVb6DataService
                             ' The DB side of the grid layout compares 과목코드, not 과목명.
                             For Each dr As DataRow In dbF.Rows : dmf(CStr(dr("요일")) & "|" & CStr(dr("교시"))) = CStr(dr("과목코드")).Trim() : Next
                             Dim filesF As Integer = 0, mf As Integer = 0
-                            For qi2 As Integer = 1 To 8
+                            For qi As Integer = 1 To 8
                                 For di As Integer = 0 To 4
-                                    Dim fv = SafeGet(svF, qi2 - 1 + xOff, di + yOff).Trim()
+                                    Dim fv = SafeGet(svF, qi - 1 + xOff, di + yOff).Trim()
                                     If fv = "" Then Continue For
                                     filesF += 1
-                                    Dim dv As String = If(dmf.ContainsKey(DayNames(di) & "|" & qi2), dmf(DayNames(di) & "|" & qi2), "")
+                                    Dim dv As String = If(dmf.ContainsKey(DayNames(di) & "|" & qi), dmf(DayNames(di) & "|" & qi), "")
                                     If dv <> fv Then
                                         mf += 1
-                                        If mf <= 5 Then sb.AppendLine("  ✗ 고정시간 " & banNo & "반 " & hakStr & " " & DayNames(di) & "|" & qi2 & " | 파일 [" & fv & "] | DB [" & dv & "]")
+                                        If mf <= 5 Then sb.AppendLine("  ✗ 고정시간 " & banNo & "반 " & hakStr & " " & DayNames(di) & "|" & qi & " | 파일 [" & fv & "] | DB [" & dv & "]")
                                     End If
                                 Next
                             Next

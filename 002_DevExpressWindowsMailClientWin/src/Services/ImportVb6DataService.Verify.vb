@@ -59,14 +59,14 @@ Partial Public Class ImportVb6DataService
                 If fileRows <> dbHaksa.Rows.Count Then sb.AppendLine($"  ⚠ 건수 다름: 파일 {fileRows} vs DB {dbHaksa.Rows.Count}")
 
                 '-- 학사일정 상단 월별 수업일수/휴일수 셀 출력 --
-                For r1 As Integer = 0 To sv.RowCount - 2
-                    For c1 As Integer = 3 To Math.Min(6, sv.ColumnCount - 1)
-                        Dim s1 = SafeGet(sv, r1, c1).Replace(" ", "")
+                For r As Integer = 0 To sv.RowCount - 2
+                    For c As Integer = 3 To Math.Min(6, sv.ColumnCount - 1)
+                        Dim label = SafeGet(sv, r, c).Replace(" ", "")
                         ' Spaces are removed first, so labels with internal spaces still match.
-                        If s1.EndsWith("수업일수") OrElse s1.StartsWith("휴일수(") OrElse s1.EndsWith("휴일수") Then
-                            Dim v1 = SafeGet(sv, r1 + 1, c1).Trim()
-                            If v1 <> "" AndAlso IsNumeric(v1) Then
-                                sb.AppendLine($"  · 파일 요약 {s1} = {v1}")
+                        If label.EndsWith("수업일수") OrElse label.StartsWith("휴일수(") OrElse label.EndsWith("휴일수") Then
+                            Dim num = SafeGet(sv, r + 1, c).Trim()
+                            If num <> "" AndAlso IsNumeric(num) Then
+                                sb.AppendLine($"  · 파일 요약 {label} = {num}")
                             End If
                         End If
                     Next
@@ -101,7 +101,7 @@ Partial Public Class ImportVb6DataService
                     If dbMap.ContainsKey(dt.Trim()) AndAlso dbMap(dt.Trim()) = nm.Trim() Then okCnt += 1 Else bad += 1 : diffList.Add(dt & " " & nm & " | DB=" & If(dbMap.ContainsKey(dt.Trim()), dbMap(dt.Trim()), "없음"))
                 Next
                 sb.AppendLine($"── 공휴일: 파일 {fileCnt}건 중 일치 {okCnt} / DB {dbH.Rows.Count}건 ──")
-                For Each d2 As String In diffList : sb.AppendLine("  ✗ " & d2) : Next
+                For Each diff As String In diffList : sb.AppendLine("  ✗ " & diff) : Next
             Else
                 sb.AppendLine("── 공휴일: 원본 파일 없음(스킵) ──")
             End If

@@ -205,12 +205,12 @@ Namespace Services
                         sb.AppendLine("  " & kv.Key & " = " & kv.Value & "칸")
                     Next
                     sb.AppendLine("표본:")
-                    For Each s2 In bgSamples
-                        sb.AppendLine("  " & s2)
+                    For Each sample In bgSamples
+                        sb.AppendLine("  " & sample)
                     Next
                     sb.AppendLine("버튼셀 표본:")
-                    For Each s2 In btnSamples
-                        sb.AppendLine("  " & s2)
+                    For Each sample In btnSamples
+                        sb.AppendLine("  " & sample)
                     Next
                 Next
                 End Using

@@ -28,8 +28,8 @@ Partial Public Class ImportVb6DataService
         totalSteps = 0
 
         ' 전체 단계 수 계산
-        For Each cat2 In categories
-            Select Case cat2
+        For Each category In categories
+            Select Case category
                 Case "학사일정" : totalSteps += 6
                 Case "학교행사" : totalSteps += 1
                 Case "학년행사" : totalSteps += 6
@@ -137,28 +137,28 @@ Partial Public Class ImportVb6DataService
                 dt.Columns.Add("요일", GetType(String))
                 dt.Columns.Add("비고", GetType(String))
 
-                Dim col0 As Integer = 3 ' D열 = 항목명
-                Dim col1 As Integer = 1 ' B열 = 날짜
-                Dim col2 As Integer = 2 ' C열 = 요일
+                Dim colName As Integer = 3 ' D열 = 항목명
+                Dim colDate As Integer = 1 ' B열 = 날짜
+                Dim colDay As Integer = 2 ' C열 = 요일
                 Dim startLine As Integer = 0
 
                 ' These defaults hold unless the detection changes the header row or the columns.
                 ' Remarks are cleared later when the item-name column turns out to be column 1.
-                DetectHaksaColumns(sv, startLine, col0, col1, col2)
+                DetectHaksaColumns(sv, startLine, colName, colDate, colDay)
 
                 Dim count = 0
                 ' Reads at most 11 rows below the header row, clipped to the
                 ' sheet. For example, with startLine 0 and RowCount 30 this reads rows 1 to 11;
                 ' with RowCount 5 it reads rows 1 to 4.
                 For r = startLine + 1 To Math.Min(startLine + 11, sv.RowCount - 1)
-                    Dim check = SafeGet(sv, r, col0)
+                    Dim check = SafeGet(sv, r, colName)
                     ' A blank or "0" item name marks an unused slot in the old calendar.
                     If String.IsNullOrWhiteSpace(check) OrElse check.Trim() = "0" Then Continue For
 
-                    Dim d = FormatDate(SafeGet(sv, r, col1))
-                    Dim w = SafeGet(sv, r, col2)
+                    Dim d = FormatDate(SafeGet(sv, r, colDate))
+                    Dim w = SafeGet(sv, r, colDay)
                     Dim bigo = SafeGet(sv, r, 4)
-                    If col0 = 1 Then bigo = ""
+                    If colName = 1 Then bigo = ""
 
                     Dim gigan = ""
                     ' "1학기" is tested first, so an item naming both terms gets the first term. An

@@ -129,25 +129,25 @@ Namespace Modules.Output
                 If EduApiClient.UseServerApi() Then
                     ' ── 전담 배정 ──
                     Try
-                        Dim sv2 = EduApiClient.TukTeacherLoad(gCity, gSchool, yr)
-                        If sv2 IsNot Nothing Then
-                            For Each r In sv2
+                        Dim teachers = EduApiClient.TukTeacherLoad(gCity, gSchool, yr)
+                        If teachers IsNot Nothing Then
+                            For Each r In teachers
                                 Dim t_id As String = If(r("id"), "").Trim()
                                 Dim 과목 As String = If(r("name"), "").Trim()
                                 If t_id = "" Then Continue For
-                                Dim sv3 = EduApiClient.TukPlanLoad(gCity, gSchool, yr, hk, t_id)
-                                If sv3 Is Nothing Then Continue For
-                                For Each e In sv3
-                                    Dim r0 As String = If(e("room"), "")
+                                Dim plans = EduApiClient.TukPlanLoad(gCity, gSchool, yr, hk, t_id)
+                                If plans Is Nothing Then Continue For
+                                For Each e In plans
+                                    Dim room As String = If(e("room"), "")
                                     ' Plan entries with no room or "." are skipped and never
                                     ' counted.
-                                    If r0 = "" OrElse r0 = "." Then Continue For
+                                    If room = "" OrElse room = "." Then Continue For
                                     Dim g = (If(e("grade"), "")).Replace("학년", "")
                                     Dim cl = (If(e("cls"), "")).Replace("반", "")
                                     ' The "학년" and "반" suffixes are stripped, so "3학년" and "2반"
                                     ' give "3-2".
                                     Dim 글 = If(상세, g & "-" & cl & " [" & e("subject") & "," & 과목 & "]", g & "-" & cl)
-                                    If TryAssign(CInt(Val(If(e("day"), "0"))), CInt(Val(If(e("time"), "0"))), r0, 글, True) Then p.자동건 += 1
+                                    If TryAssign(CInt(Val(If(e("day"), "0"))), CInt(Val(If(e("time"), "0"))), room, 글, True) Then p.자동건 += 1
                                 Next
                             Next
                         End If
@@ -156,9 +156,9 @@ Namespace Modules.Output
                     End Try
                     ' ── 직접 배정 ──
                     Try
-                        Dim sv6 = EduApiClient.TukTotalLoad(gCity, gSchool, hk)
-                        If sv6 IsNot Nothing Then
-                            For Each r In sv6
+                        Dim assignments = EduApiClient.TukTotalLoad(gCity, gSchool, hk)
+                        If assignments IsNot Nothing Then
+                            For Each r In assignments
                                 If TryAssign(CInt(Val(If(r("day"), "0"))), CInt(Val(If(r("time"), "0"))), If(r("room"), ""), If(r("subject"), ""), False) Then
                                     p.직접건 += 1
                                 End If

@@ -76,8 +76,8 @@ Namespace Modules.Hangsa
                     End Try
                 End If
             End If
-            Dim s2 = t.Replace("."c, "-"c).Replace("/"c, "-"c).Trim("-"c)
-            If Date.TryParse(s2, d) Then
+            Dim dashed = t.Replace("."c, "-"c).Replace("/"c, "-"c).Trim("-"c)
+            If Date.TryParse(dashed, d) Then
                 d = d.Date
                 Return True
             End If
@@ -444,11 +444,11 @@ Namespace Modules.Hangsa
                         Dim rd As Date
                         If Not 날짜읽기(칸(r, "날짜"), rd) Then Continue For
                         If 칸(r, "적용과목").Trim = "행사일" Then Continue For
-                        Dim s1 As Integer = 교시읽기(칸(r, "시작시간")), 끝 As Integer = 교시읽기(칸(r, "종료시간"))
+                        Dim 시작 As Integer = 교시읽기(칸(r, "시작시간")), 끝 As Integer = 교시읽기(칸(r, "종료시간"))
                         Dim 붙임 = 칸(r, "행사명")
                         Dim 주제 = 칸(r, "학습주제")
                         If 주제 <> "" Then 붙임 = 붙임 & " · " & 주제
-                        For Each 때 In 검사(종류.학년행사, rd, s1, 끝, 학년, 0)
+                        For Each 때 In 검사(종류.학년행사, rd, 시작, 끝, 학년, 0)
                             out.Add(New 점검행 With {.학년 = 학년, .내자료 = "학년행사", .내이름 = 붙임, .내과목 = 칸(r, "적용과목"), .내주제 = 주제, .걸림 = 때})
                         Next
                     Next
@@ -464,8 +464,8 @@ Namespace Modules.Hangsa
                         If 그학년 <> 학년 Then Continue For
                         Dim rd As Date
                         If Not 날짜읽기(칸(r, "날짜"), rd) Then Continue For
-                        Dim 그반 = 숫자(칸(r, "대상반")), s1 As Integer = 교시읽기(칸(r, "시작시간")), 끝 As Integer = 교시읽기(칸(r, "종료시간"))
-                        For Each 때 In 검사(종류.비교과, rd, s1, 끝, 그학년, 그반)
+                        Dim 그반 = 숫자(칸(r, "대상반")), 시작 As Integer = 교시읽기(칸(r, "시작시간")), 끝 As Integer = 교시읽기(칸(r, "종료시간"))
+                        For Each 때 In 검사(종류.비교과, rd, 시작, 끝, 그학년, 그반)
                             out.Add(New 점검행 With {.학년 = 학년, .내자료 = "비교과행사", .내이름 = 칸(r, "행사명"), .내과목 = 칸(r, "적용과목"), .내주제 = 칸(r, "학습주제"), .걸림 = 때})
                         Next
                     Next
@@ -485,8 +485,8 @@ Namespace Modules.Hangsa
                     Dim rd As Date
                     If Not 날짜읽기(칸(r, "날짜"), rd) Then Continue For
                     If 칸(r, "적용과목").Trim = "행사일" Then Continue For   ' 행사일은 표식 — 겹침 대상이 아니다.
-                    Dim s1 = 교시읽기(칸(r, "시작시간")), 끝 = 교시읽기(칸(r, "종료시간"))
-                    Dim 정체 = rd.ToString("yyyy-MM-dd") & "|" & s1 & "|" & 끝 & "|" & 칸(r, "행사명").Trim
+                    Dim 시작 = 교시읽기(칸(r, "시작시간")), 끝 = 교시읽기(칸(r, "종료시간"))
+                    Dim 정체 = rd.ToString("yyyy-MM-dd") & "|" & 시작 & "|" & 끝 & "|" & 칸(r, "행사명").Trim
                     ' 이 행사가 적용되는 첫 학년(1~6)을 찾는다.
                     Dim 주는학년 As Integer = 0
                     Dim 학 = 1
@@ -498,7 +498,7 @@ Namespace Modules.Hangsa
                         학 += 1
                     Loop
                     If 주는학년 = 0 Then Continue For   ' 어느 학년에도 적용되지 않는다
-                    For Each 때 In 검사(종류.학교행사, rd, s1, 끝, 주는학년, 0, 정체)
+                    For Each 때 In 검사(종류.학교행사, rd, 시작, 끝, 주는학년, 0, 정체)
                         ' 행사일 때문에 수업이 없는 날로 걸린 것은 뺀다.
                         If 때.갈래 = "수업없는날" AndAlso 때.사유.StartsWith("행사일") Then Continue For
                         out.Add(New 점검행 With {.학년 = 주는학년, .내자료 = "학교행사", .내이름 = 칸(r, "행사명"), .내과목 = 칸(r, "적용과목"), .내주제 = 칸(r, "학습주제"), .걸림 = 때})

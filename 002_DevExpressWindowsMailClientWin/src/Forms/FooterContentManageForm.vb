@@ -201,7 +201,7 @@ Namespace Forms
                 Dim contentWpx As Integer = CInt(.Columns(1).Width) - 14
                 If contentWpx < 60 Then contentWpx = 400
                 '측정 폰트 = 그리드 본문 DefaultStyle.Font
-                Dim gridFont As Font = CType(.DefaultStyle.Font, Font)
+                Dim gridFont As Font = .DefaultStyle.Font
                 If gridFont Is Nothing Then gridFont = New Font("맑은 고딕", 10.0F)
                 For r As Integer = 0 To .RowCount - 1
                     ' The order number is always the row index + 1, rewritten on every pass.

@@ -307,7 +307,7 @@ Partial Public Class OutputHubForm
                 Dim 옛창 = TryCast(pnlPreview.Controls(자리검사), OutputPreviewForm)
                 If 옛창 IsNot Nothing Then
                     pnlPreview.Controls.RemoveAt(자리검사)
-                    Try : CType(옛창, System.ComponentModel.Component).Dispose() : Catch : End Try
+                    Try : 옛창.Dispose() : Catch : End Try
                 End If
             Next
             ' 준비 막대를 띄우고, 만들어진 미리보기를 이 틀 안에 담게 합니다.

@@ -350,7 +350,7 @@ Partial Public Class OutputHubForm
             Return ""
         Finally
             Try
-                If 시 IsNot Nothing Then CType(시, IDisposable).Dispose()
+                If 시 IsNot Nothing Then 시.Dispose()
             Catch
             End Try
         End Try

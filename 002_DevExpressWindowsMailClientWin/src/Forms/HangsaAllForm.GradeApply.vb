@@ -45,14 +45,14 @@ Namespace Forms
                 MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                     If rAll <> DialogResult.Yes Then Return
 
-                    Dim result2 As New List(Of String)
+                    Dim messages As New List(Of String)
                     For g As Integer = 1 To 6
                         Dim oneMsg As String = DevExpress.WindowsMailClient.Win.Modules.학교행사학년적용.물어서적용(g, True)
                         ' Grades that return an empty message are left out of the summary.
-                        If oneMsg <> "" Then result2.Add(oneMsg)
+                        If oneMsg <> "" Then messages.Add(oneMsg)
                     Next
                     EduMsg.Show(
-                If(result2.Count = 0, "넣은 학년행사가 없습니다.", String.Join(vbCrLf, result2)),
+                If(messages.Count = 0, "넣은 학년행사가 없습니다.", String.Join(vbCrLf, messages)),
                 "전담 학년행사 적용 완료",
                 MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return

@@ -103,10 +103,10 @@ Partial Public Class EduCurriculumEditForm
             End If
 
             Dim areaText As String = AreaNames(AreaList.SelectedIndex)
-            Dim text2 As String = RelatedAreaService.MapDictAreaToSchoolItem(areaText, AppSettings.gRelatedAreasWithCode)
+            Dim schoolItem As String = RelatedAreaService.MapDictAreaToSchoolItem(areaText, AppSettings.gRelatedAreasWithCode)
 
             Try
-                Dim flag As Boolean = False
+                Dim placed As Boolean = False
                 Dim emptyCol As Integer = -1
 
                 ' Columns are tried in ColumnIndexes order, and indexes beyond the sheet's column
@@ -114,26 +114,26 @@ Partial Public Class EduCurriculumEditForm
                 For Each num As Integer In Context.Context.ColumnIndexes
                     If (num >= Context.Context.Sheet.ColumnCount) Then Continue For
 
-                    Dim text3 As String = Context.Context.Owner.SafeGet(Context.Context.Sheet, Context.Context.RowIndex, num).Trim()
-                    If text3 = "" Then
+                    Dim cellText As String = Context.Context.Owner.SafeGet(Context.Context.Sheet, Context.Context.RowIndex, num).Trim()
+                    If cellText = "" Then
                         If emptyCol < 0 Then emptyCol = num
                         Continue For
                     End If
 
-                    If text3 = text2 Then
-                        flag = True
+                    If cellText = schoolItem Then
+                        placed = True
                         Exit For
                     End If
                 Next
 
-                If Not flag AndAlso emptyCol >= 0 Then
-                    Context.Context.Sheet.Cells(Context.Context.RowIndex, emptyCol).Value = text2
-                    flag = True
+                If Not placed AndAlso emptyCol >= 0 Then
+                    Context.Context.Sheet.Cells(Context.Context.RowIndex, emptyCol).Value = schoolItem
+                    placed = True
                 End If
 
                 ' No empty cell and no match: the user is told the cells are full, and the method
                 ' returns before marking the form dirty or closing the dialog.
-                If Not flag Then
+                If Not placed Then
                     EduMsg.Show("관련영역 3칸이 이미 차 있습니다.", "관련영역 추천", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Return
                 End If
@@ -377,23 +377,23 @@ Partial Public Class EduCurriculumEditForm
         ''' checked rows with weights 3 and -2 give "2개 영역 (5차시) 조정".
         ''' </summary>
         Friend Sub UpdateSummary()
-            Dim num As Integer = 0
-            Dim num2 As Integer = 0
-            Dim num3 As Integer = Grid.Rows.Count - 1
+            Dim areaCount As Integer = 0
+            Dim lessonCount As Integer = 0
+            Dim lastRow As Integer = Grid.Rows.Count - 1
 
-            For i As Integer = 0 To num3
+            For i As Integer = 0 To lastRow
                 ' A null chk value counts as unchecked.
                 If Not CBool(If(Grid.Rows(i).Cells("chk").Value, False)) Then Continue For
 
-                num += 1
+                areaCount += 1
                 ' A checked row with no matching weight still counts as an area but adds 0
                 ' lessons.
                 If i < Weights.Values2.Count Then
-                    num2 += Math.Abs(Weights.Values2(i))
+                    lessonCount += Math.Abs(Weights.Values2(i))
                 End If
             Next
 
-            SummaryLabel.Text = num & "개 영역 (" & num2 & "차시) 조정"
+            SummaryLabel.Text = areaCount & "개 영역 (" & lessonCount & "차시) 조정"
         End Sub
 
         ''' <summary>
@@ -628,34 +628,34 @@ Partial Public Class EduCurriculumEditForm
                 Return
             End If
 
-            Dim num As Integer = 0
+            Dim totalMinutes As Integer = 0
 
             ' The first pass only adds up the minutes for the header, and the second pass writes
             ' the items. Non-numeric min values count as 0 in both.
-            For Each value2 As JsonElement In value.EnumerateArray()
-                Dim value3 As New JsonElement()
-                If value2.TryGetProperty("min", value3) AndAlso value3.ValueKind = JsonValueKind.Number Then
-                    num += value3.GetInt32()
+            For Each item As JsonElement In value.EnumerateArray()
+                Dim minValue As New JsonElement()
+                If item.TryGetProperty("min", minValue) AndAlso minValue.ValueKind = JsonValueKind.Number Then
+                    totalMinutes += minValue.GetInt32()
                 End If
             Next
 
             Builder.Text.AppendLine()
-            Builder.Text.AppendLine("【" & title & If(num > 0, "  " & num & "분", "") & "】")
+            Builder.Text.AppendLine("【" & title & If(totalMinutes > 0, "  " & totalMinutes & "분", "") & "】")
 
-            For Each value4 As JsonElement In value.EnumerateArray()
-                Dim value5 As New JsonElement()
-                Dim value6 As New JsonElement()
-                Dim value7 As New JsonElement()
-                Dim heading As String = If(value4.TryGetProperty("t", value5), value5.GetString(), "")
-                Dim text2 As String = If(value4.TryGetProperty("body", value6), value6.GetString(), "")
-                Dim num2 As Integer = If(value4.TryGetProperty("min", value7) AndAlso value7.ValueKind = JsonValueKind.Number, value7.GetInt32(), 0)
-                Builder.Text.AppendLine("  ▸ " & heading & If(num2 > 0, " (" & num2 & "분)", ""))
+            For Each item As JsonElement In value.EnumerateArray()
+                Dim headingValue As New JsonElement()
+                Dim bodyValue As New JsonElement()
+                Dim minValue As New JsonElement()
+                Dim heading As String = If(item.TryGetProperty("t", headingValue), headingValue.GetString(), "")
+                Dim bodyText As String = If(item.TryGetProperty("body", bodyValue), bodyValue.GetString(), "")
+                Dim itemMinutes As Integer = If(item.TryGetProperty("min", minValue) AndAlso minValue.ValueKind = JsonValueKind.Number, minValue.GetInt32(), 0)
+                Builder.Text.AppendLine("  ▸ " & heading & If(itemMinutes > 0, " (" & itemMinutes & "분)", ""))
 
                 ' The body is split on LF only; Trim removes any leftover CR, and blank lines are
                 ' dropped.
-                For Each text3 As String In (If(text2, "")).Split(New String() {vbLf}, StringSplitOptions.None)
-                    If text3.Trim() <> "" Then
-                        Builder.Text.AppendLine("      " & text3.Trim())
+                For Each bodyLine As String In (If(bodyText, "")).Split(New String() {vbLf}, StringSplitOptions.None)
+                    If bodyLine.Trim() <> "" Then
+                        Builder.Text.AppendLine("      " & bodyLine.Trim())
                     End If
                 Next
             Next

@@ -254,7 +254,7 @@ Namespace Forms
             Dim adjPool As New List(Of String)       ' 영역명
             Dim adjStd As New List(Of Integer)       ' 영역칸 기준 시수
             Dim adjCur As New List(Of Integer)       ' 현재 KAN 배정 시수
-            Dim Values2 As New List(Of Integer)      ' 갭 = current - standard
+            Dim adjGap As New List(Of Integer)      ' 갭 = current - standard
             Dim adjSameCount As Integer = 0          ' 기준과 같은 칸(목록 밖)
             Dim adjDefBase As String = RelatedAreaService.StripBuho(If(defaultArea, "")).Trim()
             Dim adjStartIdx As Integer = -1          ' 열려 있던 영역 = 첫 화면 지점
@@ -275,7 +275,7 @@ Namespace Forms
                     If adjTitle = adjDefBase Then adjStartIdx = adjPool.Count  ' 열려 있던 영역 = 첫 화면 지점
                     adjPool.Add(adjTitle)   ' 어긋난 칸 전부.
                     adjStd.Add(adjS) : adjCur.Add(adjC)
-                    Values2.Add(adjC - adjS)
+                    adjGap.Add(adjC - adjS)
                 End If
             Next
             ' Every row was skipped or already at standard, so report how many matched and return
@@ -374,7 +374,7 @@ Namespace Forms
                 cTodo.DefaultCellStyle.Font = New Font("맑은 고딕", 10.0F, FontStyle.Bold)
                 Grid.Columns.AddRange(New DataGridViewColumn() {cChk, cArea, cStd, cCur, cDiff, cTodo})
                 For ci As Integer = 0 To adjPool.Count - 1
-                    Dim cGap As Integer = Values2(ci)   ' 편성 - 기준 — 할 일 = 기준까지 맞출 양
+                    Dim cGap As Integer = adjGap(ci)   ' 편성 - 기준 — 할 일 = 기준까지 맞출 양
                     ' The gap is 편성 minus 기준. 기준 34 with 편성 30 gives -4, shown as "-4" and "추가 4".
                     ' 편성 36 gives "+2" and "제거 2".
                     Dim cTodoTxt As String = If(cGap > 0, "제거 " & cGap, "추가 " & Math.Abs(cGap))

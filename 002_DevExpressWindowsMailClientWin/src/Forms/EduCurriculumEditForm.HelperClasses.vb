@@ -161,11 +161,11 @@ Namespace Forms
 
             Public Owner As EduCurriculumEditForm
 
-            Public Sub New(ByVal arg0 As SubjectTabLayout)
-                If arg0 IsNot Nothing Then
-                    Me.TabPanel = arg0.TabPanel
-                    Me.HiddenControls = arg0.HiddenControls
-                    Me.MenuButton = arg0.MenuButton
+            Public Sub New(ByVal other As SubjectTabLayout)
+                If other IsNot Nothing Then
+                    Me.TabPanel = other.TabPanel
+                    Me.HiddenControls = other.HiddenControls
+                    Me.MenuButton = other.MenuButton
                 End If
             End Sub
 
@@ -199,7 +199,7 @@ Namespace Forms
                 Me.HiddenControls.Add(b)
             End Sub
 
-            Friend Sub OnMenuButtonClick(ByVal a0 As Object, ByVal a1 As EventArgs)
+            Friend Sub OnMenuButtonClick(ByVal sender As Object, ByVal e As EventArgs)
                 ShowOverflowMenu()
             End Sub
 
@@ -248,13 +248,13 @@ Namespace Forms
 
             Public Layout As SubjectTabLayout
 
-            Public Sub New(ByVal arg0 As TabMenuItemHandler)
-                If arg0 IsNot Nothing Then
-                    Me.Tab = arg0.Tab
+            Public Sub New(ByVal other As TabMenuItemHandler)
+                If other IsNot Nothing Then
+                    Me.Tab = other.Tab
                 End If
             End Sub
 
-            Friend Sub OnItemClick(ByVal a0 As Object, ByVal a1 As EventArgs)
+            Friend Sub OnItemClick(ByVal sender As Object, ByVal e As EventArgs)
                 ActivateTab()
             End Sub
 
@@ -270,7 +270,7 @@ Namespace Forms
 
             Public Owner As EduCurriculumEditForm
 
-            Friend Sub OnTick(ByVal a0 As Object, ByVal a1 As EventArgs)
+            Friend Sub OnTick(ByVal sender As Object, ByVal e As EventArgs)
                 MoveBar()
             End Sub
 
@@ -295,11 +295,11 @@ Namespace Forms
 
             Public Owner As EduCurriculumEditForm
 
-            Public Sub New(ByVal arg0 As RowGroupFinder)
-                If arg0 IsNot Nothing Then
-                    Me.ScheduledKeys = arg0.ScheduledKeys
-                    Me.ExistingKeys = arg0.ExistingKeys
-                    Me.Sheet = arg0.Sheet
+            Public Sub New(ByVal other As RowGroupFinder)
+                If other IsNot Nothing Then
+                    Me.ScheduledKeys = other.ScheduledKeys
+                    Me.ExistingKeys = other.ExistingKeys
+                    Me.Sheet = other.Sheet
                 End If
             End Sub
 
@@ -345,11 +345,11 @@ Namespace Forms
 
             Public Log As System.Text.StringBuilder
 
-            Public Sub New(ByVal arg0 As CheckResultLogger)
-                If arg0 IsNot Nothing Then
-                    Me.PassCount = arg0.PassCount
-                    Me.FailCount = arg0.FailCount
-                    Me.Log = arg0.Log
+            Public Sub New(ByVal other As CheckResultLogger)
+                If other IsNot Nothing Then
+                    Me.PassCount = other.PassCount
+                    Me.FailCount = other.FailCount
+                    Me.Log = other.Log
                 End If
             End Sub
 
@@ -369,9 +369,9 @@ Namespace Forms
 
             Public Target As EduCurriculumEditForm.AreaCellRef
 
-            Public Sub New(ByVal arg0 As AreaPopupState)
-                If arg0 IsNot Nothing Then
-                    Me.Sheet = arg0.Sheet
+            Public Sub New(ByVal other As AreaPopupState)
+                If other IsNot Nothing Then
+                    Me.Sheet = other.Sheet
                 End If
             End Sub
 
@@ -384,10 +384,10 @@ Namespace Forms
 
             Public Owner As EduCurriculumEditForm
 
-            Public Sub New(ByVal arg0 As AreaCellRef)
-                If arg0 IsNot Nothing Then
-                    Me.Row = arg0.Row
-                    Me.Column = arg0.Column
+            Public Sub New(ByVal other As AreaCellRef)
+                If other IsNot Nothing Then
+                    Me.Row = other.Row
+                    Me.Column = other.Column
                 End If
             End Sub
 
@@ -398,13 +398,13 @@ Namespace Forms
 
             Public Context As EduCurriculumEditForm.AreaPopupState
 
-            Public Sub New(ByVal arg0 As AreaButtonState)
-                If arg0 IsNot Nothing Then
-                    Me.Value = arg0.Value
+            Public Sub New(ByVal other As AreaButtonState)
+                If other IsNot Nothing Then
+                    Me.Value = other.Value
                 End If
             End Sub
 
-            Friend Sub OnClick(ByVal a0 As Object, ByVal a1 As EventArgs)
+            Friend Sub OnClick(ByVal sender As Object, ByVal e As EventArgs)
                 ApplyValue()
             End Sub
 
@@ -442,9 +442,9 @@ Namespace Forms
         Friend NotInheritable Class KeyValueFormatter
             Public Counts As System.Collections.Generic.Dictionary(Of String, Integer)
 
-            Public Sub New(ByVal arg0 As KeyValueFormatter)
-                If arg0 IsNot Nothing Then
-                    Me.Counts = arg0.Counts
+            Public Sub New(ByVal other As KeyValueFormatter)
+                If other IsNot Nothing Then
+                    Me.Counts = other.Counts
                 End If
             End Sub
 
@@ -467,9 +467,9 @@ Namespace Forms
 
             Public RowPredicateCache As Func(Of String(), Boolean)
 
-            Public Sub New(ByVal arg0 As SummaryMarker)
-                If arg0 IsNot Nothing Then
-                    Me.Keyword = arg0.Keyword
+            Public Sub New(ByVal other As SummaryMarker)
+                If other IsNot Nothing Then
+                    Me.Keyword = other.Keyword
                 End If
             End Sub
 
@@ -495,9 +495,9 @@ Namespace Forms
         Friend NotInheritable Class GridLoadContext
             Public Formatter As ObjectFunc(Of Object, String)
 
-            Public Sub New(ByVal arg0 As GridLoadContext)
-                If arg0 IsNot Nothing Then
-                    Me.Formatter = arg0.Formatter
+            Public Sub New(ByVal other As GridLoadContext)
+                If other IsNot Nothing Then
+                    Me.Formatter = other.Formatter
                 End If
             End Sub
 
@@ -514,13 +514,13 @@ Namespace Forms
 
             Public Context As EduCurriculumEditForm.DialogCloser
 
-            Public Sub New(ByVal arg0 As SourceLoader)
-                If arg0 IsNot Nothing Then
-                    Me.SourceList = arg0.SourceList
+            Public Sub New(ByVal other As SourceLoader)
+                If other IsNot Nothing Then
+                    Me.SourceList = other.SourceList
                 End If
             End Sub
 
-            Friend Sub OnLoadClick(ByVal a0 As Object, ByVal a1 As EventArgs)
+            Friend Sub OnLoadClick(ByVal sender As Object, ByVal e As EventArgs)
                 LoadSource()
             End Sub
 
@@ -560,10 +560,10 @@ Namespace Forms
 
             Public Owner As EduCurriculumEditForm
 
-            Public Sub New(ByVal arg0 As CurriculumSourceContext)
-                If arg0 IsNot Nothing Then
-                    Me.SourceTable = arg0.SourceTable
-                    Me.Subject = arg0.Subject
+            Public Sub New(ByVal other As CurriculumSourceContext)
+                If other IsNot Nothing Then
+                    Me.SourceTable = other.SourceTable
+                    Me.Subject = other.Subject
                 End If
             End Sub
         End Class
@@ -573,13 +573,13 @@ Namespace Forms
 
             Public Data As EduCurriculumEditForm.CurriculumSourceContext
 
-            Public Sub New(ByVal arg0 As DialogCloser)
-                If arg0 IsNot Nothing Then
-                    Me.Dialog = arg0.Dialog
+            Public Sub New(ByVal other As DialogCloser)
+                If other IsNot Nothing Then
+                    Me.Dialog = other.Dialog
                 End If
             End Sub
 
-            Friend Sub OnCloseClick3(ByVal a0 As Object, ByVal a1 As EventArgs)
+            Friend Sub OnCloseClick(ByVal sender As Object, ByVal e As EventArgs)
                 CloseDialog()
             End Sub
 
@@ -597,11 +597,11 @@ Namespace Forms
 
             Public Context As EduCurriculumEditForm.PickerDialogContext
 
-            Public Sub New(ByVal arg0 As LevelPickerHandler)
-                If arg0 IsNot Nothing Then
-                    Me.List = arg0.List
-                    Me.InfoLabel = arg0.InfoLabel
-                    Me.Refresh = arg0.Refresh
+            Public Sub New(ByVal other As LevelPickerHandler)
+                If other IsNot Nothing Then
+                    Me.List = other.List
+                    Me.InfoLabel = other.InfoLabel
+                    Me.Refresh = other.Refresh
                 End If
             End Sub
 
@@ -616,7 +616,7 @@ Namespace Forms
                 Me.InfoLabel.Text = If(levelA = "", "", $"성취수준 A(상): {levelA}")
             End Sub
 
-            Friend Sub OnSelectedIndexChanged(ByVal a0 As Object, ByVal a1 As EventArgs)
+            Friend Sub OnSelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
                 InvokeRefresh()
             End Sub
 
@@ -624,7 +624,7 @@ Namespace Forms
                 Me.Refresh.Invoke()
             End Sub
 
-            Friend Sub OnItemDoubleClick(ByVal a0 As Object, ByVal a1 As EventArgs)
+            Friend Sub OnItemDoubleClick(ByVal sender As Object, ByVal e As EventArgs)
                 ApplySelection()
             End Sub
 
@@ -654,12 +654,12 @@ Namespace Forms
 
             Public Owner As EduCurriculumEditForm
 
-            Public Sub New(ByVal arg0 As AchievementContext)
-                If arg0 IsNot Nothing Then
-                    Me.Rows = arg0.Rows
-                    Me.Sheet = arg0.Sheet
-                    Me.Row = arg0.Row
-                    Me.Column = arg0.Column
+            Public Sub New(ByVal other As AchievementContext)
+                If other IsNot Nothing Then
+                    Me.Rows = other.Rows
+                    Me.Sheet = other.Sheet
+                    Me.Row = other.Row
+                    Me.Column = other.Column
                 End If
             End Sub
         End Class
@@ -669,13 +669,13 @@ Namespace Forms
 
             Public Data As EduCurriculumEditForm.AchievementContext
 
-            Public Sub New(ByVal arg0 As PickerDialogContext)
-                If arg0 IsNot Nothing Then
-                    Me.Dialog = arg0.Dialog
+            Public Sub New(ByVal other As PickerDialogContext)
+                If other IsNot Nothing Then
+                    Me.Dialog = other.Dialog
                 End If
             End Sub
 
-            Friend Sub OnCloseClick4(ByVal a0 As Object, ByVal a1 As EventArgs)
+            Friend Sub OnCloseClick(ByVal sender As Object, ByVal e As EventArgs)
                 CloseDialog()
             End Sub
 
@@ -701,15 +701,15 @@ Namespace Forms
 
             Public Owner As EduCurriculumEditForm
 
-            Public Sub New(ByVal arg0 As PyeongseongContext)
-                If arg0 IsNot Nothing Then
-                    Me.ExcludedTopics = arg0.ExcludedTopics
-                    Me.Rows = arg0.Rows
-                    Me.RowIndex = arg0.RowIndex
-                    Me.Sheet = arg0.Sheet
-                    Me.SourceColumn = arg0.SourceColumn
-                    Me.TopicColumn = arg0.TopicColumn
-                    Me.TargetRow = arg0.TargetRow
+            Public Sub New(ByVal other As PyeongseongContext)
+                If other IsNot Nothing Then
+                    Me.ExcludedTopics = other.ExcludedTopics
+                    Me.Rows = other.Rows
+                    Me.RowIndex = other.RowIndex
+                    Me.Sheet = other.Sheet
+                    Me.SourceColumn = other.SourceColumn
+                    Me.TopicColumn = other.TopicColumn
+                    Me.TargetRow = other.TargetRow
                 End If
             End Sub
 
@@ -728,10 +728,10 @@ Namespace Forms
 
             Public Context As EduCurriculumEditForm.PyeongseongDialogCloser
 
-            Public Sub New(ByVal arg0 As BarPainter)
-                If arg0 IsNot Nothing Then
-                    Me.MaxSchools = arg0.MaxSchools
-                    Me.Grid = arg0.Grid
+            Public Sub New(ByVal other As BarPainter)
+                If other IsNot Nothing Then
+                    Me.MaxSchools = other.MaxSchools
+                    Me.Grid = other.Grid
                 End If
             End Sub
 
@@ -759,7 +759,7 @@ Namespace Forms
                 End Try
             End Sub
 
-            Friend Sub RequestPaint(ByVal a0 As Object, ByVal a1 As EventArgs)
+            Friend Sub RequestPaint(ByVal sender As Object, ByVal e As EventArgs)
                 ApplyRowToGrid()
             End Sub
         End Class

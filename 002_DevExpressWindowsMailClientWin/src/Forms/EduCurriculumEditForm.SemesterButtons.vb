@@ -550,8 +550,8 @@ Partial Public Class EduCurriculumEditForm
     Friend NotInheritable Class CurriGenerateCloser
         Public OwnerCapture As DraftTableHolder
         Public ParentForm As Form
-        Public Sub New(arg0 As CurriGenerateCloser)
-            If arg0 IsNot Nothing Then OwnerCapture = arg0.OwnerCapture : ParentForm = arg0.ParentForm
+        Public Sub New(other As CurriGenerateCloser)
+            If other IsNot Nothing Then OwnerCapture = other.OwnerCapture : ParentForm = other.ParentForm
         End Sub
         ' 뒤로 — 미리보기를 닫고 생성 창을 다시 연다
         Friend Sub OnGenerateClicked(sender As Object, e As EventArgs)

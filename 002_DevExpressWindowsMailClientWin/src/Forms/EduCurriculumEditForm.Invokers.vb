@@ -590,7 +590,7 @@ Partial Public Class EduCurriculumEditForm
             Using titleFont As New Font("맑은 고딕", 13.5F, FontStyle.Bold)
                 Using subFont As New Font("맑은 고딕", 9.5F)
                     Using subBrush As New SolidBrush(Color.FromArgb(214, 236, 252))
-                        he.Graphics.DrawString("과목 공유(" & Context.Curriculum.SubjectName2 & ")", titleFont, Brushes.White, 20.0F, 8.0F)
+                        he.Graphics.DrawString("과목 공유(" & Context.Curriculum.SubjectName & ")", titleFont, Brushes.White, 20.0F, 8.0F)
                         he.Graphics.DrawString(SubtitleText, subFont, subBrush, 22.0F, 40.0F)
                     End Using
                 End Using

@@ -15,7 +15,7 @@ Partial Public Class EduCurriculumEditForm
                 Dim tbl As System.Data.DataTable = Nothing
                 EduBusy.Run(Context.ParentForm, "과목 공유", Sub(cx)
                                                                  cx.Step("올라온 자료를 찾고 있습니다…", 0, 0)
-                                                                 tbl = EduApiClient.CurriShareList(AppSettings.gHaknyun, Context.Curriculum.LevelName, Context.Curriculum.Semester3, If(FilterCheckBox.Checked, Context.Curriculum.Province, ""), If(FilterCheckBox.Checked, Context.Curriculum.SchoolName, ""))
+                                                                 tbl = EduApiClient.CurriShareList(AppSettings.gHaknyun, Context.Curriculum.Semester, Context.Curriculum.Year, If(FilterCheckBox.Checked, Context.Curriculum.Province, ""), If(FilterCheckBox.Checked, Context.Curriculum.SchoolName, ""))
                                                              End Sub, False)
                 ' The grid is cleared before the null check so a failed fetch leaves an empty grid
                 ' instead of the previous list.
@@ -33,7 +33,7 @@ Partial Public Class EduCurriculumEditForm
                 For Each row As System.Data.DataRow In tbl.Rows
                     ' pick counts only rows of this subject, and it drives the status text. For
                     ' example, 3 matching rows gives "… 자료 3건 — 받을 것을 고르세요".
-                    If row("code").ToString() <> Context.Curriculum.SubjectCode2 Then Continue For
+                    If row("code").ToString() <> Context.Curriculum.SubjectCode Then Continue For
                     pick = pick + 1
                     Dim ban As String = row("ban").ToString()
 
@@ -54,7 +54,7 @@ Partial Public Class EduCurriculumEditForm
                         warnIdx.Add(view.Rows.Count)
                     End If
 
-                    view.Rows.Add(clsnameStr, Context.Curriculum.LevelName, row("name").ToString(), pub, row("time").ToString(),
+                    view.Rows.Add(clsnameStr, Context.Curriculum.Semester, row("name").ToString(), pub, row("time").ToString(),
                                   row("rowCount").ToString() & "차시", row("down").ToString() & "번",
                                   row("sido").ToString() & vbTab & row("school").ToString() & vbTab & ban)
                 Next
@@ -82,10 +82,10 @@ Partial Public Class EduCurriculumEditForm
                         End If
                     Next
                 End If
-                Dim subWord As String = Context.Curriculum.SubjectName2
+                Dim subWord As String = Context.Curriculum.SubjectName
                 StatusLabel.Text = If(pick = 0,
-                                 "아직 올라온 " & Context.Curriculum.LevelName & " " & subWord & " 자료가 없습니다.",
-                                 Context.Curriculum.LevelName & " " & subWord & " 자료 " & pick & "건 — 받을 것을 고르세요")
+                                 "아직 올라온 " & Context.Curriculum.Semester & " " & subWord & " 자료가 없습니다.",
+                                 Context.Curriculum.Semester & " " & subWord & " 자료 " & pick & "건 — 받을 것을 고르세요")
             Catch ex As System.Exception
                 StatusLabel.Text = "목록 오류: " & ex.Message
             End Try
@@ -106,13 +106,13 @@ Partial Public Class EduCurriculumEditForm
                 Dim tbl As System.Data.DataTable = CurriculumSeedBuilder.ExtractRowsFromGrid(sv, fullCol)
                 ' Nothing is uploaded when the sheet yields no rows.
                 If tbl Is Nothing OrElse tbl.Rows.Count = 0 Then EduMsg.Show(Context.ParentForm, "올릴 내용이 없습니다.", "과목 공유", MessageBoxButtons.OK, MessageBoxIcon.Information) : Return
-                Dim name As String = Context.Curriculum.SubjectName2
+                Dim name As String = Context.Curriculum.SubjectName
                 If EduMsg.Show(Context.ParentForm, name & " " & tbl.Rows.Count & "차시를 공유합니다. 계속할까요?", "올리기", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> System.Windows.Forms.DialogResult.Yes Then Return
 
                 Dim ok As System.Nullable(Of Boolean) = Nothing
                 EduBusy.Run(Context.ParentForm, "과목 공유", Sub(cx)
                                                                  cx.Step("올리는 중입니다…", 0, 0)
-                                                                 ok = EduApiClient.CurriShareSave(Context.Curriculum.Province, Context.Curriculum.SchoolName, Context.Curriculum.SchoolId, AppSettings.gHaknyun, Context.Curriculum.LevelName, Context.Curriculum.SubjectCode2, Context.Curriculum.SubjectName2, Context.Curriculum.Approval, Context.Curriculum.Semester3, tbl)
+                                                                 ok = EduApiClient.CurriShareSave(Context.Curriculum.Province, Context.Curriculum.SchoolName, Context.Curriculum.SchoolId, AppSettings.gHaknyun, Context.Curriculum.Semester, Context.Curriculum.SubjectCode, Context.Curriculum.SubjectName, Context.Curriculum.Approval, Context.Curriculum.Year, tbl)
                                                              End Sub, False)
                 ' ok is a Nullable(Of Boolean). Visual Basic treats Nothing as False here, so a
                 ' call that never set ok shows the failure branch.
@@ -142,15 +142,15 @@ Partial Public Class EduCurriculumEditForm
                 ' selected grid row is matched by its hidden sido/school/ban key to the server row
                 ' with this subject code.
                 Dim key As String = System.Convert.ToString(ResultGrid.CurrentRow.Cells(7).Value)
-                Dim tbl As System.Data.DataTable = EduApiClient.CurriShareList(AppSettings.gHaknyun, Context.Curriculum.LevelName, Context.Curriculum.Semester3, If(FilterCheckBox.Checked, Context.Curriculum.Province, ""), If(FilterCheckBox.Checked, Context.Curriculum.SchoolName, ""))
+                Dim tbl As System.Data.DataTable = EduApiClient.CurriShareList(AppSettings.gHaknyun, Context.Curriculum.Semester, Context.Curriculum.Year, If(FilterCheckBox.Checked, Context.Curriculum.Province, ""), If(FilterCheckBox.Checked, Context.Curriculum.SchoolName, ""))
                 If tbl Is Nothing Then Return
                 Dim picked As System.Data.DataRow = Nothing
                 Dim idx As Integer = -1
-                ' Only rows whose code equals SubjectCode2 are counted, as when the grid was
+                ' Only rows whose code equals SubjectCode are counted, as when the grid was
                 ' filled. If the selected plan is no longer on the server, none is picked and
                 ' the method returns silently.
                 For Each row As System.Data.DataRow In tbl.Rows
-                    If row("code").ToString() <> Context.Curriculum.SubjectCode2 Then Continue For
+                    If row("code").ToString() <> Context.Curriculum.SubjectCode Then Continue For
                     idx = idx + 1
                     If row("sido").ToString() & vbTab & row("school").ToString() & vbTab & row("ban").ToString() = key Then
                         picked = row
@@ -174,7 +174,7 @@ Partial Public Class EduCurriculumEditForm
                 Dim pub As String = picked("pub").ToString().Trim()
                 Dim warn As String = ""
                 If Context.Curriculum.Approval <> "" AndAlso pub <> "" AndAlso pub <> Context.Curriculum.Approval Then warn = vbCrLf & "⚠ 검인정이 다릅니다 — 이 자료: " & pub & " · 우리 학교: " & Context.Curriculum.Approval
-                If EduMsg.Show(Context.ParentForm, "'" & FormatBanName(picked("ban").ToString()) & "' 선생님 " & Context.Curriculum.SubjectName2 & " 자료를 받습니다 — 기존 내용이 변경됩니다." & warn & vbCrLf & "계속할까요?", "받기", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) <> System.Windows.Forms.DialogResult.Yes Then Return
+                If EduMsg.Show(Context.ParentForm, "'" & FormatBanName(picked("ban").ToString()) & "' 선생님 " & Context.Curriculum.SubjectName & " 자료를 받습니다 — 기존 내용이 변경됩니다." & warn & vbCrLf & "계속할까요?", "받기", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) <> System.Windows.Forms.DialogResult.Yes Then Return
                 Try
                     ' A failed snapshot is ignored so it cannot block the download the user
                     ' already confirmed.
@@ -184,7 +184,7 @@ Partial Public Class EduCurriculumEditForm
                 Dim got As System.Tuple(Of System.Data.DataTable, String) = Nothing
                 EduBusy.Run(Context.ParentForm, "과목 공유", Sub(cx)
                                                                  cx.Step("자료를 받는 중입니다…", 0, 0)
-                                                                 got = EduApiClient.CurriShareGet(picked("sido").ToString(), picked("school").ToString(), picked("ban").ToString(), AppSettings.gHaknyun, Context.Curriculum.LevelName, Context.Curriculum.SubjectCode2, Context.Curriculum.Semester3)
+                                                                 got = EduApiClient.CurriShareGet(picked("sido").ToString(), picked("school").ToString(), picked("ban").ToString(), AppSettings.gHaknyun, Context.Curriculum.Semester, Context.Curriculum.SubjectCode, Context.Curriculum.Year)
                                                              End Sub, False)
                 If got Is Nothing OrElse got.Item1 Is Nothing OrElse got.Item1.Rows.Count = 0 Then
                     EduMsg.Show(Context.ParentForm, "자료를 받지 못했습니다.", "받기", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -219,11 +219,11 @@ Partial Public Class EduCurriculumEditForm
 
         Friend Sub WithdrawCurriculum()
             Try
-                If EduMsg.Show(Context.ParentForm, "내가 올린 " & Context.Curriculum.SubjectName2 & " 자료를 내립니다. 계속할까요?", "내리기", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> System.Windows.Forms.DialogResult.Yes Then Return
+                If EduMsg.Show(Context.ParentForm, "내가 올린 " & Context.Curriculum.SubjectName & " 자료를 내립니다. 계속할까요?", "내리기", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> System.Windows.Forms.DialogResult.Yes Then Return
                 Dim ok As System.Nullable(Of Boolean) = Nothing
                 EduBusy.Run(Context.ParentForm, "과목 공유", Sub(cx)
                                                                  cx.Step("내리는 중입니다…", 0, 0)
-                                                                 ok = EduApiClient.CurriShareDelete(Context.Curriculum.Province, Context.Curriculum.SchoolName, Context.Curriculum.SchoolId, AppSettings.gHaknyun, Context.Curriculum.LevelName, Context.Curriculum.SubjectCode2, Context.Curriculum.Semester3)
+                                                                 ok = EduApiClient.CurriShareDelete(Context.Curriculum.Province, Context.Curriculum.SchoolName, Context.Curriculum.SchoolId, AppSettings.gHaknyun, Context.Curriculum.Semester, Context.Curriculum.SubjectCode, Context.Curriculum.Year)
                                                              End Sub, False)
                 If ok Then
                     EduMsg.Show(Context.ParentForm, "내렸습니다.", "내리기", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -260,12 +260,12 @@ Partial Public Class EduCurriculumEditForm
 
     '1.받기, 2.올리기, 3. 내리기 - 공통
     Friend NotInheritable Class CurriculumInfo
-        Public SubjectName2 As String
-        Public LevelName As String
-        Public Semester3 As String
+        Public SubjectName As String
+        Public Semester As String
+        Public Year As String
         Public Province As String
         Public SchoolName As String
-        Public SubjectCode2 As String
+        Public SubjectCode As String
         Public Approval As String
         Public SchoolId As String
         Public EditForm As EduCurriculumEditForm
@@ -274,12 +274,12 @@ Partial Public Class EduCurriculumEditForm
         ''' </summary>
         Public Sub New(ByVal src As CurriculumInfo)
             If src IsNot Nothing Then
-                Me.SubjectName2 = src.SubjectName2
-                Me.LevelName = src.LevelName
-                Me.Semester3 = src.Semester3
+                Me.SubjectName = src.SubjectName
+                Me.Semester = src.Semester
+                Me.Year = src.Year
                 Me.Province = src.Province
                 Me.SchoolName = src.SchoolName
-                Me.SubjectCode2 = src.SubjectCode2
+                Me.SubjectCode = src.SubjectCode
                 Me.Approval = src.Approval
                 Me.SchoolId = src.SchoolId
             End If
@@ -347,7 +347,7 @@ Partial Public Class EduCurriculumEditForm
     Friend NotInheritable Class CloseHandler
         Public Form As System.Windows.Forms.Form
 
-        Friend Sub OnCloseClick2(ByVal sender As Object, ByVal e As System.EventArgs)
+        Friend Sub OnCloseClick(ByVal sender As Object, ByVal e As System.EventArgs)
             CloseForm()
         End Sub
 

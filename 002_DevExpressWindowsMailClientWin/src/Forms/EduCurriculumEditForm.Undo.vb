@@ -227,10 +227,10 @@ Namespace Forms
 
                 shareVm.Province = AppSettings.gCity
                 shareVm.SchoolName = AppSettings.gSchool
-                shareVm.Semester3 = tyear
-                shareVm.LevelName = If(hakki.Contains("1"), "1학기", "2학기")
-                shareVm.SubjectCode2 = currentSubject
-                shareVm.SubjectName2 = currentSubjectName
+                shareVm.Year = tyear
+                shareVm.Semester = If(hakki.Contains("1"), "1학기", "2학기")
+                shareVm.SubjectCode = currentSubject
+                shareVm.SubjectName = currentSubjectName
                 shareVm.SchoolId = AppSettings.gBan.ToString()
                 Try
                     ' The class number is the default upload name. When both checks are true, the
@@ -255,7 +255,7 @@ Namespace Forms
                 Try
                     shareActs = New CurriculumShareActions(shareActs)
                     shareActs.Context = shareCtx
-                    shareActs.Context.ParentForm.Text = "과목 공유(" & shareActs.Context.Curriculum.SubjectName2 & ")"
+                    shareActs.Context.ParentForm.Text = "과목 공유(" & shareActs.Context.Curriculum.SubjectName & ")"
                     shareActs.Context.ParentForm.ClientSize = New Size(760, 560)
                     shareActs.Context.ParentForm.StartPosition = FormStartPosition.CenterParent
                     shareActs.Context.ParentForm.Font = New Font("맑은 고딕", 10)
@@ -269,7 +269,7 @@ Namespace Forms
                     ' 숫자면 '학년-반', 아니면 그대로
                     shareActs.FormatBanName =
                         Function(b As String) If(IsNumeric(b), AppSettings.gHaknyun & "-" & b, b)
-                    shareActs.SubtitleText = AppSettings.gHaknyun & "학년 " & shareActs.Context.Curriculum.LevelName & " · " & shareActs.Context.Curriculum.SubjectName2 & "   ·   올리는 이름: " & shareActs.FormatBanName.Invoke(shareActs.Context.Curriculum.SchoolId)
+                    shareActs.SubtitleText = AppSettings.gHaknyun & "학년 " & shareActs.Context.Curriculum.Semester & " · " & shareActs.Context.Curriculum.SubjectName & "   ·   올리는 이름: " & shareActs.FormatBanName.Invoke(shareActs.Context.Curriculum.SchoolId)
                     AddHandler shareActs.HeaderPanel.Paint, AddressOf shareActs.PaintHeader
 
                     ' 안내 문구
@@ -324,7 +324,7 @@ Namespace Forms
                             Return b
                         End Function
 
-                    Dim btnUp As Button = mkBtn.Invoke("⬆ " & shareActs.Context.Curriculum.SubjectName2 & " 공유", 24, 170, Color.FromArgb(19, 141, 117))
+                    Dim btnUp As Button = mkBtn.Invoke("⬆ " & shareActs.Context.Curriculum.SubjectName & " 공유", 24, 170, Color.FromArgb(19, 141, 117))
                     Dim btnDown As Button = mkBtn.Invoke("⬇ 다운로드 적용", 206, 150, Color.FromArgb(47, 111, 180))
                     Dim btnDel As Button = mkBtn.Invoke("내가 올린 것 내리기", 368, 160, Color.White)
                     btnDel.Visible = False

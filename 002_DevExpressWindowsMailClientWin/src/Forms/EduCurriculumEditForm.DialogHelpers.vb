@@ -341,10 +341,10 @@ Partial Public Class EduCurriculumEditForm
 
         ''' <summary>
         ''' Colours only the 차이 and 할일 columns. A positive weight gets the first colour, and zero or
-        ''' a negative weight gets blue. Rows past the end of Values2 keep the default style.
+        ''' a negative weight gets blue. Rows past the end of Values keep the default style.
         ''' </summary>
         Friend Sub FormatCell(ByVal gs As Object, ByVal ge As DataGridViewCellFormattingEventArgs)
-            If ge.RowIndex < 0 OrElse ge.RowIndex >= Weights.Values2.Count Then
+            If ge.RowIndex < 0 OrElse ge.RowIndex >= Weights.Values.Count Then
                 Return
             End If
 
@@ -353,7 +353,7 @@ Partial Public Class EduCurriculumEditForm
                 Return
             End If
 
-            Dim num As Integer = Weights.Values2(ge.RowIndex)
+            Dim num As Integer = Weights.Values(ge.RowIndex)
             ge.CellStyle.ForeColor = If((num > 0), Color.FromArgb(214, 48, 49), Color.FromArgb(0, 92, 197))
         End Sub
 
@@ -388,8 +388,8 @@ Partial Public Class EduCurriculumEditForm
                 areaCount += 1
                 ' A checked row with no matching weight still counts as an area but adds 0
                 ' lessons.
-                If i < Weights.Values2.Count Then
-                    lessonCount += Math.Abs(Weights.Values2(i))
+                If i < Weights.Values.Count Then
+                    lessonCount += Math.Abs(Weights.Values(i))
                 End If
             Next
 
@@ -451,11 +451,11 @@ Partial Public Class EduCurriculumEditForm
     End Class
 
     Friend NotInheritable Class RowWeights
-        Public Values2 As List(Of Integer)
+        Public Values As List(Of Integer)
 
         Public Sub New(ByVal arg As RowWeights)
             If arg IsNot Nothing Then
-                Values2 = arg.Values2
+                Values = arg.Values
             End If
         End Sub
     End Class
@@ -675,7 +675,7 @@ Partial Public Class EduCurriculumEditForm
     Friend NotInheritable Class LessonPlanContext
         Public Title As String
 
-        Public SubjectCode3 As String
+        Public SubjectCode As String
 
         Public Unit As String
 
@@ -698,7 +698,7 @@ Partial Public Class EduCurriculumEditForm
         Public Sub New(ByVal arg As LessonPlanContext)
             If arg IsNot Nothing Then
                 Title = arg.Title
-                SubjectCode3 = arg.SubjectCode3
+                SubjectCode = arg.SubjectCode
                 Unit = arg.Unit
                 LessonTopic = arg.LessonTopic
                 Duration = arg.Duration
@@ -715,7 +715,7 @@ Partial Public Class EduCurriculumEditForm
         ''' </summary>
         Friend Sub GeneratePlan(ByVal cx As EduBusy.Ctx)
             cx.Step("'" & Title & "' 지도안을 준비하고 있습니다…")
-            Dim result As Tuple(Of String, String) = EduApiClient.LessonMake(Owner.thak, If(Owner.hakki.Contains("2"), 2, 1), SubjectCode3, SubjLabel(SubjectCode3), Unit, Title, LessonTopic, Duration, String.Join(", ", Keywords), Notes.ToString())
+            Dim result As Tuple(Of String, String) = EduApiClient.LessonMake(Owner.thak, If(Owner.hakki.Contains("2"), 2, 1), SubjectCode, SubjLabel(SubjectCode), Unit, Title, LessonTopic, Duration, String.Join(", ", Keywords), Notes.ToString())
             ' A null result leaves PlanBody and PlanTitle with their earlier values.
             If result IsNot Nothing Then
                 PlanBody = result.Item1

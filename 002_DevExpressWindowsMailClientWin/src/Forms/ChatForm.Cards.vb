@@ -220,7 +220,7 @@ Partial Public Class ChatForm
     ''' <summary>보고한 사람이 보낸 건의·오류 보고 목록과 처리 상태.</summary>
     Private Sub Show보고자화면(reporterKey As String, reportKey As String)
         Dim dlg As New StatusDialog(Nothing) With {.Owner = Me, .SenderName = reporterKey, .IsDarkTheme = chatDark,
-            .TextColor4 = If(chatDark, Color.FromArgb(220, 226, 236), Color.FromArgb(40, 48, 60)),
+            .TextColor = If(chatDark, Color.FromArgb(220, 226, 236), Color.FromArgb(40, 48, 60)),
             .CardColor = If(chatDark, Color.FromArgb(48, 56, 76), Color.FromArgb(244, 247, 251))}
         dlg.DialogForm = New Form With {.Text = "보고자 화면 — " & SuggestFullLabel(reporterKey), .Size = New Size(640, 620), .StartPosition = FormStartPosition.CenterParent,
                                         .BackColor = If(chatDark, Color.FromArgb(40, 48, 66), Color.White), .ShowInTaskbar = False}

@@ -10,7 +10,7 @@ Partial Public Class ChatForm
         Public Owner As ChatForm
         Public IsDark As Boolean
         Public LabelColor As Color
-        Public TextColor2 As Color
+        Public TextColor As Color
         Public BackgroundColor As Color
         Public Popup As Form
         Public YOffset As Integer
@@ -25,7 +25,7 @@ Partial Public Class ChatForm
 
         Public Sub New(other As ChatContext)
             If other IsNot Nothing Then
-                Owner = other.Owner : IsDark = other.IsDark : LabelColor = other.LabelColor : TextColor2 = other.TextColor2
+                Owner = other.Owner : IsDark = other.IsDark : LabelColor = other.LabelColor : TextColor = other.TextColor
                 BackgroundColor = other.BackgroundColor : Popup = other.Popup : YOffset = other.YOffset
             End If
         End Sub
@@ -44,7 +44,7 @@ Partial Public Class ChatForm
         ''' <summary>구역 제목 한 줄.</summary>
         Friend Sub AddLabel(text As String)
             Popup.Controls.Add(New Label With {.Text = text, .AutoSize = False, .Location = New Point(28, YOffset - 4), .Size = New Size(388, 20),
-                                               .Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold), .ForeColor = TextColor2, .BackColor = Color.Transparent})
+                                               .Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold), .ForeColor = TextColor, .BackColor = Color.Transparent})
             YOffset += 26
         End Sub
 
@@ -119,7 +119,7 @@ Partial Public Class ChatForm
         End Sub
 
         Friend Sub OnDeleteMouseLeave(sender As Object, e As EventArgs)
-            DeleteButton.ForeColor = TextColor2
+            DeleteButton.ForeColor = TextColor
         End Sub
 
         ''' <summary>내가 쓴 글·첨부를 서버에서 모두 지운다(확인 후).</summary>

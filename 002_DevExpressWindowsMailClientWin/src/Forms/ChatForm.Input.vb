@@ -633,7 +633,7 @@ Namespace Forms
                 txtInput.Font = New Font("맑은 고딕", ChatBodyPt())
             Catch
             End Try
-            Dim TextColor5 As Color = If(chatDark, Color.FromArgb(150, 162, 185), Color.FromArgb(120, 132, 150))
+            Dim buttonForeColor As Color = If(chatDark, Color.FromArgb(150, 162, 185), Color.FromArgb(120, 132, 150))
             ' The four buttons form a 2×2 grid, 40 px wide, against txtInput's right edge. The
             ' right column starts 44 px in, and the left column starts 43 px further left.
             Dim colRight As Integer = txtInput.Right - 40 - 4
@@ -646,7 +646,7 @@ Namespace Forms
                                    ' box and the send controls, skipping these buttons.
                                    Dim b As New Button() With {
                                        .Text = caption, .Location = pos, .Size = New Size(40, 22),
-                                       .FlatStyle = FlatStyle.Flat, .ForeColor = TextColor5,
+                                       .FlatStyle = FlatStyle.Flat, .ForeColor = buttonForeColor,
                                        .BackColor = txtInput.BackColor, .Font = New Font("맑은 고딕", 8.5!),
                                        .Cursor = Cursors.Hand, .TabStop = False}
                                    b.FlatAppearance.BorderSize = 0

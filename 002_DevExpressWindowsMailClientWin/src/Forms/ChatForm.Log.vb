@@ -63,7 +63,7 @@ Partial Public Class ChatForm
         End Sub
 
         ''' <summary>글 종류 표시: 파일/투표/알림/시스템/글.</summary>
-        Public Shared Function Tag1(m As ChatMsg) As String
+        Public Shared Function KindTag(m As ChatMsg) As String
             If m.FileId > 0 Then Return "file"
             Dim c = If(m.Content, "")
             If c.StartsWith("[[POLL]]") Then Return "poll"

@@ -117,7 +117,7 @@ Partial Public Class ChatForm
         Public PreviewForm As Form
         Public ReportList As FlowLayoutPanel
         Public ListKey As String
-        Public TextColor3 As Color
+        Public TextColor As Color
         Public CardColor As Color
         Public OnChanged As Action
         Public Owner As ChatForm
@@ -131,7 +131,7 @@ Partial Public Class ChatForm
                 PreviewForm = other.PreviewForm
                 ReportList = other.ReportList
                 ListKey = other.ListKey
-                TextColor3 = other.TextColor3
+                TextColor = other.TextColor
                 CardColor = other.CardColor
                 OnChanged = other.OnChanged
             End If
@@ -171,10 +171,10 @@ Partial Public Class ChatForm
             End Try
             ' A null or empty result shows a single placeholder label instead of cards.
             If items Is Nothing OrElse items.Count = 0 Then
-                ReportList.Controls.Add(New Label With {.Text = "접수된 신고가 없습니다.", .AutoSize = False, .Size = New Size(540, 44), .Font = New Font("맑은 고딕", 10.5F), .ForeColor = TextColor3, .BackColor = Color.Transparent, .TextAlign = ContentAlignment.MiddleCenter})
+                ReportList.Controls.Add(New Label With {.Text = "접수된 신고가 없습니다.", .AutoSize = False, .Size = New Size(540, 44), .Font = New Font("맑은 고딕", 10.5F), .ForeColor = TextColor, .BackColor = Color.Transparent, .TextAlign = ContentAlignment.MiddleCenter})
             Else
                 For Each item As ServerApiClient.ReportItem In items
-                    ReportList.Controls.Add(Owner.MakeReportCard(item, IsDarkTheme, CardColor, TextColor3, OnChanged, ListKey))
+                    ReportList.Controls.Add(Owner.MakeReportCard(item, IsDarkTheme, CardColor, TextColor, OnChanged, ListKey))
                 Next
             End If
         End Sub
@@ -464,7 +464,7 @@ Partial Public Class ChatForm
         Public ReportPanel As FlowLayoutPanel
         Public SenderName As String
         Public IsDarkTheme As Boolean
-        Public TextColor4 As Color
+        Public TextColor As Color
         Public CardColor As Color
         Public Owner As ChatForm
 
@@ -476,7 +476,7 @@ Partial Public Class ChatForm
                 ReportPanel = other.ReportPanel
                 SenderName = other.SenderName
                 IsDarkTheme = other.IsDarkTheme
-                TextColor4 = other.TextColor4
+                TextColor = other.TextColor
                 CardColor = other.CardColor
             End If
         End Sub
@@ -538,7 +538,7 @@ Partial Public Class ChatForm
         End Sub
 
         Friend Sub RenderStatus()
-            Dialog.Owner.보고자화면그리기(Dialog.ReportPanel, Messages, StatusByMessage, Dialog.SenderName, Dialog.IsDarkTheme, Dialog.TextColor4, Dialog.CardColor)
+            Dialog.Owner.보고자화면그리기(Dialog.ReportPanel, Messages, StatusByMessage, Dialog.SenderName, Dialog.IsDarkTheme, Dialog.TextColor, Dialog.CardColor)
         End Sub
     End Class
 

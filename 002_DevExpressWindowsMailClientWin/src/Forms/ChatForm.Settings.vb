@@ -14,7 +14,7 @@ Partial Public Class ChatForm
         ctx.Owner = Me
         ctx.IsDark = chatDark
         ctx.LabelColor = If(ctx.IsDark, Color.FromArgb(228, 233, 242), Color.FromArgb(40, 45, 55))
-        ctx.TextColor2 = If(ctx.IsDark, Color.FromArgb(150, 162, 182), Color.FromArgb(120, 130, 145))
+        ctx.TextColor = If(ctx.IsDark, Color.FromArgb(150, 162, 182), Color.FromArgb(120, 130, 145))
         ' TopMost is copied from the owner so that an always-on-top chat window cannot cover its
         ' own dialog.
         ctx.Popup = New Form With {.FormBorderStyle = FormBorderStyle.None, .ShowInTaskbar = False, .StartPosition = FormStartPosition.Manual, .Size = New Size(440, 916), .BackColor = If(ctx.IsDark, Color.FromArgb(40, 48, 66), Color.White), .KeyPreview = True, .TopMost = Me.TopMost}
@@ -51,8 +51,8 @@ Partial Public Class ChatForm
         ctx.YOffset += 4
         ' These labels take the panel colour explicitly. A Transparent label shows its parent, the
         ' popup, and not the panel drawn beneath it.
-        ctx.Popup.Controls.Add(New Label With {.Text = "화면 알림", .AutoSize = False, .Location = New Point(284, ctx.YOffset), .Size = New Size(74, 16), .Font = New Font("맑은 고딕", 8.5F, FontStyle.Bold), .ForeColor = ctx.TextColor2, .BackColor = ctx.BackgroundColor, .TextAlign = ContentAlignment.MiddleCenter})
-        ctx.Popup.Controls.Add(New Label With {.Text = "소리", .AutoSize = False, .Location = New Point(360, ctx.YOffset), .Size = New Size(50, 16), .Font = New Font("맑은 고딕", 8.5F, FontStyle.Bold), .ForeColor = ctx.TextColor2, .BackColor = ctx.BackgroundColor, .TextAlign = ContentAlignment.MiddleCenter})
+        ctx.Popup.Controls.Add(New Label With {.Text = "화면 알림", .AutoSize = False, .Location = New Point(284, ctx.YOffset), .Size = New Size(74, 16), .Font = New Font("맑은 고딕", 8.5F, FontStyle.Bold), .ForeColor = ctx.TextColor, .BackColor = ctx.BackgroundColor, .TextAlign = ContentAlignment.MiddleCenter})
+        ctx.Popup.Controls.Add(New Label With {.Text = "소리", .AutoSize = False, .Location = New Point(360, ctx.YOffset), .Size = New Size(50, 16), .Font = New Font("맑은 고딕", 8.5F, FontStyle.Bold), .ForeColor = ctx.TextColor, .BackColor = ctx.BackgroundColor, .TextAlign = ContentAlignment.MiddleCenter})
         ctx.YOffset += 22
         addPrefRow.Invoke("교내 1:1", "NotifyDm", True, "SoundDm")
         addPrefRow.Invoke("교내 그룹", "NotifyGrp", True, "SoundGrp")
@@ -61,14 +61,14 @@ Partial Public Class ChatForm
         addPrefRow.Invoke("교외 그룹 (전국)", "NotifyGmx", False, "SoundGmx")
         addPrefRow.Invoke("학년방·업무방 (참여한 방만)", "NotifyNational", False, "SoundNational")
         addPrefRow.Invoke("질문·제안방 배지", "SuggestBadge", True, "")
-        ctx.Popup.Controls.Add(New Label With {.Text = "소리는 전부 기본 꺼짐 — 원하는 항목만 켜세요", .AutoSize = False, .Location = New Point(38, ctx.YOffset - 2), .Size = New Size(370, 18), .Font = New Font("맑은 고딕", 8.5F), .ForeColor = ctx.TextColor2, .BackColor = ctx.BackgroundColor})
+        ctx.Popup.Controls.Add(New Label With {.Text = "소리는 전부 기본 꺼짐 — 원하는 항목만 켜세요", .AutoSize = False, .Location = New Point(38, ctx.YOffset - 2), .Size = New Size(370, 18), .Font = New Font("맑은 고딕", 8.5F), .ForeColor = ctx.TextColor, .BackColor = ctx.BackgroundColor})
         ' The panel was added before its rows, so it is sent to the back to keep the rows and
         ' labels painted over it.
         groupPanel.SendToBack()
         ' The next section starts 14 px below the panel, whatever height the rows used.
         ctx.YOffset = groupTop + groupPanel.Height + 14
 
-        ctx.Popup.Controls.Add(New Label With {.Text = "화면", .AutoSize = False, .Location = New Point(28, ctx.YOffset - 4), .Size = New Size(388, 20), .Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold), .ForeColor = ctx.TextColor2, .BackColor = Color.Transparent})
+        ctx.Popup.Controls.Add(New Label With {.Text = "화면", .AutoSize = False, .Location = New Point(28, ctx.YOffset - 4), .Size = New Size(388, 20), .Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold), .ForeColor = ctx.TextColor, .BackColor = Color.Transparent})
         ctx.YOffset += 22
         Dim darkLabel As New Label With {.Text = "다크 모드", .AutoSize = False, .Location = New Point(30, ctx.YOffset), .Size = New Size(330, 30), .Font = New Font("맑은 고딕", 10.5F), .ForeColor = ctx.LabelColor, .BackColor = Color.Transparent, .TextAlign = ContentAlignment.MiddleLeft}
         ctx.Popup.Controls.Add(darkLabel)
@@ -105,8 +105,8 @@ Partial Public Class ChatForm
 
         Dim sepTop As Integer = ctx.YOffset + 8
         ctx.Popup.Controls.Add(New Panel With {.Location = New Point(24, sepTop), .Size = New Size(392, 1), .BackColor = If(ctx.IsDark, Color.FromArgb(64, 74, 96), Color.FromArgb(228, 232, 238))})
-        ctx.Popup.Controls.Add(New Label With {.Text = "개인정보", .AutoSize = False, .Location = New Point(28, sepTop + 12), .Size = New Size(388, 20), .Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold), .ForeColor = ctx.TextColor2, .BackColor = Color.Transparent})
-        ctx.DeleteButton = New Button With {.Text = "내 대화 전체 삭제…", .Size = New Size(160, 34), .Location = New Point(24, sepTop + 38), .FlatStyle = FlatStyle.Flat, .BackColor = ctx.Popup.BackColor, .ForeColor = ctx.TextColor2, .Font = New Font("맑은 고딕", 9.5F), .Cursor = Cursors.Hand, .TextAlign = ContentAlignment.MiddleCenter}
+        ctx.Popup.Controls.Add(New Label With {.Text = "개인정보", .AutoSize = False, .Location = New Point(28, sepTop + 12), .Size = New Size(388, 20), .Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold), .ForeColor = ctx.TextColor, .BackColor = Color.Transparent})
+        ctx.DeleteButton = New Button With {.Text = "내 대화 전체 삭제…", .Size = New Size(160, 34), .Location = New Point(24, sepTop + 38), .FlatStyle = FlatStyle.Flat, .BackColor = ctx.Popup.BackColor, .ForeColor = ctx.TextColor, .Font = New Font("맑은 고딕", 9.5F), .Cursor = Cursors.Hand, .TextAlign = ContentAlignment.MiddleCenter}
         ctx.DeleteButton.FlatAppearance.BorderSize = 1
         ctx.DeleteButton.FlatAppearance.BorderColor = If(ctx.IsDark, Color.FromArgb(96, 72, 76), Color.FromArgb(226, 204, 204))
         ctx.DeleteButton.FlatAppearance.MouseOverBackColor = If(ctx.IsDark, Color.FromArgb(70, 44, 48), Color.FromArgb(252, 240, 240))
@@ -115,7 +115,7 @@ Partial Public Class ChatForm
         AddHandler ctx.DeleteButton.MouseLeave, AddressOf ctx.OnDeleteMouseLeave
         AddHandler ctx.DeleteButton.Click, AddressOf ctx.OnDeleteAllClick
         ctx.Popup.Controls.Add(ctx.DeleteButton)
-        ctx.Popup.Controls.Add(New Label With {.Text = "내가 쓴 모든 글·첨부가 즉시 삭제됩니다." & vbCrLf & "(모든 메시지는 작성 1년 후 자동 삭제)", .AutoSize = False, .Location = New Point(192, sepTop + 36), .Size = New Size(232, 40), .Font = New Font("맑은 고딕", 8.5F), .ForeColor = ctx.TextColor2, .BackColor = Color.Transparent, .TextAlign = ContentAlignment.MiddleLeft})
+        ctx.Popup.Controls.Add(New Label With {.Text = "내가 쓴 모든 글·첨부가 즉시 삭제됩니다." & vbCrLf & "(모든 메시지는 작성 1년 후 자동 삭제)", .AutoSize = False, .Location = New Point(192, sepTop + 36), .Size = New Size(232, 40), .Font = New Font("맑은 고딕", 8.5F), .ForeColor = ctx.TextColor, .BackColor = Color.Transparent, .TextAlign = ContentAlignment.MiddleLeft})
 
         ' The close button sits in the bottom-right corner, 24 px and 18 px in: (316, 860) on the
         ' 440×916 popup.

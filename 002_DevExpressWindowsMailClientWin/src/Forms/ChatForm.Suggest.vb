@@ -33,7 +33,7 @@ Partial Public Class ChatForm
     ''' <summary>본사 신고함: 신고 카드(글 삭제/무시), 처리하면 목록과 배지를 새로.</summary>
     Private Sub ShowReportInbox()
         Dim st As New ReportInboxState(Nothing) With {.Owner = Me, .IsDarkTheme = chatDark, .ListKey = LoadReportPw(),
-            .TextColor3 = If(chatDark, Color.FromArgb(210, 218, 230), Color.FromArgb(60, 68, 80)),
+            .TextColor = If(chatDark, Color.FromArgb(210, 218, 230), Color.FromArgb(60, 68, 80)),
             .CardColor = If(chatDark, Color.FromArgb(48, 56, 76), Color.FromArgb(244, 247, 251))}
         st.PreviewForm = New Form With {.FormBorderStyle = FormBorderStyle.None, .Size = New Size(600, 560), .StartPosition = FormStartPosition.CenterParent,
                                         .KeyPreview = True, .ShowInTaskbar = False, .BackColor = If(chatDark, Color.FromArgb(40, 48, 66), Color.White)}
@@ -48,7 +48,7 @@ Partial Public Class ChatForm
         AddHandler st.PreviewForm.Paint, AddressOf st.PaintBorder
         AddHandler st.PreviewForm.KeyDown, AddressOf st.HandleKeyDown
         st.PreviewForm.Controls.Add(New Label With {.Text = "🚩 신고함", .Location = New Point(20, 16), .AutoSize = True, .Font = New Font("맑은 고딕", 13.0F, FontStyle.Bold),
-                                                    .ForeColor = st.TextColor3, .BackColor = Color.Transparent})
+                                                    .ForeColor = st.TextColor, .BackColor = Color.Transparent})
         st.PreviewForm.Controls.Add(st.ReportList)
         st.PreviewForm.Controls.Add(closeBtn)
         st.LoadReportCards()

@@ -395,7 +395,7 @@ Partial Public Class ChatForm
                                                      ' entry shifts every field after it.
                                                      Dim j As New List(Of String) From {
                                                         sLastMsg.Num.ToString(), DtIso(sLastMsg.Dt),
-                                                        RoomTitle(nRoom), RoomGroupKey(nRoom), ChatLog.Tag1(sLastMsg),
+                                                        RoomTitle(nRoom), RoomGroupKey(nRoom), ChatLog.KindTag(sLastMsg),
                                                         RoomKind(nRoom), RoomPinKey(nRoom), sLastMsg.SenderKey,
                                                         If(String.IsNullOrEmpty(sLastMsg.SenderName), sLastMsg.SenderRole, sLastMsg.SenderName),
                                                         sLastMsg.SenderRole, sLastMsg.Text, If(sMineNow, "Y", "N"), rowStatus,

@@ -204,7 +204,7 @@ Partial Public Class EduCurriculumEditForm
                 cap3.Show()
                 ' Only the messages are pumped here, with no sleep and no capture, because just
                 ' tab visibility is checked.
-                For iw2 As Integer = 0 To 7 : System.Windows.Forms.Application.DoEvents() : Next
+                For iw As Integer = 0 To 7 : System.Windows.Forms.Application.DoEvents() : Next
 
                 Dim visibleEtcAfter As New List(Of String)
                 For Each ec In ChangcheRule.기타과목코드들
@@ -238,7 +238,7 @@ Partial Public Class EduCurriculumEditForm
             sb.AppendLine("── ③-2 창체 종합 ──")
             cap2.currentSubject = "종"
             cap2.LoadChangcheSummary()
-            For iw3 As Integer = 0 To 4 : System.Windows.Forms.Application.DoEvents() : Next
+            For iw As Integer = 0 To 4 : System.Windows.Forms.Application.DoEvents() : Next
             Dim dokJong As Integer = 0, allJong As Integer = 0
             If cap2._jongSlots IsNot Nothing Then
                 allJong = cap2._jongSlots.Count
@@ -262,7 +262,7 @@ Partial Public Class EduCurriculumEditForm
             cap2.isLoading = True
             cap2.LoadSubjectData("독")
             cap2.isLoading = False
-            For iw4 As Integer = 0 To 2 : System.Windows.Forms.Application.DoEvents() : Next
+            For iw As Integer = 0 To 2 : System.Windows.Forms.Application.DoEvents() : Next
 
             Dim sh = cap2.fpSpread.ActiveSheet
             ' The time suffix changes the expected text on every run, so a value saved by an

@@ -215,11 +215,11 @@ Public Module WeeklyPlanService
                 Dim oEnd = FindMatchingBrace(json, oStart)
                 If oEnd < 0 Then Exit While
 
-                Dim obj1 = json.Substring(oStart, oEnd - oStart + 1)
+                Dim weekObj = json.Substring(oStart, oEnd - oStart + 1)
                 Dim wd = New WeeklyPlanData()
 
                 ' week
-                Dim weekStr = ExtractJsonValue(obj1, "week")
+                Dim weekStr = ExtractJsonValue(weekObj, "week")
                 Dim wnum = 0
                 Integer.TryParse(weekStr, wnum)
                 ' A missing, invalid or non-positive week number falls back to the 1-based
@@ -227,7 +227,7 @@ Public Module WeeklyPlanService
                 wd.WeekNumber = If(wnum > 0, wnum, idx + 1)
 
                 ' period
-                Dim periodStr = ExtractJsonString(obj1, "period")
+                Dim periodStr = ExtractJsonString(weekObj, "period")
                 If periodStr <> "" Then
                     ' The period must split into exactly two parts on "~" or "-", e.g. "3.2~3.6";
                     ' otherwise StartMd and EndMd keep their defaults.
@@ -239,24 +239,24 @@ Public Module WeeklyPlanService
                 End If
 
                 ' days
-                Dim daysStr = ExtractJsonValue(obj1, "days")
+                Dim daysStr = ExtractJsonValue(weekObj, "days")
                 Dim daysCount = 0
                 Integer.TryParse(daysStr, daysCount)
                 wd.DaysCount = daysCount
 
                 ' bigo
-                wd.Bigo = ExtractJsonString(obj1, "bigo")
+                wd.Bigo = ExtractJsonString(weekObj, "bigo")
 
                 ' 각 요일 배열 파싱 → Lessons
                 Dim maxPeriods = 0
-                Dim tagsStr1 = ExtractJsonObject(obj1, "tags")
+                Dim tagsObj = ExtractJsonObject(weekObj, "tags")
                 For di As Integer = 0 To 5
-                    Dim cells = ExtractJsonArray(obj1, dayKeys(di))
+                    Dim cells = ExtractJsonArray(weekObj, dayKeys(di))
                     If cells Is Nothing Then Continue For
 
                     Dim tagCells As String() = Nothing
-                    If tagsStr1 <> "" Then
-                        tagCells = ExtractJsonArray(tagsStr1, dayKeys(di))
+                    If tagsObj <> "" Then
+                        tagCells = ExtractJsonArray(tagsObj, dayKeys(di))
                     End If
 
                     For pi As Integer = 0 To cells.Length - 1
@@ -289,14 +289,14 @@ Public Module WeeklyPlanService
                 result.Add(wd)
                 idx += 1
                 pos = oEnd + 1
-                Dim c1 = pos
+                Dim scan = pos
                 ' CChar(vbCrLf) is only the carriage-return character. Scanning stops at the "]"
                 ' that closes the weeks array; otherwise the next "{" is taken as the next week.
-                While c1 < json.Length AndAlso (json(c1) = " "c OrElse json(c1) = ","c OrElse
-                      json(c1) = CChar(vbCrLf) OrElse json(c1) = vbLf.Chars(0))
-                    c1 += 1
+                While scan < json.Length AndAlso (json(scan) = " "c OrElse json(scan) = ","c OrElse
+                      json(scan) = CChar(vbCrLf) OrElse json(scan) = vbLf.Chars(0))
+                    scan += 1
                 End While
-                If c1 >= json.Length OrElse json(c1) = "]"c Then Exit While
+                If scan >= json.Length OrElse json(scan) = "]"c Then Exit While
             End While
 
         Catch ex As Exception
@@ -347,12 +347,12 @@ Public Module WeeklyPlanService
                 idx += 1
                 pos = oEnd + 1
 
-                Dim c2 = pos
-                While c2 < json.Length AndAlso (json(c2) = " "c OrElse json(c2) = ","c OrElse
-                      json(c2) = CChar(vbCrLf) OrElse json(c2) = vbLf.Chars(0))
-                    c2 += 1
+                Dim scan = pos
+                While scan < json.Length AndAlso (json(scan) = " "c OrElse json(scan) = ","c OrElse
+                      json(scan) = CChar(vbCrLf) OrElse json(scan) = vbLf.Chars(0))
+                    scan += 1
                 End While
-                If c2 >= json.Length OrElse json(c2) = "]"c Then Exit While
+                If scan >= json.Length OrElse json(scan) = "]"c Then Exit While
             End While
         Catch ex As Exception
             Debug.WriteLine("ParseWeekRanges 오류: " & ex.Message)

@@ -259,8 +259,7 @@ Namespace Forms
         Private Shared Function RectFromPoints(a As Point, b As Point) As Rectangle
             ' Normalises a drag in any direction. Points (50,40) and (10,10) give X=10, Y=10,
             ' Width=40, Height=30.
-            Dim rc As Rectangle = New Rectangle(Math.Min(a.X, b.X), Math.Min(a.Y, b.Y), Math.Abs(a.X - b.X), Math.Abs(a.Y - b.Y))
-            Return rc
+            Return New Rectangle(Math.Min(a.X, b.X), Math.Min(a.Y, b.Y), Math.Abs(a.X - b.X), Math.Abs(a.Y - b.Y))
         End Function
     End Class
 End Namespace

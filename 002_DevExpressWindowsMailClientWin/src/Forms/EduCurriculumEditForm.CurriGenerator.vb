@@ -24,9 +24,9 @@ Namespace Forms
                 EduMsg.Show("AI 교육과정 생성은 서버 연결이 필요합니다.", "AI 생성", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             Else
                 ' These defaults are what the rest of the method sees if the dialog handlers
-                ' change nothing: an empty SubjectName3 stops after the dialog, and a Nothing
+                ' change nothing: an empty Topic stops after the dialog, and a Nothing
                 ' Table means no saved draft was chosen.
-                gen.SubjectName3 = ""
+                gen.Topic = ""
                 gen.LessonCount = 10
                 gen.Names = New List(Of String)()
                 gen.Codes = New List(Of String)()
@@ -229,10 +229,10 @@ Namespace Forms
                     If dlgScope.Dialog IsNot Nothing Then dlgScope.Dialog.Dispose()
                 End Try
 
-                ' SubjectName3 was set to an empty string before the dialog opened and stays that
+                ' Topic was set to an empty string before the dialog opened and stays that
                 ' way unless a dialog handler fills it, in which case there is nothing to preview
                 ' or generate.
-                If gen.SubjectName3 = "" Then Return
+                If gen.Topic = "" Then Return
                 ' Rounds the grade up to the next even number through integer division, so two
                 ' neighbouring grades share one value: 3 gives (4\2)*2 = 4, 4 gives (5\2)*2 = 4,
                 ' and 1 gives 2.
@@ -257,7 +257,7 @@ Namespace Forms
                     ' A draft whose sub2 cells are all blank still needs one code, so the current
                     ' subject is used.
                     If gen.Codes.Count = 0 Then gen.Codes.Add(currentSubject)
-                    AiPreviewShow(gen.SubjectName3, gen.GeneratedDraft, gen.Codes)
+                    AiPreviewShow(gen.Topic, gen.GeneratedDraft, gen.Codes)
                 Else
                     Dim ok As Boolean = EduBusy.Run(Me, "AI 교육과정 생성", New Action(Of EduBusy.Ctx)(AddressOf gen.RunGeneration), True)
                     ' A false result from EduBusy.Run ends the method here without a message of
@@ -271,7 +271,7 @@ Namespace Forms
                     ElseIf gen.GeneratedDraft.Item1 Is Nothing OrElse gen.GeneratedDraft.Item1.Rows.Count = 0 Then
                         EduMsg.Show(AiFailMessage(gen.GeneratedDraft.Item2), "AI 생성", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Else
-                        AiPreviewShow(gen.SubjectName3, gen.GeneratedDraft, gen.Codes)
+                        AiPreviewShow(gen.Topic, gen.GeneratedDraft, gen.Codes)
                     End If
                 End If
             End If

@@ -817,7 +817,7 @@ Partial Public Class EduCurriculumEditForm
         Public Sub New(ByVal arg As GenerationContext)
             If arg IsNot Nothing Then
                 Table = arg.Table
-                SubjectName3 = arg.SubjectName3
+                Topic = arg.Topic
                 LessonCount = arg.LessonCount
                 Names = arg.Names
                 Codes = arg.Codes

@@ -7,7 +7,7 @@ Namespace Forms
         Inherits EduXtraForm
 
         Partial Friend NotInheritable Class GenerationContext
-            Public SubjectName3 As String
+            Public Topic As String
             Public LessonCount As Integer
             Public Names As List(Of String)
             Public Codes As List(Of String)
@@ -17,13 +17,13 @@ Namespace Forms
             Public Owner As EduCurriculumEditForm
 
             Friend Sub RunGeneration(cx As EduBusy.Ctx)
-                cx.Step("'" & SubjectName3 & "' " & CStr(LessonCount) & "차시를 준비하고 있습니다…")
+                cx.Step("'" & Topic & "' " & CStr(LessonCount) & "차시를 준비하고 있습니다…")
                 cx.Step("성취기준 후보를 서버에서 모으는 중…")
                 Try
                     ' When no areas are given, the related areas from AppSettings are used. Either
                     ' way the API gets a new list, not Names or the settings list itself.
                     Dim areas As New List(Of String)(If(Names.Count > 0, DirectCast(Names, IEnumerable(Of String)), AppSettings.gRelatedAreasWithCode))
-                    GeneratedDraft = EduApiClient.CurriGenerate(SubjectName3, LessonCount, Owner.thak, FirstIndex, LastIndex, Owner.currentSubject, areas, Codes, Owner.currentSubjectName)
+                    GeneratedDraft = EduApiClient.CurriGenerate(Topic, LessonCount, Owner.thak, FirstIndex, LastIndex, Owner.currentSubject, areas, Codes, Owner.currentSubjectName)
                 Catch ex As Exception
                     GeneratedDraft = Nothing
                 End Try
@@ -62,7 +62,7 @@ Namespace Forms
                 Dim table As DataTable = GenerationState.Owner.PickSavedDraft(((GenerationState.Owner.thak + 1) \ 2) * 2, GenerationState.Owner.currentSubject)
                 If table Is Nothing Then Return
                 GenerationState.Table = table
-                GenerationState.SubjectName3 = GenerationState.Owner.savedTopic
+                GenerationState.Topic = GenerationState.Owner.savedTopic
                 Dialog.DialogResult = System.Windows.Forms.DialogResult.OK
                 Dialog.Close()
             End Sub
@@ -307,7 +307,7 @@ Namespace Forms
                 DialogHandlers.GenerationState.Table = table
                 ' Cell 0 holds the topic text (Item2) added in RefreshTopicGrid.
                 DialogHandlers.GenerationState.Owner.savedTopic = If(TopicGrid.CurrentRow.Cells(0).Value, "").ToString()
-                DialogHandlers.GenerationState.SubjectName3 = DialogHandlers.GenerationState.Owner.savedTopic
+                DialogHandlers.GenerationState.Topic = DialogHandlers.GenerationState.Owner.savedTopic
                 DialogHandlers.Dialog.DialogResult = System.Windows.Forms.DialogResult.OK
                 DialogHandlers.Dialog.Close()
             End Sub
@@ -392,7 +392,7 @@ Namespace Forms
                     If codes.Count = 0 Then codes.Add(DialogHandlers.GenerationState.Owner.currentSubject)
                     Dim question As String = "「" & topic & "」 — 이대로 만들까요? (" & CStr(Convert.ToInt32(LessonCountBox.Value)) & "차시)"
                     If EduMsg.Show(question, "AI 교육과정 생성", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> System.Windows.Forms.DialogResult.Yes Then Return
-                    DialogHandlers.GenerationState.SubjectName3 = topic
+                    DialogHandlers.GenerationState.Topic = topic
                     DialogHandlers.GenerationState.LessonCount = Convert.ToInt32(LessonCountBox.Value)
                     ' Names and Codes are refilled in place, so the caller keeps the same list
                     ' instances and they must already exist.

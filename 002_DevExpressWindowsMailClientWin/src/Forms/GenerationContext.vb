@@ -47,8 +47,8 @@ Namespace Forms
             ''' <summary>
             ''' Only Dialog is copied, so GenerationState must be set separately.
             ''' </summary>
-            Public Sub New(arg0 As GenerationDialog)
-                If arg0 IsNot Nothing Then Dialog = arg0.Dialog
+            Public Sub New(other As GenerationDialog)
+                If other IsNot Nothing Then Dialog = other.Dialog
             End Sub
 
             Friend Sub OnApplyClicked(sender As Object, e As EventArgs)
@@ -107,32 +107,32 @@ Namespace Forms
             ''' Every control and callback is copied except DialogHandlers, which must be set
             ''' separately.
             ''' </summary>
-            Public Sub New(arg0 As AiGenerateDialog)
-                If arg0 IsNot Nothing Then
-                    SubjectList = arg0.SubjectList
-                    UseSubjectFilter = arg0.UseSubjectFilter
-                    ClearFilterButton = arg0.ClearFilterButton
-                    ConfirmButton = arg0.ConfirmButton
-                    CancelButton = arg0.CancelButton
-                    ConfirmAction = arg0.ConfirmAction
-                    TopicGrid = arg0.TopicGrid
-                    DraftGrid = arg0.DraftGrid
-                    OpenDetailButton = arg0.OpenDetailButton
-                    SavedDrafts = arg0.SavedDrafts
-                    StatusLabel = arg0.StatusLabel
-                    SearchBox = arg0.SearchBox
-                    MySubjectOnlyCheck = arg0.MySubjectOnlyCheck
-                    DraftCache = arg0.DraftCache
-                    SubjectFilterChanged = arg0.SubjectFilterChanged
-                    RefreshRequested = arg0.RefreshRequested
-                    ExpandableControls = arg0.ExpandableControls
-                    IsExpanded = arg0.IsExpanded
-                    ToggleSavedButton = arg0.ToggleSavedButton
-                    LayoutChanged = arg0.LayoutChanged
-                    TopicBox = arg0.TopicBox
-                    SubjectChecks = arg0.SubjectChecks
-                    LessonCountBox = arg0.LessonCountBox
-                    SubjectPanel = arg0.SubjectPanel
+            Public Sub New(other As AiGenerateDialog)
+                If other IsNot Nothing Then
+                    SubjectList = other.SubjectList
+                    UseSubjectFilter = other.UseSubjectFilter
+                    ClearFilterButton = other.ClearFilterButton
+                    ConfirmButton = other.ConfirmButton
+                    CancelButton = other.CancelButton
+                    ConfirmAction = other.ConfirmAction
+                    TopicGrid = other.TopicGrid
+                    DraftGrid = other.DraftGrid
+                    OpenDetailButton = other.OpenDetailButton
+                    SavedDrafts = other.SavedDrafts
+                    StatusLabel = other.StatusLabel
+                    SearchBox = other.SearchBox
+                    MySubjectOnlyCheck = other.MySubjectOnlyCheck
+                    DraftCache = other.DraftCache
+                    SubjectFilterChanged = other.SubjectFilterChanged
+                    RefreshRequested = other.RefreshRequested
+                    ExpandableControls = other.ExpandableControls
+                    IsExpanded = other.IsExpanded
+                    ToggleSavedButton = other.ToggleSavedButton
+                    LayoutChanged = other.LayoutChanged
+                    TopicBox = other.TopicBox
+                    SubjectChecks = other.SubjectChecks
+                    LessonCountBox = other.LessonCountBox
+                    SubjectPanel = other.SubjectPanel
                 End If
             End Sub
 
@@ -429,8 +429,8 @@ Namespace Forms
             Public Draft As DataTable
             Public Form As EduCurriculumEditForm
 
-            Public Sub New(arg0 As DraftTableHolder)
-                If arg0 IsNot Nothing Then Draft = arg0.Draft
+            Public Sub New(other As DraftTableHolder)
+                If other IsNot Nothing Then Draft = other.Draft
             End Sub
         End Class
 
@@ -439,10 +439,10 @@ Namespace Forms
             Public InsertModeRadio As RadioButton
             Public Context As CurriGenerateCloser
 
-            Public Sub New(arg0 As FillDraftHandlers)
-                If arg0 IsNot Nothing Then
-                    LessonGrid = arg0.LessonGrid
-                    InsertModeRadio = arg0.InsertModeRadio
+            Public Sub New(other As FillDraftHandlers)
+                If other IsNot Nothing Then
+                    LessonGrid = other.LessonGrid
+                    InsertModeRadio = other.InsertModeRadio
                 End If
             End Sub
 

@@ -132,14 +132,14 @@ Namespace Forms
                 End If
             End Sub
 
-            Friend Sub RecordDragStart(sd As Object, me2 As MouseEventArgs)
-                If me2.Button = MouseButtons.Left Then DragStartPoint = me2.Location
+            Friend Sub RecordDragStart(sender As Object, e As MouseEventArgs)
+                If e.Button = MouseButtons.Left Then DragStartPoint = e.Location
             End Sub
 
-            Friend Sub MoveFormOnDrag(sd As Object, me2 As MouseEventArgs)
+            Friend Sub MoveFormOnDrag(sender As Object, e As MouseEventArgs)
                 ' Moves the form by the mouse's offset from the grab point. For example, a grab at
                 ' (10,10) with the mouse now at (15,12) moves the form 5 right and 2 down.
-                If me2.Button = MouseButtons.Left Then TargetForm.Location = New Point(TargetForm.Left + me2.X - DragStartPoint.X, TargetForm.Top + me2.Y - DragStartPoint.Y)
+                If e.Button = MouseButtons.Left Then TargetForm.Location = New Point(TargetForm.Left + e.X - DragStartPoint.X, TargetForm.Top + e.Y - DragStartPoint.Y)
             End Sub
 
             Friend Sub HandleApplyMatrixEvent(sender As Object, e As EventArgs)
@@ -178,7 +178,7 @@ Namespace Forms
                 Callback.Invoke()
             End Sub
 
-            Friend Sub PaintBorder(s2 As Object, pe As PaintEventArgs)
+            Friend Sub PaintBorder(sender As Object, pe As PaintEventArgs)
                 pe.Graphics.SmoothingMode = SmoothingMode.AntiAlias
                 Using borderPen As New Pen(Color.FromArgb(22, 66, 105), 3.0F)
                     ' A 3-pixel pen is centred on the path. Drawing from (1,1) with size −3 puts
@@ -386,7 +386,7 @@ Namespace Forms
                 End Try
             End Sub
 
-            Friend Sub HandleButtonClick(s2 As Object, e2 As EventArgs)
+            Friend Sub HandleButtonClick(sender As Object, e As EventArgs)
                 Callback.Invoke()
             End Sub
         End Class
@@ -453,8 +453,8 @@ Namespace Forms
                 If other IsNot Nothing Then SubjectRange = other.SubjectRange
             End Sub
 
-            Friend Function MatchesSubject(x2 As JeondamHoursCalc.TeacherAlloc) As Boolean
-                Return JeondamHoursCalc.배정제약.맞나(x2, New String() {SubjectRange.Item1})
+            Friend Function MatchesSubject(t As JeondamHoursCalc.TeacherAlloc) As Boolean
+                Return JeondamHoursCalc.배정제약.맞나(t, New String() {SubjectRange.Item1})
             End Function
         End Class
 

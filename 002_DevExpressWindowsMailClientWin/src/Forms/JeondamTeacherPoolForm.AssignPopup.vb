@@ -397,13 +397,13 @@ Namespace Forms
             ' Drag moves the window by the mouse offset from the point where the button went down
             ' on the title.
             Dim 끌기시작 As System.Drawing.Point = System.Drawing.Point.Empty
-            AddHandler 제목.MouseDown, Sub(s1 As Object, e1 As MouseEventArgs)
-                                         끌기시작 = e1.Location
+            AddHandler 제목.MouseDown, Sub(sender As Object, e As MouseEventArgs)
+                                         끌기시작 = e.Location
                                      End Sub
-            AddHandler 제목.MouseMove, Sub(s1 As Object, e1 As MouseEventArgs)
-                                         If e1.Button = MouseButtons.Left Then
-                                             팝업창.Left += e1.X - 끌기시작.X
-                                             팝업창.Top += e1.Y - 끌기시작.Y
+            AddHandler 제목.MouseMove, Sub(sender As Object, e As MouseEventArgs)
+                                         If e.Button = MouseButtons.Left Then
+                                             팝업창.Left += e.X - 끌기시작.X
+                                             팝업창.Top += e.Y - 끌기시작.Y
                                          End If
                                      End Sub
 
@@ -527,7 +527,7 @@ Namespace Forms
                 .Font = New System.Drawing.Font("맑은 고딕", 11.0F, FontStyle.Bold),
                 .Cursor = Cursors.Hand}
             적용.FlatAppearance.BorderSize = 0
-            AddHandler 적용.Click, Sub(s1 As Object, e1 As EventArgs)
+            AddHandler 적용.Click, Sub(sender As Object, e As EventArgs)
                                      ' The closure keeps this popup's row and slot key even if the
                                      ' fields change later.
                                      ApplyMatrix(row, 슬롯키)

@@ -487,9 +487,9 @@ Partial Public Class JeondamTeacherPoolForm
         If 관철 < 0.0 Then Return "제약을 걸고 다시 맞추지 못했습니다."
 
         Dim 풀이 As New List(Of String)
-        Dim el2 As JsonElement
-        If root.TryGetProperty("understood", el2) AndAlso el2.ValueKind = JsonValueKind.Array Then
-            For Each u In el2.EnumerateArray() : 풀이.Add("· " & u.GetString()) : Next
+        Dim el As JsonElement
+        If root.TryGetProperty("understood", el) AndAlso el.ValueKind = JsonValueKind.Array Then
+            For Each u In el.EnumerateArray() : 풀이.Add("· " & u.GetString()) : Next
         End If
         Return $"다시 맞췄습니다 — 편차 {관철.ToString("0.0")}" &
                If(풀이.Count > 0, vbCrLf & String.Join(vbCrLf, 풀이), "")

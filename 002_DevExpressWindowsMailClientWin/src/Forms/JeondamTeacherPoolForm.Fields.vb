@@ -123,12 +123,12 @@ Partial Public Class JeondamTeacherPoolForm
                 ' with a recorded fingerprint that differs from the grid. While the fingerprint is
                 ' empty, no prompt appears.
                 If Not _보기만 AndAlso _보는것 = "서버" AndAlso _저장본지문 <> "" AndAlso 스냅지문() <> _저장본지문 Then
-                    Dim answer2 As DialogResult = DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show("고친 배당을 서버에 저장하지 않았습니다. 저장하고 닫을까요?" & vbCrLf & "[아니요]면 안" & CStr(Sel안()) & "에만 담아 둡니다.", "전담/비교과 시간배당", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
-                    If answer2 = DialogResult.Cancel Then
+                    Dim answer As DialogResult = DevExpress.WindowsMailClient.Win.Utils.EduMsg.Show("고친 배당을 서버에 저장하지 않았습니다. 저장하고 닫을까요?" & vbCrLf & "[아니요]면 안" & CStr(Sel안()) & "에만 담아 둡니다.", "전담/비교과 시간배당", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
+                    If answer = DialogResult.Cancel Then
                         ce.Cancel = True
                         Return
                     End If
-                    If answer2 = DialogResult.Yes Then
+                    If answer = DialogResult.Yes Then
                         btnSave_Click(btnSave, EventArgs.Empty)
                         ' The grid still differs from the stored fingerprint after saving, so the
                         ' close is cancelled.

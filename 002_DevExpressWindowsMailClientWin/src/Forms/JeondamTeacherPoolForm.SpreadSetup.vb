@@ -270,12 +270,12 @@ Partial Public Class JeondamTeacherPoolForm
         ' The grand total column stays hidden, but its header is still styled further down.
         sheet.Columns(COL_GRAND).Visible = False
 
-        Dim hdrs2 = New Tuple(Of Integer, String, Integer)() _
+        Dim hdrs = New Tuple(Of Integer, String, Integer)() _
             {Tuple.Create(COL_SUM_OTHER, "소계" & vbCrLf & "(2학기)", 84),
              Tuple.Create(COL_AVG,       "평균(연간)", 84),
              Tuple.Create(81,            "비 고", 160)}
         Dim Hdr As Tuple(Of Integer, String, Integer)
-        For Each Hdr In hdrs2
+        For Each Hdr In hdrs
             sheet.Cells(0, Hdr.Item1).Value = Hdr.Item2
             sheet.Cells(0, Hdr.Item1).BackColor = clrHeaderBg
             sheet.Cells(0, Hdr.Item1).ForeColor = Color.White

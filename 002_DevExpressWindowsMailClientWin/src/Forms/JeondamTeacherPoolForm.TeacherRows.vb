@@ -199,10 +199,10 @@ Partial Public Class JeondamTeacherPoolForm
             Dim gn As Integer = 0 : Integer.TryParse(gs.Replace("학년", "").Trim(), gn)
             If gn >= 1 AndAlso gn <= 6 Then
                 Dim hasSubj As Boolean = False
-                For Each s3 As String In subjArr
+                For Each subj As String In subjArr
                     ' A grade is ticked only if at least one subject has weekly hours above 0 for
                     ' that grade.
-                    If JeondamHoursCalc.주당시수(s3, gn) > 0 Then
+                    If JeondamHoursCalc.주당시수(subj, gn) > 0 Then
                         hasSubj = True : Exit For
                     End If
                 Next

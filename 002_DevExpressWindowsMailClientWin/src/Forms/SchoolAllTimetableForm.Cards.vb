@@ -485,9 +485,9 @@ Partial Public Class SchoolAllTimetableForm
                 End While
                 items.Add(sb.ToString())
             Else
-                Dim st2 As Integer = k
+                Dim itemStart As Integer = k
                 While k < inner.Length AndAlso inner(k) <> ","c : k += 1 : End While
-                Dim val As String = inner.Substring(st2, k - st2).Trim()
+                Dim val As String = inner.Substring(itemStart, k - itemStart).Trim()
                 ' A bare null becomes an empty string, so the result never holds Nothing.
                 items.Add(If(val = "null", "", val))
             End If

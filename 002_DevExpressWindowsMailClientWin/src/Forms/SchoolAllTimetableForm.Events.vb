@@ -343,7 +343,7 @@ Partial Public Class SchoolAllTimetableForm
             Dim wn As Integer = CInt(t(0))
             ' 교시 지정 시, 그 교시만 보여준다
             If p > 0 AndAlso wn <> p Then Continue For
-            Dim sub0 As String = CStr(t(1)).Trim()
+            Dim subj As String = CStr(t(1)).Trim()
             Dim cat As String = CStr(t(2))
             Dim kindLabel = CatName(cat)
             ' 학급 탭의 행사는 학년 행사로 표시
@@ -356,7 +356,7 @@ Partial Public Class SchoolAllTimetableForm
             If cat = "jeondam" Then td = JeondamTeacherAt(key, d, wn)
             ' 비교과 수업이면 담당 교사를 함께 표시
             If cat = "bigyo" Then td = BigyoOwnerAt(key, wk, d, wn)
-            sb.AppendLine(wn & "교시   " & DisplaySubj(sub0, cat) & "   〔" & kindLabel & If(td = "", "", " · " & td) & "〕")
+            sb.AppendLine(wn & "교시   " & DisplaySubj(subj, cat) & "   〔" & kindLabel & If(td = "", "", " · " & td) & "〕")
         Next
         ' If no entry matches the clicked period, no window opens.
         If sb.Length = 0 Then Return

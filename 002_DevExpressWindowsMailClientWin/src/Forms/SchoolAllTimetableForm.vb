@@ -143,8 +143,8 @@ Partial Public Class SchoolAllTimetableForm
         Catch : End Try
 
         ' (시각 검증용) 환경변수로 시작 디자인/데모/학기 지정
-        Dim e1 As String = Environment.GetEnvironmentVariable("EASYEDU_TT_STYLE")
-        If e1 = "1" OrElse e1 = "2" OrElse e1 = "3" Then designStyle = CInt(e1)
+        Dim styleEnv As String = Environment.GetEnvironmentVariable("EASYEDU_TT_STYLE")
+        If styleEnv = "1" OrElse styleEnv = "2" OrElse styleEnv = "3" Then designStyle = CInt(styleEnv)
         demoMode = (Environment.GetEnvironmentVariable("EASYEDU_TT_DEMO") = "1")
 
         ' The initial semester selection is made with suppressEvents set, so it is marked as
@@ -152,8 +152,8 @@ Partial Public Class SchoolAllTimetableForm
         suppressEvents = True
         cboSem.Items.AddRange({"연간", "1학기", "2학기"})
         Dim semv As String = "연간"
-        Dim e3 As String = Environment.GetEnvironmentVariable("EASYEDU_TT_SEM")
-        If e3 = "1학기" OrElse e3 = "2학기" OrElse e3 = "연간" Then semv = e3
+        Dim semEnv As String = Environment.GetEnvironmentVariable("EASYEDU_TT_SEM")
+        If semEnv = "1학기" OrElse semEnv = "2학기" OrElse semEnv = "연간" Then semv = semEnv
         ' SelectedItem only takes effect when semv equals one of the three strings added above.
         cboSem.SelectedItem = semv
         suppressEvents = False

@@ -395,8 +395,8 @@ Namespace Modules.Output
             doc.블록들.Add(New Hwpx문단() With {.Text = "", .SizePt = 4})
             ' A non-blank style subtitle wins. Otherwise class and period are joined with "   |
             ' ", dropping blank ones.
-            Dim sub0 As String = If(opt.스타일 IsNot Nothing AndAlso (opt.스타일.부제 & "").Trim() <> "", opt.스타일.부제.Trim(), String.Join("   |   ", {opt.학반, opt.기간}.Where(Function(x) (x & "").Trim() <> "")))
-            If sub0 <> "" Then doc.블록들.Add(New Hwpx문단() With {.Text = sub0, .SizePt = 지면.부제pt, .Align = "CENTER", .Color = pal.부제색})
+            Dim subtitle As String = If(opt.스타일 IsNot Nothing AndAlso (opt.스타일.부제 & "").Trim() <> "", opt.스타일.부제.Trim(), String.Join("   |   ", {opt.학반, opt.기간}.Where(Function(x) (x & "").Trim() <> "")))
+            If subtitle <> "" Then doc.블록들.Add(New Hwpx문단() With {.Text = subtitle, .SizePt = 지면.부제pt, .Align = "CENTER", .Color = pal.부제색})
 
             Dim cols = 열들(opt.형식 >= 1, opt.스타일)
             Dim tot As Double = cols.Sum(Function(c) c.몫)

@@ -256,18 +256,15 @@ Partial Class StartForm
     End Sub
 
     Private Function EyeRect() As Rectangle
-        Dim rect As New Rectangle(txtPass.Right - 30, lblPassCap.Top + 4, 30, 24)
-        Return rect
+        Return New Rectangle(txtPass.Right - 30, lblPassCap.Top + 4, 30, 24)
     End Function
 
     Private Function FindRect() As Rectangle
-        Dim rect As New Rectangle(txtPass.Right - 122, chkSavePass.Top, 58, chkSavePass.Height)
-        Return rect
+        Return New Rectangle(txtPass.Right - 122, chkSavePass.Top, 58, chkSavePass.Height)
     End Function
 
     Private Function ChangeRect() As Rectangle
-        Dim rect As New Rectangle(txtPass.Right - 58, chkSavePass.Top, 58, chkSavePass.Height)
-        Return rect
+        Return New Rectangle(txtPass.Right - 58, chkSavePass.Top, 58, chkSavePass.Height)
     End Function
 
     Private Sub HandleIconClick(loc As Point)

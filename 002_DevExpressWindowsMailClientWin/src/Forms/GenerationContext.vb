@@ -22,7 +22,7 @@ Namespace Forms
                 Try
                     ' When no areas are given, the related areas from AppSettings are used. Either
                     ' way the API gets a new list, not Names or the settings list itself.
-                    Dim areas As New List(Of String)(If(Names.Count > 0, DirectCast(Names, IEnumerable(Of String)), AppSettings.gRelatedAreasWithCode))
+                    Dim areas As New List(Of String)(If(Names.Count > 0, Names, AppSettings.gRelatedAreasWithCode))
                     GeneratedDraft = EduApiClient.CurriGenerate(Topic, LessonCount, Owner.thak, FirstIndex, LastIndex, Owner.currentSubject, areas, Codes, Owner.currentSubjectName)
                 Catch ex As Exception
                     GeneratedDraft = Nothing

@@ -177,16 +177,16 @@ Public Module GradeAgreement
                 Return
             End If
             ' 학년 인자 우선, 없으면 담임 본인 학년.
-            Dim g2 As Integer = If(학년 >= 1 AndAlso 학년 <= 6, 학년, AppSettings.gHaknyun)
+            Dim grade As Integer = If(학년 >= 1 AndAlso 학년 <= 6, 학년, AppSettings.gHaknyun)
             ' 학년 outside 1 to 6, including the default 0, falls back to the teacher's own grade.
             ' If that grade is invalid too, nothing runs and no callback fires.
-            If g2 < 1 OrElse g2 > 6 Then Return
+            If grade < 1 OrElse grade > 6 Then Return
             ' Any exception inside this thread ends it silently, and if it comes before the
             ' callback, 결과알림 is never called.
             Dim t As New Threading.Thread(Sub()
                                                Try
                                                    ' 검증(덮어쓰기 미리보기): 저장 前 현재 서버값을 읽어 실제로 바뀌는 키만 모은다.
-                                                   Dim prev As Dictionary(Of String, String) = EduApiClient.GradeSettingLoad(시도(), 학교(), AppSettings.gYear, g2)
+                                                   Dim prev As Dictionary(Of String, String) = EduApiClient.GradeSettingLoad(시도(), 학교(), AppSettings.gYear, grade)
                                                    Dim 바뀐목록 As New List(Of String)
                                                    Dim 저장된 As New Dictionary(Of String, String)
                                                    Dim ok As Integer = 0, ng As Integer = 0
@@ -196,7 +196,7 @@ Public Module GradeAgreement
                                                        ' One request per key, in turn. A Nothing result
                                                        ' counts as a failure, so three keys with one
                                                        ' rejected report (2, 1).
-                                                       Dim r = EduApiClient.GradeSettingSave(시도(), 학교(), AppSettings.gYear, g2, kv.Key, kv.Value, 저장한이())
+                                                       Dim r = EduApiClient.GradeSettingSave(시도(), 학교(), AppSettings.gYear, grade, kv.Key, kv.Value, 저장한이())
                                                        If r IsNot Nothing AndAlso r.Value Then
                                                            ok += 1
                                                            저장된(kv.Key) = kv.Value
@@ -216,7 +216,7 @@ Public Module GradeAgreement
                                                        ' Patched only when the cache already holds this
                                                        ' grade; otherwise it is left for the next load.
                                                        Dim 현캐시 As Dictionary(Of String, String) = _캐시
-                                                       If 현캐시 IsNot Nothing AndAlso _캐시학년 = g2 Then
+                                                       If 현캐시 IsNot Nothing AndAlso _캐시학년 = grade Then
                                                            Dim 새캐시 As New Dictionary(Of String, String)(현캐시)
                                                            For Each kv In 저장된 : 새캐시(kv.Key) = kv.Value : Next
                                                            _캐시 = 새캐시
@@ -224,7 +224,7 @@ Public Module GradeAgreement
                                                    Catch : End Try
                                                    ' 변경되는 항목이 있으면 학교톡으로 공지.
                                                    If 바뀐목록.Count > 0 Then
-                                                       Dim body As String = String.Format("[시간배당 기본설정] {0}학년 설정이 바뀌었습니다 — ", g2) & String.Join(" · ", 바뀐목록) & vbCrLf & "같은 학년은 연간시간표·기본시간표를 열 때 맞춤 안내가 나옵니다."
+                                                       Dim body As String = String.Format("[시간배당 기본설정] {0}학년 설정이 바뀌었습니다 — ", grade) & String.Join(" · ", 바뀐목록) & vbCrLf & "같은 학년은 연간시간표·기본시간표를 열 때 맞춤 안내가 나옵니다."
                                                        ChatWebApi.Send("school", body, 0, "", "", 0, "", "")
                                                    End If
                                                Catch

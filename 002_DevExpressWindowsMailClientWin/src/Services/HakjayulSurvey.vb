@@ -70,8 +70,8 @@ Public NotInheritable Class HakjayulSurvey
         Dim schools As New List(Of String)
         Dim schoolsEnv As String = (Environment.GetEnvironmentVariable("LANLENIX_HJ_SCHOOLS") & "").Trim()
         If schoolsEnv <> "" Then
-            For Each s0 In schoolsEnv.Split(","c)
-                If s0.Trim() <> "" Then schools.Add(s0.Trim())
+            For Each s In schoolsEnv.Split(","c)
+                If s.Trim() <> "" Then schools.Add(s.Trim())
             Next
         Else
             Try
@@ -79,16 +79,16 @@ Public NotInheritable Class HakjayulSurvey
                 If c1 Is Nothing Then
                     File.AppendAllText(logPath, "RefSchools(시도) 실패: " & EduApiClient.LastServerError & Environment.NewLine, SN)
                 Else
-                    For Each r1 In c1
-                        If r1(0) = sido AndAlso Not IsTestSchool(r1(1)) AndAlso Not schools.Contains(r1(1)) Then schools.Add(r1(1))
+                    For Each r In c1
+                        If r(0) = sido AndAlso Not IsTestSchool(r(1)) AndAlso Not schools.Contains(r(1)) Then schools.Add(r(1))
                     Next
                 End If
                 ' 학사일정 사용 학교가 부족하면 전국 모집단에서 보충
                 If schools.Count < maxSchools * 2 Then
                     Dim c2 = EduApiClient.RefSchools("학사일정", sido, 0, yr, True, "")
                     If c2 IsNot Nothing Then
-                        For Each r1 In c2
-                            If r1(0) = sido AndAlso Not IsTestSchool(r1(1)) AndAlso Not schools.Contains(r1(1)) Then schools.Add(r1(1))
+                        For Each r In c2
+                            If r(0) = sido AndAlso Not IsTestSchool(r(1)) AndAlso Not schools.Contains(r(1)) Then schools.Add(r(1))
                         Next
                     End If
                 End If

@@ -103,11 +103,11 @@ Namespace Modules.Output
         End Sub
 
         ' 표의 첫 달 일요일 칸·마지막 달 토요일 칸에 바깥쪽 굵은 변을 준다.
-        Private Shared Sub 가장자리변(c As Hwpx표칸, bi2 As Integer, n As Integer)
-            ' bi2 is the month's position in the table and n is the weekday column: the first
+        Private Shared Sub 가장자리변(c As Hwpx표칸, monthPos As Integer, n As Integer)
+            ' monthPos is the month's position in the table and n is the weekday column: the first
             ' month's Sunday and the last month's Saturday.
-            If bi2 = 0 AndAlso n = 0 Then c.굵은변 = "L" : c.테두리색 = "#9FB0C6"
-            If bi2 = 3 AndAlso n = 6 Then c.굵은변 = "R" : c.테두리색 = "#9FB0C6"
+            If monthPos = 0 AndAlso n = 0 Then c.굵은변 = "L" : c.테두리색 = "#9FB0C6"
+            If monthPos = 3 AndAlso n = 6 Then c.굵은변 = "R" : c.테두리색 = "#9FB0C6"
         End Sub
 
         ' 달 목록이 차지하는 줄 수 — 행사칸 높이 계산용(행사 줄 + 일요/공휴 줄, 그 사이 빈 줄, 다만 최소 1).

@@ -369,7 +369,7 @@ Partial Public Class YearTimetableForm
             AddHandler btnWeekView.Click, AddressOf OnWeekViewClick
             btnMonthAll = MakeFilterBtn("전체 보기", btnWeekView.Right + 6)
             btnMonthAll.Visible = False
-            AddHandler btnMonthAll.Click, Sub(a0, a1) ResetViewFocus()
+            AddHandler btnMonthAll.Click, Sub(sender, e) ResetViewFocus()
             SetupViewToggle()
             Try
                 ' 테스트용: 지정한 달에 초점을 맞추고 그 달의 주를 고른다.

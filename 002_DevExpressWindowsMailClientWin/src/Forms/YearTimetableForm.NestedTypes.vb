@@ -89,7 +89,7 @@ Namespace Forms
             SaveData()
         End Sub
 
-        Private Sub OnSpreadLeftChanged(a0 As Object, a1 As FarPoint.Win.Spread.LeftChangeEventArgs)
+        Private Sub OnSpreadLeftChanged(sender As Object, e As FarPoint.Win.Spread.LeftChangeEventArgs)
             RepositionToolPanelAfterScroll()
         End Sub
 
@@ -97,7 +97,7 @@ Namespace Forms
             PositionToolPanel()
         End Sub
 
-        Private Sub OnColumnWidthChanged(a0 As Object, a1 As FarPoint.Win.Spread.ColumnWidthChangedEventArgs)
+        Private Sub OnColumnWidthChanged(sender As Object, e As FarPoint.Win.Spread.ColumnWidthChangedEventArgs)
             RepositionToolPanelAfterResize()
         End Sub
 

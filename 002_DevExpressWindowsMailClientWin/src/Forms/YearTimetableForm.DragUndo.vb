@@ -154,7 +154,7 @@ Partial Public Class YearTimetableForm
         Return False
     End Function
 
-    Private Sub fp1_MouseDown2(sender As Object, e As MouseEventArgs) Handles Spread.MouseDown
+    Private Sub fp1_MouseDown(sender As Object, e As MouseEventArgs) Handles Spread.MouseDown
         If restoreViewActive Then Return
         If e.Button <> MouseButtons.Left Then Return
         If Spread.Sheets.Count = 0 OrElse Spread.ActiveSheet Is Nothing Then Return
@@ -194,7 +194,7 @@ Partial Public Class YearTimetableForm
         End If
     End Sub
 
-    Private Sub fp1_MouseMove2(sender As Object, e As MouseEventArgs) Handles Spread.MouseMove
+    Private Sub fp1_MouseMove(sender As Object, e As MouseEventArgs) Handles Spread.MouseMove
         If Not dragArmed AndAlso Not isDragging Then Return
 
         If Not isDragging Then
@@ -237,7 +237,7 @@ Partial Public Class YearTimetableForm
         끌기표시갱신(-1, -1, 복사, e.Location)
     End Sub
 
-    Private Sub fp1_MouseUp2(sender As Object, e As MouseEventArgs) Handles Spread.MouseUp
+    Private Sub fp1_MouseUp(sender As Object, e As MouseEventArgs) Handles Spread.MouseUp
         복붙로그($"MouseUp 무장={dragArmed} 끌던중={isDragging} 모디파이어={Control.ModifierKeys}")
 
         If Not dragArmed AndAlso Not isDragging Then Return

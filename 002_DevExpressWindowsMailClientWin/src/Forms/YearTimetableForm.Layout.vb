@@ -229,7 +229,7 @@ Partial Public Class YearTimetableForm
         End Try
     End Sub
 
-    Private Sub YearTimetableForm_Shown2(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub YearTimetableForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Win.Utils.StartupTimer.Log("120 연간시간표", "Shown> 시작")
         PositionToolPanel()
         AlignBottomBarToGrid()

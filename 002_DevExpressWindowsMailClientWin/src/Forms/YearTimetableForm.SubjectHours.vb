@@ -1049,14 +1049,14 @@ Partial Public Class YearTimetableForm
         Public Sub SimulateDrag(cell As Point)
             Dim o = _target._owner
             Dim pt As Point = _pointMapper(cell)
-            o.fp1_MouseDown2(o.Spread, New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0))
-            o.fp1_MouseMove2(o.Spread, New MouseEventArgs(MouseButtons.Left, 0, pt.X + 8, pt.Y + 8, 0))
+            o.fp1_MouseDown(o.Spread, New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0))
+            o.fp1_MouseMove(o.Spread, New MouseEventArgs(MouseButtons.Left, 0, pt.X + 8, pt.Y + 8, 0))
         End Sub
 
         Public Sub SimulateMove(cell As Point)
             Dim o = _target._owner
             Dim pt As Point = _pointMapper(cell)
-            o.fp1_MouseMove2(o.Spread, New MouseEventArgs(MouseButtons.Left, 0, pt.X, pt.Y, 0))
+            o.fp1_MouseMove(o.Spread, New MouseEventArgs(MouseButtons.Left, 0, pt.X, pt.Y, 0))
             Application.DoEvents()
         End Sub
     End Class

@@ -235,33 +235,33 @@ Namespace Forms
                     ' 요일별 고정 슬롯 배치: 날짜→요일→고정 슬롯에 직접 배치 (월화수목금 1~10교시)
 
                     ' 날짜 계산
-                    Dim parsedDate0 As DateTime
+                    Dim parsedDate As DateTime
                     ' Events on weekends, or with a date that does not parse, place no period
                     ' cells.
-                    If Not DateTime.TryParse(dateStr, parsedDate0) Then Continue For
-                    If Not dowMap.ContainsKey(parsedDate0.DayOfWeek) Then Continue For
-                    Dim dIdx0 As Integer = dowMap(parsedDate0.DayOfWeek)
+                    If Not DateTime.TryParse(dateStr, parsedDate) Then Continue For
+                    If Not dowMap.ContainsKey(parsedDate.DayOfWeek) Then Continue For
+                    Dim dIdx As Integer = dowMap(parsedDate.DayOfWeek)
 
                     '행사일 처리: A,B 레벨 모두 비운 후 행사명 기입
                     If subject = "행사일" Then
                         Dim evRowIdx As Integer = FindRowByDate(dateStr)
                         If evRowIdx >= 2 Then
-                            Apply행사일Cells(s, evRowIdx, eventStartCols(dIdx0), evtName)
+                            Apply행사일Cells(s, evRowIdx, eventStartCols(dIdx), evtName)
                         End If
                         Continue For
                     End If
 
                     ' 시간 파싱
                     Dim startTime As Integer = 0, endTime As Integer = 0
-                    Dim sRaw0 As String = rowEvt("시작시간").ToString()
-                    Dim eRaw0 As String = rowEvt("종료시간").ToString()
+                    Dim sRaw As String = rowEvt("시작시간").ToString()
+                    Dim eRaw As String = rowEvt("종료시간").ToString()
                     ' A "교시" suffix is stripped, so "3교시" gives 3. A value that fails to parse
                     ' stays 0, and the event is skipped by the next check.
                     Try
-                        Dim sClean0 As String = sRaw0.Replace("교시", "").Trim()
-                        Integer.TryParse(sClean0, startTime)
-                        Dim eClean0 As String = eRaw0.Replace("교시", "").Trim()
-                        Integer.TryParse(eClean0, endTime)
+                        Dim sClean As String = sRaw.Replace("교시", "").Trim()
+                        Integer.TryParse(sClean, startTime)
+                        Dim eClean As String = eRaw.Replace("교시", "").Trim()
+                        Integer.TryParse(eClean, endTime)
                     Catch
                     End Try
                     If startTime < 1 OrElse endTime < 1 Then Continue For
@@ -271,7 +271,7 @@ Namespace Forms
                     If endTime > 10 Then endTime = 10
 
                     ' 행 확인
-                    Dim evtColIdx As Integer = eventStartCols(dIdx0)
+                    Dim evtColIdx As Integer = eventStartCols(dIdx)
                     If rowIdx < 2 Then Continue For
 
                     ' 행사 배치: 지정 교시 슬롯에 순차 배치

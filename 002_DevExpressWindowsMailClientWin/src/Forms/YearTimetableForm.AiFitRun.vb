@@ -593,9 +593,9 @@ Partial Public Class YearTimetableForm
                     sheet1.ColumnHeader.Cells(0, i).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
                 Next
                 ' 행 머리말을 좁은 열로 분리 — 각 행은 한 줄
-                Dim rLbls0 As String() = {"1학기 맞춤 후", "1학기 기준", "차이", "2학기 맞춤 후", "2학기 기준", "차이"}
+                Dim rLbls As String() = {"1학기 맞춤 후", "1학기 기준", "차이", "2학기 맞춤 후", "2학기 기준", "차이"}
                 For r As Integer = 0 To 5
-                    sheet1.RowHeader.Cells(r, 0).Text = rLbls0(r)
+                    sheet1.RowHeader.Cells(r, 0).Text = rLbls(r)
                     sheet1.RowHeader.Cells(r, 0).BackColor = Color.FromArgb(240, 245, 252)
                     sheet1.RowHeader.Cells(r, 0).Font = New Font("맑은 고딕", 9.5F, FontStyle.Bold)
                     sheet1.RowHeader.Cells(r, 0).ForeColor = Color.FromArgb(44, 62, 80)
@@ -609,40 +609,40 @@ Partial Public Class YearTimetableForm
                     Next
                 Next
                 ' 차이 칸: 부호 붙은 값과 색
-                Dim fillCell0 As CellDefaultSetter(Of Integer, Integer, Integer) = Sub(row0 As Integer, col0 As Integer, dif0 As Integer)
+                Dim fillCell As CellDefaultSetter(Of Integer, Integer, Integer) = Sub(row As Integer, col As Integer, dif As Integer)
                                                                                         ' Shows the difference with a sign. More than the
                                                                                         ' baseline gets overColor, less gets lackColor, and
                                                                                         ' equal gets evenColor.
-                                                                                        sheet1.Cells(row0, col0).Text = If(dif0 > 0, "+" & dif0, dif0.ToString())
-                                                                                        sheet1.Cells(row0, col0).ForeColor = If(dif0 > 0, overColor, If(dif0 < 0, lackColor, evenColor))
+                                                                                        sheet1.Cells(row, col).Text = If(dif > 0, "+" & dif, dif.ToString())
+                                                                                        sheet1.Cells(row, col).ForeColor = If(dif > 0, overColor, If(dif < 0, lackColor, evenColor))
                                                                                     End Sub
-                Dim semTotals0(5) As Integer
+                Dim semTotals(5) As Integer
                 For si As Integer = 0 To subjOrder.Count - 1
-                    Dim s0 As String = subjOrder(si)
-                    Dim rowA As Integer = If(sj1.ContainsKey(s0), sj1(s0), 0)          ' 1학기 맞춤 후
-                    Dim rowB As Integer = If(fullSj1.ContainsKey(s0), fullSj1(s0), 0)  ' 1학기 기준
-                    Dim rowC As Integer = If(sj2.ContainsKey(s0), sj2(s0), 0)          ' 2학기 맞춤 후
-                    Dim rowD As Integer = If(fullSj2.ContainsKey(s0), fullSj2(s0), 0)  ' 2학기 기준
+                    Dim s As String = subjOrder(si)
+                    Dim rowA As Integer = If(sj1.ContainsKey(s), sj1(s), 0)          ' 1학기 맞춤 후
+                    Dim rowB As Integer = If(fullSj1.ContainsKey(s), fullSj1(s), 0)  ' 1학기 기준
+                    Dim rowC As Integer = If(sj2.ContainsKey(s), sj2(s), 0)          ' 2학기 맞춤 후
+                    Dim rowD As Integer = If(fullSj2.ContainsKey(s), fullSj2(s), 0)  ' 2학기 기준
                     sheet1.Cells(0, si).Text = rowA.ToString()
                     sheet1.Cells(1, si).Text = rowB.ToString()
-                    fillCell0(2, si, rowA - rowB)
+                    fillCell(2, si, rowA - rowB)
                     sheet1.Cells(3, si).Text = rowC.ToString()
                     sheet1.Cells(4, si).Text = rowD.ToString()
-                    fillCell0(5, si, rowC - rowD)
+                    fillCell(5, si, rowC - rowD)
                     ' Slots 2 and 5 stay unused, because the total difference is taken from the
                     ' summed values.
-                    semTotals0(0) += rowA : semTotals0(1) += rowB : semTotals0(3) += rowC : semTotals0(4) += rowD
+                    semTotals(0) += rowA : semTotals(1) += rowB : semTotals(3) += rowC : semTotals(4) += rowD
                 Next
                 ' 총계 열
-                Dim totI0 As Integer = subjOrder.Count
-                sheet1.Cells(0, totI0).Text = semTotals0(0).ToString()
-                sheet1.Cells(1, totI0).Text = semTotals0(1).ToString()
-                fillCell0(2, totI0, semTotals0(0) - semTotals0(1))
-                sheet1.Cells(3, totI0).Text = semTotals0(3).ToString()
-                sheet1.Cells(4, totI0).Text = semTotals0(4).ToString()
-                fillCell0(5, totI0, semTotals0(3) - semTotals0(4))
-                For r0 As Integer = 0 To 5
-                    sheet1.Cells(r0, totI0).Font = New Font("맑은 고딕", 10.0F, FontStyle.Bold)
+                Dim totI As Integer = subjOrder.Count
+                sheet1.Cells(0, totI).Text = semTotals(0).ToString()
+                sheet1.Cells(1, totI).Text = semTotals(1).ToString()
+                fillCell(2, totI, semTotals(0) - semTotals(1))
+                sheet1.Cells(3, totI).Text = semTotals(3).ToString()
+                sheet1.Cells(4, totI).Text = semTotals(4).ToString()
+                fillCell(5, totI, semTotals(3) - semTotals(4))
+                For r As Integer = 0 To 5
+                    sheet1.Cells(r, totI).Font = New Font("맑은 고딕", 10.0F, FontStyle.Bold)
                 Next
             Catch
             End Try

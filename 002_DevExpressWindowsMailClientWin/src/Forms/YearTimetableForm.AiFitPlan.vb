@@ -90,34 +90,34 @@ Namespace Forms
             Next
 
             ' 학기별 초과(+)/부족(-) 시수
-            Dim surplus0 As New Dictionary(Of String, Integer)()
+            Dim surplus As New Dictionary(Of String, Integer)()
             For sem As Integer = 1 To 2
                 Dim kijunS As Dictionary(Of String, Integer) = AiFitSemKijunShort(sem)
                 Dim assignedS As Dictionary(Of String, Integer) = AiFitCalcSemAssigned(sheet, sem, lastDataRow, moveSubjects)
                 For Each kv In kijunS
                     Dim cur As Integer = If(assignedS.ContainsKey(kv.Key), assignedS(kv.Key), 0)
-                    surplus0($"{sem}|{kv.Key}") = cur - kv.Value
+                    surplus($"{sem}|{kv.Key}") = cur - kv.Value
                 Next
             Next
 
             ' 바·슬·즐은 합계로 묶어 한 과목에 몰아 둔다.
             For balPass As Integer = 1 To 2
                 If AppSettings.gBaSeulJeulSplit Then Exit For
-                Dim axisSubjects As List(Of String) = {"바", "슬", "즐"}.Select(Function(s) balPass & "|" & s).Where(Function(k) surplus0.ContainsKey(k)).ToList()
+                Dim axisSubjects As List(Of String) = {"바", "슬", "즐"}.Select(Function(s) balPass & "|" & s).Where(Function(k) surplus.ContainsKey(k)).ToList()
                 If axisSubjects.Count < 2 Then Continue For
                 Dim totalSurplus As Integer = 0
-                For Each bsk As String In axisSubjects : totalSurplus += surplus0(bsk) : Next
+                For Each bsk As String In axisSubjects : totalSurplus += surplus(bsk) : Next
                 Dim liftSubj As String = axisSubjects(0)
                 For Each bsk2 As String In axisSubjects
-                    If (totalSurplus > 0 AndAlso surplus0(bsk2) > surplus0(liftSubj)) OrElse
-                       (totalSurplus < 0 AndAlso surplus0(bsk2) < surplus0(liftSubj)) Then
+                    If (totalSurplus > 0 AndAlso surplus(bsk2) > surplus(liftSubj)) OrElse
+                       (totalSurplus < 0 AndAlso surplus(bsk2) < surplus(liftSubj)) Then
                         liftSubj = bsk2
                     End If
                 Next
                 For Each bsk3 As String In axisSubjects
-                    surplus0(bsk3) = 0
+                    surplus(bsk3) = 0
                 Next
-                If totalSurplus <> 0 Then surplus0(liftSubj) = totalSurplus
+                If totalSurplus <> 0 Then surplus(liftSubj) = totalSurplus
             Next
 
             ' 말로 비워 달라고 한 자리를 먼저 비운다.
@@ -155,7 +155,7 @@ Namespace Forms
                         ' Clearing an excess subject moves it toward zero. Clearing any other
                         ' subject deepens its shortage, which the fill step then tries to place
                         ' elsewhere. Subjects without a key are cleared with no bookkeeping.
-                        If surplus0.ContainsKey(semKey) Then surplus0(semKey) -= 1
+                        If surplus.ContainsKey(semKey) Then surplus(semKey) -= 1
                     Next
                 Next
                 ' Removed only after the clearing loop, which itself walks movableCells.
@@ -174,19 +174,19 @@ Namespace Forms
 
             ' 학기 안에서 남는 과목을 모자란 과목으로 그 자리에서 바꿔 채운다.
             For sem As Integer = 1 To 2
-                For Each fitKey As String In AiFitAxisFirst(surplus0.Keys.Where(Function(k) k.StartsWith($"{sem}|")).ToList())
+                For Each fitKey As String In AiFitAxisFirst(surplus.Keys.Where(Function(k) k.StartsWith($"{sem}|")).ToList())
                     Dim fitSubject As String = fitKey.Substring(2)
-                    Do While surplus0(fitKey) > 0
+                    Do While surplus(fitKey) > 0
                         Dim swapKey As String = Nothing
                         Dim axisKey As String = $"{sem}|{AiFitAxisSubject}"
                         ' AiFitAxisSubject is taken as the partner whenever it is short. Otherwise
                         ' the most negative key in the semester is chosen.
-                        If axisKey <> fitKey AndAlso surplus0.ContainsKey(axisKey) AndAlso surplus0(axisKey) < 0 Then
+                        If axisKey <> fitKey AndAlso surplus.ContainsKey(axisKey) AndAlso surplus(axisKey) < 0 Then
                             swapKey = axisKey
                         Else
-                            For Each candidateKey As String In surplus0.Keys
-                                If candidateKey.StartsWith($"{sem}|") AndAlso surplus0(candidateKey) < 0 Then
-                                    If swapKey Is Nothing OrElse surplus0(candidateKey) < surplus0(swapKey) Then swapKey = candidateKey
+                            For Each candidateKey As String In surplus.Keys
+                                If candidateKey.StartsWith($"{sem}|") AndAlso surplus(candidateKey) < 0 Then
+                                    If swapKey Is Nothing OrElse surplus(candidateKey) < surplus(swapKey) Then swapKey = candidateKey
                                 End If
                             Next
                         End If
@@ -218,8 +218,8 @@ Namespace Forms
                             .After = swapSubject,
                             .Why = $"{fitSubject}이(가) 남고 {swapSubject}이(가) 모자라 그 자리에서 바꿔 채웠습니다" & If(fitSubject = AiFitAxisSubject OrElse swapSubject = AiFitAxisSubject, " (국어를 축으로 — 전국 실측)", "")})
                         cellWork($"{chain(0)},{chain(1)}") = swapSubject
-                        surplus0(fitKey) -= 1
-                        surplus0(swapKey) += 1
+                        surplus(fitKey) -= 1
+                        surplus(swapKey) += 1
                     Loop
                 Next
             Next
@@ -228,10 +228,10 @@ Namespace Forms
             Dim minPeriods As Integer = AiFitMinPeriods
 
             ' 남는 과목을 끝교시에서 덜어낸다.
-            For Each subjectKey As String In AiFitAxisFirst(surplus0.Keys.ToList())
+            For Each subjectKey As String In AiFitAxisFirst(surplus.Keys.ToList())
                 Dim semNo As Integer = Integer.Parse(subjectKey.Substring(0, 1))
                 Dim subjectName As String = subjectKey.Substring(2)
-                Do While surplus0(subjectKey) > 0
+                Do While surplus(subjectKey) > 0
                     Dim targetCell As Integer() = Nothing
                     Dim srcCell As Integer() = Nothing
                     ' Pass 1 removes only when the day has more than minPeriods filled and the
@@ -296,7 +296,7 @@ Namespace Forms
                         cellWork($"{targetCell(0)},{targetCell(1)}") = moveProg
                         cellWork($"{srcCell(0)},{srcCell(1)}") = ""
                     End If
-                    surplus0(subjectKey) -= 1
+                    surplus(subjectKey) -= 1
                 Loop
             Next
 
@@ -317,10 +317,10 @@ Namespace Forms
             Dim pass2Move As Integer = 0, pass3Move As Integer = 0, pass4Move As Integer = 0
             Dim fillState As New Dictionary(Of String, String)()
 
-            For Each fillKey As String In AiFitAxisFirst(surplus0.Keys.ToList())
+            For Each fillKey As String In AiFitAxisFirst(surplus.Keys.ToList())
                 Dim semNo As Integer = Integer.Parse(fillKey.Substring(0, 1))
                 Dim subjectName As String = fillKey.Substring(2)
-                Do While surplus0(fillKey) < 0
+                Do While surplus(fillKey) < 0
                     Dim targetCell As Integer() = Nothing
                     Dim usedPass As Integer = 0
                     Dim relaxed4 As Boolean = False
@@ -405,19 +405,19 @@ Namespace Forms
                     If weekFillCount(targetCell(0)) > AiFitWeekFillCap(sheet, targetCell(0)) Then overflowWeekCount += 1
                     plan.Add(New AiFitMove() With {.Row = targetCell(0), .Col = targetCell(1), .Week = AiFitWeekLabel(sheet, targetCell(0)), .DayName = AiFitDayNames(targetCell(2)), .Period = targetCell(3) + 1, .Before = "", .After = subjectName, .Why = $"{subjectName}이(가) 모자라 빈 자리에 채웠습니다 — 빈자리 많은 주부터, 앞 교시에 이어서" & If(usedPass = 3, " (연속 3교시를 한 겹 풀고)", If(usedPass = 4, " (하루 4회까지 풀고)", ""))})
                     cellWork($"{targetCell(0)},{targetCell(1)}") = subjectName
-                    surplus0(fillKey) += 1
+                    surplus(fillKey) += 1
                 Loop
             Next
 
             If pass3Move + pass4Move > 0 Then unresolved.Add("참고: 총 시수를 맞추려 규칙을 한 겹 풀고 채운 칸 " & (pass3Move + pass4Move) & "개 (연속 3교시 허용 " & pass3Move & " · 하루 4회 " & pass4Move & ")")
 
             ' 학기 안에서 못 푼 어긋남은 연간 합계로 맞춘다.
-            Dim yearSubjects As List(Of String) = surplus0.Keys.Select(Function(k) k.Substring(2)).Distinct().ToList()
+            Dim yearSubjects As List(Of String) = surplus.Keys.Select(Function(k) k.Substring(2)).Distinct().ToList()
             For Each yearSubject As String In yearSubjects
                 Dim firstKey As String = "1|" & yearSubject
                 Dim secondKey As String = "2|" & yearSubject
-                Dim firstSurplus As Integer = If(surplus0.ContainsKey(firstKey), surplus0(firstKey), 0)
-                Dim secondSurplus As Integer = If(surplus0.ContainsKey(secondKey), surplus0(secondKey), 0)
+                Dim firstSurplus As Integer = If(surplus.ContainsKey(firstKey), surplus(firstKey), 0)
+                Dim secondSurplus As Integer = If(surplus.ContainsKey(secondKey), surplus(secondKey), 0)
                 ' Example: semester 1 at +1 and semester 2 at −1 net to 0. No cell is moved, and
                 ' the subject is reported below as an allocation mismatch.
                 If firstSurplus = 0 AndAlso secondSurplus = 0 Then Continue For
@@ -444,7 +444,7 @@ Namespace Forms
                     plan.Add(New AiFitMove() With {.Row = removeCell(0), .Col = removeCell(1), .Week = AiFitWeekLabel(sheet, removeCell(0)), .DayName = AiFitDayNames(removeCell(2)), .Period = removeCell(3) + 1, .Before = cellWork($"{removeCell(0)},{removeCell(1)}"), .After = "", .Note = "★연간보정", .Why = $"학기 안에서는 못 풀어 연간으로 맞췄습니다 — {yearSubject}이(가) 한 학기에 남고 다른 학기에 모자랍니다"})
                     cellWork($"{removeCell(0)},{removeCell(1)}") = ""
                     Dim yearRemoveKey As String = AiFitRowSem(sheet, removeCell(0)) & "|" & yearSubject
-                    surplus0(yearRemoveKey) = If(surplus0.ContainsKey(yearRemoveKey), surplus0(yearRemoveKey), 0) - 1
+                    surplus(yearRemoveKey) = If(surplus.ContainsKey(yearRemoveKey), surplus(yearRemoveKey), 0) - 1
                     netSurplus -= 1
                 Loop
                 Do While netSurplus < 0
@@ -477,11 +477,11 @@ Namespace Forms
                     plan.Add(New AiFitMove() With {.Row = fillCell(0), .Col = fillCell(1), .Week = AiFitWeekLabel(sheet, fillCell(0)), .DayName = AiFitDayNames(fillCell(2)), .Period = fillCell(3) + 1, .Before = "", .After = yearSubject, .Note = "★연간보정", .Why = $"학기 안에서는 못 풀어 연간으로 맞췄습니다 — {yearSubject}이(가) 이 학기에 모자랍니다"})
                     cellWork($"{fillCell(0)},{fillCell(1)}") = yearSubject
                     Dim yearFillKey As String = AiFitRowSem(sheet, fillCell(0)) & "|" & yearSubject
-                    surplus0(yearFillKey) = If(surplus0.ContainsKey(yearFillKey), surplus0(yearFillKey), 0) + 1
+                    surplus(yearFillKey) = If(surplus.ContainsKey(yearFillKey), surplus(yearFillKey), 0) + 1
                     netSurplus += 1
                 Loop
-                firstSurplus = If(surplus0.ContainsKey(firstKey), surplus0(firstKey), 0)
-                secondSurplus = If(surplus0.ContainsKey(secondKey), surplus0(secondKey), 0)
+                firstSurplus = If(surplus.ContainsKey(firstKey), surplus(firstKey), 0)
+                secondSurplus = If(surplus.ContainsKey(secondKey), surplus(secondKey), 0)
                 ' Totals match but the semesters do not.
                 If firstSurplus + secondSurplus = 0 AndAlso (firstSurplus <> 0 OrElse secondSurplus <> 0) Then
                     unresolved.Add($"{yearSubject}: 학기 배분 어긋남(1학기 {firstSurplus:+0;-0} · 2학기 {secondSurplus:+0;-0}) — 연간 합계는 일치. 보호 칸 때문에 학기 안 조정 불가")

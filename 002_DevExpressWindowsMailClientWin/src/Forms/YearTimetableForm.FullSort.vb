@@ -30,13 +30,13 @@ Namespace Forms
             ' or empty backup.
             Try
                 If Spread.Sheets.Count > 0 AndAlso Not Spread.ActiveSheet Is Nothing Then
-                    Dim sv0 = Spread.ActiveSheet
-                    If Me.COL_BIGO < sv0.ColumnCount Then
-                        For br0 = 2 To sv0.RowCount - 1
-                            Dim pe0 As String = SafeGetText(sv0, br0, 2).Trim
-                            If pe0 = "" Then Continue For
-                            Dim bg0 As String = SafeGetText(sv0, br0, Me.COL_BIGO)
-                            If bg0.Trim <> "" Then _bigo백업(pe0) = bg0
+                    Dim sv = Spread.ActiveSheet
+                    If Me.COL_BIGO < sv.ColumnCount Then
+                        For br = 2 To sv.RowCount - 1
+                            Dim pe As String = SafeGetText(sv, br, 2).Trim
+                            If pe = "" Then Continue For
+                            Dim bg As String = SafeGetText(sv, br, Me.COL_BIGO)
+                            If bg.Trim <> "" Then _bigo백업(pe) = bg
                         Next
                     End If
                 End If

@@ -373,9 +373,9 @@ Partial Public Class YearTimetableForm
             SetupViewToggle()
             Try
                 ' 테스트용: 지정한 달에 초점을 맞추고 그 달의 주를 고른다.
-                Dim _mtest0 As String = Environment.GetEnvironmentVariable("EASYEDU_MONTHTEST")
+                Dim _mtest As String = Environment.GetEnvironmentVariable("EASYEDU_MONTHTEST")
                 Dim _mes As Integer
-                If _mtest0 IsNot Nothing AndAlso Integer.TryParse(_mtest0, _mes) Then
+                If _mtest IsNot Nothing AndAlso Integer.TryParse(_mtest, _mes) Then
                     Dim _ty As Integer = DateTime.Now.Year
                     If Not Integer.TryParse(AppSettings.gYear, _ty) Then _ty = DateTime.Now.Year
                     ApplyMonthFocus(_mes)

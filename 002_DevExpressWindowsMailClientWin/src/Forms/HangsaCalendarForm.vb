@@ -544,12 +544,12 @@ Public Class HangsaCalendarForm
                 Next
             End If
             y += hdow
-            Dim dim1 As Integer = Date.DaysInMonth(m.Year, m.Month)
+            Dim daysInMonth As Integer = Date.DaysInMonth(m.Year, m.Month)
             ' DayOfWeek gives Sunday = 0, which matches the column order of dows and the red/blue
             ' weekday colours.
             Dim wd As Integer = CInt(New Date(m.Year, m.Month, 1).DayOfWeek)
             Dim cyRow As Integer = y
-            For dd As Integer = 1 To dim1
+            For dd As Integer = 1 To daysInMonth
                 Dim d As New Date(m.Year, m.Month, dd)
                 Dim rr As New Rectangle(CInt(pad + wd * cw), cyRow, CInt(cw), cellH)
                 _ownerHits.Add(New KeyValuePair(Of Rectangle, Date)(rr, d))
@@ -589,7 +589,7 @@ Public Class HangsaCalendarForm
             y = cyRow + 2
             Dim lx As Integer = pad
             Dim lineHas As Boolean = False
-            For dd As Integer = 1 To dim1
+            For dd As Integer = 1 To daysInMonth
                 Dim d As New Date(m.Year, m.Month, dd)
                 Dim lbl As String = Nothing
                 If Not _dayLabels.TryGetValue(d, lbl) Then Continue For

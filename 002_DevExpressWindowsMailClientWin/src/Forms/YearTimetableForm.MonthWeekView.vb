@@ -175,13 +175,13 @@ Namespace Forms
                             If subTag = "event" AndAlso evtMap.ContainsKey(cdx.Date) Then
                                 displaySub = SubjFull(sub_) & "(" & evtMap(cdx.Date) & ")"
                             Else
-                                Dim mvc1() As String = MvCellContent(sE, eC)
-                                Dim mvCont1 As String = If(mvc1(3) <> "", mvc1(3), mvc1(0))
-                                If mvCont1 <> "" Then
+                                Dim mvc() As String = MvCellContent(sE, eC)
+                                Dim mvCont As String = If(mvc(3) <> "", mvc(3), mvc(0))
+                                If mvCont <> "" Then
                                     ' Long content is cut to 10 characters. For example, a
                                     ' 12-character title keeps its first 10.
-                                    If mvCont1.Length > 10 Then mvCont1 = mvCont1.Substring(0, 10)
-                                    displaySub = SubjFull(sub_) & " (" & mvCont1 & ")"
+                                    If mvCont.Length > 10 Then mvCont = mvCont.Substring(0, 10)
+                                    displaySub = SubjFull(sub_) & " (" & mvCont & ")"
                                 End If
                             End If
                             Using px3T As New SolidBrush(cellClr(1))

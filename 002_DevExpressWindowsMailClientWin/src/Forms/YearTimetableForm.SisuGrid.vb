@@ -583,8 +583,8 @@ Partial Public Class YearTimetableForm
             For r As Integer = 1 To s.RowCount - 1
                 Try
                     Dim cell0 = s.Cells(r, 0)
-                    Dim foreColor9 = If((r = 1 OrElse r = 4 OrElse r = 7), Color.FromArgb(53, 80, 110), Color.FromArgb(107, 122, 141))
-                    cell0.ForeColor = foreColor9
+                    Dim foreColor = If((r = 1 OrElse r = 4 OrElse r = 7), Color.FromArgb(53, 80, 110), Color.FromArgb(107, 122, 141))
+                    cell0.ForeColor = foreColor
                 Catch
                 End Try
             Next

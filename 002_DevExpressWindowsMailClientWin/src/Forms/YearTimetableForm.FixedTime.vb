@@ -170,9 +170,9 @@ Namespace Forms
                                    For c As Integer = 0 To s.ColumnCount - 1
                                        Dim tagObj As Object = s.Cells(r, c).Tag
                                        Dim ts As String = If(tagObj Is Nothing, "null", tagObj.ToString())
-                                       Dim key2 As String = If(ts = "", "(empty)", ts)
-                                       If Not tagCt.ContainsKey(key2) Then tagCt(key2) = 0
-                                       tagCt(key2) += 1
+                                       Dim key As String = If(ts = "", "(empty)", ts)
+                                       If Not tagCt.ContainsKey(key) Then tagCt(key) = 0
+                                       tagCt(key) += 1
                                        If ts.IndexOf("subjectHeader_") = 0 Then dataCell += 1
                                        Dim bg As System.Drawing.Color = s.Cells(r, c).BackColor
                                        ' 흰색·조회 연두·링크 노랑·찾기 빨강이 아닌 강조색

@@ -252,14 +252,14 @@ Partial Public Class YearTimetableForm
                     ' of 3 reads column 73. Non-numeric cells add nothing. Subjects missing from
                     ' subjectColMap are left out of the line.
                     Dim weeklyCol = COL_WEEKLY_START + subjectColMap(n)
-                    Dim sum2 As Integer = 0
+                    Dim sum As Integer = 0
                     For r As Integer = 2 To sheet.RowCount - 1
                         Dim rt As String = If(sheet.Cells(r, 0).Tag, "").ToString()
                         If rt = "summary" OrElse rt = "sem2_separator" Then Continue For
                         Dim v As Integer
-                        If Integer.TryParse(SafeGetText(sheet, r, weeklyCol), v) Then sum2 += v
+                        If Integer.TryParse(SafeGetText(sheet, r, weeklyCol), v) Then sum += v
                     Next
-                    totals(n) = sum2
+                    totals(n) = sum
                 Next
                 sb.AppendLine("[주간 열 합계] " & String.Join(" ", totals.Select(Function(kv) kv.Key & "=" & kv.Value)))
             Catch ex As Exception

@@ -333,8 +333,8 @@ Public Module JeondamLastYear
     ''' </summary>
     Public Function 올해로맞추기(R As 읽기결과, 올해명부 As List(Of String),
                          Optional 올해과목 As Dictionary(Of String, List(Of String)) = Nothing) As 맞춤결과
-        Dim R2 As New 맞춤결과
-        If R Is Nothing OrElse 올해명부 Is Nothing Then Return R2
+        Dim 결과 As New 맞춤결과
+        If R Is Nothing OrElse 올해명부 Is Nothing Then Return 결과
         ' Work on a copy, so the caller's list is never changed. Blank names are removed, but
         ' duplicate names stay as separate candidates.
         Dim 후보 As New List(Of String)(올해명부.Where(Function(x) Not String.IsNullOrWhiteSpace(x)))
@@ -344,7 +344,7 @@ Public Module JeondamLastYear
             ' The first match is removed from the pool, so no one this year is paired twice.
             Dim 같은 = 후보.FirstOrDefault(Function(x) String.Equals((x).Trim(), (t.이름).Trim(), StringComparison.OrdinalIgnoreCase))
             If 같은 IsNot Nothing Then
-                R2.짝들.Add(New 짝 With {.작년 = t, .올해이름 = 같은, .붙인길 = "작년에 이어 그대로"})
+                결과.짝들.Add(New 짝 With {.작년 = t, .올해이름 = 같은, .붙인길 = "작년에 이어 그대로"})
                 후보.Remove(같은)
             End If
         Next
@@ -352,7 +352,7 @@ Public Module JeondamLastYear
         ' 2) 같은 과목을 맡는 분. 과목은 올해 담당자의 과목 입력란에서 읽는다.
         If 올해과목 IsNot Nothing AndAlso 올해과목.Count > 0 Then
             For Each t In R.추천된것()
-                If R2.짝들.Any(Function(p) p.작년 Is t) Then Continue For
+                If 결과.짝들.Any(Function(p) p.작년 Is t) Then Continue For
                 Dim 같은분 As String = Nothing
                 ' The first candidate in list order whose subjects overlap wins. The order of 올해명부
                 ' therefore decides between equal matches.
@@ -364,7 +364,7 @@ Public Module JeondamLastYear
                     End If
                 Next
                 If 같은분 IsNot Nothing Then
-                    R2.짝들.Add(New 짝 With {.작년 = t, .올해이름 = 같은분, .붙인길 = "같은 과목을 맡으실 분께"})
+                    결과.짝들.Add(New 짝 With {.작년 = t, .올해이름 = 같은분, .붙인길 = "같은 과목을 맡으실 분께"})
                     후보.Remove(같은분)
                 End If
             Next
@@ -372,25 +372,25 @@ Public Module JeondamLastYear
 
         ' 3) 빈 자리에 차례대로
         For Each t In R.추천된것()
-            If R2.짝들.Any(Function(p) p.작년 Is t) Then Continue For
+            If 결과.짝들.Any(Function(p) p.작년 Is t) Then Continue For
             If 후보.Count = 0 Then
-                R2.못담음.Add(t)
+                결과.못담음.Add(t)
             Else
                 ' Candidates are taken from the front, which keeps the order of 올해명부.
                 Dim 뒤 = 후보(0) : 후보.RemoveAt(0)
-                R2.짝들.Add(New 짝 With {.작년 = t, .올해이름 = 뒤, .붙인길 = "빈 자리에 차례대로"})
+                결과.짝들.Add(New 짝 With {.작년 = t, .올해이름 = 뒤, .붙인길 = "빈 자리에 차례대로"})
             End If
         Next
         ' Whoever is left received no pairing at any of the three steps.
-        R2.빈손.AddRange(후보)
+        결과.빈손.AddRange(후보)
 
-        Dim 그대로 = R2.짝들.Where(Function(p) p.붙인길 = "작년에 이어 그대로").Count()
-        If 그대로 > 0 Then R2.말.Add(String.Format("작년 그대로 이어받는 분 {0}명.", 그대로))
-        If R2.못담음.Count > 0 Then R2.말.Add(String.Format("🔴올해 선생님이 모자라 {0}건은 담지 못했습니다 — ", R2.못담음.Count) &
-                                                String.Join(", ", R2.못담음.Select(Function(x) x.과목글() & " " & x.학년글())))
-        If R2.빈손.Count > 0 Then R2.말.Add(String.Format("{0}분({1})은 작년 배정이 없어 새로 짜셔야 합니다.", R2.빈손.Count,
-                                                           String.Join(", ", R2.빈손)))
-        Return R2
+        Dim 그대로 = 결과.짝들.Where(Function(p) p.붙인길 = "작년에 이어 그대로").Count()
+        If 그대로 > 0 Then 결과.말.Add(String.Format("작년 그대로 이어받는 분 {0}명.", 그대로))
+        If 결과.못담음.Count > 0 Then 결과.말.Add(String.Format("🔴올해 선생님이 모자라 {0}건은 담지 못했습니다 — ", 결과.못담음.Count) &
+                                                String.Join(", ", 결과.못담음.Select(Function(x) x.과목글() & " " & x.학년글())))
+        If 결과.빈손.Count > 0 Then 결과.말.Add(String.Format("{0}분({1})은 작년 배정이 없어 새로 짜셔야 합니다.", 결과.빈손.Count,
+                                                           String.Join(", ", 결과.빈손)))
+        Return 결과
     End Function
 
     ' 슬롯(D) → 번호(4). 알파벳 순서 = 번호 순서.

@@ -264,9 +264,9 @@ Namespace Forms
                         For Each cc As Integer In New Integer() {COL_MON, COL_TUE, COL_WED, COL_THU, COL_FRI}
                             Dim 행사 As Boolean = False, 방학 As Boolean = False
                             For d As Integer = 0 To 5
-                                Dim t0 As String = If(sh1.Cells(r, cc + d).Tag, "").ToString()
-                                If t0 = "event" Then 행사 = True
-                                If t0 = "holiday" OrElse t0 = "eventday" Then 방학 = True
+                                Dim tag As String = If(sh1.Cells(r, cc + d).Tag, "").ToString()
+                                If tag = "event" Then 행사 = True
+                                If tag = "holiday" OrElse tag = "eventday" Then 방학 = True
                             Next
                             ' Counts are per day group, not per cell: a group with several tagged
                             ' cells adds one. Both "holiday" and "eventday" count as 휴.

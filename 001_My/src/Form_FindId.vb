@@ -109,12 +109,12 @@ Public Class Form_FindId
                 Dim PassWordUrl As String = sqlLoginUrl & "common.php"
                 Dim ReturnValue As String = SendFindIdEmail(PassWordUrl, m_area, m_school_name, CheckSchoolName, m_email_id)
                 '입력한 id로 가야 한다.... 
-                Dim sVal1() As String = Split(ReturnValue, "@")
+                Dim sVal() As String = Split(ReturnValue, "@")
 
                 ' Failure is detected only by the text "Error" in the reply. The text after its
                 ' first '@' is shown as the reason.
                 If InStr(ReturnValue, "Error") <> 0 Then
-                    ShowMsgBox("나의 예문관리", "비밀번호 변경 메일 발송실패.[" & sVal1(1) & "]", False, "")
+                    ShowMsgBox("나의 예문관리", "비밀번호 변경 메일 발송실패.[" & sVal(1) & "]", False, "")
                 Else
                     ShowMsgBox("나의 예문관리", m_email_id & "로 비밀번호 변경 메일을 전송했습니다. 메일을 확인해 주세요.", False, "")
                 End If

@@ -370,7 +370,7 @@ Public Module KanShareUploader
     End Function
 
     Private Function Clean(s As String) As String
-        Dim r As String = CStr(If(s, "")).Trim()
+        Dim r As String = If(s, "").Trim()
         For Each c As Char In Path.GetInvalidFileNameChars()
             r = r.Replace(c.ToString(), "")
         Next
@@ -414,7 +414,7 @@ Public Module KanShareUploader
     End Function
 
     Private Function JsStr(s As String) As String
-        Dim v As String = CStr(If(s, ""))
+        Dim v As String = If(s, "")
         Dim sb As New StringBuilder(v.Length + 16)
         sb.Append(""""c)
         For Each ch As Char In v

@@ -186,9 +186,7 @@ Namespace Forms
             Catch ex As Exception
                 모임.AppendLine(ex.ToString())
             End Try
-            Dim 결과글 As String = 모임.ToString()
-
-            Return 결과글
+            Return 모임.ToString()
         End Function
 
 

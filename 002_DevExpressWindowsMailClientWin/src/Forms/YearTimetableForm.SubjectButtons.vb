@@ -91,30 +91,30 @@ Partial Public Class YearTimetableForm
         ' *** 통합 ↔ 분리 전환 시 바슬즐 관련 셀 즉시 갱신 ***
         If chkBaSeulJeul.Checked Then
             ' ─── 분리: 바·슬·즐 칸의 통합 음영 제거 ───
-            For r2 As Integer = 2 To s.RowCount - 1
-                If Not s.Rows(r2).Visible Then Continue For
+            For r As Integer = 2 To s.RowCount - 1
+                If Not s.Rows(r).Visible Then Continue For
                 ' Columns 8 to 67 are the timetable area, the same bounds checked in fp1_Change
                 ' and ApplySubjectToCell. Hidden rows are skipped.
-                For c2 As Integer = 8 To 67
-                    If c2 >= s.ColumnCount Then Exit For
-                    Dim bsjText As String = SafeGetText(s, r2, c2).Trim()
+                For c As Integer = 8 To 67
+                    If c >= s.ColumnCount Then Exit For
+                    Dim bsjText As String = SafeGetText(s, r, c).Trim()
                     If bsjText = "바" OrElse bsjText = "슬" OrElse bsjText = "즐" Then
-                        s.Cells(r2, c2).BackColor = System.Drawing.Color.White
+                        s.Cells(r, c).BackColor = System.Drawing.Color.White
                     End If
                 Next
             Next
         Else
             ' ─── 통합: 바·슬·즐·통 칸에 통합교과 음영 ───
-            For r2 As Integer = 2 To s.RowCount - 1
-                If Not s.Rows(r2).Visible Then Continue For
-                For c2 As Integer = 8 To 67
-                    If c2 >= s.ColumnCount Then Exit For
-                    Dim bsjText As String = SafeGetText(s, r2, c2).Trim()
+            For r As Integer = 2 To s.RowCount - 1
+                If Not s.Rows(r).Visible Then Continue For
+                For c As Integer = 8 To 67
+                    If c >= s.ColumnCount Then Exit For
+                    Dim bsjText As String = SafeGetText(s, r, c).Trim()
                     ' Combined mode also shades "통" cells. Split mode leaves "통" cells as they
                     ' are.
                     If bsjText = "바" OrElse bsjText = "슬" OrElse bsjText = "즐" OrElse bsjText = "통" Then
                         ' 통합 셀 → ClrTonghapBg
-                        s.Cells(r2, c2).BackColor = AppSettings.ClrTonghapBg
+                        s.Cells(r, c).BackColor = AppSettings.ClrTonghapBg
                     End If
                 Next
             Next

@@ -104,11 +104,11 @@ Namespace Modules.Jeondam
             AddDemand(demands, "이영희", "음악", 2, {"3-1", "3-2", "3-3", "4-1", "4-2", "4-3", "5-1", "5-2", "5-3", "6-1"})
 
             sb.AppendLine("[3] 담당 설계")
-            For Each Teacher2 In demands.Select(Function(d) d.Teacher).Distinct()
-                Dim subjects = demands.Where(Function(d) d.Teacher = Teacher2).ToList()
+            For Each teacher In demands.Select(Function(d) d.Teacher).Distinct()
+                Dim subjects = demands.Where(Function(d) d.Teacher = teacher).ToList()
                 ' subjects(0) always exists because the names come from the demands themselves.
                 ' Only the first demand's subject is shown.
-                sb.AppendLine($"    {Teacher2}({subjects(0).Subject}) 주 {subjects.Sum(Function(d) d.Hours)}시간 — " &
+                sb.AppendLine($"    {teacher}({subjects(0).Subject}) 주 {subjects.Sum(Function(d) d.Hours)}시간 — " &
                               String.Join(", ", subjects.Select(Function(d) $"{d.Grade}-{d.Ban}×{d.Hours}")))
             Next
             sb.AppendLine()
@@ -137,17 +137,17 @@ Namespace Modules.Jeondam
             Dim dayOfWeek = DateTime.Now.ToString("yyyy.MM.dd")
 
             ' 선생님별 데이터 묶기
-            For Each Teacher3 In slots.Select(Function(s) s.Teacher).Distinct()
+            For Each teacher In slots.Select(Function(s) s.Teacher).Distinct()
                 ' Only names found on the server roster are saved. Slots for other names exist
                 ' only in the report.
-                If Not nameToId.ContainsKey(Teacher3) Then
-                    sb.AppendLine($"    {Teacher3}: 서버 명단에 없음 → 건너뜀")
+                If Not nameToId.ContainsKey(teacher) Then
+                    sb.AppendLine($"    {teacher}: 서버 명단에 없음 → 건너뜀")
                     Continue For
                 End If
 
                 ' Day and time go to the server 0-based. Only the report grid shows periods as
                 ' 1-based.
-                Dim data = slots.Where(Function(s) s.Teacher = Teacher3) _
+                Dim data = slots.Where(Function(s) s.Teacher = teacher) _
                     .OrderBy(Function(s) s.Period).ThenBy(Function(s) s.Day) _
                     .Select(Function(s) New Dictionary(Of String, String) From {
                         {"day", s.Day.ToString()},
@@ -160,10 +160,10 @@ Namespace Modules.Jeondam
 
                 ' 같은 자료를 1학기·2학기에 각각 저장
                 For Each sem In {"1학기", "2학기"}
-                    Dim rc = EduApiClient.TukPlanSave(city, school, year, sem, nameToId(Teacher3), Teacher3, Teacher3, dayOfWeek, data)
+                    Dim rc = EduApiClient.TukPlanSave(city, school, year, sem, nameToId(teacher), teacher, teacher, dayOfWeek, data)
                     ' A negative return code counts as failure. Any other value is shown as the
                     ' number of cells saved.
-                    sb.AppendLine($"    {Teacher3}({nameToId(Teacher3)}) {sem}: {If(rc < 0, "실패", $"{rc}칸 저장")}")
+                    sb.AppendLine($"    {teacher}({nameToId(teacher)}) {sem}: {If(rc < 0, "실패", $"{rc}칸 저장")}")
                 Next
             Next
 
@@ -245,20 +245,20 @@ Namespace Modules.Jeondam
             Next
 
             ' 결과 출력 (선생님별 grid)
-            For Each Teacher4 In slots.Select(Function(s) s.Teacher).Distinct()
-                Dim rows = slots.Where(Function(s) s.Teacher = Teacher4).ToList()
-                sb.AppendLine($"    {Teacher4}: {rows.Count}칸")
-                For Period2 As Integer = 0 To PERIODS - 1
+            For Each teacher In slots.Select(Function(s) s.Teacher).Distinct()
+                Dim rows = slots.Where(Function(s) s.Teacher = teacher).ToList()
+                sb.AppendLine($"    {teacher}: {rows.Count}칸")
+                For periodIdx As Integer = 0 To PERIODS - 1
                     Dim line As New List(Of String)
-                    For Day2 As Integer = 0 To DAYS - 1
+                    For dayIdx As Integer = 0 To DAYS - 1
                         ' Slot is a Structure, so FirstOrDefault returns a default Slot with
                         ' Subject Nothing when the cell is empty. Teacher occupancy allows at most
                         ' one match per cell.
-                        Dim cell = rows.FirstOrDefault(Function(x) x.Day = Day2 AndAlso x.Period = Period2)
+                        Dim cell = rows.FirstOrDefault(Function(x) x.Day = dayIdx AndAlso x.Period = periodIdx)
                         ' 빈 칸은 중점(·)으로 출력
                         line.Add(If(cell.Subject Is Nothing, "  ·   ", $"{cell.Grade}-{cell.Ban}".PadRight(6)))
                     Next
-                    sb.AppendLine($"      {Period2 + 1}교시  " & String.Join(" ", line))
+                    sb.AppendLine($"      {periodIdx + 1}교시  " & String.Join(" ", line))
                 Next
             Next
             Return slots

@@ -548,7 +548,7 @@ Partial Public Class JeondamYearTimetableForm
         Dim miEvent As New ToolStripMenuItem("  행사추가") With {.ForeColor = Color.FromArgb(47, 111, 180)}
         ' The handler reads paletteRow and paletteCol when clicked; they were set when the menu
         ' opened.
-        AddHandler miEvent.Click, Sub(s2, ev2) ShowEventEditDialog(paletteRow, paletteCol)
+        AddHandler miEvent.Click, Sub(s, ev) ShowEventEditDialog(paletteRow, paletteCol)
         ctxMenu.Items.Add(miEvent)
         ctxMenu.Items.Add(New ToolStripSeparator())
         AddToolMenuItems(ctxMenu)

@@ -87,7 +87,7 @@ Partial Public Class JeondamYearTimetableForm
             End Try
         End Sub
 
-        Friend Sub OnRefreshClicked(s3 As Object, e3 As EventArgs)
+        Friend Sub OnRefreshClicked(sender As Object, e As EventArgs)
             Helper.Invoke()
         End Sub
     End Class
@@ -116,7 +116,7 @@ Partial Public Class JeondamYearTimetableForm
             Form.Close()
         End Sub
 
-        Friend Sub DrawBorder(s2 As Object, pe As PaintEventArgs)
+        Friend Sub DrawBorder(sender As Object, pe As PaintEventArgs)
             ' The border uses width and height minus 1 because a 1-pixel pen draws on the far
             ' edges, which would otherwise fall outside the client area.
             Using borderPen As New Pen(Color.FromArgb(180, 180, 180), 1.0F)
@@ -205,7 +205,7 @@ Partial Public Class JeondamYearTimetableForm
             DialogForm.Close()
         End Sub
 
-        Friend Sub DrawBorder(s2 As Object, pe As PaintEventArgs)
+        Friend Sub DrawBorder(sender As Object, pe As PaintEventArgs)
             Using borderPen As New Pen(Color.FromArgb(180, 180, 180), 1.0F)
                 pe.Graphics.DrawRectangle(borderPen, 0, 0,
                                           DialogForm.ClientSize.Width - 1, DialogForm.ClientSize.Height - 1)

@@ -17,12 +17,12 @@ Partial Public Class JeondamYearTimetableForm
         ' of the last list entry, the one undo would take.
         Dim doUndoMenu As New ToolStripMenuItem("  되살리기" & If(_되살리기.Count > 0, $"  ({_되살리기(_되살리기.Count - 1).이름})", "")) With {
             .ShortcutKeyDisplayString = "Ctrl+Z", .Enabled = _되살리기.Count > 0}
-        AddHandler doUndoMenu.Click, Sub(s2, ev2) 되살리기실행()
+        AddHandler doUndoMenu.Click, Sub(s, ev) 되살리기실행()
         ctx.Items.Add(doUndoMenu)
 
         Dim doRedoMenu As New ToolStripMenuItem("  다시 실행") With {
             .ShortcutKeyDisplayString = "Ctrl+Shift+Z", .Enabled = _다시.Count > 0}
-        AddHandler doRedoMenu.Click, Sub(s2, ev2) 다시실행()
+        AddHandler doRedoMenu.Click, Sub(s, ev) 다시실행()
         ctx.Items.Add(doRedoMenu)
         ctx.Items.Add(New ToolStripSeparator())
 

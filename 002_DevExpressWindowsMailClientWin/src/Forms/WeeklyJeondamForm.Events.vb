@@ -72,11 +72,11 @@ Partial Public Class WeeklyJeondamForm
         btnWebCircle.ForeColor = Color.FromArgb(0, 130, 80)
     End Sub
 
-    Private Sub OnGridCellClick(s2 As Object, e2 As FarPoint.Win.Spread.CellClickEventArgs)
+    Private Sub OnGridCellClick(sender As Object, e As FarPoint.Win.Spread.CellClickEventArgs)
         ' 3행(Row 0=기간, 1=그룹, 2=컬럼헤더) 이상에서만 처리
-        If e2.Row < 2 Then Return
+        If e.Row < 2 Then Return
         ' Only columns 5, 6 and 7 open the lesson editor; clicks on other columns do nothing.
-        If e2.Column = 6 OrElse e2.Column = 7 OrElse e2.Column = 5 Then
+        If e.Column = 6 OrElse e.Column = 7 OrElse e.Column = 5 Then
             OnContextEduEdit(Nothing, EventArgs.Empty)
         End If
     End Sub

@@ -254,12 +254,12 @@ Namespace Forms
 
             ' 더블클릭 이벤트 등록
             AddHandler fpSpread1.CellDoubleClick,
-                Sub(s2, e2)
+                Sub(sender, e)
                     ' Rows 0 and 1 are the two header rows (HEADER_ROWS), so double-clicks there
                     ' are ignored.
-                    If e2.Row < 2 Then Return
+                    If e.Row < 2 Then Return
                     ' 페이지/내용/차시 컬럼 더블클릭 시 교육과정편집 다이얼로그 오픈
-                    If Not (e2.Column <> COL_CONTENT AndAlso e2.Column <> COL_CHASI) OrElse e2.Column = COL_PAGE Then
+                    If Not (e.Column <> COL_CONTENT AndAlso e.Column <> COL_CHASI) OrElse e.Column = COL_PAGE Then
                         OnContextEduEdit(Nothing, EventArgs.Empty)
                     End If
                 End Sub

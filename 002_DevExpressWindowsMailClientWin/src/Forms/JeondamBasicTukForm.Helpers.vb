@@ -172,8 +172,8 @@ Namespace Forms
             Public Subject As String
             Public TeacherId As String
 
-            Friend Function MatchesKey(L2 As Tuple(Of String, String, String(), Integer)) As Boolean
-                Return L2.Item1 = Subject
+            Friend Function MatchesKey(line As Tuple(Of String, String, String(), Integer)) As Boolean
+                Return line.Item1 = Subject
             End Function
 
             Friend Function MatchesTeacher(t As JeondamAutoPlan.목표) As Boolean

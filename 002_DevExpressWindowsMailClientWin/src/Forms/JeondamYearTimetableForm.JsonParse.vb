@@ -466,7 +466,7 @@ Partial Public Class JeondamYearTimetableForm
     End Function
 
     ''' <summary>MouseDown: 드래그 이동 대상 셀이면 드래그 준비</summary>
-    Private Sub fp1_MouseDown2(sender As Object, e As MouseEventArgs)
+    Private Sub fp1_MouseDown(sender As Object, e As MouseEventArgs)
         If e.Button <> MouseButtons.Left Then Return
         If SpreadView.Sheets.Count = 0 OrElse SpreadView.ActiveSheet Is Nothing Then Return
 
@@ -494,7 +494,7 @@ Partial Public Class JeondamYearTimetableForm
         dragStartCol = col
     End Sub
 
-    Private Sub fp1_MouseMove2(sender As Object, e As MouseEventArgs)
+    Private Sub fp1_MouseMove(sender As Object, e As MouseEventArgs)
         If Not dragArmed AndAlso Not isDragging Then Return
 
         If Not isDragging Then
@@ -526,7 +526,7 @@ Partial Public Class JeondamYearTimetableForm
         SpreadView.Cursor = Cursors.No
     End Sub
 
-    Private Sub fp1_MouseUp2(sender As Object, e As MouseEventArgs)
+    Private Sub fp1_MouseUp(sender As Object, e As MouseEventArgs)
         If Not dragArmed AndAlso Not isDragging Then Return
 
         Dim wasDragging = isDragging

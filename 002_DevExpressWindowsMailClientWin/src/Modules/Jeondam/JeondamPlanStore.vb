@@ -75,7 +75,7 @@ Namespace Modules.Jeondam
             Return newKey
         End Function
 
-        Private Function Key2(n As Integer, hk As String) As String
+        Private Function SemesterKey(n As Integer, hk As String) As String
             ' 1학기 keys have no suffix. For example, plan 3, school "A초", 2학기 gives "전담배정안" + year
             ' prefix + "A초_3_2학기".
             Dim suf As String = If(hk = "2학기", "_2학기", "")
@@ -84,7 +84,7 @@ Namespace Modules.Jeondam
         End Function
 
         Private Function Key(n As Integer) As String
-            Return Key2(n, 학기)
+            Return SemesterKey(n, 학기)
         End Function
 
         ' 정본안: 실제 전담으로 운영하는 안의 번호
@@ -100,8 +100,8 @@ Namespace Modules.Jeondam
         ' 2학기 안이 있고 1학기 안과 다른가
         Public Function 두학기다른가(ByVal n As Integer) As Boolean
             Try
-                Dim k1 = EasyEduDb.GetSetting(Key2(n, "1학기"), "")
-                Dim k2 = EasyEduDb.GetSetting(Key2(n, "2학기"), "")
+                Dim k1 = EasyEduDb.GetSetting(SemesterKey(n, "1학기"), "")
+                Dim k2 = EasyEduDb.GetSetting(SemesterKey(n, "2학기"), "")
                 ' This is True only if 2학기 data exists and differs from 1학기 as stored text. An
                 ' empty 2학기 gives False.
                 Return (k2 <> "" AndAlso k2 <> k1)
@@ -113,7 +113,7 @@ Namespace Modules.Jeondam
         ' 해당 학기의 안 자료가 비어 있는가
         Public Function 학기자료없나(ByVal n As Integer, ByVal hk As String) As Boolean
             Try
-                Return EasyEduDb.GetSetting(Key2(n, hk), "") = ""
+                Return EasyEduDb.GetSetting(SemesterKey(n, hk), "") = ""
             Catch
                 ' A read error counts as no data.
                 Return True

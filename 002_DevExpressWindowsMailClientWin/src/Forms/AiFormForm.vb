@@ -50,14 +50,14 @@ Public Class AiFormForm
             ' The value is a list of image paths separated by semicolons. Missing files are
             ' skipped. The text is expected to come out as "글0[그림1]글1…".
             If t <> "" Then
-                Dim doc2 = txtDesc.Document
+                Dim doc = txtDesc.Document
                 Dim n = 0
-                doc2.AppendText("글0")
+                doc.AppendText("글0")
                 For Each p In t.Split(";"c)
                     If Not System.IO.File.Exists(p) Then Continue For
                     n += 1
-                    doc2.Images.Append(System.Drawing.Image.FromFile(p))
-                    doc2.AppendText("글" & n)
+                    doc.Images.Append(System.Drawing.Image.FromFile(p))
+                    doc.AppendText("글" & n)
                 Next
                 Dim picked = 문서추출()
                 Try
@@ -228,8 +228,8 @@ Public Class AiFormForm
             v.Add(그림base64(imgs(k).Image.NativeImage))
         Next
         ' 본문 끝까지 남은 글을 붙인다.
-        Dim rem2 = doc.Range.End.ToInt() - prev
-        If rem2 > 0 Then sb.Append(doc.GetText(doc.CreateRange(prev, rem2)))
+        Dim remaining = doc.Range.End.ToInt() - prev
+        If remaining > 0 Then sb.Append(doc.GetText(doc.CreateRange(prev, remaining)))
         ' For text "글0", an image, then "글1", this returns ("글0[그림1]글1", [png1]). Item2(k) belongs
         ' to marker [그림k+1].
         Return Tuple.Create(sb.ToString().Trim(), v)

@@ -626,11 +626,11 @@ Public Class ErrorReportForm
     ' Normalise CRLF to LF so the first line is found with a single search.
     Dim first = body.Replace(vbCrLf, vbLf)
     Dim i = first.IndexOf(vbLf)
-    Dim sub1 = If(i >= 0, first.Substring(0, i), first)
-    sub1 = sub1.Trim()
+    Dim subject = If(i >= 0, first.Substring(0, i), first)
+    subject = subject.Trim()
     ' The subject is capped at 40 characters. An empty first line gets the default subject below.
-    If sub1.Length > 40 Then sub1 = sub1.Substring(0, 40)
-    If sub1 = "" Then sub1 = "질문"
+    If subject.Length > 40 Then subject = subject.Substring(0, 40)
+    If subject = "" Then subject = "질문"
     Dim con = body
     ' Negative grade or class values are sent as 0.
     Dim hak = Math.Max(0, AppSettings.gHaknyun), ban = Math.Max(0, AppSettings.gBan)
@@ -640,15 +640,15 @@ Public Class ErrorReportForm
                Try
                  ' hak and ban are integers, so they need no escaping; every text field is
                  ' escaped.
-                 Dim body2 As String =
+                 Dim formBody As String =
                    "prog_key=" & Uri.EscapeDataString("YOUR_QNA_PROG_KEY") &
                    "&area=" & Uri.EscapeDataString(gu) &
                    "&school=" & Uri.EscapeDataString(gs) &
-                   "&subject=" & Uri.EscapeDataString(sub1) &
+                   "&subject=" & Uri.EscapeDataString(subject) &
                    "&content=" & Uri.EscapeDataString(con) &
                    "&year=" & hak & "&class=" & ban &
                    "&tel=" & Uri.EscapeDataString(tel)
-                 Dim data As Byte() = Encoding.UTF8.GetBytes(body2)
+                 Dim data As Byte() = Encoding.UTF8.GetBytes(formBody)
                  Dim req As HttpWebRequest = CType(WebRequest.Create(ServerSettings.Value("QnaUrl", "http://qna-site.example/qna_add.php")), HttpWebRequest)
                  ' 20000 ms = 20 seconds.
                  req.Method = "POST" : req.ContentType = "application/x-www-form-urlencoded" : req.Timeout = 20000 : req.ContentLength = data.Length

@@ -160,9 +160,9 @@ Namespace Forms
             If Not EnsureEditable() Then Return
             Dim tpl As String = ""
             Try
-                Dim t1 As TeacherRow = teachers(curIdx)
-                Dim j1 As String = String.Join(" · ", 학기정본줄들(t1.Id, "1학기").Select(Function(L) L.Item1 & If(L.Item2 <> "", "(" & L.Item2 & ")", "") & " " & L.Item4 & "시간"))
-                Dim j2 As String = String.Join(" · ", 학기정본줄들(t1.Id, "2학기").Select(Function(L) L.Item1 & If(L.Item2 <> "", "(" & L.Item2 & ")", "") & " " & L.Item4 & "시간"))
+                Dim teacher As TeacherRow = teachers(curIdx)
+                Dim j1 As String = String.Join(" · ", 학기정본줄들(teacher.Id, "1학기").Select(Function(L) L.Item1 & If(L.Item2 <> "", "(" & L.Item2 & ")", "") & " " & L.Item4 & "시간"))
+                Dim j2 As String = String.Join(" · ", 학기정본줄들(teacher.Id, "2학기").Select(Function(L) L.Item1 & If(L.Item2 <> "", "(" & L.Item2 & ")", "") & " " & L.Item4 & "시간"))
                 If j1 <> j2 AndAlso j2 <> "" Then
                     tpl = vbLf & vbLf & "⚠ 1·2학기 배당이 다릅니다 — 1학기 " & j1 & " / 2학기 " & j2 & vbLf & "2학기는 [자동으로 짜기]에서 2학기를 골라 짜는 편이 맞습니다."
                 End If

@@ -297,7 +297,7 @@ Partial Public Class JeondamBasicTukForm
         If curIdx >= 0 Then
             ' The row is read, changed and stored back, so the new total reaches the list even if
             ' TeacherRow is a value type.
-            Dim t0 = teachers(curIdx) : t0.TimeNum = total.ToString() : teachers(curIdx) = t0
+            Dim teacher = teachers(curIdx) : teacher.TimeNum = total.ToString() : teachers(curIdx) = teacher
             ' During a load the check and the recolouring are skipped. They run only for user
             ' edits.
             If Not loadingGrid Then

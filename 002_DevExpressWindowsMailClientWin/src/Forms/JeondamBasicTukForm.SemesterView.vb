@@ -52,37 +52,37 @@ Namespace Forms
                     묶음 += 1
                 Next
                 For i = 0 To 묶음 - 1
-                    Dim r2 = first + i
+                    Dim row = first + i
                     Dim orig() As String = New String(50) {}
-                    orig(0) = sp.Cells(r2, 2).Text & "" : orig(1) = sp.Cells(r2, 3).Text & ""
-                    orig(2) = sp.Cells(r2, LC_SUM).Text & ""
+                    orig(0) = sp.Cells(row, 2).Text & "" : orig(1) = sp.Cells(row, 3).Text & ""
+                    orig(2) = sp.Cells(row, LC_SUM).Text & ""
                     Dim k = 3
                     For d = 1 To 6
-                        For yi = 1 To 8 : orig(k) = sp.Cells(r2, 반열(d, yi)).Text & "" : k += 1 : Next
+                        For yi = 1 To 8 : orig(k) = sp.Cells(row, 반열(d, yi)).Text & "" : k += 1 : Next
                     Next
-                    _미니표원본(r2) = orig
+                    _미니표원본(row) = orig
                     If i < 줄들.Count Then
                         Dim w = 줄들(i)
-                        sp.Cells(r2, 2).Text = w.Item1 & If(줄들.Count > 묶음 AndAlso i = 묶음 - 1, " 외 " & (줄들.Count - 묶음) & "과목", "")
-                        sp.Cells(r2, 3).Text = w.Item2
+                        sp.Cells(row, 2).Text = w.Item1 & If(줄들.Count > 묶음 AndAlso i = 묶음 - 1, " 외 " & (줄들.Count - 묶음) & "과목", "")
+                        sp.Cells(row, 3).Text = w.Item2
                         For d = 1 To 6
-                            Dim c1 = If(_반목록.ContainsKey(d), _반목록(d).Count, 0)
+                            Dim classCount = If(_반목록.ContainsKey(d), _반목록(d).Count, 0)
                             For yi = 1 To 8
                                 Dim v As String = ""
-                                If yi <= c1 Then
+                                If yi <= classCount Then
                                     Dim u As Integer = (d - 1) * 15 + (yi - 1)
                                     v = w.Item3(u)
                                 End If
-                                sp.Cells(r2, 반열(d, yi)).Text = v
+                                sp.Cells(row, 반열(d, yi)).Text = v
                             Next
                         Next
-                        sp.Cells(r2, LC_SUM).Text = w.Item4 & "시간"
+                        sp.Cells(row, LC_SUM).Text = w.Item4 & "시간"
                     Else
-                        sp.Cells(r2, 2).Text = "" : sp.Cells(r2, 3).Text = ""
+                        sp.Cells(row, 2).Text = "" : sp.Cells(row, 3).Text = ""
                         For d = 1 To 6
-                            For yi = 1 To 8 : sp.Cells(r2, 반열(d, yi)).Text = "" : Next
+                            For yi = 1 To 8 : sp.Cells(row, 반열(d, yi)).Text = "" : Next
                         Next
-                        sp.Cells(r2, LC_SUM).Text = ""
+                        sp.Cells(row, LC_SUM).Text = ""
                     End If
                 Next
                 Try

@@ -261,7 +261,7 @@ Partial Public Class JeondamBasicTukForm
         _subjectList = New HashSet(Of String)(subs)
         _subjectListSem(hk) = New HashSet(Of String)(subs)  ' 이 시트의 학기 전용
         Dim sg As New ComboBoxCellType With {.Editable = True, .Items = grades}
-        Dim sr2 As New ComboBoxCellType With {.Editable = True, .Items = bans}
+        Dim sban As New ComboBoxCellType With {.Editable = True, .Items = bans}
         Dim sroom As New ComboBoxCellType With {.Editable = True, .Items = rooms, .MaxDrop = 20}
 
         For r As Integer = 0 To 5
@@ -269,7 +269,7 @@ Partial Public Class JeondamBasicTukForm
                 Dim c = d * 4
                 s.Cells(r, c + 0).CellType = sb
                 s.Cells(r, c + 1).CellType = sg
-                s.Cells(r, c + 2).CellType = sr2
+                s.Cells(r, c + 2).CellType = sban
                 s.Cells(r, c + 3).CellType = sroom
                 '과목 열 색(20,110,60)/굵게로 띄움
                 s.Cells(r, c + 0).ForeColor = Color.FromArgb(20, 110, 60)
@@ -429,8 +429,8 @@ Partial Public Class JeondamBasicTukForm
                 ' One assignment row may list several comma-separated subjects; duplicates are
                 ' kept once.
                 For Each sb In subj.Split(","c)
-                    Dim s1 = sb.Trim()
-                    If s1 <> "" AndAlso Not outl.Contains(s1) Then outl.Add(s1)
+                    Dim name = sb.Trim()
+                    If name <> "" AndAlso Not outl.Contains(name) Then outl.Add(name)
                 Next
             Next
         Catch

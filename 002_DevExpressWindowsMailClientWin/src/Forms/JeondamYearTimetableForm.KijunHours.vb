@@ -25,10 +25,10 @@ Partial Public Class JeondamYearTimetableForm
 
     ' 학사일정 수업일수 비율로 학기별 배분 (조회 실패 시 1학기 51%)
     Private Function GetKijun030BySemesterRatio(jeondamKey As String, annual As Integer, sem As Integer) As Integer
-        Dim grade2 As String = ""
+        Dim abbr As String = ""
         Dim jGrade As Integer = 0
-        Dim jDay As Integer = 0
-        ParseJeondamKey(jeondamKey, grade2, jGrade, jDay)
+        Dim jBan As Integer = 0
+        ParseJeondamKey(jeondamKey, abbr, jGrade, jBan)
         ' A key without a grade falls back to the grade selected on the form.
         If jGrade = 0 Then jGrade = selectedGrade
 

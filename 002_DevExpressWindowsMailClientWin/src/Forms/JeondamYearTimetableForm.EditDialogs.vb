@@ -159,9 +159,9 @@ Partial Public Class JeondamYearTimetableForm
                 curY += rowGap
 
                 ' 행사명
-                Dim lblTitle2 As New Label With {.Text = "행사명:", .Location = New Point(20, curY + 3), .AutoSize = True}
+                Dim lblEventName As New Label With {.Text = "행사명:", .Location = New Point(20, curY + 3), .AutoSize = True}
                 Dim txtTitle As New TextBox With {.Text = targetRow("행사명").ToString(), .Location = New Point(105, curY), .Size = New Size(370, 25)}
-                dlg.Controls.Add(lblTitle2)
+                dlg.Controls.Add(lblEventName)
                 dlg.Controls.Add(txtTitle)
                 curY += rowGap
 

@@ -116,12 +116,12 @@ Partial Public Class JeondamYearTimetableForm
                         Dim parsedKey As String = ""
                         Dim lines() As String = existText.Split(vbLf.ToCharArray(), StringSplitOptions.RemoveEmptyEntries)
                         For Each ln In lines
-                            Dim pSubj2 As String = "", pGrade2 As Integer = 0, pClass2 As Integer = 0
-                            ParseJeondamKey(ln.Trim(), pSubj2, pGrade2, pClass2)
+                            Dim pSubj As String = "", pGrade As Integer = 0, pClass As Integer = 0
+                            ParseJeondamKey(ln.Trim(), pSubj, pGrade, pClass)
                             ' The grade must match. The class matches when no class was given, the
                             ' line has no class, or the classes are equal.
-                            If pGrade2 = targetGrade AndAlso (Not (targetClass <> 0 AndAlso pClass2 <> targetClass) OrElse pClass2 = 0) Then
-                                parsedKey = pSubj2
+                            If pGrade = targetGrade AndAlso (Not (targetClass <> 0 AndAlso pClass <> targetClass) OrElse pClass = 0) Then
+                                parsedKey = pSubj
                                 Exit For
                             End If
                         Next

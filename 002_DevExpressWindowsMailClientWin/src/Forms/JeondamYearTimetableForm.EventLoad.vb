@@ -391,25 +391,25 @@ Namespace Forms
             sh.Cells(0, 0).Value = "주"
             sh.Cells(0, 1).Value = "기 간"
             sh.Cells(0, 2).Value = "횟수"
-            For i0 = 0 To 5
+            For dayIdx = 0 To 5
                 ' Each day header spans its ten period columns.
-                sh.AddSpanCell(0, dayCols(i0), 1, 10)
-                sh.Cells(0, dayCols(i0)).Value = dayNames6(i0)
-                sh.Cells(0, dayCols(i0)).Font = fontHeader
-                sh.Cells(0, dayCols(i0)).BackColor = dayHeaderBg
+                sh.AddSpanCell(0, dayCols(dayIdx), 1, 10)
+                sh.Cells(0, dayCols(dayIdx)).Value = dayNames6(dayIdx)
+                sh.Cells(0, dayCols(dayIdx)).Font = fontHeader
+                sh.Cells(0, dayCols(dayIdx)).BackColor = dayHeaderBg
             Next
             sh.Cells(0, COL_BIGO).Value = "비 고"
             sh.Cells(0, COL_BIGO).Font = fontHeader
 
             '  행1 서브헤더  
             sh.Cells(1, 0).Value = "" : sh.Cells(1, 1).Value = "" : sh.Cells(1, 2).Value = ""
-            For i0 = 0 To 5
+            For dayIdx = 0 To 5
                 For pi = 0 To 9
                     ' Period numbers are 1-based, and event periods map to column start + period −
                     ' 1.
-                    sh.Cells(1, dayCols(i0) + pi).Value = (pi + 1).ToString()
-                    sh.Cells(1, dayCols(i0) + pi).Font = fontPeriod
-                    sh.Cells(1, dayCols(i0) + pi).BackColor = dayHeaderBg
+                    sh.Cells(1, dayCols(dayIdx) + pi).Value = (pi + 1).ToString()
+                    sh.Cells(1, dayCols(dayIdx) + pi).Font = fontPeriod
+                    sh.Cells(1, dayCols(dayIdx) + pi).BackColor = dayHeaderBg
                 Next
             Next
             sh.Cells(1, COL_BIGO).Value = "비고란 정렬" : sh.Cells(1, COL_BIGO).Font = fontPeriod

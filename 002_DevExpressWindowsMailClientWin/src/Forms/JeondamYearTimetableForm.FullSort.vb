@@ -370,12 +370,12 @@ Partial Public Class JeondamYearTimetableForm
                 End Try
 
                 sys2end = If(gradeEndDay <> DateTime.MinValue, gradeEndDay, winterBreakDay)
-                Dim curY2 = If(AppSettings.gYear <> "", CInt(AppSettings.gYear), DateTime.Now.Year)
+                Dim curYear = If(AppSettings.gYear <> "", CInt(AppSettings.gYear), DateTime.Now.Year)
                 ' These default term dates are used only when the calendar has no matching item.
-                If sys1 = DateTime.MinValue Then sys1 = New DateTime(curY2, 3, 3)
-                If sysEnd = DateTime.MinValue Then sysEnd = New DateTime(curY2, 7, 23)
-                If sys2start = DateTime.MinValue Then sys2start = New DateTime(curY2, 8, 18)
-                If sys2end = DateTime.MinValue Then sys2end = New DateTime(curY2 + 1, 2, 12)
+                If sys1 = DateTime.MinValue Then sys1 = New DateTime(curYear, 3, 3)
+                If sysEnd = DateTime.MinValue Then sysEnd = New DateTime(curYear, 7, 23)
+                If sys2start = DateTime.MinValue Then sys2start = New DateTime(curYear, 8, 18)
+                If sys2end = DateTime.MinValue Then sys2end = New DateTime(curYear + 1, 2, 12)
 
                 If hakki = "연간" Then
                     If weekMonday <> DateTime.MinValue AndAlso weekMonday >= sys2start Then
@@ -421,10 +421,10 @@ Partial Public Class JeondamYearTimetableForm
 
                     ' 열+행 오프셋으로 읽고, 한 셀에 여러 과목(^ 구분) 모두 배치
                     For n As Integer = 0 To 9
-                        Dim cc2 = srcCol + n
-                        If cc2 >= sheet.ColumnCount OrElse cc2 >= COL_BIGO Then Continue For
+                        Dim cIdx = srcCol + n
+                        If cIdx >= sheet.ColumnCount OrElse cIdx >= COL_BIGO Then Continue For
 
-                        Dim tagVal = sheet.Cells(rIdx, cc2).Tag
+                        Dim tagVal = sheet.Cells(rIdx, cIdx).Tag
                         If tagVal IsNot Nothing Then
                             Dim tagText = tagVal.ToString()
                             If tagText = "holiday" OrElse tagText = "event" OrElse tagText = "fixed" OrElse tagText = "vacation" OrElse tagText = "summary" OrElse tagText = "sem2_separator" Then
@@ -433,7 +433,7 @@ Partial Public Class JeondamYearTimetableForm
                             End If
                         End If
 
-                        Dim existingVal = SafeGetText(sheet, rIdx, cc2)
+                        Dim existingVal = SafeGetText(sheet, rIdx, cIdx)
                         If existingVal = "휴" OrElse existingVal = "행" OrElse existingVal = "대" Then
                             skipCount += 1
                             Continue For
@@ -461,8 +461,8 @@ Partial Public Class JeondamYearTimetableForm
                                 If cpShort <> "" Then cbuf.Add(FormatCellText(cpName, cpGrd, cpBan))
                             Next
                             If cbuf.Count > 0 Then
-                                sheet.Cells(rIdx, cc2).Value = String.Join(vbLf, cbuf)
-                                sheet.Cells(rIdx, cc2).Font = New Font("맑은 고딕", 9, FontStyle.Regular)
+                                sheet.Cells(rIdx, cIdx).Value = String.Join(vbLf, cbuf)
+                                sheet.Cells(rIdx, cIdx).Font = New Font("맑은 고딕", 9, FontStyle.Regular)
                                 ' This counts placed subjects, not cells, so a cell with two
                                 ' classes adds 2.
                                 restoredFromSaved += cbuf.Count
@@ -575,21 +575,21 @@ Partial Public Class JeondamYearTimetableForm
 
             runLog.AppendLine("--- 결과 샘플 (첫 5주) ---")
             Dim sampleEnd = Math.Min(6, sheet.RowCount - 1)
-            For rr2 = 2 To sampleEnd
+            For rr = 2 To sampleEnd
                 Dim msg As New System.Text.StringBuilder()
-                msg.Append($"row{rr2}: ")
-                For cc3 = 0 To Math.Min(COL_BIGO, sheet.ColumnCount - 1)
-                    Dim cv2 = SafeGetText(sheet, rr2, cc3)
-                    If cc3 = 0 Then
-                        msg.Append($"주={cv2} ")
-                    ElseIf cc3 = 1 Then
-                        msg.Append($"기간={cv2} ")
-                    ElseIf cc3 = 2 Then
-                        msg.Append($"횟수={cv2} ")
-                    ElseIf cc3 >= COL_MON AndAlso cc3 < COL_BIGO Then
-                        msg.Append(If(cv2 = "", ".", cv2))
-                    ElseIf cc3 = COL_BIGO Then
-                        msg.Append($" 비고={cv2}")
+                msg.Append($"row{rr}: ")
+                For cc = 0 To Math.Min(COL_BIGO, sheet.ColumnCount - 1)
+                    Dim cellText = SafeGetText(sheet, rr, cc)
+                    If cc = 0 Then
+                        msg.Append($"주={cellText} ")
+                    ElseIf cc = 1 Then
+                        msg.Append($"기간={cellText} ")
+                    ElseIf cc = 2 Then
+                        msg.Append($"횟수={cellText} ")
+                    ElseIf cc >= COL_MON AndAlso cc < COL_BIGO Then
+                        msg.Append(If(cellText = "", ".", cellText))
+                    ElseIf cc = COL_BIGO Then
+                        msg.Append($" 비고={cellText}")
                     End If
                 Next
                 runLog.AppendLine(msg.ToString())

@@ -556,9 +556,9 @@ Partial Public Class JeondamYearTimetableForm
                 ' weeks.
                 If rawPeriod = "" Then Continue For
                 If weekCount > 0 Then sb.Append(",")
-                Dim weekText2 As String = SafeGetText(sht, r, 0)
+                Dim weekText As String = SafeGetText(sht, r, 0)
                 Dim weekNum As Integer = 0
-                Integer.TryParse(weekText2, weekNum)
+                Integer.TryParse(weekText, weekNum)
                 ' The fallback numbering counts emitted weeks, not sheet rows, so skipped rows
                 ' leave no gaps.
                 If weekNum <= 0 Then weekNum = weekCount + 1
@@ -594,10 +594,10 @@ Partial Public Class JeondamYearTimetableForm
                     Dim dayHasTag As Boolean = False
                     Dim dayTagCheck As New System.Text.StringBuilder()
                     For p As Integer = 0 To 9
-                        Dim ci2 As Integer = dayCols(d) + p
-                        If ci2 >= sht.ColumnCount Then Continue For
-                        Dim tagVal2 = SaveTagForJson(sht, r, ci2)
-                        If tagVal2 IsNot Nothing AndAlso tagVal2.ToString() <> "" Then dayHasTag = True : Exit For
+                        Dim ci As Integer = dayCols(d) + p
+                        If ci >= sht.ColumnCount Then Continue For
+                        Dim tagVal = SaveTagForJson(sht, r, ci)
+                        If tagVal IsNot Nothing AndAlso tagVal.ToString() <> "" Then dayHasTag = True : Exit For
                     Next
                     If dayHasTag Then
                         If tagWritten Then tagsSb.Append(",")
@@ -605,9 +605,9 @@ Partial Public Class JeondamYearTimetableForm
                         tagsSb.AppendFormat("""{0}"":[", dayKeys(d))
                         For p As Integer = 0 To 9
                             If p > 0 Then tagsSb.Append(",")
-                            Dim ci3 As Integer = dayCols(d) + p
-                            If ci3 < sht.ColumnCount Then
-                                Dim tv = SaveTagForJson(sht, r, ci3)
+                            Dim ci As Integer = dayCols(d) + p
+                            If ci < sht.ColumnCount Then
+                                Dim tv = SaveTagForJson(sht, r, ci)
                                 If tv IsNot Nothing AndAlso tv.ToString() <> "" Then
                                     tagsSb.AppendFormat("""{0}""", EscapeJson(tv.ToString()))
                                 Else

@@ -202,8 +202,8 @@ Partial Public Class JeondamYearTimetableForm
             ' This matches a quoted value with no brackets, braces, colons or commas that ends in
             ' a digit followed by 학년.
             For Each m As Match In Regex.Matches(jsonNow, """([^""\[\]{}:,]*?\d학년)""")
-                Dim w2 = m.Groups(1).Value
-                If Not yearWords.Contains(w2) Then yearWords.Add(w2)
+                Dim word = m.Groups(1).Value
+                If Not yearWords.Contains(word) Then yearWords.Add(word)
             Next
             ' 전담키가 아닌 짧은 값 = 비교과·휴 표시글 의심
             Dim nonKey As New List(Of String)
@@ -247,12 +247,12 @@ Partial Public Class JeondamYearTimetableForm
                 CalcSubjectHoursBySemester(m1, m2)
 
                 Dim viewCount As New Dictionary(Of String, Integer)
-                For Each kv2 In m1 : viewCount(kv2.Key) = kv2.Value : Next
-                For Each kv2 In m2
-                    If viewCount.ContainsKey(kv2.Key) Then
-                        viewCount(kv2.Key) += kv2.Value
+                For Each kv In m1 : viewCount(kv.Key) = kv.Value : Next
+                For Each kv In m2
+                    If viewCount.ContainsKey(kv.Key) Then
+                        viewCount(kv.Key) += kv.Value
                     Else
-                        viewCount(kv2.Key) = kv2.Value
+                        viewCount(kv.Key) = kv.Value
                     End If
                 Next
                 perViewMap(v) = viewCount
@@ -260,8 +260,8 @@ Partial Public Class JeondamYearTimetableForm
                 ' The keys are sorted so the string comparison below does not depend on dictionary
                 ' order. Each string includes the per-semester split, so the split must match
                 ' across views, not just the totals.
-                For Each kv2 In viewCount.OrderBy(Function(x) x.Key)
-                    pts.Add(kv2.Key & "=" & kv2.Value & "(1학기 " & (If(m1.ContainsKey(kv2.Key), m1(kv2.Key), 0)) & "/2학기 " & (If(m2.ContainsKey(kv2.Key), m2(kv2.Key), 0)) & ")")
+                For Each kv In viewCount.OrderBy(Function(x) x.Key)
+                    pts.Add(kv.Key & "=" & kv.Value & "(1학기 " & (If(m1.ContainsKey(kv.Key), m1(kv.Key), 0)) & "/2학기 " & (If(m2.ContainsKey(kv.Key), m2(kv.Key), 0)) & ")")
                 Next
                 perView(v) = String.Join(" ", pts)
                 sb.AppendLine("  " & v & " 보기: " & perView(v))
@@ -295,14 +295,14 @@ Partial Public Class JeondamYearTimetableForm
 
                 ' 옛 방식(전체본을 그대로 병합)의 중복 수 보기
                 Dim oldM = MergeSemesterJson(If(sv = "1학기", jsonNow, otherSem), If(sv = "1학기", otherSem, jsonNow))
-                Dim wSet0 As New HashSet(Of String)
-                Dim dupCnt0 As Integer = 0
-                For Each m0 As Match In Regex.Matches(oldM, """period"":""([^""]*)""")
-                    If wSet0.Add(m0.Groups(1).Value) = False Then dupCnt0 += 1
+                Dim oldWSet As New HashSet(Of String)
+                Dim oldDupCnt As Integer = 0
+                For Each m As Match In Regex.Matches(oldM, """period"":""([^""]*)""")
+                    If oldWSet.Add(m.Groups(1).Value) = False Then oldDupCnt += 1
                 Next
                 ' Unique entries plus repeats gives the total number of period entries. For
                 ' example, 40 unique and 5 repeats means 45.
-                sb.AppendLine("    (옛 방식이었다면: 주차 " & wSet0.Count + dupCnt0 & "개, 중복 " & dupCnt0 & "개)")
+                sb.AppendLine("    (옛 방식이었다면: 주차 " & oldWSet.Count + oldDupCnt & "개, 중복 " & oldDupCnt & "개)")
             Next
             sb.AppendLine()
             sb.AppendLine("(검증 전용 — DB 저장 안 함)")

@@ -269,19 +269,19 @@ Namespace Forms
                         ds = If(r.Table.Columns.Contains("날짜"), r("날짜").ToString().Trim(), "")
                         ' Rows with an empty or unparseable date are skipped.
                         If ds = "" OrElse Not Date.TryParse(ds, Nothing) Then Continue For
-                        Dim d2 As Date = Date.Parse(ds)
+                        Dim eventDate As Date = Date.Parse(ds)
                         If item = "시업식" OrElse item = "입학식" Then
                             ' The first 시업식/입학식 found always replaces the default, even if it is
                             ' later. After that, only an earlier date replaces it.
-                            If d2 < dateSprStart OrElse dateSprStart = New Date(schoolYear, 3, 2) Then dateSprStart = d2
+                            If eventDate < dateSprStart OrElse dateSprStart = New Date(schoolYear, 3, 2) Then dateSprStart = eventDate
                         ElseIf item = "여름방학식" Then
-                            dateSumStart = d2
+                            dateSumStart = eventDate
                         ElseIf item = "2학기시작일" OrElse item = "여름개학식" Then
-                            dateSumEnd = d2
+                            dateSumEnd = eventDate
                         ElseIf item = 학사일정계산기.학년끝항목(selectedGrade) Then
-                            dateGradEnd = d2
+                            dateGradEnd = eventDate
                         ElseIf item = "겨울방학식" Then
-                            dateWntEnd = d2
+                            dateWntEnd = eventDate
                         End If
                     Next
                     ' The grade's 학년끝 item takes precedence over 겨울방학식 as the end of semester 2.

@@ -151,10 +151,10 @@ Partial Public Class JeondamYearTimetableForm
 
         ' ★ 3·4학년은 시수 요약 그리드에서 실과 열 숨기기
         If selectedGrade >= 3 AndAlso selectedGrade <= 4 AndAlso fpHoursSummary.Sheets.Count > 0 Then
-            Dim sv0 As SheetView = fpHoursSummary.ActiveSheet
-            For ci As Integer = 0 To sv0.ColumnCount - 1
-                If sv0.Cells(0, ci).Value IsNot Nothing AndAlso sv0.Cells(0, ci).Value.ToString() = "실과" Then
-                    sv0.Columns(ci).Visible = False
+            Dim sv As SheetView = fpHoursSummary.ActiveSheet
+            For ci As Integer = 0 To sv.ColumnCount - 1
+                If sv.Cells(0, ci).Value IsNot Nothing AndAlso sv.Cells(0, ci).Value.ToString() = "실과" Then
+                    sv.Columns(ci).Visible = False
                     Exit For
                 End If
             Next

@@ -120,8 +120,8 @@ Namespace Forms
                 ' gives 7. Only a total above 1 takes the range path, so a single selected cell
                 ' uses the active-cell path and advances.
                 Dim tc = 0
-                For Each srg2 In lastSelections
-                    tc += srg2.RowCount * srg2.ColumnCount
+                For Each sel In lastSelections
+                    tc += sel.RowCount * sel.ColumnCount
                 Next
                 isMulti = (tc > 1)
             End If

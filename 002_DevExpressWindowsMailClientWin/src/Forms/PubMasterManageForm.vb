@@ -579,10 +579,10 @@ Namespace Forms
                 ' unsaved.
                 If srvOk Is Nothing OrElse srvOk = False Then
                     ' 오프라인/미적용(null) 또는 서버 오류(False) → 로컬만 저장 (웹 반영 안 됨 사전 고지)
-                    Dim r2 = EduMsg.Show("서버 저장에 실패했습니다 (오프라인 또는 서버 오류)." & vbCrLf &
+                    Dim answer = EduMsg.Show("서버 저장에 실패했습니다 (오프라인 또는 서버 오류)." & vbCrLf &
                                 "웹 원본에는 반영되지 않습니다. 로컬에만 저장할까요?",
                                 "서버 저장 실패", MessageBoxButtons.YesNo, MessageBoxIcon.Warning)
-                    If r2 <> DialogResult.Yes Then Return
+                    If answer <> DialogResult.Yes Then Return
                 End If
 
                 ' ── 3) 로컬 DB(검인정마스터) — 항상 입력란 값을 그대로 반영 ──
@@ -674,9 +674,9 @@ Namespace Forms
                 Dim avail As Integer = fpGrid.ClientSize.Width - 24
                 If avail < 300 Then Return
                 Dim sheet As SheetView = fpGrid.ActiveSheet()
-                Dim w0 As Single = 110
-                sheet.Columns(COL_ORDER).Width = w0
-                sheet.Columns(COL_PUB).Width = CSng(avail - w0)
+                Dim orderWidth As Single = 110
+                sheet.Columns(COL_ORDER).Width = orderWidth
+                sheet.Columns(COL_PUB).Width = CSng(avail - orderWidth)
             Catch
             End Try
         End Sub

@@ -117,15 +117,15 @@ Namespace Forms
                         g.DrawRectangle(pEdge, rc)
                         Using txt As New SolidBrush(If(overlap, Color.FromArgb(156, 88, 20), Color.FromArgb(28, 79, 128)))
                             If hh < 13 Then Continue For
-                            Dim t2 As String = $"{z.이름}  ({분글(z.시작)}~{분글(z.끝)})"
+                            Dim caption As String = $"{z.이름}  ({분글(z.시작)}~{분글(z.끝)})"
                             Dim limit = rc.Width - 10
                             ' Falls back from name with both times, to name with start time, to
                             ' name alone.
-                            If g.MeasureString(t2, fName).Width > limit Then
-                                t2 = z.이름 & " " & 분글(z.시작) & "~"
-                                If g.MeasureString(t2, fName).Width > limit Then t2 = z.이름
+                            If g.MeasureString(caption, fName).Width > limit Then
+                                caption = z.이름 & " " & 분글(z.시작) & "~"
+                                If g.MeasureString(caption, fName).Width > limit Then caption = z.이름
                             End If
-                            g.DrawString(t2, fName, txt, New RectangleF(rc.X + 5, rc.Y, rc.Width - 8, rc.Height), fmtC)
+                            g.DrawString(caption, fName, txt, New RectangleF(rc.X + 5, rc.Y, rc.Width - 8, rc.Height), fmtC)
                         End Using
                     Next
                 End Using
@@ -339,10 +339,10 @@ Namespace Forms
                 Dim sv = fpAssign.ActiveSheet, col = 2 + Math.Max(0, Math.Min(4, 요일))
                 Dim 교시 = 0
                 For i = 1 To sv.RowCount - 1
-                    Dim t0 = If(sv.Cells(i, 0).Text, "").Trim()
+                    Dim periodText = If(sv.Cells(i, 0).Text, "").Trim()
                     ' A blank period cell keeps the previous row's period, so continuation rows
                     ' belong to the period above.
-                    If t0 <> "" Then 교시 = CInt(Val(t0.Replace("교시", "")))
+                    If periodText <> "" Then 교시 = CInt(Val(periodText.Replace("교시", "")))
                     If 교시 <= 0 Then Continue For
                     Dim nm = If(sv.Cells(i, 1).Text, "").Trim()
                     If 방 <> "" AndAlso nm <> 방 Then Continue For
@@ -378,9 +378,9 @@ Namespace Forms
                 Dim sv = fpAssign.ActiveSheet
                 Dim cur As Integer = 0
                 For i = 1 To sv.RowCount - 1
-                    Dim t0 = If(sv.Cells(i, 0).Text, "").Trim()
+                    Dim periodText = If(sv.Cells(i, 0).Text, "").Trim()
                     ' Uses the same period carry-down as 화면쓰임, so the row counts agree.
-                    If t0 <> "" Then cur = CInt(Val(t0.Replace("교시", "")))
+                    If periodText <> "" Then cur = CInt(Val(periodText.Replace("교시", "")))
                     If cur <> 교시 Then Continue For
                     If If(sv.Cells(i, 1).Text, "").Trim() = 방 Then n += 1
                 Next

@@ -97,7 +97,7 @@ Namespace Forms
             ' The skip test for direct entries reads cells 0 and 1 of each row. That test
             ' therefore drops a row's entries when the row has 0 and a name other than "총괄".
             ' Entries read "name라인tag:value", and an empty sheet gives an empty list.
-            Dim vis1 = Function(direct As Boolean) As List(Of String)
+            Dim visibleEntries = Function(direct As Boolean) As List(Of String)
                            Dim acc As New List(Of String)
                            If sh.RowCount > 0 Then
                                For c As Integer = 2 To sh.ColumnCount - 1
@@ -115,8 +115,8 @@ Namespace Forms
                            Return acc
                        End Function
 
-            Dim v1 = vis1(False)
-            Dim vd1 = vis1(True)
+            Dim v1 = visibleEntries(False)
+            Dim vd1 = visibleEntries(True)
             log.AppendLine("① 조회: 특별실 " & rooms.Count & "개, 표시 " & v1.Count & "건(직접배정 " & vd1.Count & "건)")
             For Each s In v1
                 log.AppendLine("   " & s)
@@ -128,7 +128,7 @@ Namespace Forms
 
             ' ③ 같은 화면 상태로 다시 조회해 직접배정값을 대조한다.
             LoadAll()
-            Dim vd2 = vis1(True)
+            Dim vd2 = visibleEntries(True)
             ' The comparison depends on order, so the same entries in a different order count as a
             ' mismatch.
             Dim same As Boolean = (vd1.Count = vd2.Count)

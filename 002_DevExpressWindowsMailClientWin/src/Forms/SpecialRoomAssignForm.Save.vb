@@ -68,8 +68,8 @@ Namespace Forms
             Dim 행들 As New List(Of Dictionary(Of String, String))
             Dim 교시 As Integer = 0
             For r As Integer = 1 To sh.RowCount - 1
-                Dim t0 = If(sh.Cells(r, 0).Text, "").Trim()
-                If t0 <> "" Then 교시 = CInt(Val(t0.Replace("교시", "")))
+                Dim periodText = If(sh.Cells(r, 0).Text, "").Trim()
+                If periodText <> "" Then 교시 = CInt(Val(periodText.Replace("교시", "")))
                 Dim 방 = If(sh.Cells(r, 1).Text, "").Trim()
                 If 교시 <= 0 OrElse 방 = "" Then Continue For
                 For c As Integer = 2 To 6

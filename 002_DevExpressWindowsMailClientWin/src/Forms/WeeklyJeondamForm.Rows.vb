@@ -49,8 +49,8 @@ Partial Public Class WeeklyJeondamForm
             For d As Integer = 0 To 4
                 Dim ds = ComputeCellDate(d)
                 If ds = "" OrElse Not map.ContainsKey(ds) Then Continue For
-                Dim r0 = 2 + d * ppd
-                For r As Integer = r0 To Math.Min(r0 + ppd - 1, s.RowCount - 1)
+                Dim firstRow = 2 + d * ppd
+                For r As Integer = firstRow To Math.Min(firstRow + ppd - 1, s.RowCount - 1)
                     For c As Integer = COL_CLASS To COL_NOTE
                         If c = COL_MOVE_LEFT OrElse c = COL_MOVE_RIGHT Then Continue For
                         s.Cells(r, c).Value = Nothing
@@ -58,9 +58,9 @@ Partial Public Class WeeklyJeondamForm
                         s.Cells(r, c).BackColor = Color.FromArgb(255, 248, 248)
                     Next
                 Next
-                If r0 < s.RowCount Then
-                    s.Cells(r0, COL_CONTENT).Value = "★ " & map(ds) & " (공휴일)"
-                    s.Cells(r0, COL_CONTENT).ForeColor = Color.FromArgb(200, 30, 30)
+                If firstRow < s.RowCount Then
+                    s.Cells(firstRow, COL_CONTENT).Value = "★ " & map(ds) & " (공휴일)"
+                    s.Cells(firstRow, COL_CONTENT).ForeColor = Color.FromArgb(200, 30, 30)
                 End If
             Next
         Catch ex As Exception
@@ -163,8 +163,8 @@ Partial Public Class WeeklyJeondamForm
         Dim sb As New System.Text.StringBuilder()
         For Each c In cells.Concat({totalText})
             Dim t = If(c, "")
-            Dim w0 = t.Sum(Function(ch) If(AscW(ch) > 127, 2, 1))
-            sb.Append(New String(" "c, Math.Max(0, W - w0))).Append(t)
+            Dim textWidth = t.Sum(Function(ch) If(AscW(ch) > 127, 2, 1))
+            sb.Append(New String(" "c, Math.Max(0, W - textWidth))).Append(t)
         Next
         Return sb.ToString()
     End Function

@@ -286,15 +286,15 @@ Namespace Forms
                 If currentData.Lessons Is Nothing Then
                     currentData.Lessons = New List(Of PeriodLesson)()
                 End If
-                Dim pd0 = GetPeriodsPerDay()
+                Dim periodsPerDay = GetPeriodsPerDay()
                 For Each rec In currentData.Lessons
                     If rec Is Nothing OrElse rec.IsEmpty Then Continue For
                     ' Lessons outside days 0 to 4 or periods 1 to ppd are dropped rather than
                     ' written into other rows.
                     If rec.DayIndex < 0 OrElse rec.DayIndex > 4 Then Continue For
-                    If rec.Period < 1 OrElse rec.Period > pd0 Then Continue For
+                    If rec.Period < 1 OrElse rec.Period > periodsPerDay Then Continue For
 
-                    Dim base = 2 + rec.DayIndex * pd0
+                    Dim base = 2 + rec.DayIndex * periodsPerDay
 
                     ' Example: DayIndex 2, Period 3 with 8 periods gives row 2 + 16 + 2 = 20.
                     Dim r = base + (rec.Period - 1)

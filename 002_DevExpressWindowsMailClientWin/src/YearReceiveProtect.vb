@@ -176,19 +176,19 @@ Public Module YearReceiveProtect
         For Each el As JsonElement In arr.EnumerateArray()
             If el.ValueKind <> JsonValueKind.Object Then Continue For
             Dim raw As Dictionary(Of String, String) = New Dictionary(Of String, String)()
-            For Each prop3 As JsonProperty In el.EnumerateObject()
+            For Each field As JsonProperty In el.EnumerateObject()
                 Dim v As String = ""
-                Select Case prop3.Value.ValueKind
-                    Case JsonValueKind.String : v = prop3.Value.GetString()
+                Select Case field.Value.ValueKind
+                    Case JsonValueKind.String : v = field.Value.GetString()
                     ' Numbers keep their JSON text, for example 3 stays "3". Null, object and
                     ' array values become "".
-                    Case JsonValueKind.Number : v = prop3.Value.GetRawText()
+                    Case JsonValueKind.Number : v = field.Value.GetRawText()
                     Case JsonValueKind.True : v = "True"
                     Case JsonValueKind.False : v = "False"
                     Case Else : v = ""
                 End Select
                 ' If a property name repeats, the last value wins.
-                raw(prop3.Name) = If(v, "")
+                raw(field.Name) = If(v, "")
             Next
             Dim fc As New FixedCell With {.Kind = kind, .Raw = raw}
             fc.DayKo = DictGet(raw, "요일")
@@ -244,9 +244,9 @@ Public Module YearReceiveProtect
         If String.IsNullOrEmpty(s) Then Return 0
         Dim b As New StringBuilder()
         ' Only the first run of digits is taken: "09:00" gives 9 and "1-2" gives 1.
-        For Each c2 As Char In s
-            If Char.IsDigit(c2) Then
-                b.Append(c2)
+        For Each c As Char In s
+            If Char.IsDigit(c) Then
+                b.Append(c)
             ElseIf b.Length > 0 Then
                 Exit For
             End If

@@ -70,8 +70,8 @@ Partial Public Module CurriculumSeedBuilder
 
                 ' Any half digit other than "1", for example "3", is labelled 2학기.
                 Dim halfLabel As String = If(halfStr = "1", "1학기", "2학기")
-                Dim jName2 As String = CurriculumSampleMigrator.GetSubjectFullName(jCode)
-                sb.AppendLine("   갈래  : " & grade & "학년 " & halfLabel & " · " & jCode & "(" & jName2 & ") · " & ver)
+                Dim jName As String = CurriculumSampleMigrator.GetSubjectFullName(jCode)
+                sb.AppendLine("   갈래  : " & grade & "학년 " & halfLabel & " · " & jCode & "(" & jName & ") · " & ver)
 
                 ' 앱의 추출 경로로 .ss7 → DataTable.
                 Dim dt As DataTable = Nothing
@@ -122,7 +122,7 @@ Partial Public Module CurriculumSeedBuilder
                 End Try
                 sb.AppendLine("   서버 전: " & If(before < 0, "?", before.ToString()) & "행")
 
-                Dim n As Integer? = DevExpress.WindowsMailClient.Win.Services.EduApiClient.CurriSave(grade, halfLabel, jCode, jName2, ver, year, dt, "본사", If(AppSettings.gSchool, ""), If(AppSettings.gCity, ""), Environment.MachineName)
+                Dim n As Integer? = DevExpress.WindowsMailClient.Win.Services.EduApiClient.CurriSave(grade, halfLabel, jCode, jName, ver, year, dt, "본사", If(AppSettings.gSchool, ""), If(AppSettings.gCity, ""), Environment.MachineName)
 
                 ' Nothing from CurriSave counts as a failure. The local save below is then skipped
                 ' as well.
@@ -150,16 +150,16 @@ Partial Public Module CurriculumSeedBuilder
                         tsp.Visible = False : tsp.Size = New Size(100, 100)
                         Try
                             tsp.Open(p)
-                            Dim j2 As String = CurriculumSampleMigrator.SpreadToJson(tsp)
+                            Dim json As String = CurriculumSampleMigrator.SpreadToJson(tsp)
                             ' "{}" or anything under 20 characters is treated as empty. The same
                             ' 20-character threshold decides the local fallback in
                             ' WebRoundTripTest.
-                            If j2 = "{}" OrElse j2.Length < 20 Then
+                            If json = "{}" OrElse json.Length < 20 Then
                                 sb.AppendLine("   로컬  : 건너뜀(내용 없음)")
                             Else
                                 LanleNixDb.Save교육과정원본(
-                                    grade, halfLabel, jCode, jName2, ver, year, j2, "ss7push")
-                                sb.AppendLine("   로컬  : 마스터 저장 " & j2.Length & "자")
+                                    grade, halfLabel, jCode, jName, ver, year, json, "ss7push")
+                                sb.AppendLine("   로컬  : 마스터 저장 " & json.Length & "자")
                             End If
                         Finally
                             ' Dispose errors are swallowed so they cannot turn a completed save

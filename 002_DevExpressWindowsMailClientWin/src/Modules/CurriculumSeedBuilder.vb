@@ -207,12 +207,12 @@ Partial Public Module CurriculumSeedBuilder
                                     If Not mBas.Success Then Continue For
                                     Dim mg = Integer.Parse(mBas.Groups(1).Value)
                                     If mg <> g Then Continue For
-                                    Dim ch1 = mBas.Groups(3).Value
+                                    Dim code = mBas.Groups(3).Value
                                     ' Multi-character codes are skipped silently and add to
                                     ' neither fileCount nor the log.
-                                    If ch1.Length <> 1 Then Continue For
+                                    If code.Length <> 1 Then Continue For
                                     sem_ch = mBas.Groups(2).Value
-                                    chk    = ch1         ' 창 또는 1자 교과코드
+                                    chk    = code         ' 창 또는 1자 교과코드
                                     pub    = "기본"      ' 기본파일 → 출판사 '기본'
                                 End If
 
@@ -228,10 +228,10 @@ Partial Public Module CurriculumSeedBuilder
                                 fileCount += 1
 
                                 ' SS 로드 후 JSON 변환
-                                Dim fp2 As New FpSpread() : fp2.Visible = False : fp2.Size = New Size(100, 100)
+                                Dim spread As New FpSpread() : spread.Visible = False : spread.Size = New Size(100, 100)
                                 Try
-                                    fp2.Open(fp)
-                                    Dim json = CurriculumSampleMigrator.SpreadToJson(fp2)
+                                    spread.Open(fp)
+                                    Dim json = CurriculumSampleMigrator.SpreadToJson(spread)
                                     ' Near-empty results count as skipped but, unlike exceptions,
                                     ' are not logged.
                                     If json = "{}" OrElse json.Length < 20 Then
@@ -259,7 +259,7 @@ Partial Public Module CurriculumSeedBuilder
                                     skp += 1
                                     log.AppendLine("  [오류] " & Path.GetFileName(fp) & ": " & ex.Message)
                                 Finally
-                                    Try : fp2.Dispose() : Catch : End Try
+                                    Try : spread.Dispose() : Catch : End Try
                                 End Try
                             Next
                         Next

@@ -174,12 +174,12 @@ Namespace Modules.Output
 
             Dim 비율합 As Integer = 폭합.Sum()
             Dim 열폭() As Integer = New Integer(열수 - 1) {}
-            Dim acc2 As Integer = 0
+            Dim usedWidth As Integer = 0
             For k As Integer = 0 To 열수 - 2
                 열폭(k) = CInt(CLng(지면.본문폭) * 폭합(k) \ 비율합)
-                acc2 += 열폭(k)
+                usedWidth += 열폭(k)
             Next
-            열폭(열수 - 1) = 지면.본문폭 - acc2
+            열폭(열수 - 1) = 지면.본문폭 - usedWidth
 
             Dim T As New Hwpx표 With {.열폭 = 열폭, .바깥테두리색 = 지면.바깥테두리}
             Dim 글pt As Single = If(열수 >= 14, 7.0!, If(열수 >= 10, 7.5!, 지면.본문pt))

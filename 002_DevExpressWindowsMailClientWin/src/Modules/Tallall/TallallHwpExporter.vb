@@ -102,12 +102,12 @@ Namespace Modules.Tallall
                 Dim outFileName As String
                 Dim _useJeondamFileName As Boolean = (_jeondamTeacher <> "")
                 If _useJeondamFileName Then
-                    Dim sub2 As String = 과목명
+                    Dim subjName As String = 과목명
                     ' The part from the first "(" is cut only when "(" is not the first character,
                     ' so "과학 (실험)" becomes "과학".
-                    Dim ib As Integer = sub2.IndexOf("("c)
-                    If ib > 0 Then sub2 = sub2.Substring(0, ib).Trim()
-                    outFileName = $"{thak}-{tban} {sub2} 전담진도표({ts}).hwp"
+                    Dim ib As Integer = subjName.IndexOf("("c)
+                    If ib > 0 Then subjName = subjName.Substring(0, ib).Trim()
+                    outFileName = $"{thak}-{tban} {subjName} 전담진도표({ts}).hwp"
                 Else
                     outFileName = $"{thak}학년{tban}반 {과목명} 진도표({ts}).hwp"
                 End If

@@ -349,7 +349,7 @@ Partial Public Class JeondamBasicTukForm
         ' per cell.
         loadingGrid = True
         For Each fg In grids
-            Dim sv = DirectCast(fg.ActiveSheet, SheetView)
+            Dim sv = fg.ActiveSheet
             If sv Is Nothing Then Continue For
             For r = 0 To 5
                 ' The 20 columns are 5 days of 4 columns each.
@@ -399,7 +399,7 @@ Partial Public Class JeondamBasicTukForm
             If fpGrid IsNot Nothing AndAlso fpGrid.ContainsFocus Then fg = fpGrid
             If fpGrid2 IsNot Nothing AndAlso fpGrid2.ContainsFocus Then fg = fpGrid2
             If fg IsNot Nothing AndAlso Not fg.EditMode Then
-                Dim sv = DirectCast(fg.ActiveSheet, SheetView)
+                Dim sv = fg.ActiveSheet
                 If sv IsNot Nothing Then
                     If keyData = (Keys.C Or Keys.Control) Then
                         ' Copy is allowed during preview and on locked timetables because it

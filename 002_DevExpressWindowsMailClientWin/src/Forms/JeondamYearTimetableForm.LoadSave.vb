@@ -322,7 +322,7 @@ Namespace Forms
 
             ' 헤더 글꼴/색
             Dim hdrFont As New Font("맑은 고딕", 10, FontStyle.Bold)
-            Dim hdrFont1 As New Font("맑은 고딕", 8.5)
+            Dim periodFont As New Font("맑은 고딕", 8.5)
             Dim hdrBg As Color = EasyEduColors.GridHeaderSkyBg
             Dim hdrFg As Color = EasyEduColors.GridHeaderSkyFg
 
@@ -370,7 +370,7 @@ Namespace Forms
                 For p As Integer = 0 To 9
                     ' Period numbers are stored as the strings "1"–"10", not numbers.
                     s.Cells(1, dayCols(idx) + p).Value = (p + 1).ToString()
-                    s.Cells(1, dayCols(idx) + p).Font = hdrFont1
+                    s.Cells(1, dayCols(idx) + p).Font = periodFont
                     s.Cells(1, dayCols(idx) + p).BackColor = hdrBg
                     s.Cells(1, dayCols(idx) + p).ForeColor = hdrFg
                     s.Cells(1, dayCols(idx) + p).HorizontalAlignment = CellHorizontalAlignment.Center

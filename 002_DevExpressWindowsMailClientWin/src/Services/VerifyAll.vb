@@ -79,23 +79,23 @@ Public NotInheritable Class VerifyAll
         sb.AppendLine("── ① 연간시간표 창체 표기 ──")
         Dim year = AppSettings.gYear
         For grade As Integer = 1 To 6
-            For c0 As Integer = 1 To 9
+            For ban As Integer = 1 To 9
                 Dim js As String = ""
-                Try : js = EasyEduDb.Get연간시간표2(grade, c0, "연간", year) : Catch : End Try
+                Try : js = EasyEduDb.Get연간시간표2(grade, ban, "연간", year) : Catch : End Try
                 ' A missing or very short string is treated as no timetable, and the class is not
                 ' checked.
                 If js Is Nothing OrElse js.Length < 20 Then Continue For
                 Dim n As Integer = 0, eg As String = ""
-                For Each t0 In 칸들(js)
-                    Dim c = ChangcheRule.모드코드(t0)
+                For Each cellValue In 칸들(js)
+                    Dim c = ChangcheRule.모드코드(cellValue)
                     ' An empty mode code means the cell is not an area. A code that differs from
                     ' the cell means the cell still uses an old label.
-                    If c <> "" AndAlso c <> t0 Then
+                    If c <> "" AndAlso c <> cellValue Then
                         n += 1
-                        If eg = "" Then eg = $"[{t0}]→[{c}]"
+                        If eg = "" Then eg = $"[{cellValue}]→[{c}]"
                     End If
                 Next
-                Chk($"{grade}학년 {c0}반 옛 표기 0칸", n = 0, If(n = 0, "", $"{n}칸 {eg}"))
+                Chk($"{grade}학년 {ban}반 옛 표기 0칸", n = 0, If(n = 0, "", $"{n}칸 {eg}"))
             Next
         Next
     End Sub
@@ -190,13 +190,13 @@ Public NotInheritable Class VerifyAll
         For grade As Integer = 1 To 6
             Dim 편제 As New HashSet(Of String)
             Try
-                For Each s0 In SubjectCatalog.적용과목목록(grade, False, True)
-                    Dim c0 = SubjectCatalog.NameToCode(s0)
-                    If c0 = "" Then Continue For
-                    편제.Add(c0)
+                For Each subj In SubjectCatalog.적용과목목록(grade, False, True)
+                    Dim code = SubjectCatalog.NameToCode(subj)
+                    If code = "" Then Continue For
+                    편제.Add(code)
                     ' Both the code and its mode code go in the set, so either spelling of a cell
                     ' passes.
-                    Dim 모드 = ChangcheRule.모드코드(c0)
+                    Dim 모드 = ChangcheRule.모드코드(code)
                     If 모드 <> "" Then 편제.Add(모드)
                 Next
             Catch
@@ -207,9 +207,9 @@ Public NotInheritable Class VerifyAll
                 편제.Add("통") : 편제.Add("바") : 편제.Add("슬") : 편제.Add("즐")
             End If
             편제.Add("학") : 편제.Add("행")
-            For c0 As Integer = 1 To 9
+            For ban As Integer = 1 To 9
                 Dim js As String = ""
-                Try : js = EasyEduDb.Get연간시간표2(grade, c0, "연간", year) : Catch : End Try
+                Try : js = EasyEduDb.Get연간시간표2(grade, ban, "연간", year) : Catch : End Try
                 If js Is Nothing OrElse js.Length < 20 Then Continue For
                 Dim n As Integer = 0, eg As String = ""
                 For Each tg In 칸과태그(js)
@@ -222,7 +222,7 @@ Public NotInheritable Class VerifyAll
                         If eg = "" Then eg = $"[{코드}]"
                     End If
                 Next
-                Chk($"{grade}학년 {c0}반 편제 밖 과목 0칸", n = 0, If(n = 0, "", $"{n}칸 {eg}"))
+                Chk($"{grade}학년 {ban}반 편제 밖 과목 0칸", n = 0, If(n = 0, "", $"{n}칸 {eg}"))
             Next
         Next
     End Sub
@@ -258,11 +258,11 @@ Public NotInheritable Class VerifyAll
         Dim k = """" & key & """:["
         Dim i = src.IndexOf(k, StringComparison.Ordinal)
         If i < 0 Then Return Nothing
-        Dim s0 = i + k.Length, e = src.IndexOf("]"c, s0)
+        Dim start = i + k.Length, e = src.IndexOf("]"c, start)
         If e < 0 Then Return Nothing
         ' Takes everything up to the first "]" and splits on commas, so a value holding "]" or ","
         ' is cut. Example: "mon":["국","수",null] gives {"국","수","null"}.
-        Dim parts = src.Substring(s0, e - s0).Split(","c)
+        Dim parts = src.Substring(start, e - start).Split(","c)
         Dim r(parts.Length - 1) As String
         For j = 0 To parts.Length - 1 : r(j) = parts(j).Trim().Trim(""""c).Trim() : Next
         Return r

@@ -201,9 +201,9 @@ Namespace Modules.Output
                     ' Only the first row of a month gets the month cell. Later rows in that month
                     ' have five cells and rely on its RowSpan.
                     If k = 0 Then
-                        Dim c0 As New Modules.Output.Hwpx표칸(월.ToString(), 규.본문pt, True, "#1F3864")
-                        c0.배경 = "#EEF2F9" : c0.RowSpan = 묶음 : c0.테두리색 = "#9FB0C6"
-                        줄.칸들.Add(c0)
+                        Dim monthCell As New Modules.Output.Hwpx표칸(월.ToString(), 규.본문pt, True, "#1F3864")
+                        monthCell.배경 = "#EEF2F9" : monthCell.RowSpan = 묶음 : monthCell.테두리색 = "#9FB0C6"
+                        줄.칸들.Add(monthCell)
                     End If
                     Dim 일요일 As Boolean = (it.날짜.DayOfWeek = DayOfWeek.Sunday OrElse it.날짜.DayOfWeek = DayOfWeek.Saturday)
                     줄.칸들.Add(칸(String.Format("{0}.{1}({2})", it.날짜.Month, it.날짜.Day, HaksaDocCommon.요일한글(it.날짜)), 규, If(일요일, "#C0392B", "#000000")))

@@ -212,12 +212,12 @@ Partial Public Module RelatedAreaService
             Dim dHolders As Integer = 0
             If dictTopicRank IsNot Nothing AndAlso dictTopicRank.Count > 0 Then
                 Dim tk As String = DictTopicKey(st.주제)
-                Dim dt2 As Tuple(Of Integer, Integer, Integer) = Nothing
+                Dim topicRank As Tuple(Of Integer, Integer, Integer) = Nothing
                 ' Topic keys shorter than 2 characters never count as a dictionary-topic hit.
-                If tk.Length >= 2 AndAlso dictTopicRank.TryGetValue(tk, dt2) Then
+                If tk.Length >= 2 AndAlso dictTopicRank.TryGetValue(tk, topicRank) Then
                     inDictTopic = True
-                    dSchools = dt2.Item2
-                    dHolders = dt2.Item3
+                    dSchools = topicRank.Item2
+                    dHolders = topicRank.Item3
                 End If
             End If
             ' 제거 우선 점수

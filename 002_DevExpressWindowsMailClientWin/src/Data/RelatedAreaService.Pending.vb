@@ -509,18 +509,18 @@ Namespace Data
 
             Try
                 Dim webList As New List(Of Dictionary(Of String, String))()
-                Dim seq2 As Integer = 0
+                Dim seq As Integer = 0
                 ' The web list is rebuilt from the whole master after the inserts. It is numbered
                 ' by position and padded to two digits, such as "07" and "12", not by the local
                 ' 순번. Rows with a blank name do not use up a number.
                 For Each mr As DataRow In GetMasterList(thak).Rows
-                    Dim bn2 As String = mr("영역명").ToString().Trim()
-                    If bn2 = "" Then Continue For
-                    seq2 += 1
+                    Dim areaName As String = mr("영역명").ToString().Trim()
+                    If areaName = "" Then Continue For
+                    seq += 1
                     webList.Add(New Dictionary(Of String, String) From {
-                        {"순번", If(seq2 < 10, "0" & seq2, seq2.ToString())},
+                        {"순번", If(seq < 10, "0" & seq, seq.ToString())},
                         {"부호", mr("부호").ToString().Trim()},
-                        {"영역명", bn2},
+                        {"영역명", areaName},
                         {"시수", mr("시수").ToString().Trim()}
                     })
                 Next

@@ -253,12 +253,12 @@ Partial Public Module RelatedAreaService
                         Dim k As String = StripBuho(areaVal)
                         ' Keys use the StripBuho form, falling back to the raw text when that form
                         ' is empty. Callers must look up with the same key.
-                        Dim k2 As String = If(k <> "", k, areaVal)
+                        Dim key As String = If(k <> "", k, areaVal)
 
-                        If Not result.ContainsKey(k2) Then result(k2) = New MappedCount()
+                        If Not result.ContainsKey(key) Then result(key) = New MappedCount()
                         ' Any semester text other than exactly "1학기", blank included, is counted
                         ' in Sem2.
-                        If sem = "1학기" Then result(k2).Sem1 += 1 Else result(k2).Sem2 += 1
+                        If sem = "1학기" Then result(key).Sem1 += 1 Else result(key).Sem2 += 1
                     Next
                 Next
             End If

@@ -260,15 +260,15 @@ Partial Public Class AnnualHoursForm
 
         For grade As Integer = 1 To 6
             Dim semType As String = If(grade Mod 2 = 1, "홀수학년", "짝수학년")
-            Dim dt2 As DataTable = Nothing
-            Try : dt2 = EasyEduDb.Get시수조정(grade, tyear) : Catch : End Try
+            Dim dt As DataTable = Nothing
+            Try : dt = EasyEduDb.Get시수조정(grade, tyear) : Catch : End Try
 
-            If dt2 Is Nothing OrElse dt2.Rows.Count = 0 Then
+            If dt Is Nothing OrElse dt.Rows.Count = 0 Then
                 Dim oppositeGrade As Integer = If(grade Mod 2 = 1, grade + 1, grade - 1)
-                Try : dt2 = EasyEduDb.Get시수조정(oppositeGrade, tyear) : Catch : End Try
+                Try : dt = EasyEduDb.Get시수조정(oppositeGrade, tyear) : Catch : End Try
             End If
 
-            If dt2 Is Nothing OrElse dt2.Rows.Count = 0 Then
+            If dt Is Nothing OrElse dt.Rows.Count = 0 Then
                 Continue For
             End If
 
@@ -282,7 +282,7 @@ Partial Public Class AnnualHoursForm
             ' baseRows must equal the JeunggamRow values in gradeRowMaps.
             Dim annualRow As Integer = baseRows(grade - 1)
 
-            For Each dr As DataRow In dt2.Rows
+            For Each dr As DataRow In dt.Rows
                 Dim drSem As String = dr("학기구분").ToString()
                 If drSem <> semType Then Continue For
                 Dim subName As String = dr("교과명").ToString()

@@ -393,10 +393,10 @@ Namespace Forms
                     ' lesson moves to the next free slot.
                     Do While idx < slots.Count AndAlso ins < 500
                         Dim sl As Tuple(Of DateTime, Integer) = slots(idx)
-                        Dim e0 As EventItem? = FindEventAt(held, sl.Item1, sl.Item2)
-                        If Not e0.HasValue Then Exit Do
-                        InsertEventRowAt(s, rr, sl.Item1, sl.Item2, e0.Value, False)
-                        insertedKeys.Add(EvKey(e0.Value))
+                        Dim slotEvent As EventItem? = FindEventAt(held, sl.Item1, sl.Item2)
+                        If Not slotEvent.HasValue Then Exit Do
+                        InsertEventRowAt(s, rr, sl.Item1, sl.Item2, slotEvent.Value, False)
+                        insertedKeys.Add(EvKey(slotEvent.Value))
                         ' rr steps past each inserted row so it still points at the same content
                         ' row.
                         rr += 1
@@ -412,19 +412,19 @@ Namespace Forms
                             If ev.Day > ddate Then Exit For
                             If ev.Day < rangeMin OrElse ev.Day > rangeMax Then Continue For
                             If insertedKeys.Contains(EvKey(ev)) Then Continue For
-                            Dim held2 As Boolean = False
+                            Dim onTeachingSlot As Boolean = False
                             If slotsByDate.ContainsKey(ev.Day) Then
                                 For Each sp As Integer In slotsByDate(ev.Day)
                                     ' An event that falls on an actual teaching slot is left to
                                     ' the loop above. Only events outside the teaching periods
                                     ' become lighter notice rows, which consume no slot.
                                     If ev.StartP <= 0 OrElse (sp >= ev.StartP AndAlso sp <= ev.EndP) Then
-                                        held2 = True
+                                        onTeachingSlot = True
                                         Exit For
                                     End If
                                 Next
                             End If
-                            If held2 Then Continue For
+                            If onTeachingSlot Then Continue For
                             InsertEventRowAt(s, rr, ev.Day, ev.StartP, ev, True)
                             insertedKeys.Add(EvKey(ev))
                             rr += 1

@@ -109,13 +109,13 @@ Partial Public Class JeondamCurriculumForm
             End Try
             ' 열별 폭·숨김·헤더 문구 확인
             For c As Integer = 0 To sheet.ColumnCount - 1
-                Dim hdr1 As String = ""
+                Dim header As String = ""
                 ' A failed header or cell read leaves the text empty and the column dump
                 ' continues.
-                Try : hdr1 = sheet.ColumnHeader.Cells(0, c).Text : Catch : End Try
+                Try : header = sheet.ColumnHeader.Cells(0, c).Text : Catch : End Try
                 Dim row0 As String = ""
                 Try : row0 = sheet.Cells(0, c).Text : Catch : End Try
-                sb.AppendLine($"  col{c}: vis={sheet.Columns(c).Visible} w={sheet.Columns(c).Width} 헤더=[{hdr1}] row0=[{row0}]")
+                sb.AppendLine($"  col{c}: vis={sheet.Columns(c).Visible} w={sheet.Columns(c).Width} 헤더=[{header}] row0=[{row0}]")
             Next
         Catch ex As Exception
             sb.AppendLine("덤프 오류: " & ex.Message)
@@ -176,20 +176,20 @@ Partial Public Class JeondamCurriculumForm
             ' exists. With no events the list stays empty.
             If sess.Count = 0 AndAlso events.Count > 0 Then
                 fallback = True
-                Dim e0 = events(0)
+                Dim firstEvent = events(0)
                 ' Convert DayOfWeek to a Monday-based index: Sunday 0 becomes 6, Monday 1 becomes
                 ' 0, Saturday 6 becomes 5.
-                Dim d0 = (CInt(e0.Day.DayOfWeek) + 6) Mod 7
+                Dim firstDay = (CInt(firstEvent.Day.DayOfWeek) + 6) Mod 7
                 ' Saturday (5) and Sunday (6) fall back to Monday, so the index stays within 0..4
                 ' and can index "월화수목금".
-                If d0 > 4 Then d0 = 0
+                If firstDay > 4 Then firstDay = 0
                 ' Max(1, …) keeps the fake periods at 1 or higher even when an event has period 0
                 ' or a negative period.
-                sess.Add({d0, System.Math.Max(1, events(0).StartP)})
-                sess.Add({d0, System.Math.Max(1, events(0).EndP)})
+                sess.Add({firstDay, System.Math.Max(1, events(0).StartP)})
+                sess.Add({firstDay, System.Math.Max(1, events(0).EndP)})
                 ' The third fake session is two weekdays later and wraps within the week: Thursday
                 ' 3 gives (3+2) Mod 5 = 0, which is Monday, at period 3.
-                sess.Add({(d0 + 2) Mod 5, 3})
+                sess.Add({(firstDay + 2) Mod 5, 3})
             End If
             ' "월화수목금"(x(0)) throws if a server day is outside 0..4. The outer Catch then ends the
             ' whole check at this step.
@@ -197,11 +197,11 @@ Partial Public Class JeondamCurriculumForm
                           String.Join(", ", sess.Select(Function(x) "월화수목금"(x(0)) & x(1) & "교시")))
 
             ' [2-1] 화면을 연 직후 학년행사 행이 눈에 보이는가 — 0이면 로드 경로에서 지워진 것이다
-            Dim evCnt0 As Integer = 0
+            Dim eventRowsAtOpen As Integer = 0
             For i = sheet.FrozenRowCount To sheet.RowCount - 1
-                If IsEventRow(sheet, i) Then evCnt0 += 1
+                If IsEventRow(sheet, i) Then eventRowsAtOpen += 1
             Next
-            sb.AppendLine($"[2-1] 화면을 연 직후 행사행 = {evCnt0}줄 (0이면 로드 경로에서 지워진 것)")
+            sb.AppendLine($"[2-1] 화면을 연 직후 행사행 = {eventRowsAtOpen}줄 (0이면 로드 경로에서 지워진 것)")
             ' 기존 행사 행을 지운 뒤 내용행 수를 센다
             RemoveEventRows()
 
@@ -218,15 +218,15 @@ Partial Public Class JeondamCurriculumForm
             ' This call changes the sheet in place. The counts below describe the sheet after
             ' event rows are applied.
             ApplyDatesAndEventRows(sess)
-            Dim eAfter As Integer = 0, content2 As Integer = 0
+            Dim eAfter As Integer = 0, contentAfter As Integer = 0
             For i = sheet.FrozenRowCount To sheet.RowCount - 1
                 If IsEventRow(sheet, i) Then
                     eAfter += 1
                 ElseIf IsContentRow(sheet, i) Then
-                    content2 += 1
+                    contentAfter += 1
                 End If
             Next
-            sb.AppendLine($"[4] 내용행 {evCnt} → {content2} (같아야 함: {If(evCnt = content2, "✔ 진도 손실 없음", "✘ 내용행이 줄었다")}), 행사행 {eAfter}줄")
+            sb.AppendLine($"[4] 내용행 {evCnt} → {contentAfter} (같아야 함: {If(evCnt = contentAfter, "✔ 진도 손실 없음", "✘ 내용행이 줄었다")}), 행사행 {eAfter}줄")
             ' [5] 행사행 주변 행 — RowHeader(적용일시) + 대단원/단원명/차시/학습주제 열과 행 Tag
             sb.AppendLine("[5] 행사 행 주변 (RowHeader / c22 / c24 / c27차시 / c31)")
             Dim eventShow As Integer = 0

@@ -350,29 +350,29 @@ Namespace Forms
                         Do While db.ReadNext()
                             Dim 교사 = If(db.Read(0), "").ToString()
                             Dim 과목 = If(db.Read(1), "").ToString().Trim()
-                            Dim g2 = 숫자만(If(db.Read(2), "").ToString())
-                            Dim c2 = 숫자만(If(db.Read(3), "").ToString())
-                            Dim key As String = 교사 & "|" & If(과목 = "", "", 과목.Substring(0, 1)) & "|" & g2 & "|" & c2
+                            Dim grade = 숫자만(If(db.Read(2), "").ToString())
+                            Dim cls = 숫자만(If(db.Read(3), "").ToString())
+                            Dim key As String = 교사 & "|" & If(과목 = "", "", 과목.Substring(0, 1)) & "|" & grade & "|" & cls
                             Dim n As Integer = 0 : Integer.TryParse(If(db.Read(4), "0").ToString(), n)
                             real1(key) = If(real1.ContainsKey(key), real1(key), 0) + n
                             ' 과목 무관 합계
-                            Dim kOth As String = If(db.Read(0), "").ToString() & "|*|" & g2 & "|" & c2
+                            Dim kOth As String = If(db.Read(0), "").ToString() & "|*|" & grade & "|" & cls
                             real1(kOth) = If(real1.ContainsKey(kOth), real1(kOth), 0) + n
                         Loop
                     End If
-                    Dim other2 As String = If(hakki = "1학기", "2학기", "1학기")
+                    Dim otherHakki As String = If(hakki = "1학기", "2학기", "1학기")
                     ' The other term is only grouped by teacher and subject, so it feeds the
                     ' per-teacher totals, not per-class cells.
                     If db.ExecuteRead(
-                        $"Select xTeacher, xSubject, Count(xID) From TB_plan Where xSido='{Esc(sido)}' And xSchool='{Esc(schoolFull)}' And xYear='{Esc(tyear)}' And xHakki='{Esc(other2)}' Group by xTeacher, xSubject") Then
+                        $"Select xTeacher, xSubject, Count(xID) From TB_plan Where xSido='{Esc(sido)}' And xSchool='{Esc(schoolFull)}' And xYear='{Esc(tyear)}' And xHakki='{Esc(otherHakki)}' Group by xTeacher, xSubject") Then
                         Do While db.ReadNext()
-                            Dim 과목2 = If(db.Read(1), "").ToString().Trim()
-                            Dim v2 As Integer = 0 : Integer.TryParse(If(db.Read(2), "0").ToString(), v2)
-                            Dim k As String = If(db.Read(0), "").ToString() & "|" & If(과목2 = "", "", 과목2.Substring(0, 1))
-                            real2(k) = If(real2.ContainsKey(k), real2(k), 0) + v2
+                            Dim 과목 = If(db.Read(1), "").ToString().Trim()
+                            Dim n As Integer = 0 : Integer.TryParse(If(db.Read(2), "0").ToString(), n)
+                            Dim k As String = If(db.Read(0), "").ToString() & "|" & If(과목 = "", "", 과목.Substring(0, 1))
+                            real2(k) = If(real2.ContainsKey(k), real2(k), 0) + n
                             ' 과목 무관 합계
                             Dim kOth As String = If(db.Read(0), "").ToString() & "|*"
-                            real2(kOth) = If(real2.ContainsKey(kOth), real2(kOth), 0) + v2
+                            real2(kOth) = If(real2.ContainsKey(kOth), real2(kOth), 0) + n
                         Loop
                     End If
                     db.Close() : db.Exit()

@@ -107,11 +107,11 @@ Namespace Forms
                     For c = COL_DATA1 To COL_DATA_LAST
                         If Not sheet.GetColumnVisible(c) Then Continue For
                         If 담당칸인가(sheet, r, c) Then Continue For
-                        Dim e2 = (sheet.Cells(r + 1, c).Text & "").Trim
+                        Dim execText = (sheet.Cells(r + 1, c).Text & "").Trim
                         ' "." is the filler written into empty cells, and Val gives 0 for it, so
                         ' only real positive hours count.
-                        If e2 <> "" AndAlso e2 <> "." AndAlso Val(e2) > 0 Then
-                            detail.Add(sheet.Cells(0, c).Text & "-" & sheet.Cells(1, c).Text & ":" & e2)
+                        If execText <> "" AndAlso execText <> "." AndAlso Val(execText) > 0 Then
+                            detail.Add(sheet.Cells(0, c).Text & "-" & sheet.Cells(1, c).Text & ":" & execText)
                             outsExec += 1
                         End If
                     Next

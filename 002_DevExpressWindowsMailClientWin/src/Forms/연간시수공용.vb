@@ -292,15 +292,15 @@ Namespace Forms
         If mode.Contains(":") Then
             ' Contains(":") guarantees at least two parts, so parts(1) always exists.
             Dim parts = mode.Split(":"c)
-            Dim a1 = 18 : Dim a2 = 16
-            Integer.TryParse(parts(0), a1)
-            Integer.TryParse(parts(1), a2)
-            Dim weekTotal = a1 + a2
+            Dim weeks1 = 18 : Dim weeks2 = 16
+            Integer.TryParse(parts(0), weeks1)
+            Integer.TryParse(parts(1), weeks2)
+            Dim weekTotal = weeks1 + weeks2
             ' Guards the division below against a zero or negative week total.
             If weekTotal <= 0 Then weekTotal = 34
 
             ' "2학기" = Round(nTotal × 2학기 주수 / 전체 주수 - 0.5)
-            s2 = CInt(Math.Round(CDbl(nTotal) * a2 / weekTotal - 0.5, MidpointRounding.AwayFromZero))
+            s2 = CInt(Math.Round(CDbl(nTotal) * weeks2 / weekTotal - 0.5, MidpointRounding.AwayFromZero))
             If s2 < 0 Then s2 = 0
             s1 = nTotal - s2
         ElseIf sDaysTotal > 0 Then

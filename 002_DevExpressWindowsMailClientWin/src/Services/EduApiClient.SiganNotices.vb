@@ -46,25 +46,25 @@ Partial Public Module EduApiClient
                     Next
                 Catch : End Try
                 Try
-                    Dim i2 As Integer = 0
+                    Dim i As Integer = 0
                     For Each v In doc.RootElement.GetProperty("dayTopPeriods").EnumerateArray()
                         ' Only indexes 0 to 4 are written, into the array the result already
                         ' holds. A non-integer value stops the loop and leaves the later days
                         ' unchanged.
-                        If i2 <= 4 Then result.DayTopPeriods(i2) = v.GetInt32()
-                        i2 += 1
+                        If i <= 4 Then result.DayTopPeriods(i) = v.GetInt32()
+                        i += 1
                     Next
                 Catch : End Try
                 Try
                     Dim rows As New List(Of Integer())()
                     For Each row In doc.RootElement.GetProperty("dayHist").EnumerateArray()
-                        Dim arr2 As Integer() = New Integer(7) {}
+                        Dim dayRow As Integer() = New Integer(7) {}
                         Dim di As Integer = 0
                         For Each v In row.EnumerateArray()
-                            If di <= 7 Then arr2(di) = v.GetInt32()
+                            If di <= 7 Then dayRow(di) = v.GetInt32()
                             di += 1
                         Next
-                        rows.Add(arr2)
+                        rows.Add(dayRow)
                     Next
                     ' DayHist is replaced only when exactly five day rows arrive. Any other count
                     ' leaves the value SiganStatResult already holds. Each row is padded or cut to

@@ -781,37 +781,37 @@ Partial Public Class BigyoTimePlanForm
         ' 점검용: EASYEDU_204EDIT=1 이면 6초 뒤 첫 칸들을 편집해 합계를 edit204.log 에 남기고 창을 닫아요.
         If System.Environment.GetEnvironmentVariable("EASYEDU_204EDIT") = "1" Then
             ' The timer runs once: it stops on its first tick, after 6 s.
-            Dim timer4 As New System.Windows.Forms.Timer() With {.Interval = 6000}
-            AddHandler timer4.Tick, Sub()
-                                        timer4.Stop()
-                                        Dim log4 As New System.Text.StringBuilder()
+            Dim timer As New System.Windows.Forms.Timer() With {.Interval = 6000}
+            AddHandler timer.Tick, Sub()
+                                        timer.Stop()
+                                        Dim log As New System.Text.StringBuilder()
                                         Try
                                             Dim s = Me.fpBigyo.ActiveSheet
                                             Dim arows As New List(Of Integer) From {HEADER_ROWS} ' 첫 갈래 줄, 강사가 있으면 첫 강사 줄
                                             If Me._강사들.Count > 0 Then arows.Add(HEADER_ROWS + Me.갈래.Length)
                                             For Each ar In arows
                                                 Dim ac As Integer = 1
-                                                log4.AppendLine("── row=" & ar & " [" & Convert.ToString(s.Cells(ar, COL_NAME).Value) & "] col=" & ac & " locked=" & s.Cells(ar, ac).Locked & " before=[" & s.Cells(ar, ac).Text & "] 합=[" & s.Cells(Me.합줄행(), ac).Text & "]")
+                                                log.AppendLine("── row=" & ar & " [" & Convert.ToString(s.Cells(ar, COL_NAME).Value) & "] col=" & ac & " locked=" & s.Cells(ar, ac).Locked & " before=[" & s.Cells(ar, ac).Text & "] 합=[" & s.Cells(Me.합줄행(), ac).Text & "]")
                                                 s.SetActiveCell(ar, ac)
                                                 Me.fpBigyo.EditMode = True
                                                 System.Windows.Forms.Application.DoEvents()
                                                 Dim ed As Object = Me.fpBigyo.EditingControl
-                                                log4.AppendLine("   editing=" & (ed IsNot Nothing))
+                                                log.AppendLine("   editing=" & (ed IsNot Nothing))
                                                 ' Setting the editor text and then leaving edit mode
                                                 ' commits "3", overwriting the cell's value.
                                                 If ed IsNot Nothing Then ed.Text = "3"
                                                 Me.fpBigyo.EditMode = False
                                                 System.Windows.Forms.Application.DoEvents()
-                                                log4.AppendLine("   after commit: cell=[" & s.Cells(ar, ac).Text & "] 합=[" & s.Cells(Me.합줄행(), ac).Text & "] 줄합=[" & s.Cells(ar, COL_SUM).Text & "] 총합=[" & s.Cells(Me.합줄행(), COL_SUM).Text & "]")
+                                                log.AppendLine("   after commit: cell=[" & s.Cells(ar, ac).Text & "] 합=[" & s.Cells(Me.합줄행(), ac).Text & "] 줄합=[" & s.Cells(ar, COL_SUM).Text & "] 총합=[" & s.Cells(Me.합줄행(), COL_SUM).Text & "]")
                                             Next
                                         Catch ex As Exception
-                                            log4.AppendLine("오류: " & ex.ToString())
+                                            log.AppendLine("오류: " & ex.ToString())
                                         End Try
-                                        Try : System.IO.File.WriteAllText(System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "edit204.log"), log4.ToString(), System.Text.Encoding.UTF8) : Catch : End Try
+                                        Try : System.IO.File.WriteAllText(System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "edit204.log"), log.ToString(), System.Text.Encoding.UTF8) : Catch : End Try
                                         ' The window closes after logging, whatever the result.
                                         Try : Me.Close() : Catch : End Try
                                     End Sub
-            timer4.Start()
+            timer.Start()
         End If
     End Sub
 

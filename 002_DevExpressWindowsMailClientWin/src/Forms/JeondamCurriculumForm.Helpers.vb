@@ -83,12 +83,12 @@ Partial Public Class JeondamCurriculumForm
 
         Public Form As JeondamCurriculumForm
 
-        Friend Sub HandleCellClick(ByVal s2 As Object, ByVal ev2 As CellClickEventArgs)
+        Friend Sub HandleCellClick(ByVal sender As Object, ByVal e As CellClickEventArgs)
             ' Only right-clicks below row 0 open the menu.
-            If ev2.Button <> MouseButtons.Right OrElse ev2.Row < 1 Then Return
+            If e.Button <> MouseButtons.Right OrElse e.Row < 1 Then Return
             ' Any failure to move the active cell is ignored, so the menu still opens.
             Try
-                Form.fpSpread.ActiveSheet.SetActiveCell(ev2.Row, ev2.Column)
+                Form.fpSpread.ActiveSheet.SetActiveCell(e.Row, e.Column)
             Catch
             End Try
 
@@ -279,20 +279,20 @@ Partial Public Class JeondamCurriculumForm
             End If
         End Sub
 
-        Friend Sub PaintHeader(ByVal hs As Object, ByVal he As PaintEventArgs)
+        Friend Sub PaintHeader(ByVal sender As Object, ByVal e As PaintEventArgs)
             Dim br As Rectangle = Panel.ClientRectangle
             ' A zero-width area is skipped because LinearGradientBrush throws on an empty
             ' rectangle, as when the panel is collapsed.
             If br.Width <= 0 Then Return
             Using brush As New Drawing2D.LinearGradientBrush(br, Color.FromArgb(54, 142, 206), Color.FromArgb(28, 104, 170), Drawing2D.LinearGradientMode.Vertical)
-                he.Graphics.FillRectangle(brush, br)
+                e.Graphics.FillRectangle(brush, br)
             End Using
 
-            he.Graphics.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
+            e.Graphics.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
             Using fontT As New Font("맑은 고딕", 13.5F, FontStyle.Bold), fontS As New Font("맑은 고딕", 9.5F)
                 Using brS As New SolidBrush(Color.FromArgb(214, 236, 252))
-                    he.Graphics.DrawString("과목 공유(" & Context.Info.DisplayName & ")", fontT, Brushes.White, 20.0F, 8.0F)
-                    he.Graphics.DrawString(Title, fontS, brS, 22.0F, 40.0F)
+                    e.Graphics.DrawString("과목 공유(" & Context.Info.DisplayName & ")", fontT, Brushes.White, 20.0F, 8.0F)
+                    e.Graphics.DrawString(Title, fontS, brS, 22.0F, 40.0F)
                 End Using
             End Using
         End Sub

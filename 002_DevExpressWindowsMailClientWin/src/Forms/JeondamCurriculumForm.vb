@@ -231,15 +231,15 @@ Partial Public Class JeondamCurriculumForm
         Dim handler As New ContextMenuHandler()
         handler.Form = Me
         AddHandler fpSpread.CellDoubleClick,
-            Sub(s2 As Object, ev2 As CellClickEventArgs)
+            Sub(sender As Object, e As CellClickEventArgs)
                 ' Header row 0 and event rows never open a picker.
-                If ev2.Row < 1 Then Return
-                If IsEventRow(fpSpread.ActiveSheet, ev2.Row) Then Return
-                If ev2.Column = 39 Then
+                If e.Row < 1 Then Return
+                If IsEventRow(fpSpread.ActiveSheet, e.Row) Then Return
+                If e.Column = 39 Then
                     ' The snapshot is taken before the picker opens, so it is recorded even if the
                     ' picker returns False. isDirty is set only on True.
                     TakeSnapshot()
-                    If CurriculumPickers.ShowSeongchwiPicker(Me, fpSpread.ActiveSheet, ev2.Row, ev2.Column, currentSubject, currentSubjectName, thak) Then isDirty = True
+                    If CurriculumPickers.ShowSeongchwiPicker(Me, fpSpread.ActiveSheet, e.Row, e.Column, currentSubject, currentSubjectName, thak) Then isDirty = True
                 End If
             End Sub
         handler.ContextMenu = New ContextMenuStrip() With {.Font = New Font("맑은 고딕", 10.0F), .BackColor = Color.White, .ShowImageMargin = False}

@@ -287,14 +287,14 @@ Partial Public Class JeondamCurriculumForm
             Dim menu As New ContextMenuStrip() With {.Font = New Font("맑은 고딕", 10.0!)}
             DisposeMenuWhenClosed(menu)
             For Each row As DataRow In pubs.Rows
-                Dim SubjectCode As String = row("출판사").ToString().Trim()
+                Dim publisher As String = row("출판사").ToString().Trim()
                 Dim src As String = row("출처").ToString().Trim()
-                Dim item = menu.Items.Add("  " & SubjectCode & If(src = "", "", "  (" & src & ")"))
-                ' SubjectCode is declared inside the loop, so each menu item's handler keeps its
+                Dim item = menu.Items.Add("  " & publisher & If(src = "", "", "  (" & src & ")"))
+                ' publisher is declared inside the loop, so each menu item's handler keeps its
                 ' own publisher name rather than the last row's.
-                AddHandler item.Click, Sub(s2, e2)
+                AddHandler item.Click, Sub(sender, e)
                                            '-- 확인창 후 로드 --
-                                           LoadSampleFromDb(SubjectCode)
+                                           LoadSampleFromDb(publisher)
                                        End Sub
             Next
             ' The cursor position is converted to fpSpread coordinates so the menu opens where the
@@ -445,13 +445,13 @@ Partial Public Class JeondamCurriculumForm
                 Dim Title As String = $"{thak}학년 {Subject} · {DisplayName}" & "   ·   올리는 이름: " & Publisher
                 ' Title is built once and captured, so every repaint draws the same text. Angle 0
                 ' makes the gradient run left to right.
-                AddHandler Panel.Paint, Sub(s2, e2)
+                AddHandler Panel.Paint, Sub(sender, e)
                                             Dim r As Rectangle = Panel.ClientRectangle
                                             Using br As New System.Drawing.Drawing2D.LinearGradientBrush(r, Color.FromArgb(31, 78, 140), Color.FromArgb(47, 111, 180), 0.0F)
-                                                e2.Graphics.FillRectangle(br, r)
+                                                e.Graphics.FillRectangle(br, r)
                                             End Using
                                             Using t As New Font("맑은 고딕", 12.0!, FontStyle.Bold)
-                                                e2.Graphics.DrawString(Title, t, Brushes.White, 22, 18)
+                                                e.Graphics.DrawString(Title, t, Brushes.White, 22, 18)
                                             End Using
                                         End Sub
 
@@ -513,12 +513,12 @@ Partial Public Class JeondamCurriculumForm
                 ' Its DialogResult closes the modal dialog without a handler.
                 btnClose.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right : btnClose.DialogResult = DialogResult.Cancel
 
-                AddHandler btnSend.Click, Sub(s2, e2)
+                AddHandler btnSend.Click, Sub(sender, e)
                                               SendClick_Inline(Region, School, Semester, Subject, SubjectCode, DisplayName, Publisher)
                                               OnDone()
                                           End Sub
-                AddHandler btnApply.Click, Sub(s2, e2) ApplyFromGrid_Inline(Grid)
-                AddHandler btnDel.Click, Sub(s2, e2)
+                AddHandler btnApply.Click, Sub(sender, e) ApplyFromGrid_Inline(Grid)
+                AddHandler btnDel.Click, Sub(sender, e)
                                              If Grid.CurrentRow Is Nothing Then Return
                                              Dim oldId As Integer = 0
                                              ' A Tag that will not convert leaves oldId at 0.
@@ -526,11 +526,11 @@ Partial Public Class JeondamCurriculumForm
                                              DeleteShare_Inline(oldId, AppSettings.gTeacher)
                                              OnDone()
                                          End Sub
-                AddHandler OwnOnlyCheck.CheckedChanged, Sub(s2, e2) OnDone()
+                AddHandler OwnOnlyCheck.CheckedChanged, Sub(sender, e) OnDone()
 
                 Owner.Controls.AddRange(New Control() {lblSub, OwnOnlyCheck, Grid, StatusLabel, btnSend, btnApply, btnDel, btnClose})
                 Owner.Controls.Add(Panel) : Panel.BringToFront()  '-- 헤더는 맨 위에 둔다 --
-                AddHandler Owner.Shown, Sub(s2, e2)
+                AddHandler Owner.Shown, Sub(sender, e)
                                             OnDone()
                                         End Sub
                 ' Leaving the Using disposes the dialog together with the controls added to it.

@@ -25,33 +25,33 @@ Partial Public Module RelatedAreaService
     Public ApplyTiming As String = ""
     Private ReadOnly _masterWebTried As New HashSet(Of Integer)
 
-    Public Function HasDuplicateAreas(a1 As String, a2 As String, a3 As String) As Boolean
-        Dim area1 As String = StripBuho(If(a1, "")).Trim()
-        Dim area2 As String = StripBuho(If(a2, "")).Trim()
-        Dim area3 As String = StripBuho(If(a3, "")).Trim()
+    Public Function HasDuplicateAreas(area1 As String, area2 As String, area3 As String) As Boolean
+        Dim stripped1 As String = StripBuho(If(area1, "")).Trim()
+        Dim stripped2 As String = StripBuho(If(area2, "")).Trim()
+        Dim stripped3 As String = StripBuho(If(area3, "")).Trim()
         ' Areas are compared after StripBuho and trimming. The non-empty checks keep two blank
         ' slots from counting as a duplicate.
-        If area1 <> "" AndAlso area1 = area2 Then
+        If stripped1 <> "" AndAlso stripped1 = stripped2 Then
             Return True
-        ElseIf area2 <> "" AndAlso area2 = area3 Then
+        ElseIf stripped2 <> "" AndAlso stripped2 = stripped3 Then
             Return True
-        ElseIf area1 <> "" AndAlso area1 = area3 Then
+        ElseIf stripped1 <> "" AndAlso stripped1 = stripped3 Then
             Return True
         Else
             Return False
         End If
     End Function
 
-    Public Function IsAreaUnset(a1 As String, a2 As String, a3 As String) As Boolean
+    Public Function IsAreaUnset(area1 As String, area2 As String, area3 As String) As Boolean
         ' Unlike HasDuplicateAreas, no StripBuho is applied here, so a slot holding only text that
         ' StripBuho removes counts as set.
-        Return If(a1, "").Trim() = "" AndAlso If(a2, "").Trim() = "" AndAlso If(a3, "").Trim() = ""
+        Return If(area1, "").Trim() = "" AndAlso If(area2, "").Trim() = "" AndAlso If(area3, "").Trim() = ""
     End Function
 
     '핵심 키워드 검색
     Public Function SearchRowMatches(keyword As String, 출처 As String,
                                    단원명 As String, 학습주제 As String,
-                                   a1 As String, a2 As String, a3 As String,
+                                   area1 As String, area2 As String, area3 As String,
                                    relScope As Boolean, subjScope As Boolean) As Boolean
 
         ' The source filter runs before the keyword check, so an empty keyword still drops rows
@@ -68,7 +68,7 @@ Partial Public Module RelatedAreaService
         ' relScope is set.
         If If(단원명, "").Contains(kw) OrElse If(학습주제, "").Contains(kw) Then Return True
         If relScope Then
-            If If(a1, "").Contains(kw) OrElse If(a2, "").Contains(kw) OrElse If(a3, "").Contains(kw) Then Return True
+            If If(area1, "").Contains(kw) OrElse If(area2, "").Contains(kw) OrElse If(area3, "").Contains(kw) Then Return True
         End If
 
         Return False

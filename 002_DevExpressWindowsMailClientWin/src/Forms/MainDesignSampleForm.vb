@@ -40,10 +40,10 @@ Public Class MainDesignSampleForm
     Private Structure FuncItem
         Public Icon As String
         Public Title As String
-        Public Sub2 As String
+        Public Subtitle As String
         Public Role As String
         Public Sub New(ic As String, t As String, s As String, r As String)
-            Icon = ic : Title = t : Sub2 = s : Role = r
+            Icon = ic : Title = t : Subtitle = s : Role = r
         End Sub
     End Structure
 
@@ -294,7 +294,7 @@ Public Class MainDesignSampleForm
             .Location = New Point(74, 22), .BackColor = Color.Transparent
         }
         Dim sub2Lbl As New Label With {
-            .Text = f.Sub2, .AutoSize = True,
+            .Text = f.Subtitle, .AutoSize = True,
             .Font = New Font("맑은 고딕", 9.5F),
             .ForeColor = Color.FromArgb(140, 150, 165),
             .Location = New Point(76, 52), .BackColor = Color.Transparent
@@ -393,7 +393,7 @@ Public Class MainDesignSampleForm
             .Location = New Point(74, 22), .BackColor = Color.Transparent
         }
         Dim sub2Lbl As New Label With {
-            .Text = f.Sub2, .AutoSize = True,
+            .Text = f.Subtitle, .AutoSize = True,
             .Font = New Font("맑은 고딕", 9.5F),
             .ForeColor = Color.FromArgb(150, 128, 104),
             .Location = New Point(76, 52), .BackColor = Color.Transparent
@@ -522,7 +522,7 @@ Public Class MainDesignSampleForm
             .Location = New Point(76, 22), .BackColor = Color.Transparent
         }
         Dim sub2Lbl As New Label With {
-            .Text = f.Sub2, .AutoSize = True,
+            .Text = f.Subtitle, .AutoSize = True,
             .Font = New Font("맑은 고딕", 9.5F),
             .ForeColor = Color.FromArgb(90, 120, 120),
             .Location = New Point(78, 52), .BackColor = Color.Transparent

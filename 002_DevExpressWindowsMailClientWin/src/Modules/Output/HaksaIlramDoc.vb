@@ -230,15 +230,15 @@ Public Class HaksaIlramDoc
                         빈.테두리색 = "#9FB0C6"
                         날짜줄.칸들.Add(빈)
                     Else
-                        Dim d2 As New Date(년, 월, 행)
-                        Dim 일색 = (d2.DayOfWeek = DayOfWeek.Sunday OrElse d2.DayOfWeek = DayOfWeek.Saturday OrElse b.공휴.ContainsKey(d2))
-                        Dim 띠 = If(띠인가(b, d2), "#EFEFEF", "")
+                        Dim cellDate As New Date(년, 월, 행)
+                        Dim 일색 = (cellDate.DayOfWeek = DayOfWeek.Sunday OrElse cellDate.DayOfWeek = DayOfWeek.Saturday OrElse b.공휴.ContainsKey(cellDate))
+                        Dim 띠 = If(띠인가(b, cellDate), "#EFEFEF", "")
                         Dim 글색 = If(일색, "#C0392B", "#000000")
                         Dim 날짜칸 = New Hwpx표칸(행.ToString, 각주pt, False, 글색)
                         날짜칸.배경 = 띠
                         날짜칸.테두리색 = "#9FB0C6"
                         날짜줄.칸들.Add(날짜칸)
-                        Dim 요일칸 = New Hwpx표칸(HaksaDocCommon.요일한글(d2), 각주pt, False, 글색)
+                        Dim 요일칸 = New Hwpx표칸(HaksaDocCommon.요일한글(cellDate), 각주pt, False, 글색)
                         요일칸.배경 = 띠
                         요일칸.테두리색 = "#9FB0C6"
                         날짜줄.칸들.Add(요일칸)
@@ -246,9 +246,9 @@ Public Class HaksaIlramDoc
                         내용칸.가로정렬 = "LEFT"
                         내용칸.테두리색 = "#9FB0C6"
                         내용칸.배경 = 띠
-                        내용칸.줄들.Add(New Hwpx칸줄 With {.Text = 내용글(b, d2),
+                        내용칸.줄들.Add(New Hwpx칸줄 With {.Text = 내용글(b, cellDate),
                                                            .SizePt = 각주pt,
-                                                           .Color = If(b.공휴.ContainsKey(d2), "#C0392B", "#000000")})
+                                                           .Color = If(b.공휴.ContainsKey(cellDate), "#C0392B", "#000000")})
                         날짜줄.칸들.Add(내용칸)
                     End If
                 Next

@@ -244,9 +244,9 @@ Namespace Modules.YearTime
 
                 Dim tagsJson As String = ""
                 Const TAGS_KEY As String = """tags"":{"
-                Dim tIdx2 As Integer = weekJson.IndexOf(TAGS_KEY)
-                If tIdx2 >= 0 Then
-                    Dim tagStartBrace As Integer = tIdx2 + TAGS_KEY.Length - 1
+                Dim tagsIdx As Integer = weekJson.IndexOf(TAGS_KEY)
+                If tagsIdx >= 0 Then
+                    Dim tagStartBrace As Integer = tagsIdx + TAGS_KEY.Length - 1
                     Dim tagEndBrace As Integer = CurriculumGridJson.FindMatchingBrace(weekJson, tagStartBrace)
                     If tagEndBrace > tagStartBrace Then
                         tagsJson = weekJson.Substring(tagStartBrace, tagEndBrace - tagStartBrace + 1)

@@ -95,8 +95,8 @@ Namespace Modules.Output
                                                fmtItems As IEnumerable(Of Tuple(Of String, String)),
                                                activeSubj As String, activeFmt As String) As String
             Dim sb As New StringBuilder()
-            Dim pill = Function(kind As String, tag2 As String, label2 As String, on2 As Boolean) _
-                "<button type=""button"" class=""pk pk-" & kind & """ data-v=""" & Esc(tag2) & """ onclick=""pk('" & kind & "','" & tag2 & "')"" style=""padding:7px 18px;border-radius:18px;border:1px solid #c3cfda;cursor:pointer;font-family:inherit;font-size:10.5pt;" & If(on2, "background:#2982c3;color:#fff", "background:#fff;color:#345") & """>" & Esc(label2) & "</button>"
+            Dim pill = Function(kind As String, tag As String, label As String, selected As Boolean) _
+                "<button type=""button"" class=""pk pk-" & kind & """ data-v=""" & Esc(tag) & """ onclick=""pk('" & kind & "','" & tag & "')"" style=""padding:7px 18px;border-radius:18px;border:1px solid #c3cfda;cursor:pointer;font-family:inherit;font-size:10.5pt;" & If(selected, "background:#2982c3;color:#fff", "background:#fff;color:#345") & """>" & Esc(label) & "</button>"
             sb.AppendLine("<div style=""margin:0 0 8px;display:flex;gap:10px;align-items:center;flex-wrap:wrap"">")
             sb.AppendLine("<span style=""color:#5a6b80;font-size:10pt"">과목:</span>")
             For Each t In subjItems

@@ -222,9 +222,9 @@ Partial Public Class BigyoTimePlanForm
                 If _classMap IsNot Nothing AndAlso _classMap.ContainsKey(G) Then BanCount = Math.Max(1, _classMap(G))
                 BanCount = Math.Min(BanCount, MAX_BAN)      ' 8반 한계
                 For Ban = 1 To BanCount
-                    Dim c2 As Integer = 반열(G, Ban)
-                    cells.Add(c2)
-                    Dim 옛 = (sheet.Cells(src, c2).Text & "").Trim()
+                    Dim col As Integer = 반열(G, Ban)
+                    cells.Add(col)
+                    Dim 옛 = (sheet.Cells(src, col).Text & "").Trim()
                     ' Blank and "0" count as empty, so only real values trigger the overwrite
                     ' question.
                     If 옛 <> "" AndAlso 옛 <> "0" Then 가득 += 1

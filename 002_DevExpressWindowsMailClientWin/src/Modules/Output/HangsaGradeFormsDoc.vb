@@ -325,8 +325,8 @@ Namespace Modules.Output
                         ' End period is shown only when the row spans at least one period,
                         ' matching the hwpx form.
                         sb.Append($"<td>{If(r.시작 > 0, r.시작 & "교시", "")}</td><td>{If(r.끝 <= 0 OrElse r.시간수 <= 0, "", r.끝 & "교시")}</td>")
-                        Dim t2 As String = r.학습주제 & If(r.관련영역 <> "", "(" & r.관련영역 & ")", "")
-                        sb.AppendLine($"<td>{과목영역글(r)}</td><td class=""evt"">{t2}</td><td class=""evt"">{r.비고}</td></tr>")
+                        Dim topic As String = r.학습주제 & If(r.관련영역 <> "", "(" & r.관련영역 & ")", "")
+                        sb.AppendLine($"<td>{과목영역글(r)}</td><td class=""evt"">{topic}</td><td class=""evt"">{r.비고}</td></tr>")
                     Next
                 Case Else
                     sb.AppendLine("<tr><th style=""width:26px"">순</th><th style=""width:52px"">날짜</th><th style=""width:30px"">요일</th><th>행사명</th><th style=""width:56px"">대상</th><th style=""width:52px"">수업<br>시수</th><th style=""width:170px"">교육과정편성</th><th style=""width:110px"">비고</th></tr>")

@@ -89,8 +89,8 @@ Public Module JeondamLinkAudit
                     Next
                 End If
             End If
-        Catch ex2 As Exception
-            sb.AppendLine("  조회 오류: " & ex2.Message)
+        Catch ex As Exception
+            sb.AppendLine("  조회 오류: " & ex.Message)
         End Try
 
         ' ── [3] 전담 연간시간표2 (085 저장 / 087·200 조회 핵심 자료) ──
@@ -122,8 +122,8 @@ Public Module JeondamLinkAudit
                     End If
                 Next
             Next
-        Catch ex3 As Exception
-            sb.AppendLine("  조회 오류: " & ex3.Message)
+        Catch ex As Exception
+            sb.AppendLine("  조회 오류: " & ex.Message)
         End Try
         ' This also prints when an exception stopped the loop before any class list was found.
         If Not anyJeondamGrid Then
@@ -147,8 +147,8 @@ Public Module JeondamLinkAudit
                             Dim rows = CurriculumRowsReader.Load(gr, term, JSUBJECTS(si), gYear)
                             found.Add($"{JNAMES(si)}({rows.Count}행)")
                         End If
-                    Catch ex4 As Exception
-                        found.Add($"{JNAMES(si)}(조회 오류: {ex4.Message})")
+                    Catch ex As Exception
+                        found.Add($"{JNAMES(si)}(조회 오류: {ex.Message})")
                     End Try
                 Next
                 ' A grade and term with no curriculum at all prints no line.
@@ -184,8 +184,8 @@ Public Module JeondamLinkAudit
             sb.AppendLine($"  비교과행사 {If(dtB Is Nothing, 0, dtB.Rows.Count)}건")
             Dim dtNm = EasyEduDb.Get비교과목록()
             sb.AppendLine($"  비교과목록 {If(dtNm Is Nothing, 0, dtNm.Rows.Count)}건")
-        Catch ex5 As Exception
-            sb.AppendLine("  조회 오류: " & ex5.Message)
+        Catch ex As Exception
+            sb.AppendLine("  조회 오류: " & ex.Message)
         End Try
 
         ' ── [7] 담임 그리드 안의 전담 칸 — 120에서 전담이 보이는 조건 ──
@@ -195,8 +195,8 @@ Public Module JeondamLinkAudit
             Dim withJeon As Integer = 0
             For gr = 1 To 6
                 ' Only classes 1 to 6 and only the first term are scanned.
-                For ci2 = 1 To 6
-                    Dim g As String = EasyEduDb.Get연간시간표2(gr, ci2, "1학기", gYear)
+                For cls = 1 To 6
+                    Dim g As String = EasyEduDb.Get연간시간표2(gr, cls, "1학기", gYear)
                     ' Grids shorter than 20 characters are skipped as empty.
                     If g Is Nothing OrElse g.Length < 20 Then Continue For
                     ' This is a plain substring search, so the tag counts wherever it appears in
@@ -206,13 +206,13 @@ Public Module JeondamLinkAudit
                     If hasJeon OrElse hasBigyo Then
                         ' A class is counted once even when both tags are present.
                         withJeon += 1
-                        sb.AppendLine($"  {gr}-{ci2} 1학기: 길이={g.Length} jeondam태그={hasJeon} bigyo태그={hasBigyo}")
+                        sb.AppendLine($"  {gr}-{cls} 1학기: 길이={g.Length} jeondam태그={hasJeon} bigyo태그={hasBigyo}")
                     End If
                 Next
             Next
             If withJeon = 0 Then sb.AppendLine("  전담/비교과 태그가 붙은 담임 연간시간표 없음")
-        Catch ex6 As Exception
-            sb.AppendLine("  조회 오류: " & ex6.Message)
+        Catch ex As Exception
+            sb.AppendLine("  조회 오류: " & ex.Message)
         End Try
 
         Return sb.ToString()

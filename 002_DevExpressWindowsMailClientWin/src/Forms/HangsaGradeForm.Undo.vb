@@ -19,7 +19,7 @@ Partial Public Class HangsaGradeForm
                 Utils.EduMsg.Show($"{prevYear}학년도 데이터를 찾을 수 없습니다.", "안내", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return
             End If
-            Dim importer = New Services.ImportVb6DataService(down.TempRoot2, AppSettings.gYear, 1)
+            Dim importer = New Services.ImportVb6DataService(down.TempFolder, AppSettings.gYear, 1)
             importer.RunImportAll({"학년행사"}.ToList())
             LoadData()
             ' The importer has already saved the data, so the reloaded grid starts unchanged.

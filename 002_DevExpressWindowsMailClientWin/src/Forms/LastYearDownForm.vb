@@ -146,7 +146,7 @@ Public Class LastYearDownForm
                                           ' The import runs only when at least one file arrived.
                                           ' Otherwise dbOk and dbFail stay 0 and the database is
                                           ' not touched.
-                                          Dim svc As New ImportVb6DataService(Downloader.TempRoot2, AppSettings.gYear, 1)
+                                          Dim svc As New ImportVb6DataService(Downloader.TempFolder, AppSettings.gYear, 1)
                                           AddHandler svc.LogMessage, Sub(m As String) worker.ReportProgress(0, m)
                                           AddHandler svc.ImportCompleted, Sub(okc, failc)
                                                                               dbOk = okc

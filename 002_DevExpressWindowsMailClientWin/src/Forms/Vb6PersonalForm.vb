@@ -125,7 +125,7 @@ Public Class Vb6PersonalForm
 
             '  ☆ 3단계: DB 가져오기
             AppendLog("── DB 가져오기 시작 ──")
-            Dim imp As New ImportVb6DataService(downloader.TempRoot2, SelectedYear(), 0)
+            Dim imp As New ImportVb6DataService(downloader.TempFolder, SelectedYear(), 0)
             AddHandler imp.LogMessage, AddressOf AppendLog
             imp.RunImportAllCategories()
             If PersonalVb6Download.GradeOfKey(key) = 0 Then   ' 전담: 전담 시간표도 가져온다

@@ -37,7 +37,7 @@ Namespace Services
             fileClient.Port = ServerSettings.Port("FileServerPort", 8004)
         End Sub
 
-        Public ReadOnly Property TempRoot2 As String
+        Public ReadOnly Property TempFolder As String
             Get
                 Return tempRoot
             End Get

@@ -26,7 +26,7 @@ Namespace Services
         End Sub
 
         Private ReadOnly sido As String ' 시도(지역).
-        Public ReadOnly Property TempRoot2 As String
+        Public ReadOnly Property TempFolder As String
             Get
                 Return Me.tempRoot
             End Get

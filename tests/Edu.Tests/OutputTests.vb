@@ -192,6 +192,19 @@ Public Class OutputTests
     End Sub
 
     <Fact>
+    Public Sub 진도표_창에서_학년을_바꾸면_그_학년의_전담_시간이_표시된다()
+        Dim 주 = "{""weeks"":[{""week"":1,""period"":""3. 1- 3. 5"",""days"":5,""mon"":[""자""]}],""totalDays"":5}"
+        For h = 3 To 4 : EasyEduDb.Save연간시간표2(h, 반, "연간", AppSettings.gYear, "", 주) : Next
+        EasyEduDb.SaveJeondamTeacher("학년바꿈전담", "연간", AppSettings.gYear, 주.Replace("""자""", """음4-1"""))
+        Using f As New TallallForm With {.StartPosition = FormStartPosition.Manual, .Location = New Drawing.Point(-6000, -6000)}
+            f.Show()
+            Assert.Equal("", f.FpResultForExport.ActiveSheet.Cells(4, 11).Text)
+            f.checkPanel.Controls.OfType(Of DevExpress.XtraEditors.ComboBoxEdit)().First(Function(c) c IsNot f.cboSemester).SelectedIndex = 3
+            Assert.StartsWith("전담 수업", f.FpResultForExport.ActiveSheet.Cells(4, 11).Text)     ' 4학년의 전담 시간
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub 시간배당_문서에_편성시수가_실린다()
         Seed()
         For Each c In {"sisudoc/sisualloc", "sisudoc/allgradetime", "sisudoc/timeplan"}

@@ -102,6 +102,7 @@ Partial Public Class TallallForm
         cboGrade.SelectedIndex = thak - 1
         AddHandler cboGrade.SelectedIndexChanged, Sub()
                                                       thak = cboGrade.SelectedIndex + 1
+                                                      _jdMap150 = Nothing : _bigyoMap150 = Nothing
                                                       CreateSubjectButtons()
                                                       LoadSubjectData()
                                                   End Sub
@@ -1151,11 +1152,10 @@ Partial Public Class TallallForm
                 ' 교육과정 열매핑
                 Dim colMap As Dictionary(Of String, Integer) = If(CurriculumSeedBuilder.IsChangcheCode(curriCode), CurriculumSeedBuilder.CurriChangcheColMap, CurriculumSeedBuilder.CurriSubjectColMap)
 
-                ' 전담/비교과 맵은 초회 로드 시만 읽기
+                ' 전담/비교과 맵은 초회 로드 시와 학년을 바꾼 뒤에만 읽기
                 Dim rowStart As Integer = 4
-                ' The specialist and non-subject maps are read only on the first load in this
-                ' form. Later loads, including after a grade change, reuse them as built for the
-                ' grade and class at that time.
+                ' The specialist and non-subject maps are read on the first load in this form and
+                ' again after a grade change, which clears them. Other loads reuse them.
                 If _jdMap150 Is Nothing Then
                     ' Val turns a non-numeric year into 0. An empty year falls back to the current
                     ' calendar year.

@@ -186,8 +186,9 @@ Namespace Forms
         Private Function 목표교시(target As Dictionary(Of Integer, Integer), r As Integer, d As Integer) As Integer
             Dim v As Integer = 0
             ' (행,요일) 우선 -> 없으면 행 폴백
+            ' The row fallback key is -(r + 1), so it never equals a (row, day) key r * 10 + d.
             If target.TryGetValue(r * 10 + d, v) Then Return v
-            If target.TryGetValue(r, v) Then Return v
+            If target.TryGetValue(-r - 1, v) Then Return v
             Return 0
         End Function
 

@@ -483,6 +483,29 @@ Public Class TimetableTests
     End Sub
 
     <Fact>
+    Public Sub SpecialRoom_ASaveThatMissedTheWeb_IsKeptOverTheOlderWebList_AndGoesUpAtTheNextLoad()
+        EduEnv.Init(학년, 반)
+        Dim 학교 = AppSettings.gSchool, 옛방 = EasyEduDb.Get학교특별실상세()
+        AppSettings.gSchool = 새학교("특별실")
+        Try
+            EduApiClient.TukClassSave(AppSettings.gCity, AppSettings.gSchool, New List(Of Dictionary(Of String, String)) From {New Dictionary(Of String, String) From {{"name", "과학실"}, {"count", "1"}}})
+            레지스트리잠시("Software\EasyEdu\Main", "ServerUrl", "http://127.0.0.1:9", Sub()      ' the web is down while saving
+                Using f As New SpecialRoomForm()
+                    Dim 저장 = GetType(SpecialRoomForm).GetMethod("SaveRoomsCore", BindingFlags.NonPublic Or BindingFlags.Instance)
+                    Assert.Contains("나중에", CStr(저장.Invoke(f, {New List(Of Tuple(Of String, Integer, String)) From {Tuple.Create("음악실", 2, "")}})))
+                End Using
+            End Sub)
+            Using f As New SpecialRoomForm()
+                Assert.Equal("음악실", f.fpRoom.ActiveSheet.Cells(1, 1).Text)
+            End Using
+            Assert.Equal("음악실", EduApiClient.TukClassLoad(AppSettings.gCity, AppSettings.gSchool)(0)("name"))
+        Finally
+            AppSettings.gSchool = 학교 : EasyEduDb.SetSetting("특별실_웹올림대기", "")
+            EasyEduDb.Save학교특별실상세(옛방.Rows.Cast(Of DataRow)().Select(Function(r) Tuple.Create(r("이름").ToString(), CInt(r("동시사용")), r("비고").ToString())).ToList())
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Sijeong_FillByGradeButtonIsOnTheToolBar()
         EduEnv.Init(학년, 반)
         Using 닫개 = 대화닫기(), f As New SijeongForm()

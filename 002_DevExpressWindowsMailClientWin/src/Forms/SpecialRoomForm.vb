@@ -12,6 +12,10 @@ Public Class SpecialRoomForm
     ''' Matches the designer's RowCount of 21: row 0 is the header and rows 1 to 20 hold data.
     ''' </summary>
     Private Const DATA_ROWS As Integer = 20
+    ''' <summary>
+    ''' Local setting that is "1" while a saved list is only in the local store because its web write failed.
+    ''' </summary>
+    Private Const 웹올림대기키 As String = "특별실_웹올림대기"
 
     Private ReadOnly clrHeaderBg As Color = Color.FromArgb(47, 111, 180)
     Private ReadOnly clrHeaderFg As Color = Color.White
@@ -176,8 +180,14 @@ Public Class SpecialRoomForm
         Dim src As String = ""
 
         ' An empty web result is handled like a failure, so the local store is shown instead. A
-        ' non-empty web result overwrites the local store so the two stay alike.
-        rooms = LoadFromTukWeb()
+        ' non-empty web result overwrites the local store so the two stay alike. While a save is
+        ' still waiting to go up, the web is not read, so its older list cannot overwrite the local one.
+        Dim 올림대기 As Boolean = False
+        Try
+            올림대기 = (EasyEduDb.GetSetting(웹올림대기키, "") = "1")
+        Catch
+        End Try
+        rooms = If(올림대기, Nothing, LoadFromTukWeb())
         If rooms IsNot Nothing AndAlso rooms.Count > 0 Then
             src = "웹(특별실 서버)"
             Try
@@ -198,6 +208,8 @@ Public Class SpecialRoomForm
                         Bcount,
                         If(r("비고") Is DBNull.Value, "", r("비고").ToString())))
                 Next
+                ' 웹에 못 올린 저장을 이제 올린다
+                If 올림대기 AndAlso SaveToTukWeb(rooms) Then EasyEduDb.SetSetting(웹올림대기키, "")
             Catch
             End Try
             src = "내 컴퓨터"
@@ -337,7 +349,11 @@ Public Class SpecialRoomForm
         End Try
         Dim webOk As Boolean = SaveToTukWeb(rooms)
         ' A failed web save still counts as saved, because the local copy was written. Only a note
-        ' is added.
+        ' is added, and LoadRooms uploads the local copy the next time it runs.
+        Try
+            EasyEduDb.SetSetting(웹올림대기키, If(webOk, "", "1"))
+        Catch
+        End Try
         Return $"{rooms.Count}건 저장했습니다{If(webOk, "", " (학교에는 나중에 올라갑니다)")}"
     End Function
 

@@ -327,6 +327,24 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
+    Public Sub 홈페이지_초안의_재량휴업일이_공휴일_첫줄에_이미_있으면_또_넣지_않는다()
+        EduEnv.Init(3, 1)
+        Dim 주소 = "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("STUB_SERVER_PORT"), "8099") & "/haksa_draft.php"
+        레지스트리잠시("Software\EasyEdu\Main", "HaksaDraftUrl", 주소,
+            Sub()
+                Using 닫개 = 대화닫기(), 화면 As New Forms.HaksaForm()
+                    Dim y = AppSettings.gYear, 공 = 화면.fpGonghyu.ActiveSheet, 번호 As String
+                    공.RowCount = 1 : 공.Cells(0, 1).Value = y & ".05.04"
+                    Using wc As New Net.WebClient()
+                        번호 = System.Text.Json.JsonDocument.Parse(wc.UploadString(주소 & "?act=save", "{""year"":""" & y & """,""dates"":{},""jaedays"":[""" & y & "-05-04""]}")).RootElement.GetProperty("code").GetString()
+                    End Using
+                    Call New Forms.HaksaForm.ShownActionState With {._draftId = 번호, ._ownerForm = 화면}.LoadWebDraft()
+                    Assert.Equal(1, 공.RowCount)
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub 급식시간을_한꺼번에_넣어_저장하면_그대로_돌아온다()
         EduEnv.Init(3, 1)
         Dim 줄들 As New List(Of 학급시정)

@@ -87,7 +87,7 @@ Partial Public Class HaksaForm
                 If root.TryGetProperty("jaedays", jArr) AndAlso jArr.ValueKind = System.Text.Json.JsonValueKind.Array Then
                     Dim jmh As New System.Collections.Generic.HashSet(Of String)
                     Dim gSheet = fpGonghyu.ActiveSheet
-                    For r = 1 To gSheet.RowCount - 1
+                    For r = 0 To gSheet.RowCount - 1
                         jmh.Add(SafeGet(gSheet, r, 1).Replace("-", "."))
                     Next
                     For Each jitem As System.Text.Json.JsonElement In jArr.EnumerateArray()

@@ -376,6 +376,21 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
+    Public Sub 학년초설정_메뉴는_옮겨_저장한_타일_순서로_다시_열린다()
+        EduEnv.Init(3, 1)
+        레지스트리잠시("Software\EasyEdu\Main", "학사메뉴순서", Nothing,
+            Sub()
+                Using f As New Forms.HaksaMenuForm()
+                    f.flpMenu.Controls.SetChildIndex(f.btnBigyo, 0)
+                    GetType(Forms.HaksaMenuForm).GetMethod("SaveMenuOrder", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing)
+                End Using
+                Using f As New Forms.HaksaMenuForm()
+                    Assert.Same(f.btnBigyo, f.flpMenu.Controls(0))
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub 공휴일_한글출력은_미등록이면_막히고_그_뒤에서는_자료로_본문을_만든다()
         Dim 바탕 = EduEnv.Init(3, 1)
         Dim 해 = AppSettings.gYear

@@ -390,7 +390,7 @@ Partial Public Class HaksaMenuForm
 
     ''' <summary>
     ''' The ten listed buttons go to indices 0..9 in this order. btnGonghyu, btnShare and btnJeondamSisu stay
-    ''' after them.
+    ''' after them. An order saved by SaveMenuOrder is then laid over it; buttons it does not name stay after.
     ''' </summary>
     Private Sub LoadMenuOrder()
         ' 기본 순서 적용
@@ -403,6 +403,20 @@ Partial Public Class HaksaMenuForm
             Catch
             End Try
         Next
+        ' 저장된 순서 적용 (사용자가 끌어 옮긴 순서)
+        Try
+            Using key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\EasyEdu\Main")
+                Dim saved As String = If(key Is Nothing, "", CStr(key.GetValue("학사메뉴순서", "")))
+                Dim idx As Integer = 0
+                For Each nm As String In saved.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+                    Dim found() As Control = flpMenu.Controls.Find(nm, False)
+                    If found.Length = 0 Then Continue For
+                    flpMenu.Controls.SetChildIndex(found(0), idx)
+                    idx += 1
+                Next
+            End Using
+        Catch
+        End Try
     End Sub
 #End Region
 

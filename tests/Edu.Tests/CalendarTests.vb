@@ -381,8 +381,11 @@ Public Class CalendarTests
         레지스트리잠시("Software\EasyEdu\Main", "학사메뉴순서", Nothing,
             Sub()
                 Using f As New Forms.HaksaMenuForm()
-                    f.flpMenu.Controls.SetChildIndex(f.btnBigyo, 0)
-                    GetType(Forms.HaksaMenuForm).GetMethod("SaveMenuOrder", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing)
+                    ' 비교과 타일을 끌어 첫 타일 위에 놓는다
+                    Dim 마우스 = Sub(이름 As String, 점 As Drawing.Point) GetType(Control).GetMethod(이름, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.btnBigyo, {New MouseEventArgs(MouseButtons.Left, 1, 점.X, 점.Y, 0)})
+                    마우스("OnMouseDown", New Drawing.Point(5, 5))
+                    마우스("OnMouseMove", f.btnBigyo.PointToClient(f.flpMenu.PointToScreen(f.flpMenu.Controls(0).Location + New Drawing.Size(5, 5))))
+                    마우스("OnMouseUp", Drawing.Point.Empty)
                 End Using
                 Using f As New Forms.HaksaMenuForm()
                     Assert.Same(f.btnBigyo, f.flpMenu.Controls(0))

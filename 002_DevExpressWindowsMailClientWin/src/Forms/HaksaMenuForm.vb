@@ -482,6 +482,10 @@ Partial Public Class HaksaMenuForm
             ' PaintShapeGlyph parses Tag as "shape|ARGB". Any other Tag content changes or removes
             ' the marker.
             AddHandler b.Paint, AddressOf PaintShapeGlyph
+            ' 끌어서 순서 바꾸기
+            AddHandler b.MouseDown, AddressOf MenuDragDown
+            AddHandler b.MouseMove, AddressOf MenuDragMove
+            AddHandler b.MouseUp, AddressOf MenuDragUp
         Next
 
         ' ⑦ 특별실 설정: 두 칸 폭 + 아래 절차 안내문 자리

@@ -234,8 +234,8 @@ Public Class RosterSheet
 
     Private Sub EnsureLoaded()
         If _loaded Then Return
-        ' The flag is set before loading, so a failed load is not retried until LoadFromFile
-        ' clears it.
+        ' The flag is set before loading and cleared again when the load fails, so the next
+        ' access retries it.
         _loaded = True
         Try
             EnsureDb()
@@ -280,6 +280,7 @@ Public Class RosterSheet
             SortRows()
 
         Catch ex As Exception
+            _loaded = False
             LogError("EnsureLoaded", ex)
         End Try
     End Sub
@@ -294,6 +295,7 @@ Public Class RosterSheet
 
     Private Function RowArr(r As Integer) As String()
         ' Row numbers are 1-based. Anything outside 1 to Count yields Nothing.
+        EnsureLoaded()
         If r < 1 OrElse r > _rows.Count Then Return Nothing
         Return _rows(r - 1)
     End Function

@@ -156,6 +156,36 @@ Public Class ShellTests
     End Sub
 
     <Fact>
+    Public Sub Roster_WhoseFirstLoadFailed_AddsTheNewClassAfterTheSavedOnes_AndKeepsThem()
+        Dim 새것 = {"4-3", "4-4"}.Where(Function(id) EasyEduDb.Get학반ById(id) Is Nothing).ToList()
+        Dim 옛설정 = {"현재학년", "현재반", "교사명"}.ToDictionary(Function(k) k, Function(k) EasyEduDb.GetSetting(k, ""))
+        Dim 표이름 = Sub(a As String, b As String)
+                      Using cn = EasyEduDb.GetConnection(), cmd = cn.CreateCommand()
+                          cmd.CommandText = "ALTER TABLE " & a & " RENAME TO " & b : cmd.ExecuteNonQuery()
+                      End Using
+                  End Sub
+        EasyEduDb.Save학반(4, 3, "사선생", False, "")
+        표이름("학반등록", "학반등록잠시")                       ' the first load fails once
+        Dim sheet As RosterSheet
+        Try
+            sheet = New RosterSheet()
+        Finally
+            표이름("학반등록잠시", "학반등록")
+        End Try
+        Try
+            Dim i = 1 : sheet.Col = 1 : sheet.Row = 1
+            Do While sheet.Text <> "" : i += 1 : sheet.Row = i : Loop   ' the registration form's first empty row
+            For Each c In {1, 2, 3, 4} : sheet.SetText(c, i, {"", "4학년4반", "4", "4", "새선생"}(c)) : Next
+            sheet.SaveToFile("", True)
+            Assert.NotNull(EasyEduDb.Get학반ById("4-3"))
+            Assert.NotNull(EasyEduDb.Get학반ById("4-4"))
+        Finally
+            For Each id In 새것 : EasyEduDb.Delete학반ById(id) : Next
+            For Each kv In 옛설정 : EasyEduDb.SetSetting(kv.Key, kv.Value) : Next
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Restart_FromHomeForm_OpensTheStartScreenAsARestart()
         ' HomeForm's "시작화면으로 나가기" starts the exe with no arguments and these two variables.
         Dim exe = Path.Combine(Path.GetDirectoryName(GetType(ShellTests).Assembly.Location), "DevExpressWindowsMailClientWin.exe")

@@ -338,6 +338,33 @@ Public Class TimetableTests
     End Sub
 
     <Fact>
+    Public Sub JeondamYear_EachSemestersFixedLesson_GoesOnlyIntoThatSemestersWeeks()
+        재료넣기()
+        Dim 도 = SubjectCatalog.NameToCode("도덕"), 음 = SubjectCatalog.NameToCode("음악")
+        EasyEduDb.Save고정시간(학년, 반, "1학기", AppSettings.gYear, Table("요일,교시,과목코드", {"월", "6", 도}))
+        EasyEduDb.Save고정시간(학년, 반, "2학기", AppSettings.gYear, Table("요일,교시,과목코드", {"월", "6", 음}))
+        Dim 옛 = {AppSettings.gTeacherType, AppSettings.gTeacher}
+        AppSettings.gTeacherType = "전담" : AppSettings.gTeacher = "고정시험"
+        Try
+            Using 닫개 = 대화닫기(), f As New JeondamYearTimetableForm()
+                f.Show()
+                For i = 1 To 20 : Application.DoEvents() : Next
+                Dim t = GetType(JeondamYearTimetableForm), 숨은 = BindingFlags.NonPublic Or BindingFlags.Instance
+                t.GetField("hakki", 숨은).SetValue(f, "연간") : t.GetField("selectedGrade", 숨은).SetValue(f, 학년) : t.GetField("selectedBan", 숨은).SetValue(f, 반)
+                Dim s = CType(t.GetProperty("SpreadView", 숨은).GetValue(f), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                t.GetMethod("PopulateWeeklyDates", 숨은).Invoke(f, {s})
+                t.GetMethod("ApplyFixedTimeFromDb", 숨은).Invoke(f, {s, s.RowCount - 1, t.GetField("dayCols", 숨은).GetValue(f)})
+                Dim 행 = Function(시작 As String) Enumerable.Range(2, s.RowCount - 2).First(Function(r) s.Cells(r, 1).Text.Replace(" ", "").StartsWith(시작))
+                Assert.Equal({도, 음}, {s.Cells(행("3.8-"), 13).Text, s.Cells(행("9.6-"), 13).Text})     ' 월요일 6교시
+            End Using
+        Finally
+            AppSettings.gTeacherType = 옛(0) : AppSettings.gTeacher = 옛(1)
+            For Each hk In {"1학기", "2학기"} : EasyEduDb.Delete고정시간(학년, 반, hk, AppSettings.gYear) : Next
+            재료빼기()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub BigyoTimePlan_SavedHours_AreStoredAndReadBack()
         EduEnv.Init(학년, 반)
         Dim 학교 = AppSettings.gSchool

@@ -337,6 +337,8 @@ Partial Public Class JeondamYearTimetableForm
         Dim semester As String = If(hakki = "연간", "1학기", hakki)
 
         Dim dt As DataTable = Data.EasyEduDb.Get고정시간(selectedGrade, selectedBan, semester, defaultYear)
+        ' 연간: 1학기 행 수 — 그 뒤에 붙는 행은 2학기
+        Dim sem1RowCount As Integer = If(dt Is Nothing, 0, dt.Rows.Count)
 
         If hakki = "연간" Then
             Dim dt2 As DataTable = Data.EasyEduDb.Get고정시간(selectedGrade, selectedBan, "2학기", defaultYear)
@@ -368,8 +370,15 @@ Partial Public Class JeondamYearTimetableForm
 
             If col >= s.ColumnCount OrElse col >= COL_BIGO Then Continue For
 
+            ' 연간이면 자기 학기의 주차 행에만 (구분행 아래가 2학기)
+            Dim rowSem2 As Boolean = (hakki = "연간" AndAlso dt.Rows.IndexOf(dr) >= sem1RowCount)
+            Dim inSem2 As Boolean = False
             For exR As Integer = 2 To lastValidRow
                 If exR >= s.RowCount Then Exit For
+                If hakki = "연간" Then
+                    If If(s.Cells(exR, 0).Tag, "").ToString() = "sem2_separator" Then inSem2 = True : Continue For
+                    If rowSem2 <> inSem2 Then Continue For
+                End If
                 Dim existingVal As String = SafeGetText(s, exR, col)
                 If existingVal = "휴" OrElse existingVal = "대" Then Continue For
 

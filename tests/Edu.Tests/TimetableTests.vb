@@ -519,13 +519,16 @@ Public Class TimetableTests
             레지스트리잠시("Software\EasyEdu\Main", "ServerUrl", "http://127.0.0.1:9", Sub()      ' the web is down while saving
                 Using f As New SpecialRoomForm()
                     Dim 저장 = GetType(SpecialRoomForm).GetMethod("SaveRoomsCore", BindingFlags.NonPublic Or BindingFlags.Instance)
-                    Assert.Contains("나중에", CStr(저장.Invoke(f, {New List(Of Tuple(Of String, Integer, String)) From {Tuple.Create("음악실", 2, "")}})))
+                    Assert.Contains("나중에", CStr(저장.Invoke(f, {New List(Of Tuple(Of String, Integer, String)) From {Tuple.Create("음악실", 2, "합주")}})))
                 End Using
             End Sub)
             Using f As New SpecialRoomForm()
                 Assert.Equal("음악실", f.fpRoom.ActiveSheet.Cells(1, 1).Text)
             End Using
             Assert.Equal("음악실", EduApiClient.TukClassLoad(AppSettings.gCity, AppSettings.gSchool)(0)("name"))
+            Using f As New SpecialRoomForm()      ' read back from the web, the note stays
+                Assert.Equal("합주", f.fpRoom.ActiveSheet.Cells(1, 3).Text)
+            End Using
         Finally
             AppSettings.gSchool = 학교 : EasyEduDb.SetSetting("특별실_웹올림대기", "")
             EasyEduDb.Save학교특별실상세(옛방.Rows.Cast(Of DataRow)().Select(Function(r) Tuple.Create(r("이름").ToString(), CInt(r("동시사용")), r("비고").ToString())).ToList())

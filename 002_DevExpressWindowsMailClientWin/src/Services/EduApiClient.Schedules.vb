@@ -348,7 +348,8 @@ Partial Public Module EduApiClient
                     If Not seen.Add(GetStr(el, "name").Trim()) Then Continue For
                     list.Add(New Dictionary(Of String, String) From {
                         {"name", GetStr(el, "name")},
-                        {"count", GetAny(el, "count")}
+                        {"count", GetAny(el, "count")},
+                        {"desc", GetStr(el, "desc")}
                     })
                 Next
             End Using

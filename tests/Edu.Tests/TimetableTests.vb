@@ -242,6 +242,40 @@ Public Class TimetableTests
         Assert.Equal("과학", 줄("subject"))
     End Sub
 
+    <Fact>
+    Public Sub GradeSettings_ASaveTheServerDidNotTake_IsSentAgainOnTheNextSave()
+        EduEnv.Init(학년, 반)
+        Dim 학교 = AppSettings.gSchool, 알림 = 0
+        AppSettings.gSchool = 새학교("기본설정")
+        Dim 최대 = Function() EduApiClient.GradeSettingLoad(AppSettings.gCity, AppSettings.gSchool, AppSettings.gYear, 학년)?.FirstOrDefault(Function(kv) kv.Key = "최대교시").Value
+        Dim 기다림 = Sub(ok As Func(Of Boolean))
+                      Dim t0 = Date.Now
+                      While Not ok() AndAlso (Date.Now - t0).TotalSeconds < 10 : Application.DoEvents() : System.Threading.Thread.Sleep(50) : End While
+                  End Sub
+        Using f As New GradePromiseForm, t As New Timer With {.Interval = 150}
+            ' Counts and closes the window's messages (the failed-save one among them).
+            AddHandler t.Tick, Sub()
+                                   For Each m In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList() : 알림 += 1 : m.Close() : Next
+                               End Sub
+            Try
+                t.Start() : f.Show()
+                기다림(Function() Not f.lblWho.Text.Contains("불러오는"))
+                f.numMaxP(학년 - 1).Value = 7
+                알림 = 0
+                레지스트리잠시("Software\EasyEdu\Main", "ServerUrl", "http://127.0.0.1:9", Sub()
+                                                                               f.btnSave.PerformClick()
+                                                                               기다림(Function() 알림 > 0)
+                                                                           End Sub)
+                f.btnSave.PerformClick()
+                기다림(Function() 최대() = "7")
+                Assert.Equal("7", 최대())
+            Finally
+                AppSettings.gSchool = 학교
+                GradeAgreement.LoadNow()
+            End Try
+        End Using
+    End Sub
+
     Private Shared Function 칸(day As Integer, time As Integer, subject As String, grade As Integer, cls As Integer, Optional room As String = "") As Dictionary(Of String, String)
         Return New Dictionary(Of String, String) From {{"day", day.ToString()}, {"time", time.ToString()}, {"subject", subject}, {"grade", grade.ToString()}, {"cls", cls.ToString()}, {"room", room}}
     End Function

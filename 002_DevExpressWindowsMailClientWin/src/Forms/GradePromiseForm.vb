@@ -525,7 +525,11 @@ Namespace Forms
                     GradeAgreement.SaveBatch(바뀜, g, Sub(okK As Integer, ngK As Integer)
                                                            If ngK > 0 Then
                                                                Try
-                                                                   Me.BeginInvoke(Sub() EduMsg.Show(Me, $"{이번학년}학년 기본설정 {ngK}건을 서버에 저장하지 못했습니다." & vbCrLf & "인터넷 연결을 확인한 뒤 다시 저장해 주세요.", "시간배당 기본설정"))
+                                                                   ' 못 보낸 학년은 처음값을 되돌려 다시 저장하면 다시 보낸다
+                                                                   Me.BeginInvoke(Sub()
+                                                                                      _처음값(이번학년) = 처음
+                                                                                      EduMsg.Show(Me, $"{이번학년}학년 기본설정 {ngK}건을 서버에 저장하지 못했습니다." & vbCrLf & "인터넷 연결을 확인한 뒤 다시 저장해 주세요.", "시간배당 기본설정")
+                                                                                  End Sub)
                                                                Catch
                                                                End Try
                                                            End If

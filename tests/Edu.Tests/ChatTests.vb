@@ -192,6 +192,28 @@ Public Class ChatTests
     End Sub
 
     <Fact>
+    Public Sub Pin_TheBarShowsItsOwnRoomsText_WhenAnotherRoomsPinIsFetchedBeforeItIsDrawn()
+        Dim other = Room(1)
+        Dim 안 = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim f As New ChatForm()
+        Try
+            Assert.True(ChatWebApi.SetPinnedNotice("school", 1, "school notice", "me"))
+            Assert.True(ChatWebApi.SetPinnedNotice(other, 2, "other notice", "you"))
+            ChatWebApi.PendingRoom = "school"
+            f.Show()
+            For i = 1 To 40 : Application.DoEvents() : Thread.Sleep(50) : Next
+            ' Both fetches finish before the UI thread draws the school room's result.
+            For Each rm In {"school", other}
+                GetType(ChatForm).GetMethod("LoadPinForRoom", 안).Invoke(f, {rm}) : Thread.Sleep(1000)
+            Next
+            For i = 1 To 10 : Application.DoEvents() : Next
+            Assert.Equal("school notice", GetType(ChatForm).GetField("pinText", 안).GetValue(f))
+        Finally
+            f.Close() : ChatWebApi.ClearPin("school") : ChatWebApi.ClearPin(other)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Push_HubClosedGoesBackToPolling_AndAWakeRestartIsPushAgain()
         Room(1)
         ' As the chat window sleeps (Shutdown) and wakes (Shutdown, StartUp): IsPush picks the poll interval.

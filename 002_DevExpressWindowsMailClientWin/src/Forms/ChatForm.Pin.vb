@@ -442,7 +442,8 @@ Namespace Forms
         ''' </summary>
         Private Sub LoadPinForRoom(ByVal room As String)
             Task.Run(Sub()
-                         Dim p As KeyValuePair(Of Long, String) = ChatWebApi.GetPinnedNotice(room)
+                         ' Number, text and sender come back together, so another room's fetch cannot swap the text.
+                         Dim p As Tuple(Of Long, String, String) = ChatWebApi.GetPin(room)
                          ' BeginInvoke moves the control updates onto the UI thread, because the
                          ' Task.Run body cannot touch pinBar or pinLabel directly.
                          BeginInvoke(New MethodInvoker(Sub()
@@ -451,11 +452,11 @@ Namespace Forms
                                                            ' meanwhile, this result is dropped so one room's
                                                            ' notice never lands on another room's bar.
                                                            If room <> currentRoom Then Return
-                                                           ' A positive key is the pinned message number. Zero
+                                                           ' A positive Item1 is the pinned message number. Zero
                                                            ' or less means nothing is pinned, which matches the
                                                            ' 0 that UnpinCurrent writes.
-                                                           If p.Key > 0 Then
-                                                               ShowPin(p.Key, p.Value, ChatWebApi.GetPinnedText())
+                                                           If p IsNot Nothing AndAlso p.Item1 > 0 Then
+                                                               ShowPin(p.Item1, p.Item3, p.Item2)
                                                            Else
                                                                pinBar.Visible = False
                                                            End If

@@ -205,6 +205,14 @@ Public Class OutputTests
     End Sub
 
     <Fact>
+    Public Sub 월별_학습안내문에서_행사표시를_끄면_휴일_이름이_빠진다()
+        EasyEduDb.Save연간시간표2(학년, 반, "연간", AppSettings.gYear, "",
+            "{""weeks"":[{""week"":1,""period"":""3. 2- 3. 5"",""days"":4,""mon"":[""개교기념일""],""tue"":[""국""],""tags"":{""mon"":[""holiday""]},""bigo"":""""}],""totalDays"":4}")
+        Assert.Contains("개교기념일", 뽑기("jindomonth", "")(0))
+        Assert.DoesNotContain("개교기념일", 뽑기("jindomonth", "", New Dictionary(Of String, Boolean) From {{"행사표시", False}})(0))
+    End Sub
+
+    <Fact>
     Public Sub 시간배당_문서에_편성시수가_실린다()
         Seed()
         For Each c In {"sisudoc/sisualloc", "sisudoc/allgradetime", "sisudoc/timeplan"}

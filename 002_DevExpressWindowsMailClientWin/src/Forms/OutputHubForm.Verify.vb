@@ -187,7 +187,7 @@ Partial Public Class OutputHubForm
     Private Shared Function 월별열기(hak As Integer, ban As Integer, hakki As String, owner As Form, Optional 문서옵션 As Dictionary(Of String, Boolean) = Nothing) As String
         Try
             Dim yr As String = AppSettings.gYear
-            Dim 적용 = Function(k As String) 문서옵션 Is Nothing OrElse 문서옵션.TryGetValue(k, False)
+            Dim 적용 = Function(k As String) 문서옵션 Is Nothing OrElse (문서옵션.ContainsKey(k) AndAlso 문서옵션(k))
             Dim 주제함께 = 적용("주제함께")
             Dim 행사표시 = 적용("행사표시")
             Dim 칸색표시 = 적용("색")

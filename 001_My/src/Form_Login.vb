@@ -1,4 +1,5 @@
 Imports System.Net
+Imports System.Security.Cryptography
 
 Public Class Form_Login
     Public AutoCloseFlag As Boolean = True
@@ -50,7 +51,7 @@ Public Class Form_Login
         ComboBox2.Enabled = False
 
         Dim My_ID As String = ReadRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_ID_Lanlenix", "")
-        Dim My_PWD As String = ReadRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_PWD_Lanlenix", "")
+        Dim My_PWD As String = UnprotectPwd(ReadRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_PWD_Lanlenix", ""))
 
         If My_ID <> "" Then
             TextBox5.Text = My_ID
@@ -67,6 +68,20 @@ Public Class Form_Login
 
     Private Function SqlText(ByVal value As String) As String
         Return Replace(Replace(value, "\", "\\"), "'", "''")
+    End Function
+
+    ' 저장하는 비밀번호는 현재 사용자 키(DPAPI)로 보호해 Base64로 둡니다.
+    Private Function ProtectPwd(ByVal value As String) As String
+        Return Convert.ToBase64String(ProtectedData.Protect(System.Text.Encoding.UTF8.GetBytes(value), Nothing, DataProtectionScope.CurrentUser))
+    End Function
+
+    ' 풀리지 않는 값(예전의 평문 등)은 빈 값으로 읽습니다.
+    Private Function UnprotectPwd(ByVal value As String) As String
+        Try
+            Return System.Text.Encoding.UTF8.GetString(ProtectedData.Unprotect(Convert.FromBase64String(value), Nothing, DataProtectionScope.CurrentUser))
+        Catch
+            Return ""
+        End Try
     End Function
 
 
@@ -157,7 +172,7 @@ Public Class Form_Login
 
             If CheckBox1.Checked = True Then
                 WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_ID_Lanlenix", TextBox5.Text)
-                WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_PWD_Lanlenix", TextBox4.Text)
+                WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_PWD_Lanlenix", ProtectPwd(TextBox4.Text))
             Else
                 WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_ID_Lanlenix", TextBox5.Text)
                 WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_PWD_Lanlenix", "")
@@ -276,7 +291,7 @@ Public Class Form_Login
                 Exit Sub
             End If
             WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_ID_Lanlenix", TextBox5.Text)
-            WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_PWD_Lanlenix", TextBox4.Text)
+            WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_PWD_Lanlenix", ProtectPwd(TextBox4.Text))
         Else
             WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_ID_Lanlenix", "")
             WriteRegKey("Software\LanlenixInfo\LanlenixTogether", "SAVE_TA_PWD_Lanlenix", "")

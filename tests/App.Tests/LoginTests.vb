@@ -1,3 +1,4 @@
+Imports System.Security.Cryptography
 Imports Microsoft.Win32
 
 ' Form_Login: logging in against the stand-in server, and the checks the login rests on.
@@ -67,7 +68,8 @@ Public Class LoginTests
             Assert.Equal(id, Internal(MainModule, "알리미로그인아이디"))
             Using k = Registry.CurrentUser.OpenSubKey(Session.Key)
                 Assert.Equal(id, k.GetValue("SAVE_TA_ID_Lanlenix"))
-                Assert.Equal("password1", k.GetValue("SAVE_TA_PWD_Lanlenix"))
+                Dim saved = Convert.FromBase64String(k.GetValue("SAVE_TA_PWD_Lanlenix"))
+                Assert.Equal("password1", Text.Encoding.UTF8.GetString(ProtectedData.Unprotect(saved, Nothing, DataProtectionScope.CurrentUser)))
             End Using
         End Sub)
     End Sub
@@ -78,7 +80,7 @@ Public Class LoginTests
             WithMember(Sub(id, d)
                 Using k = Registry.CurrentUser.CreateSubKey(Session.Key)
                     k.SetValue("SAVE_TA_ID_Lanlenix", id)
-                    k.SetValue("SAVE_TA_PWD_Lanlenix", "password1")
+                    k.SetValue("SAVE_TA_PWD_Lanlenix", Convert.ToBase64String(ProtectedData.Protect(Text.Encoding.UTF8.GetBytes("password1"), Nothing, DataProtectionScope.CurrentUser)))
                     k.SetValue("SAVE_TA_AutoLogin_Lanlenix", "True")
                 End Using
                 Dim f As New Form_Login()

@@ -31,19 +31,25 @@ Partial Public Class Form_1Start
         If value = "M" Then '작성중에 계속 저장
             ShowMessageBox("나의예문관리", "나의 예문을 저장합니다.\n이지에듀에서 내예문(최신예문)을 다운받으세요.", True, "")
 
-            sql = "Delete From tb_ye Where fhak2 <> 'D' And fmail = '" & 내메일 & "' And fyear = '" & 적용년도 & "' And fhaki = '" & 적용학기 & "' And fsub = '" & 적용과목 & "' And fsub2 = '" & 적용과목2 & "'"
+            sql = "Select id From tb_ye Where fhak2 <> 'D' And fmail = '" & 내메일 & "' And fyear = '" & 적용년도 & "' And fhaki = '" & 적용학기 & "' And fsub = '" & 적용과목 & "' And fsub2 = '" & 적용과목2 & "'"
         ElseIf value = "E" Then
             ShowMessageBox("나의예문관리", "나의 예문을 저장합니다.\n이지에듀에서 내예문(최신예문)을 다운받으세요.", True, "")
 
-            sql = "Delete From tb_ye Where fhak2 <> 'D' And fmail = '" & 내메일 & "' And fyear = '" & 적용년도 & "' And fhaki = '" & 적용학기 & "' And fsub = '" & 적용과목 & "' And fsub2 = '" & 적용과목2 & "'"
+            sql = "Select id From tb_ye Where fhak2 <> 'D' And fmail = '" & 내메일 & "' And fyear = '" & 적용년도 & "' And fhaki = '" & 적용학기 & "' And fsub = '" & 적용과목 & "' And fsub2 = '" & 적용과목2 & "'"
         ElseIf value = "D" Then '나의예문을 공유예문으로 저장
             ShowMessageBox("나의예문관리", 학교명 & "초등학교 [" & 시도명 & "] 동학년 (" & 내학년 & ") 예문을 저장합니다.\n이지에듀에서 내예문(최신예문)을 다운받으세요.", True, "")
 
-            sql = "Delete From tb_ye Where fhak2 = 'D' And fmail = '" & 내메일 & "' And fyear = '" & 적용년도 & "' And fhaki = '" & 적용학기 & "' And fsub = '" & 적용과목 & "' And fsub2 = '" & 적용과목2 & "'"
+            sql = "Select id From tb_ye Where fhak2 = 'D' And fmail = '" & 내메일 & "' And fyear = '" & 적용년도 & "' And fhaki = '" & 적용학기 & "' And fsub = '" & 적용과목 & "' And fsub2 = '" & 적용과목2 & "'"
 
         End If
 
-        If Class_YeApi.Execute(sql) Then
+        ' 이전 행은 새 행이 모두 들어간 뒤에 id로 지웁니다. 중간에 실패하면 새로 넣은 행만 지워 이전 예문을 남깁니다.
+        Dim 이전행sql As String = sql
+        Dim 이전id As New List(Of String)
+        If Class_YeApi.ExecuteRead(이전행sql) Then
+            Do While Class_YeApi.ReadNext
+                이전id.Add(Class_YeApi.Read(0))
+            Loop
         Else
             MsgBox("저장실패1")
             Me.Cursor = Cursors.Default
@@ -80,11 +86,23 @@ Partial Public Class Form_1Start
             Else
                 MsgBox("저장실패2")
                 MsgBox(sql)
+                Class_YeApi.ExecuteRead(이전행sql)
+                Do While Class_YeApi.ReadNext
+                    If Not 이전id.Contains(Class_YeApi.Read(0)) Then Class_YeApi.Execute("Delete From tb_ye Where id = " & Class_YeApi.Read(0))
+                Loop
                 Me.Cursor = Cursors.Default
                 Exit Sub
             End If
 
 
+        Next
+
+        For Each id In 이전id
+            If Class_YeApi.Execute("Delete From tb_ye Where id = " & id) Then
+            Else
+                MsgBox("저장실패3")
+                Exit For
+            End If
         Next
 
         If value = "D" Then

@@ -34,6 +34,19 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub Save_ThatFailsOnALaterRow_KeepsTheSentencesSavedBefore()
+        WithMember(Sub(id, d)
+            Dim f = MainForm(id)
+            Dim mine = Find(Of FpSpread)(f, "FpMy").ActiveSheet
+            mine.Cells(0, 3).Text = "old"
+            Click(Find(Of Button)(f, "Button7"))
+            mine.Cells(0, 3).Text = "new" : mine.Cells(1, 1).Text = New String("가"c, 300) : mine.Cells(1, 3).Text = "too long an area"
+            Click(Find(Of Button)(f, "Button7"))
+            Assert.Equal("old", Db.Scalar("select group_concat(fye) from tb_ye where fmail = @p0", id))
+        End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ShippedSamples_OfTheEditionsSubject_AreListedAndSearched()
         WithMember(Sub(id, d)
             Dim f = MainForm(id)

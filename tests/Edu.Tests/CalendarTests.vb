@@ -378,14 +378,22 @@ Public Class CalendarTests
     <Fact>
     Public Sub 학년초설정_메뉴는_옮겨_저장한_타일_순서로_다시_열린다()
         EduEnv.Init(3, 1)
-        레지스트리잠시("Software\EasyEdu\Main", "학사메뉴순서", Nothing,
+        레지스트리잠시("Software\EasyEdu\Main", "학사메뉴순서", "",
             Sub()
                 Using f As New Forms.HaksaMenuForm()
-                    ' 비교과 타일을 끌어 첫 타일 위에 놓는다
-                    Dim 마우스 = Sub(이름 As String, 점 As Drawing.Point) GetType(Control).GetMethod(이름, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.btnBigyo, {New MouseEventArgs(MouseButtons.Left, 1, 점.X, 점.Y, 0)})
+                    ' 비교과 타일을 끌어 첫 타일 위에 놓는다; 버튼은 끌기를 끝내는 클릭을 MouseUp보다 먼저 낸다
+                    Dim 숨은 = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                    Dim 마우스 = Sub(이름 As String, 점 As Drawing.Point) GetType(Control).GetMethod(이름, 숨은).Invoke(f.btnBigyo, {New MouseEventArgs(MouseButtons.Left, 1, 점.X, 점.Y, 0)})
+                    Dim 누름 = Sub(b As Button) GetType(Control).GetMethod("OnClick", 숨은).Invoke(b, {EventArgs.Empty})
+                    Dim 전 = Application.OpenForms.Cast(Of Form)().ToList()
                     마우스("OnMouseDown", New Drawing.Point(5, 5))
                     마우스("OnMouseMove", f.btnBigyo.PointToClient(f.flpMenu.PointToScreen(f.flpMenu.Controls(0).Location + New Drawing.Size(5, 5))))
-                    마우스("OnMouseUp", Drawing.Point.Empty)
+                    누름(f.btnBigyo)
+                    마우스("OnMouseUp", New Drawing.Point(-1, -1))
+                    누름(f.btnGonghyu)                                 ' the next click opens its window
+                    Dim 열린 = Application.OpenForms.Cast(Of Form)().Except(전).ToList()
+                    For Each x In 열린 : x.Close() : Next
+                    Assert.Equal({"GonghyuForm"}, 열린.Select(Function(x) x.GetType().Name))
                 End Using
                 Using f As New Forms.HaksaMenuForm()
                     Assert.Same(f.btnBigyo, f.flpMenu.Controls(0))

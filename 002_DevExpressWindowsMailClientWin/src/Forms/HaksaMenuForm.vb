@@ -339,6 +339,8 @@ Partial Public Class HaksaMenuForm
             ' Movement under 8 px on both axes is still treated as a click.
             If Math.Abs(e.X - dragStart.X) < 8 AndAlso Math.Abs(e.Y - dragStart.Y) < 8 Then Return
             dragMoved = True
+            ' The button raises the click that ends the drag before MouseUp, so it is skipped from here.
+            suppressClick = True
             btn.Cursor = Cursors.SizeAll
         End If
 
@@ -357,10 +359,10 @@ Partial Public Class HaksaMenuForm
         Dim btn As Button = TryCast(sender, Button)
         If btn IsNot Nothing Then btn.Cursor = Cursors.Hand
         If dragMoved Then
-            ' Set only after a real drag, and cleared by the next ConsumeDragClick.
-            suppressClick = True
             SaveMenuOrder()
         End If
+        ' The drag's own click, if any, has come by now; the next click opens its window again.
+        suppressClick = False
         dragBtn = Nothing
         dragMoved = False
     End Sub

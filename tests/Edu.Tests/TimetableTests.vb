@@ -667,6 +667,23 @@ Public Class TimetableTests
     End Sub
 
     <Fact>
+    Public Sub AiHealthSelfTest_AsksToClearFridayPeriod5_AndFindsItCleared()
+        재료넣기()
+        Dim 로그 = Path.Combine(Path.GetTempPath(), "aihealth-시험.txt")
+        Try
+            Using 닫개 = 대화닫기(), f As New YearTimetableForm()
+                f.Show()
+                For i = 1 To 20 : Application.DoEvents() : Next
+                f.RunAiHealthSelfTest(로그)
+            End Using
+            Assert.Contains("금요일 5교시에 남은 보통 수업 0칸", File.ReadAllText(로그))
+        Finally
+            File.Delete(로그)
+            재료빼기()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AiSisuFit_PreviewShowsTheSemesterTable_ClearOfThePlanList()
         재료넣기()
         Dim 본 As Boolean = False, 겹침 As Boolean = True

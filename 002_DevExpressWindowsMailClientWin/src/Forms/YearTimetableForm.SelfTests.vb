@@ -259,7 +259,7 @@ Partial Public Class YearTimetableForm
             sb.AppendLine("■ 말로 고치기 — 시수 불변 + 보호 칸 불가침 시험")
             Dim beforeHours As Dictionary(Of String, Integer) = CalcSubjectHours()
             Dim beforeProtect As Dictionary(Of String, String) = 보호칸적기(4, 5)   ' 금(dayIdx=4) 5교시
-            Dim heardList As 알아들은것 = 알아듣기("", validSubjects)
+            Dim heardList As 알아들은것 = 알아듣기("금요일 5교시 비워", validSubjects)
             sb.AppendLine("  말: 금요일 5교시 비워")
             sb.AppendLine("  " & 되읽기(heardList).Trim().Replace(vbLf, vbLf & "  "))
             _말제약 = heardList

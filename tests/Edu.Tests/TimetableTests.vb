@@ -684,6 +684,22 @@ Public Class TimetableTests
     End Sub
 
     <Fact>
+    Public Sub ScheduleAssign_AWeekGivenByNumber_CountsFromThisYearsTermStart()
+        재료넣기()
+        ' 학사일정 (school-wide) still holds last year's 시업식, and this year's starts on Monday 3/8, later than the built-in 3/2
+        Dim 옛학사 = EasyEduDb.Get학사일정(0)
+        EasyEduDb.Save학사일정(0, Table("항목명,날짜,요일,학기", {"시업식", "2026-03-03", "화", "1학기"}, {"시업식", "2027-03-08", "월", "1학기"}))
+        EasyEduDb.Save연간시간표2(학년, 반, "연간", AppSettings.gYear, "t", "{""weeks"":[{""period"":""3.8~3.12"",""mon"":[""국""]},{""period"":""2"",""mon"":[""국""]}]}")
+        Try
+            Dim 국 = ScheduleAssign.Build(학년, 반, AppSettings.gYear, "1학기", "국")
+            Assert.Equal({New Date(2027, 3, 8), New Date(2027, 3, 15)}, 국.Select(Function(e) e.EntryDate).ToArray())
+        Finally
+            EasyEduDb.Save학사일정(0, 옛학사)
+            재료빼기()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AiSisuFit_PreviewShowsTheSemesterTable_ClearOfThePlanList()
         재료넣기()
         Dim 본 As Boolean = False, 겹침 As Boolean = True

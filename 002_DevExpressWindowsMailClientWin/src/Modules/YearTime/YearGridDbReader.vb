@@ -205,6 +205,7 @@ Namespace Modules.YearTime
                                 baseDate = New DateTime(yearInt, 8, 18)
                             End If
 
+                            Dim fromCal As Boolean = False
                             Try
                                 Dim schoolTable As DataTable = EasyEduDb.Get학사일정(hak)
                                 If schoolTable IsNot Nothing Then
@@ -213,14 +214,14 @@ Namespace Modules.YearTime
                                         Dim dStr As String = sRow("날짜").ToString().Trim()
                                         If dStr = "" Then Continue For
                                         Dim sDate As DateTime
-                                        If Not DateTime.TryParse(dStr, sDate) Then Continue For
+                                        If Not DateTime.TryParse(dStr, sDate) OrElse sDate.Year <> yearInt Then Continue For
                                         If isSem1 Then
                                             If kStr = "시업식" OrElse kStr = "입학식" Then
-                                                If sDate < baseDate Then baseDate = sDate
+                                                If Not fromCal OrElse sDate < baseDate Then baseDate = sDate : fromCal = True
                                             End If
                                         Else
                                             If kStr = "2학기시작일" OrElse kStr = "여름개학식" Then
-                                                If sDate < baseDate Then baseDate = sDate
+                                                If Not fromCal OrElse sDate < baseDate Then baseDate = sDate : fromCal = True
                                             End If
                                         End If
                                     Next

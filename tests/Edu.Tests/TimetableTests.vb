@@ -700,6 +700,18 @@ Public Class TimetableTests
     End Sub
 
     <Fact>
+    Public Sub ScheduleAssign_AnEventOfTheSubject_IsInsertedUnderItsName()
+        재료넣기()
+        Try
+            Dim 행사 = ScheduleAssign.Build(학년, 반, AppSettings.gYear, "1학기", "창").Where(Function(e) e.Tag = "event").ToList()
+            Assert.Equal(4, 행사.Count)
+            Assert.All(행사, Sub(e) Assert.Equal("현장체험학습", e.Value))
+        Finally
+            재료빼기()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AiSisuFit_PreviewShowsTheSemesterTable_ClearOfThePlanList()
         재료넣기()
         Dim 본 As Boolean = False, 겹침 As Boolean = True

@@ -141,6 +141,7 @@ Public Module ScheduleAssign
                 행사엔트리.DayOfWeek = 요일배열(t.Item1.DayOfWeek)
                 행사엔트리.Period = t.Item2
                 행사엔트리.Tag = "event"
+                행사엔트리.Value = t.Item3
 
                 ' Goes before the first dated entry that is later, or at the end if none is.
                 ' Undated entries are passed over.

@@ -291,4 +291,16 @@ Public Class OutputTests
                                     {"3", "2027-04-07", "수", "공개수업", "전학년"}, {"4", "2027-04-21", "수", "봄맞이운동회", "전학년"}))
         담겼다("봄맞이운동회", "hakgyohangsa", 뽑기("hakgyohangsa", ""))
     End Sub
+
+    <Fact>
+    Public Sub 지면에서_여백좁게를_켜면_문서_여백이_좁아진다()
+        Seed()
+        Dim 왼 = Function(켬 As String)
+                    Dim x = 0
+                    레지스트리잠시("Software\EasyEdu2026\출력옵션\지면", "여백좁게", 켬,
+                        Sub() x = CInt(RegularExpressions.Regex.Match(뽑기("timebasic", "basicdoc")(1), "<hp:margin[^/]*?left=""(\d+)""").Groups(1).Value))
+                    Return x
+                End Function
+        Assert.True(왼("1") < 왼("0"))
+    End Sub
 End Class

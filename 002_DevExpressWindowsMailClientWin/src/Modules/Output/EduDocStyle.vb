@@ -33,6 +33,8 @@ Namespace Modules.Output
             Private Const 기본좌우 As Integer = 7087
             Private Const 기본위 As Integer = 7087
             Private Const 기본아래 As Integer = 5669
+            ' 좁은 여백('여백좁게' 옵션) — 사방 15mm=4252.
+            Private Const 좁은여백 As Integer = 4252
 
             Public ReadOnly Property 본문폭 As Integer
                 Get
@@ -57,7 +59,7 @@ Namespace Modules.Output
             Public Shared Function 고르기(여백좁게 As Boolean, 한장맞춤 As Boolean) As 지면규격
                 ' Margins and font sizes are picked independently, so any mix of the two options
                 ' is possible.
-                Dim 여백근거 As 지면규격 = If(여백좁게, 콤팩트(), 보통())
+                Dim 여백근거 As 지면규격 = If(여백좁게, New 지면규격 With {.여백왼 = 좁은여백, .여백오른 = 좁은여백, .여백위 = 좁은여백, .여백아래 = 좁은여백}, 보통())
                 Dim 글자근거 As 지면규격 = If(한장맞춤, 콤팩트(), 보통())
                 Return New 지면규격 With {.여백왼 = 여백근거.여백왼, .여백오른 = 여백근거.여백오른,
                         .여백위 = 여백근거.여백위, .여백아래 = 여백근거.여백아래,

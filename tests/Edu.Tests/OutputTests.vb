@@ -303,4 +303,10 @@ Public Class OutputTests
                 End Function
         Assert.True(왼("1") < 왼("0"))
     End Sub
+
+    <Fact>
+    Public Sub 한글_워드_문서의_표에도_HTML과_같은_칸_이름이_실린다()
+        Seed()
+        담겼다("날짜 · 기간", "haksadoc/sum", 뽑기("haksadoc", "sum"))
+    End Sub
 End Class

@@ -109,7 +109,7 @@ Namespace Modules.Output
             Dim total = a.줄들.Count + 2
             Dim 목표높이 = HaksaDocCommon.Clamp((HaksaDocCommon.몸통예산(지면, 0, 0, 1100, 4050)) \ Math.Max(1, total), 1600, 4200)
             Dim hr As New Hwpx표줄() With {.머리행 = True, .높이 = 목표높이}
-            hr.칸들.Add(머리칸("", 지면)) : hr.칸들.Add(머리칸("", 지면)) : hr.칸들.Add(머리칸("", 지면))
+            hr.칸들.Add(머리칸("구  분", 지면)) : hr.칸들.Add(머리칸("날짜 · 기간", 지면)) : hr.칸들.Add(머리칸("비  고", 지면))
             t.줄들.Add(hr)
             For Each s In a.줄들
                 Dim rr As New Hwpx표줄() With {.높이 = 목표높이}

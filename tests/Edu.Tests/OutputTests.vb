@@ -308,5 +308,6 @@ Public Class OutputTests
     Public Sub 한글_워드_문서의_표에도_HTML과_같은_칸_이름이_실린다()
         Seed()
         담겼다("날짜 · 기간", "haksadoc/sum", 뽑기("haksadoc", "sum"))
+        담겼다("하  교", "sijeong", 뽑기("sijeong", "grade"))
     End Sub
 End Class

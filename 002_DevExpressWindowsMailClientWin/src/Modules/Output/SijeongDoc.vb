@@ -122,7 +122,7 @@ Namespace Modules.Output
             Dim 줄높이 As Integer = HaksaDocCommon.Clamp(표용량 \ Math.Max(1, 세로줄수), 1700, 4200)
 
             Dim 머리줄 As New Hwpx표줄 With {.머리행 = True, .높이 = 줄높이}
-            머리줄.칸들.Add(머리칸("", 지면))
+            머리줄.칸들.Add(머리칸("구  분", 지면))
             For Each v In 열들 : 머리줄.칸들.Add(머리칸(If(학년별, v.학년.ToString & "학년", v.학년.ToString & "-" & v.반.ToString), 지면)) : Next
             표.줄들.Add(머리줄)
 
@@ -154,7 +154,7 @@ Namespace Modules.Output
             For r = 0 To 점심 - 1
                 Dim 줄 As New Hwpx표줄 With {.높이 = 줄높이}
                 If r = 0 Then
-                    Dim 구분 = 구분칸("", 지면) : 구분.RowSpan = 점심 : 구분.배경 = 급식배경 : 구분.줄들(0).Color = 급식글색
+                    Dim 구분 = 구분칸("급식 · 오후", 지면) : 구분.RowSpan = 점심 : 구분.배경 = 급식배경 : 구분.줄들(0).Color = 급식글색
                     줄.칸들.Add(구분)
                 End If
                 For Each 방 In 방들 : 줄.칸들.Add(방(r)) : Next
@@ -163,7 +163,7 @@ Namespace Modules.Output
 
             '' 하교줄
             Dim 하교줄 As New Hwpx표줄 With {.높이 = 줄높이}
-            하교줄.칸들.Add(구분칸("", 지면))
+            하교줄.칸들.Add(구분칸("하  교", 지면))
             For Each v In 열들
                 Dim 하교 = v.하루.LastOrDefault(Function(z) z.갈래 = "하교")
                 하교줄.칸들.Add(칸(If(하교 Is Nothing, "", 하교.시작글), 지면, 흐린글색))

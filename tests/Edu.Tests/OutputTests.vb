@@ -309,5 +309,6 @@ Public Class OutputTests
         Seed()
         담겼다("날짜 · 기간", "haksadoc/sum", 뽑기("haksadoc", "sum"))
         담겼다("하  교", "sijeong", 뽑기("sijeong", "grade"))
+        담겼다("증감비율", "sisudoc/sisualloc", 뽑기("sisudoc", "sisualloc"))
     End Sub
 End Class

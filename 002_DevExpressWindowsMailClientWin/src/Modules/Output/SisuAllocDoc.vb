@@ -282,28 +282,28 @@ Namespace Modules.Output
             lab1.RowSpan = 4
             lab1.테두리색 = "#9FB0C6"
             f1.칸들.Add(lab1)
-            f1.칸들.Add(라벨칸("", 지면))
+            f1.칸들.Add(라벨칸("기준시수" & vbLf & "(교과부)", 지면))
             For Each k In 열들 : f1.칸들.Add(Td(점(값(z.기준, k), True), 지면, pt)) : Next
             f1.칸들.Add(Td(CStr(gs), 지면, pt, "#EEF2F9", True))
             t.줄들.Add(f1)
 
             ' 2줄 — 편성시수
             Dim f2 As New Hwpx표줄 With {.높이 = 행높이}
-            f2.칸들.Add(라벨칸("", 지면))
+            f2.칸들.Add(라벨칸("편성시수" & vbLf & "(본교)", 지면))
             For Each k In 열들 : f2.칸들.Add(Td(CStr(값(z.편성, k)), 지면, pt)) : Next
             f2.칸들.Add(Td(CStr(ps), 지면, pt, "#EEF2F9", True))
             t.줄들.Add(f2)
 
             ' 3줄 — 증감시수 (편성-기준)
             Dim f3 As New Hwpx표줄 With {.높이 = 행높이}
-            f3.칸들.Add(라벨칸("", 지면))
+            f3.칸들.Add(라벨칸("증감시수", 지면))
             For Each k In 열들 : f3.칸들.Add(Td(증감글(값(z.편성, k) - 값(z.기준, k)), 지면, pt, "#EFEFEF")) : Next
             f3.칸들.Add(Td(증감글(ps - gs), 지면, pt, "#EFEFEF", True))
             t.줄들.Add(f3)
 
             ' 4줄 — 증감비율 (기준 0이면 '.')
             Dim f4 As New Hwpx표줄 With {.높이 = 행높이}
-            f4.칸들.Add(라벨칸("", 지면))
+            f4.칸들.Add(라벨칸("증감비율", 지면))
             For Each k In 열들
                 Dim d = 값(z.편성, k) - 값(z.기준, k)
                 f4.칸들.Add(Td(비율글(d, 값(z.기준, k)), 지면, pt))

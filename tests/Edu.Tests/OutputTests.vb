@@ -310,5 +310,6 @@ Public Class OutputTests
         담겼다("날짜 · 기간", "haksadoc/sum", 뽑기("haksadoc", "sum"))
         담겼다("하  교", "sijeong", 뽑기("sijeong", "grade"))
         담겼다("증감비율", "sisudoc/sisualloc", 뽑기("sisudoc", "sisualloc"))
+        담겼다("증감비율", "sisudoc/sisuallocgun", 뽑기("sisudoc", "sisuallocgun"))
     End Sub
 End Class

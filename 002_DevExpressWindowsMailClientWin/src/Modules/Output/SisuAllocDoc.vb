@@ -478,28 +478,28 @@ Namespace Modules.Output
             Dim totP = 0 : Dim totB = 0
             For i = 0 To 열들.Length - 1 : totP += 군편(i) : totB += 값(base, 열들(i)) : Next
             Dim fp As New Hwpx표줄 With {.높이 = 행높이}
-            fp.칸들.Add(라벨칸("", 지면))
+            fp.칸들.Add(라벨칸("편성시수", 지면))
             For i = 0 To 열들.Length - 1 : fp.칸들.Add(Td(군편(i).ToString(), 지면, pt)) : Next
             fp.칸들.Add(Td(totP.ToString(), 지면, pt, "#EEF2F9", True))
             t.줄들.Add(fp)
 
             ' 기준시수 = 두 학년 합 (학년군으로 묶음)
             Dim fb As New Hwpx표줄 With {.높이 = 행높이}
-            fb.칸들.Add(라벨칸("", 지면))
+            fb.칸들.Add(라벨칸("기준시수", 지면))
             For Each k In 열들 : fb.칸들.Add(Td(점(값(base, k), True), 지면, pt)) : Next
             fb.칸들.Add(Td(totB.ToString(), 지면, pt, "#EEF2F9", True))
             t.줄들.Add(fb)
 
             ' 증감시수 = 편성시수 - 기준시수
             Dim fi As New Hwpx표줄 With {.높이 = 행높이}
-            fi.칸들.Add(라벨칸("", 지면))
+            fi.칸들.Add(라벨칸("증감시수", 지면))
             For i = 0 To 열들.Length - 1 : fi.칸들.Add(Td(증감글(군편(i) - 값(base, 열들(i))), 지면, pt, "#EFEFEF")) : Next
             fi.칸들.Add(Td(증감글(totP - totB), 지면, pt, "#EFEFEF", True))
             t.줄들.Add(fi)
 
             ' 증감비율 = 증감시수/기준시수 (백분율)
             Dim fr2 As New Hwpx표줄 With {.높이 = 행높이}
-            fr2.칸들.Add(라벨칸("", 지면))
+            fr2.칸들.Add(라벨칸("증감비율", 지면))
             For i = 0 To 열들.Length - 1
                 fr2.칸들.Add(Td(비율글(군편(i) - 값(base, 열들(i)), 값(base, 열들(i))), 지면, pt))
             Next

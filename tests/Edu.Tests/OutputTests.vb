@@ -312,4 +312,14 @@ Public Class OutputTests
         담겼다("증감비율", "sisudoc/sisualloc", 뽑기("sisudoc", "sisualloc"))
         담겼다("증감비율", "sisudoc/sisuallocgun", 뽑기("sisudoc", "sisuallocgun"))
     End Sub
+
+    <Fact>
+    Public Sub 기본시간표에_빈_칸이_있어도_문서에_시간표가_실린다()
+        Seed()
+        Using cn = EasyEduDb.GetConnection(), cmd = cn.CreateCommand()
+            cmd.CommandText = "UPDATE 기본시간표 SET 과목명=NULL WHERE 요일='금' AND 교시=1"      ' an empty cell stored as NULL
+            cmd.ExecuteNonQuery()
+        End Using
+        담겼다("과학", "timebasic", 뽑기("timebasic", "basicdoc"))
+    End Sub
 End Class

@@ -27,15 +27,16 @@ Namespace Modules.Output
                 Dim dt As DataTable = EasyEduDb.Get기본시간표(hak, ban, 학기, AppSettings.gYear)
                 If dt Is Nothing Then Return o
                 For Each r As DataRow In dt.Rows
-                    Dim 요일 As String = CStr(If(r("요일"), "")).Trim()
+                    Dim 요일 As String = CStr(If(IsDBNull(r("요일")), "", r("요일"))).Trim()
                     Dim 교시 As Integer = 0
-                    Integer.TryParse(CStr(If(r("교시"), "")).Trim(), 교시)
-                    Dim 과목 As String = CStr(If(r("과목명"), "")).Trim()
+                    Integer.TryParse(CStr(If(IsDBNull(r("교시")), "", r("교시"))).Trim(), 교시)
+                    Dim 과목 As String = CStr(If(IsDBNull(r("과목명")), "", r("과목명"))).Trim()
                     If 요일 = "" OrElse 교시 <= 0 OrElse 과목 = "" Then Continue For
                     o.칸(CStr(교시) & "|" & 요일) = 과목
                     If 교시 > o.최대교시 Then o.최대교시 = 교시
                 Next
             Catch
+                Throw
             End Try
             If o.최대교시 < 5 AndAlso o.있나 Then o.최대교시 = 5
             Return o

@@ -311,6 +311,7 @@ Public Class OutputTests
         담겼다("하  교", "sijeong", 뽑기("sijeong", "grade"))
         담겼다("증감비율", "sisudoc/sisualloc", 뽑기("sisudoc", "sisualloc"))
         담겼다("증감비율", "sisudoc/sisuallocgun", 뽑기("sisudoc", "sisuallocgun"))
+        담겼다(">교시<", "timebasic", 뽑기("timebasic", "basicdoc"))
     End Sub
 
     <Fact>

@@ -148,7 +148,7 @@ Namespace Modules.Output
 
                 Dim T As New Hwpx표 With {.열폭 = 열폭, .바깥테두리색 = 지면.바깥테두리}
                 Dim 머리 As New Hwpx표줄 With {.머리행 = True, .높이 = 1800}
-                머리.칸들.Add(머리칸("", 지면))
+                머리.칸들.Add(머리칸("교시", 지면))
                 For Each 요 In 요일들
                     머리.칸들.Add(머리칸(요, 지면))
                 Next

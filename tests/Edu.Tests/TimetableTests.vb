@@ -807,4 +807,11 @@ Public Class TimetableTests
         Dim 들은 = AiTalk.알아듣기("실과는 1교시에 두지 마", {"과", "과학", "실", "실과"})
         Assert.Equal({"실과"}, 들은.과목금지교시.Keys.ToArray())
     End Sub
+
+    <Fact>
+    Public Sub JeondamJson_ACellOfSeveralLines_GivesEachClassItsOwnSubject()
+        ' a cell as the specialist year timetable saves it: one line per class, the break written as \n
+        Dim json = "{""weeks"":[{""mon"":[""과4-1\n음4-2"",""""]}]}"
+        Assert.Equal({"과", "음"}, {JeondamCell.FindSubjectInJson(json, 4, 1), JeondamCell.FindSubjectInJson(json, 4, 2)})
+    End Sub
 End Class

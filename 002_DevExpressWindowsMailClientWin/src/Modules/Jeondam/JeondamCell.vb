@@ -79,10 +79,9 @@ Public Module JeondamCell
                 [end] += 1
             End While
             If start >= 0 AndAlso [end] <= json.Length AndAlso [end] > start Then
-                Dim cell = json.Substring(start, [end] - start)
-                Dim 과목 = "", 학반 = ""
-                Split(cell, 과목, 학반)
-                If 학반 = key AndAlso 과목 <> "" Then Return 과목
+                Dim cell = json.Substring(start, [end] - start).Replace("\n", vbLf)
+                Dim 과목 = FindSubjectFor(cell, grade, ban)
+                If 과목 <> "" Then Return 과목
             End If
             searchFrom = idx + key.Length
         Loop

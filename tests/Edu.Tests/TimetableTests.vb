@@ -814,4 +814,38 @@ Public Class TimetableTests
         Dim json = "{""weeks"":[{""mon"":[""과4-1\n음4-2"",""""]}]}"
         Assert.Equal({"과", "음"}, {JeondamCell.FindSubjectInJson(json, 4, 1), JeondamCell.FindSubjectInJson(json, 4, 2)})
     End Sub
+
+    <Fact>
+    Public Sub JeondamCurriculum_WhenTheSavedPlanCannotBeRead_SavingLeavesTheStoredPlan()
+        EduEnv.Init(학년, 반)
+        Dim 해 = AppSettings.gYear, 학기 = If(AppSettings.gHakki.Contains("1"), "1학기", "2학기")
+        Dim 옛 = EasyEduDb.Get교육과정2(학년, 학기, "체", 해)
+        Dim 저장본 = "{""rows"":[[""1"",""달리기""]]}"
+        Dim 표이름 = Sub(a As String, b As String)
+                      Using cn = EasyEduDb.GetConnection(), cmd = cn.CreateCommand()
+                          cmd.CommandText = "ALTER TABLE " & a & " RENAME TO " & b : cmd.ExecuteNonQuery()
+                      End Using
+                  End Sub
+        EasyEduDb.Save교육과정2(학년, 학기, "체", "체육", 해, 저장본)
+        Try
+            Using 닫개 = 대화닫기()
+                표이름("교육과정2", "교육과정2잠시")                ' the read of the saved plan fails once
+                Dim f As JeondamCurriculumForm
+                Try
+                    f = New JeondamCurriculumForm()
+                Finally
+                    표이름("교육과정2잠시", "교육과정2")
+                End Try
+                Using f
+                    f.Show() : Application.DoEvents()
+                    ' the user writes a lesson wherever the screen offers a table, and saves
+                    If f.fpSpread.ActiveSheet IsNot Nothing Then f.fpSpread.ActiveSheet.Cells(1, 31).Value = "시 읽기"
+                    f.btn저장적용.PerformClick()
+                End Using
+            End Using
+            Assert.Equal(저장본, EasyEduDb.Get교육과정2(학년, 학기, "체", 해))
+        Finally
+            EasyEduDb.Save교육과정2(학년, 학기, "체", "체육", 해, 옛)
+        End Try
+    End Sub
 End Class

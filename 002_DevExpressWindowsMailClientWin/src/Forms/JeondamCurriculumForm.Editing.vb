@@ -409,7 +409,10 @@ Partial Public Class JeondamCurriculumForm
                 If json IsNot Nothing AndAlso json.Length > 10 Then
                     CurriculumGridJson.ApplyJsonToSheet(fpSpread.ActiveSheet, json, 0, Nothing, False)
                 End If
-            Catch
+            Catch ex As Exception
+                ' With no sheet left, OnSave has nothing to write over the stored plan.
+                fpSpread.Sheets.Clear()
+                EduMsg.Show("저장된 교육과정을 읽지 못했습니다: " & ex.Message, "알림", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
 
 

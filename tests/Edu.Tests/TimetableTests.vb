@@ -848,4 +848,41 @@ Public Class TimetableTests
             EasyEduDb.Save교육과정2(학년, 학기, "체", "체육", 해, 옛)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ResetDialog_WithOnlyTheBasicTimetableChecked_ClearsTheBasicTimetable()
+        EduEnv.Init(학년, 반)
+        Dim 학교 = AppSettings.gSchool
+        AppSettings.gSchool = 새학교("초기화")
+        Dim 시도 = AppSettings.gCity, 해 = AppSettings.gYear
+        ' the user leaves only 전담 기본시간표 checked, presses 실행 and answers 예
+        Dim 눌렀다 = False, 고르기 As New Timer With {.Interval = 150}
+        AddHandler 고르기.Tick, Sub()
+                                 For Each m In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                     If m.Text = "자료 초기화" Then
+                                         If 눌렀다 Then Continue For
+                                         눌렀다 = True
+                                         For Each c In m.Controls.OfType(Of CheckBox)() : c.Checked = (c.Text = "전담 기본시간표") : Next
+                                         Dim 실행 = m.Controls.OfType(Of DevExpress.XtraEditors.SimpleButton)().Single(Function(b) b.Text = "실행")
+                                         m.BeginInvoke(New MethodInvoker(AddressOf 실행.PerformClick))     ' after this tick, so the next ones answer its question
+                                     Else
+                                         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m, {New KeyEventArgs(Keys.Enter)})
+                                     End If
+                                 Next
+                             End Sub
+        Try
+            EduApiClient.TukPlanSave(시도, AppSettings.gSchool, 해, "1학기", "A-교사", "김과학", "t", "", New List(Of Dictionary(Of String, String)) From {칸(0, 0, "과학", 학년, 반)})
+            고르기.Start()
+            Using f As New JeondamTeacherPoolForm()
+                f.Show()
+                For i = 1 To 20 : Application.DoEvents() : Next
+                GetType(JeondamTeacherPoolForm).GetMethod("Show초기화창", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, Nothing)
+            End Using
+            Assert.True(눌렀다)
+            Assert.Empty(EduApiClient.TukPlanLoad(시도, AppSettings.gSchool, 해, "1학기", "A-교사"))
+        Finally
+            고르기.Dispose()
+            AppSettings.gSchool = 학교
+        End Try
+    End Sub
 End Class

@@ -376,11 +376,9 @@ Partial Public Class JeondamTeacherPoolForm
                                                    ' display form.
                                                    Dim semName As String = If(rb1.Checked, "1학기", If(rb2.Checked, "2학기", ""))  ' ""=양쪽
                                                    If chkB.Checked Then DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamResetService.비교과초기화(semName)
-                                                   ' The 기본/연간 시간표 flags reach only 전담초기화, so they take
-                                                   ' effect only when 전담 배당 is also checked. If only
-                                                   ' those two are checked, nothing is cleared but the
-                                                   ' dialog still closes with OK.
-                                                   If chkT.Checked Then DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamResetService.전담초기화(semName, chkH.Checked, chkJ.Checked)
+                                                   ' The 기본/연간 시간표 flags go through 전담초기화 too, which
+                                                   ' clears the 전담 배당 only when that box is checked.
+                                                   If chkT.Checked OrElse chkH.Checked OrElse chkJ.Checked Then DevExpress.WindowsMailClient.Win.Modules.Jeondam.JeondamResetService.전담초기화(semName, chkH.Checked, chkJ.Checked, chkT.Checked)
                                                    ' OK is set only after every reset call returns. On
                                                    ' an error the message is shown and the dialog stays
                                                    ' open.

@@ -27,13 +27,13 @@ Partial Public Module JeondamResetService
         Return 초기화(sido, school, year, 학기들, False, True, False, False)
     End Function
 
-    ''' <summary>전담 배당 줄을 빈 칸으로(고르면 기본시간표·연간시간표도). 돌려주는 값은 결과 글.</summary>
-    Public Function 전담초기화(semName As String, 기본표 As Boolean, 연간 As Boolean) As String
+    ''' <summary>전담 배당 줄을 빈 칸으로(고르면 기본시간표·연간시간표도, 전담=False 면 그 둘만). 돌려주는 값은 결과 글.</summary>
+    Public Function 전담초기화(semName As String, 기본표 As Boolean, 연간 As Boolean, Optional 전담 As Boolean = True) As String
         Dim sido = "", school = "", year = ""
         지금학교(sido, school, year)
         Dim 학기들 = 학기목록(semName)
         백업(sido, school, year, 학기들, "207초기화전")
-        Return 초기화(sido, school, year, 학기들, True, False, 기본표, 연간)
+        Return 초기화(sido, school, year, 학기들, 전담, False, 기본표, 연간)
     End Function
 
     ''' <summary>백업 파일로 지금 학교를 되돌린다. 파일을 읽지 못하면 False.</summary>

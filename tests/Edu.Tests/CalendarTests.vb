@@ -131,6 +131,21 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
+    Public Sub 비교과는_그_교시의_고정시간에_막힌다()
+        달력째로(
+            Sub()
+                Dim 해 = AppSettings.gYear
+                EasyEduDb.Save교과고정시간(3, "1학기", 해, "2027-04-07", "수", 3, "국어", "국", "", "", 1)
+                Try
+                    Dim 걸 = OverlapGuard.검사(OverlapGuard.종류.비교과, #4/7/2027#, 2, 4, 3, 1)
+                    Assert.Equal("국어", Assert.Single(걸, Function(x) x.사유 = "고정시간").상대)
+                Finally
+                    EasyEduDb.Delete교과고정시간(3, "1학기", 해, "2027-04-07", 3, -1)
+                End Try
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub 학교전체행사_화면이_저장한_학년체크로_학교행사끼리_겹침을_찾는다()
         달력째로(
             Sub()

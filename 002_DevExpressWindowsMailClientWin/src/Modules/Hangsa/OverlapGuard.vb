@@ -244,7 +244,7 @@ Namespace Modules.Hangsa
             Select Case 넣는것
                 Case 종류.고정시간 : Return New 종류() {종류.비교과, 종류.학년행사}
                 Case 종류.학년행사 : Return New 종류() {종류.비교과, 종류.고정시간}
-                Case 종류.비교과 : Return New 종류() {종류.학년행사}
+                Case 종류.비교과 : Return New 종류() {종류.학년행사, 종류.고정시간}
                 Case 종류.학교행사 : Return New 종류() {종류.학교행사}
                 Case Else : Return New 종류() {}
             End Select

@@ -544,6 +544,23 @@ Public Class TimetableTests
     End Sub
 
     <Fact>
+    Public Sub SpecialRoomUse_OfTheSameWeekday_IsReadAgainForTheOtherSemester()
+        EduEnv.Init(학년, 반)
+        Dim 학교 = AppSettings.gSchool, 해 = AppSettings.gYear
+        AppSettings.gSchool = 새학교("학기방")
+        Try
+            EduApiClient.TukTeacherSave(AppSettings.gCity, AppSettings.gSchool, 해, "t", New List(Of Dictionary(Of String, String)) From {교사("A-교사", "김과학", "과학"), 교사("B-교사", "이음악", "음악")})
+            EduApiClient.TukPlanSave(AppSettings.gCity, AppSettings.gSchool, 해, "1학기", "A-교사", "김과학", "t", "", New List(Of Dictionary(Of String, String)) From {칸(0, 0, "과학", 학년, 반, "과학실")})
+            EduApiClient.TukPlanSave(AppSettings.gCity, AppSettings.gSchool, 해, "2학기", "B-교사", "이음악", "t", "", New List(Of Dictionary(Of String, String)) From {칸(0, 0, "음악", 학년, 반, "음악실")})
+            Modules.Sijeong.SijeongRoom.캐시비우기()
+            Assert.Equal({"과학실"}, Modules.Sijeong.SijeongRoom.그날쓰임(0, "1학기").Select(Function(u) u.방).ToArray())
+            Assert.Equal({"음악실"}, Modules.Sijeong.SijeongRoom.그날쓰임(0, "2학기").Select(Function(u) u.방).ToArray())
+        Finally
+            AppSettings.gSchool = 학교 : Modules.Sijeong.SijeongRoom.캐시비우기()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SpecialRoom_ASaveThatMissedTheWeb_IsKeptOverTheOlderWebList_AndGoesUpAtTheNextLoad()
         EduEnv.Init(학년, 반)
         Dim 학교 = AppSettings.gSchool, 옛방 = EasyEduDb.Get학교특별실상세()

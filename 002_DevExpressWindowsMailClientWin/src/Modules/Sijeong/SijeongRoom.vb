@@ -9,8 +9,9 @@ Namespace Modules.Sijeong
         ''' </summary>
         Private Const 캐시초 As Integer = 90
         Private _캐시요일 As Integer = -1
+        Private _캐시학기 As String = ""
         Private _캐시 As List(Of 쓰임) = Nothing
-        Private ReadOnly _캐시들 As New Dictionary(Of Integer, List(Of 쓰임))
+        Private ReadOnly _캐시들 As New Dictionary(Of String, List(Of 쓰임))
         Private _캐시때 As Date = Date.MinValue
         Private _방목록 As List(Of String) = Nothing
         Private ReadOnly _방자리 As New Dictionary(Of String, Integer)
@@ -110,22 +111,22 @@ Namespace Modules.Sijeong
         End Function
 
         Public Function 그날쓰임(요일 As Integer, Optional hakki As String = "") As List(Of 쓰임)
+            Dim 학기 = If(hakki <> "", hakki, If(AppSettings.gHakki, "1학기"))
             Try
                 ' After 90 seconds every cached weekday is dropped at once and the timer restarts.
                 If (Date.Now - _캐시때).TotalSeconds > 캐시초 Then _캐시들.Clear() : _캐시 = Nothing : _캐시때 = Date.Now
                 Dim hit As List(Of 쓰임) = Nothing
-                If _캐시들.TryGetValue(요일, hit) AndAlso hit IsNot Nothing Then Return hit
+                If _캐시들.TryGetValue(요일 & "|" & 학기, hit) AndAlso hit IsNot Nothing Then Return hit
             Catch
             End Try
             ' This single-day cache is checked second. It is reset together with the dictionary on
             ' expiry.
-            If _캐시 IsNot Nothing AndAlso _캐시요일 = 요일 Then Return _캐시
+            If _캐시 IsNot Nothing AndAlso _캐시요일 = 요일 AndAlso _캐시학기 = 학기 Then Return _캐시
             Dim L As New List(Of 쓰임)
 
             Dim 시 = If(AppSettings.gCity, "")
             Dim 학교 = If(AppSettings.gSchool, "")
             Dim 년도 = AppSettings.gYear
-            Dim 학기 = If(hakki <> "", hakki, If(AppSettings.gHakki, "1학기"))
             If EduApiClient.UseServerApi() Then
                 Try
                     Dim ts = EduApiClient.TukTeacherLoad(시, 학교, 년도)
@@ -185,12 +186,12 @@ Namespace Modules.Sijeong
             Next
             ' Entries without a valid time range are dropped. The cached list is sorted by start.
             L = L.Where(Function(u) u.시작 >= 0 AndAlso u.끝 > u.시작).OrderBy(Function(u) u.시작).ToList()
-            _캐시 = L : _캐시요일 = 요일
+            _캐시 = L : _캐시요일 = 요일 : _캐시학기 = 학기
             Try
                 ' The timer is set only when the dictionary is empty, so expiry counts from the
                 ' first day cached.
                 If _캐시들.Count = 0 Then _캐시때 = Date.Now
-                _캐시들(요일) = L
+                _캐시들(요일 & "|" & 학기) = L
             Catch
             End Try
             Return L

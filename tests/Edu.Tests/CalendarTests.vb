@@ -323,6 +323,25 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
+    Public Sub 시간배당_검산의_학년군_총계는_두_학년의_학교자율시간을_넣어_센다()
+        EduEnv.Init(3, 1)
+        Dim 자율표 = Function(학년 As Integer)
+                      Dim 표 = SisuAutoDraft.안을표로(학년, New SisuAutoDraft.안 With {.증감 = New Dictionary(Of String, Integer) From {{"국어", -34}}}, "2099")
+                      표.Rows.Add(표.Rows(0)("학기구분"), "학교자율", 0, 34, 34)
+                      Return 표
+                  End Function
+        Dim 짝표 = 자율표(4)
+        짝표.Columns.Add("비례모드")
+        EasyEduDb.Save시수조정(4, "2099", 짝표)
+        Try
+            Dim 줄 = SisuVerify.Check(3, "2099", 자율표(3)).줄들.First(Function(x) x.검사 = "학년군 총계")
+            Assert.Equal(SisuVerify.등급.통과, 줄.판정)
+        Finally
+            EasyEduDb.Save시수조정(4, "2099", Table("학기구분,교과명,기준시수,증감시수,편성시수,비례모드"))
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub 홈페이지_초안을_번호로_불러오면_학사날짜와_재량휴업일이_채워진다()
         EduEnv.Init(3, 1)
         Dim 주소 = "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("STUB_SERVER_PORT"), "8099") & "/haksa_draft.php"

@@ -246,11 +246,11 @@ Namespace Modules.Sisubaedang
                 Dim dt짝 As DataTable = EasyEduDb.Get시수조정(짝, 연도)
                 Dim m짝 As Dictionary(Of String, Integer()) = 표풀기(dt짝)
                 If m짝.Count > 0 Then
-                    Dim 편성합계2 As Integer = m짝.Where(Function(kv) kv.Key <> "학교자율").Sum(Function(kv) kv.Value(2))
-                    Dim 합 As Integer = 편성합 + 편성합계2
+                    Dim 편성합계2 As Integer = m짝.Sum(Function(kv) kv.Value(2))
+                    Dim 합 As Integer = 편성합 + 자율 + 편성합계2
                     Dim 기준총계 As Integer = SisuRules.학년군총계(학년)
                     담기(r, "학년군 총계", If(합 = 기준총계, 등급.통과, 등급.어긋남),
-                         학년 & "학년 " & 편성합 & " + " & 짝 & "학년 " & 편성합계2 & " = " & 합 & " " &
+                         학년 & "학년 " & (편성합 + 자율) & " + " & 짝 & "학년 " & 편성합계2 & " = " & 합 & " " &
                          If(합 = 기준총계, "= 학년군 " & 기준총계, "≠ 학년군 " & 기준총계))
                 Else
                     담기(r, "학년군 총계", 등급.주의, "짝 학년(" & 짝 & "학년) 자료가 없어 학년군 합을 못 봅니다")

@@ -228,6 +228,32 @@ Public Class CurriculumTests
     End Sub
 
     <Fact>
+    Public Sub EditForm_SaveWhoseSubjectTableWriteFails_StaysUnsaved()
+        EduEnv.Init(Hak, 2)
+        Dim 고치기 = Sub(sql As String)
+                      Using cn = EasyEduDb.GetConnection(), cmd As New System.Data.SQLite.SQLiteCommand(sql, cn) : cmd.ExecuteNonQuery() : End Using
+                  End Sub
+        Try
+            SaveAnnualTimetable()
+            SaveCurriculum("2학기", {"1. 재미있는 말", "1/10", "시 읽기", ""})
+            Using 닫개 = 대화닫기(), f As New EduCurriculumEditForm("2학기", "국")
+                f.Show() : Application.DoEvents()
+                ' 교육과정 표에 비고 칸이 없는 DB — 과목 표에 적기가 실패한다
+                고치기("ALTER TABLE 교육과정 RENAME COLUMN 비고 TO 옛비고")
+                Try
+                    Assert.False(f.지금저장())
+                    Assert.True(f.미저장있음())
+                Finally
+                    고치기("ALTER TABLE 교육과정 RENAME COLUMN 옛비고 TO 비고")
+                End Try
+                f.Close()
+            End Using
+        Finally
+            CleanUp()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub EditForm_IncreaseLesson_MovesTheRowAboveAnEventRowPastIt()
         EduEnv.Init(Hak, 2)
         Try

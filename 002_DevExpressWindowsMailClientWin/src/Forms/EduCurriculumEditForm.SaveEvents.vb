@@ -242,10 +242,12 @@ Namespace Forms
                 Catch
                 End Try
 
-                Try : SaveSubjectToDb2(hk) : Catch : End Try   ' ★ 과목별 사본 테이블
+                Dim db오류 As Exception = Nothing
+                Try : SaveSubjectToDb2(hk) : Catch ex2 As Exception : db오류 = ex2 : End Try   ' ★ 과목별 사본 테이블
                 Try
                     SaveSubjectToDb(hk)
                 Catch ex As Exception
+                    db오류 = ex
                     Debug.WriteLine("SaveSubjectToDb 오류: " & ex.Message)
                     Try
                         Dim logPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "130save.log")
@@ -269,6 +271,8 @@ Namespace Forms
                 If 행사복원수 > 0 Then
                     Try : FillEventRows() : Catch : End Try
                 End If
+                ' DB에 적지 못했으면 미저장으로 되돌리고 아래 오류 안내로 넘긴다.
+                If db오류 IsNot Nothing Then isDirty = True : Throw db오류
 
                 ' 연간시간표 DB에도 반영한다.
                 Try : SyncToAnnualTimetable() : Catch : End Try

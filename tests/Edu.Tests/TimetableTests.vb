@@ -729,6 +729,25 @@ Public Class TimetableTests
     End Sub
 
     <Fact>
+    Public Sub GhostFix_WhenTheBackupCannotBeMade_LeavesTheYearTimetableAsItIs()
+        EduEnv.Init(학년, 반)
+        ' 4학년 연간시간표에 1·2학년 전용 '통' 칸 — ghostfix가 지울 칸이다
+        Dim 묶음 = "{""weeks"":[{""week"":1,""period"":""3.8-3.12"",""days"":5,""mon"":[""통"",""국""],""bigo"":""""}],""totalDays"":5}"
+        Dim 폴더 = EasyEduDb.GetBackupDir(), 옮김 = 폴더 & ".시험"
+        If Directory.Exists(폴더) Then Directory.Move(폴더, 옮김)
+        File.WriteAllText(폴더, "")   ' 백업 폴더 자리에 파일 — 백업을 만들 수 없다
+        Try
+            EasyEduDb.Save연간시간표2(학년, 반, "연간", AppSettings.gYear, "", 묶음)
+            GhostFix.Run()
+            Assert.Equal(묶음, EasyEduDb.Get연간시간표2(학년, 반, "연간", AppSettings.gYear))
+        Finally
+            File.Delete(폴더)
+            If Directory.Exists(옮김) Then Directory.Move(옮김, 폴더)
+            EasyEduDb.Delete연간시간표2(학년, 반, "연간", AppSettings.gYear)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AiSisuFit_PreviewShowsTheSemesterTable_ClearOfThePlanList()
         재료넣기()
         Dim 본 As Boolean = False, 겹침 As Boolean = True

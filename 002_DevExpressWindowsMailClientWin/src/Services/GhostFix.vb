@@ -34,6 +34,7 @@ Namespace Services
 
             Dim 학년도 As String = AppSettings.gYear
             Dim 백업했나 As Boolean = False
+            Dim 백업실패 As Boolean = False
             Dim 접어집계 As Integer = 0
             Dim 지워집계 As Integer = 0
 
@@ -72,12 +73,14 @@ Namespace Services
 
                     ' ── 처음 쓰기 전에 한 번 백업 ──
                     If Not 백업했나 Then
-                        ' The flag is set even when the backup call throws, so a run tries the
-                        ' backup once, and always before the first update.
-                        Try : EasyEduDb.BackupDatabase() : Catch : End Try
+                        ' The flag is set even when the backup fails, so a run tries the backup
+                        ' once, and always before the first update. BackupDatabase gives "" when
+                        ' it made no copy; then no class is written.
+                        Try : 백업실패 = EasyEduDb.BackupDatabase() = "" : Catch : 백업실패 = True : End Try
                         백업했나 = True
-                        log.AppendLine("DB 백업 완료(0내자료\DB백업)")
+                        log.AppendLine(If(백업실패, "DB 백업 실패 — 연간시간표를 고치지 않음", "DB 백업 완료(0내자료\DB백업)"))
                     End If
+                    If 백업실패 Then Continue For
 
                     EasyEduDb.Update연간시간표2데이터(g, k, "연간", 학년도, 새묶음)
                     접어집계 += 접음수
@@ -87,9 +90,9 @@ Namespace Services
             Next
 
             log.AppendLine()
-            log.AppendLine(If(접어집계 + 지워집계 = 0,
+            log.AppendLine(If(백업실패, "=== 멈춤 — DB 백업 실패 ===", If(접어집계 + 지워집계 = 0,
                 "=== 고칠 것 없음 ===",
-                $"=== 완료 — 접음 {접어집계}칸 · 지움 {지워집계}칸 ==="))
+                $"=== 완료 — 접음 {접어집계}칸 · 지움 {지워집계}칸 ===")))
 
             ' 로그 파일과 콘솔(명령창 실행일 때 보인다)
             Try

@@ -451,7 +451,9 @@ Namespace Forms
 
         Private Sub DoSend()
             Dim SenderKey As String = txtInput.Text.Trim()
-            If SenderKey = "" Then Return
+            ' Enter and the voice "엔터" come here too; while a send is under way (button disabled)
+            ' they send nothing, as the button would.
+            If SenderKey = "" OrElse Not btnSend.Enabled Then Return
             Dim sensitive As String
             ' The context header is skipped when the text already starts with "[작업:", so a header
             ' is never added twice.

@@ -197,23 +197,25 @@ Public Class ChatTests
         Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim 누르기 = GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Dim 보낸것 = Function() New PollingTransport().LoadRecent("school").Select(Function(m) If(m.Content, "")).Where(Function(c) c.EndsWith(tag)).ToArray()
-        Dim f As New ChatForm()
-        Try
-            ChatWebApi.PendingRoom = "school"
-            f.Show()
-            For i = 1 To 40 : Application.DoEvents() : Thread.Sleep(50) : Next
-            f.txtInput.Text = "first " & tag
-            누르기.Invoke(f.txtInput, {New KeyEventArgs(Keys.Enter)})
-            ' The first send's answer re-enables the button on the UI thread, which has not run yet.
-            f.txtInput.Text = "again " & tag
-            누르기.Invoke(f.txtInput, {New KeyEventArgs(Keys.Enter)})
-            Dim t0 = Date.Now
-            While 보낸것().Length = 0 AndAlso (Date.Now - t0).TotalSeconds < 10 : Application.DoEvents() : Thread.Sleep(100) : End While
-            For i = 1 To 20 : Application.DoEvents() : Thread.Sleep(50) : Next
-            Assert.Equal({"first " & tag}, 보낸것())
-        Finally
-            f.Close()
-        End Try
+        Using 닫개 = 대화닫기()   ' a send that fails shows a notice; closing it lets the test fail instead of waiting
+            Dim f As New ChatForm()
+            Try
+                ChatWebApi.PendingRoom = "school"
+                f.Show()
+                For i = 1 To 40 : Application.DoEvents() : Thread.Sleep(50) : Next
+                f.txtInput.Text = "first " & tag
+                누르기.Invoke(f.txtInput, {New KeyEventArgs(Keys.Enter)})
+                ' The first send's answer re-enables the button on the UI thread, which has not run yet.
+                f.txtInput.Text = "again " & tag
+                누르기.Invoke(f.txtInput, {New KeyEventArgs(Keys.Enter)})
+                Dim t0 = Date.Now
+                While 보낸것().Length = 0 AndAlso (Date.Now - t0).TotalSeconds < 10 : Application.DoEvents() : Thread.Sleep(100) : End While
+                For i = 1 To 20 : Application.DoEvents() : Thread.Sleep(50) : Next
+                Assert.Equal({"first " & tag}, 보낸것())
+            Finally
+                f.Close()
+            End Try
+        End Using
     End Sub
 
     <Fact>

@@ -597,6 +597,19 @@ Public Class TimetableTests
     End Sub
 
     <Fact>
+    Public Sub Sijeong_TheLunchCellOfAClassGetsItsShadeAndRankBar()
+        EduEnv.Init(학년, 반)
+        Using 닫개 = 대화닫기(), f As New SijeongForm(), 그림 As New Drawing.Bitmap(100, 10), g = Drawing.Graphics.FromImage(그림)
+            f.Show() : Application.DoEvents()
+            Dim 안 = BindingFlags.NonPublic Or BindingFlags.Instance
+            Dim 반시정 = CType(GetType(SijeongForm).GetField("_줄", 안).GetValue(f), IList)(0)
+            Assert.Equal(Drawing.Color.FromArgb(250, 214, 172), GetType(SijeongForm).GetMethod("짙기색", 안).Invoke(f, {반시정, "급 식", False}))
+            GetType(SijeongForm).GetMethod("순서막대", 안).Invoke(f, {g, 0, 0, 100, "급 식", 반시정})
+            Assert.Equal(Drawing.Color.FromArgb(224, 138, 60).ToArgb(), 그림.GetPixel(6, 5).ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub YearTimetable_EachSemestersFixedLesson_GoesOnlyIntoThatSemestersWeeks()
         재료넣기()
         Dim 도 = SubjectCatalog.NameToCode("도덕"), 음 = SubjectCatalog.NameToCode("음악")

@@ -253,7 +253,7 @@ Namespace Forms
         ''' <summary>짙기 색 — 그 구분에 글감이 있는 반이면 급식은 주황, 그 밖은 하늘빛이에요. 없으면 흰색.</summary>
         Private Function 짙기색(v As 학급시정, 구분 As String, 내반 As Boolean) As Color
             Try
-                Dim 글수 As ItemConverter(Of 학급시정, Integer) = Function(z As 학급시정) z.하루().Where(Function(d) d.갈래 = 구분).Sum(Function(d) d.글감들.Count)
+                Dim 글수 As ItemConverter(Of 학급시정, Integer) = Function(z As 학급시정) z.하루().Where(Function(d) d.갈래 = 구분.Replace(" ", "")).Sum(Function(d) d.글감들.Count)
                 Dim 모음 = _줄.Select(Function(z) 글수(z)).Where(Function(n) n > 0).ToList()
                 Dim 내것 = 글수(v)
                 If 모음.Count = 0 OrElse 내것 <= 0 Then Return Color.White
@@ -271,7 +271,7 @@ Namespace Forms
         ''' <summary>순서 막대 — 글감이 가장 적은 반~가장 많은 반 사이에서 이 반의 비율만큼 막대를 짙은 색으로 채워요</summary>
         Private Sub 순서막대(g As Graphics, cx As Integer, y As Integer, w As Integer, 구분 As String, v As 학급시정)
             Try
-                Dim 글수 As ItemConverter(Of 학급시정, Integer) = Function(z As 학급시정) z.하루().Where(Function(d) d.갈래 = 구분).Sum(Function(d) d.글감들.Count)
+                Dim 글수 As ItemConverter(Of 학급시정, Integer) = Function(z As 학급시정) z.하루().Where(Function(d) d.갈래 = 구분.Replace(" ", "")).Sum(Function(d) d.글감들.Count)
                 Dim 모음 = _줄.Select(Function(z) 글수(z)).Where(Function(n) n > 0).ToList()
                 If 모음.Count = 0 Then Return
                 Dim 낮음 = 모음.Min()

@@ -502,10 +502,11 @@ Namespace Modules
                             ' 정규화 테이블 반영
                             subwatch.Restart()
                             Try
-                                ' A failure here is swallowed after the JSON was already saved, so
-                                ' the JSON and the normalized table can disagree.
+                                ' A failure here is passed up after the JSON was already saved, so
+                                ' the caller reports the save as failed instead of counting it.
                                 SyncRelatedAreasToNormalized(학년, 학기, 교과, 연도, s, kvp.Value, isChangche)
                             Catch
+                                Throw
                             End Try
                             totalReflect += subwatch.ElapsedMilliseconds
                         Finally

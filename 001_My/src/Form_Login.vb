@@ -365,6 +365,7 @@ Public Class Form_Login
             System.Windows.Forms.Application.DoEvents()
             End
         Catch
+            If Not Me.IsDisposed Then Me.Visible = True
         End Try
 
     End Sub

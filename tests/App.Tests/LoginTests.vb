@@ -99,6 +99,21 @@ Public Class LoginTests
     End Sub
 
     <Fact>
+    Public Sub ManualUpdate_WhoseDownloadFails_ShowsTheLoginFormAgain()
+        Using d As New Dialogs
+            Dim f = Login("", "")
+            Using k = Registry.CurrentUser.CreateSubKey(Session.Key) : k.SetValue("서버주소", Session.Address & "/none") : End Using
+            Try
+                Follow(Find(Of LinkLabel)(f, "LinkLabel4"))
+                Assert.Equal("나의 예문관리가 최신버전으로 업데이트 됩니다.", d.Last)
+                Assert.True(f.Visible)
+            Finally
+                Using k = Registry.CurrentUser.CreateSubKey(Session.Key) : k.SetValue("서버주소", Session.Address) : End Using
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PasswordMark_ShowsAndHidesThePassword()
         Using d As New Dialogs
             Dim f = Login("", "secret")

@@ -187,6 +187,25 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
+    Public Sub 달력을_표에_되적으면_같은날의_행사가_시각과_함께_남고_새_행사가_더해진다()
+        EduEnv.Init(3, 1)
+        잠시(AddressOf EasyEduDb.Get학교행사, AddressOf EasyEduDb.Save학교행사,
+            Sub()
+                EasyEduDb.Save학교행사(Table("날짜,행사명,적용학년,학년1,학년2,학년3,학년4,학년5,학년6,시작시간,종료시간,적용과목",
+                    {"2027.05.04", "체육대회", "전학년", "1", "1", "1", "1", "1", "1", "2교시", "4교시", "행사"},
+                    {"2027.05.04", "학부모상담", "3학년", "", "", "1", "", "", "", "1교시", "1교시", "행사"}))
+                Using 닫개 = 대화닫기(), f As New Forms.SchedulerCalendarForm()
+                    Dim 새것 = f.schedulerStorage1.CreateAppointment(DevExpress.XtraScheduler.AppointmentType.Normal)
+                    새것.Subject = "학예회" : 새것.Start = #5/4/2027# : 새것.End = #5/5/2027#
+                    f.schedulerStorage1.Appointments.Add(새것)
+                    GetType(Forms.SchedulerCalendarForm).GetMethod("SyncToDatabase", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing)
+                End Using
+                Assert.Equal({"체육대회|2교시", "학부모상담|1교시", "학예회|"},
+                    EasyEduDb.Get학교행사().Rows.Cast(Of DataRow)().Select(Function(r) r("행사명").ToString() & "|" & r("시작시간").ToString()).OrderBy(Function(x) x, StringComparer.Ordinal).ToArray())
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub 행사표_같은날_겹침과_행사일을_줄마다_짚는다()
         Dim sh As New SheetView() With {.RowCount = 7, .ColumnCount = 6}
         Dim 줄 = Sub(r As Integer, d As String, n As String, s As String, e As String, subj As String)

@@ -212,11 +212,12 @@ Namespace Forms
                     ' This matches the date with or without separators, e.g. "%2025%03%04%"
                     ' matches both "2025.03.04" and "2025-03-04".
                     Dim dateLike = "%" & appt.Start.Year & "%" & appt.Start.Month.ToString("00") & "%" & appt.Start.Day.ToString("00") & "%"
-                    ' All rows on the date are deleted before each insert, so only the last
-                    ' appointment for a given date remains in the table.
+                    ' An event already stored on that date under the same name is left as it is,
+                    ' with its times, and other events of the date stay.
                     If eventType = "학교행사" Then
-                        Using cmd As New System.Data.SQLite.SQLiteCommand("DELETE FROM 학교행사 WHERE 날짜 LIKE @dl", conn)
-                            cmd.Parameters.AddWithValue("@dl", dateLike) : cmd.ExecuteNonQuery()
+                        Using cmd As New System.Data.SQLite.SQLiteCommand("SELECT COUNT(*) FROM 학교행사 WHERE 날짜 LIKE @dl AND 행사명=@n", conn)
+                            cmd.Parameters.AddWithValue("@dl", dateLike) : cmd.Parameters.AddWithValue("@n", appt.Subject)
+                            If Convert.ToInt32(cmd.ExecuteScalar()) > 0 Then Continue For
                         End Using
                         ' Index 0 is Sunday, matching DayOfWeek.
                         Dim days = {"일", "월", "화", "수", "목", "금", "토"}
@@ -228,8 +229,9 @@ Namespace Forms
                         End Using
                     Else
                         Dim grade = Integer.Parse(eventType.Substring(0, 1))
-                        Using cmd As New System.Data.SQLite.SQLiteCommand("DELETE FROM 학년행사 WHERE 학년=@g AND 날짜 LIKE @dl", conn)
-                            cmd.Parameters.AddWithValue("@g", grade) : cmd.Parameters.AddWithValue("@dl", dateLike) : cmd.ExecuteNonQuery()
+                        Using cmd As New System.Data.SQLite.SQLiteCommand("SELECT COUNT(*) FROM 학년행사 WHERE 학년=@g AND 날짜 LIKE @dl AND 행사명=@n", conn)
+                            cmd.Parameters.AddWithValue("@g", grade) : cmd.Parameters.AddWithValue("@dl", dateLike) : cmd.Parameters.AddWithValue("@n", appt.Subject)
+                            If Convert.ToInt32(cmd.ExecuteScalar()) > 0 Then Continue For
                         End Using
                         Dim days = {"일", "월", "화", "수", "목", "금", "토"}
                         Using cmd As New System.Data.SQLite.SQLiteCommand("INSERT INTO 학년행사 (학년,순번,날짜,요일,행사명,시작시간,종료시간) VALUES (@g,0,@날짜,@요일,@행사명,'','')", conn)

@@ -455,6 +455,30 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
+    Public Sub 학사일정_한글의_월별_수업일수는_두_학기_달력에_걸친_달을_더해_적는다()
+        ' 달(A열)과 그 달의 수업일수(I열)를 번갈아 적은 학기 달력
+        Dim 달력 = Function(줄 As String())
+                     Dim sp As New FpSpread()
+                     sp.Sheets.Add(New SheetView() With {.RowCount = 줄.Length \ 2, .ColumnCount = 9})
+                     For r = 0 To 줄.Length \ 2 - 1 : sp.Sheets(0).Cells(r, 0).Value = 줄(2 * r) : sp.Sheets(0).Cells(r, 8).Value = 줄(2 * r + 1) : Next
+                     Return sp
+                 End Function
+        Dim ex As New HaksaHwpExporter(EduEnv.Init(3, 1), 3, "2027", "테스트초등학교", New FpSpread(),
+            달력({"7월", "12", "8월", "3", "1학기 소계", "15"}), 달력({"8월", "9", "9월", "20"}), New List(Of Date), 95, 95)
+        ' 등록 검사 뒤의 일: 한글 양식에 두 학기 달력을 차례로 적는다 (Export가 부르는 그대로)
+        Dim bf = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Assert.True(CBool(GetType(HaksaHwpExporter).GetMethod("InitHwp", bf).Invoke(ex, Nothing)))
+        Dim hwp = GetType(HaksaHwpExporter).GetField("hwp", bf).GetValue(ex)
+        Dim 양식 = Path.Combine(Path.GetTempPath(), "학사일정-월별.ssh")
+        File.WriteAllText(양식, "|{7월수업일수}|{8월수업일수}|{9월수업일수}|")
+        Assert.True(hwp.Open(양식, "", ""))
+        For Each 판 In {"fpCalendar", "fpCalendar2"}
+            GetType(HaksaHwpExporter).GetMethod("FillMonthlyStudyDays", bf).Invoke(ex, {GetType(HaksaHwpExporter).GetField(판, bf).GetValue(ex), 2027})
+        Next
+        Assert.Equal({"12", "12", "20"}, {"7", "8", "9"}.Select(Function(m) CStr(hwp.GetFieldText(m & "월수업일수"))).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub 공휴일_한글출력은_미등록이면_막히고_그_뒤에서는_자료로_본문을_만든다()
         Dim 바탕 = EduEnv.Init(3, 1)
         Dim 해 = AppSettings.gYear

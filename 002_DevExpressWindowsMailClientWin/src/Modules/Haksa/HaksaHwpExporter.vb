@@ -24,6 +24,8 @@ Namespace Modules.Haksa
         Private ReadOnly days1Hakki As Integer
         Private ReadOnly days2Hakki As Integer
         Private hwp As IHwpObject
+        ' Study days by month. Both terms' calendars add into it, so a month split between the terms counts both.
+        Private ReadOnly monthDays As New Dictionary(Of Integer, Integer)
 
         Public Sub New(basePath As String, thak As Integer, tyear As String, schoolName As String,
                        fpHaksa As FpSpread, fpCalendar As FpSpread, fpCalendar2 As FpSpread,
@@ -99,6 +101,7 @@ Namespace Modules.Haksa
                 SplashScreenManager.Default.SetWaitFormDescription("요약 정보를 채우고 있습니다.")
                 ' 공통 기본 필드
                 FillSummaryFields(yangsik)
+                monthDays.Clear()
                 FillMonthlyStudyDays(fpCalendar, tyear)
                 FillMonthlyStudyDays(fpCalendar2, tyear)
 
@@ -577,7 +580,6 @@ Namespace Modules.Haksa
             Dim sheet As SheetView = fp.ActiveSheet
 
             ' {월: 수업일수} 딕셔너리 빌드
-            Dim monthDays As New Dictionary(Of Integer, Integer)
             For r As Integer = 0 To sheet.RowCount - 1
                 Dim monthLabel As String = GetCellText(sheet, r, 0)
                 If monthLabel.Contains("소계") OrElse monthLabel.Contains("합계") Then Continue For
@@ -597,7 +599,7 @@ Namespace Modules.Haksa
             ' 각 월 필드에 수업일수 채우기
             For Each kvp In monthDays
                 ' Both terms write into the same field names. A month present in both grids ends
-                ' with the value from the later call, the one for fpCalendar2.
+                ' with the sum of both terms, written by the later call.
                 Dim fieldName As String = kvp.Key & "월수업일수"
                 SafePutField(fieldName, kvp.Value.ToString())
             Next

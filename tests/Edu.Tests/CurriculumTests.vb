@@ -146,9 +146,6 @@ Public Class CurriculumTests
             Assert.Equal(1, CurriculumSeedBuilder.SyncRelatedAreasToCurri2(AppSettings.gYear, New List(Of CurriculumSeedBuilder.Curri2AreaEdit) From {
                 edit(phys(0), "인성교육", "환경교육"), edit(phys(1), "인성교육", "")}))
             ' 정규화 표(교육과정)를 고칠 수 없으면 저장한 묶음으로 세지 않고 실패를 올린다
-            Dim 표이름 = Sub(a As String, b As String)
-                          Using cn = EasyEduDb.GetConnection(), cmd As New System.Data.SQLite.SQLiteCommand("ALTER TABLE " & a & " RENAME TO " & b, cn) : cmd.ExecuteNonQuery() : End Using
-                      End Sub
             표이름("교육과정", "교육과정_잠시")
             Try
                 Assert.ThrowsAny(Of Exception)(Function() CurriculumSeedBuilder.SyncRelatedAreasToCurri2(AppSettings.gYear, New List(Of CurriculumSeedBuilder.Curri2AreaEdit) From {edit(phys(0), "인성교육", "환경교육")}))

@@ -159,11 +159,6 @@ Public Class ShellTests
     Public Sub Roster_WhoseFirstLoadFailed_AddsTheNewClassAfterTheSavedOnes_AndKeepsThem()
         Dim 새것 = {"4-3", "4-4"}.Where(Function(id) EasyEduDb.Get학반ById(id) Is Nothing).ToList()
         Dim 옛설정 = {"현재학년", "현재반", "교사명"}.ToDictionary(Function(k) k, Function(k) EasyEduDb.GetSetting(k, ""))
-        Dim 표이름 = Sub(a As String, b As String)
-                      Using cn = EasyEduDb.GetConnection(), cmd = cn.CreateCommand()
-                          cmd.CommandText = "ALTER TABLE " & a & " RENAME TO " & b : cmd.ExecuteNonQuery()
-                      End Using
-                  End Sub
         EasyEduDb.Save학반(4, 3, "사선생", False, "")
         표이름("학반등록", "학반등록잠시")                       ' the first load fails once
         Dim sheet As RosterSheet

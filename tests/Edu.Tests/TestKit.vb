@@ -1,7 +1,8 @@
 Imports Microsoft.Win32
+Imports DevExpress.WindowsMailClient.Win.Data
 
 ''' <summary>Small pieces several test classes use: a table from text rows, a closer for the program's modal
-''' message boxes, and a registry value changed for the length of a test.</summary>
+''' message boxes, a registry value changed for the length of a test, and a table renamed for a while.</summary>
 Friend Module TestKit
     ''' <summary>A table with the given comma-separated text columns and rows.</summary>
     Friend Function Table(cols As String, ParamArray rows As String()()) As DataTable
@@ -40,5 +41,12 @@ Friend Module TestKit
                 If old Is Nothing Then k.DeleteValue(name, False) Else k.SetValue(name, old)
             End Using
         End Try
+    End Sub
+
+    ''' <summary>Renames a table of the program's database, so that its reads or writes fail until it is renamed back.</summary>
+    Friend Sub 표이름(a As String, b As String)
+        Using cn = EasyEduDb.GetConnection(), cmd = cn.CreateCommand()
+            cmd.CommandText = "ALTER TABLE " & a & " RENAME TO " & b : cmd.ExecuteNonQuery()
+        End Using
     End Sub
 End Module

@@ -870,11 +870,6 @@ Public Class TimetableTests
         Dim 해 = AppSettings.gYear, 학기 = If(AppSettings.gHakki.Contains("1"), "1학기", "2학기")
         Dim 옛 = EasyEduDb.Get교육과정2(학년, 학기, "체", 해)
         Dim 저장본 = "{""rows"":[[""1"",""달리기""]]}"
-        Dim 표이름 = Sub(a As String, b As String)
-                      Using cn = EasyEduDb.GetConnection(), cmd = cn.CreateCommand()
-                          cmd.CommandText = "ALTER TABLE " & a & " RENAME TO " & b : cmd.ExecuteNonQuery()
-                      End Using
-                  End Sub
         EasyEduDb.Save교육과정2(학년, 학기, "체", "체육", 해, 저장본)
         Try
             Using 닫개 = 대화닫기()
